@@ -592,7 +592,7 @@ Public Class Rack
         If tray Is Nothing Then Throw New RackTrayException(RackTrayExceptionType.RackIsNotUsedInARackTray)
         scale = tray.GetMyScale(Nothing)
         ' Origin at the rack origo, so the result is relative to XOrigo/YOrigo.
-        scale.SetOrigo(XOrigo, YOrigo)
+        scale.SetRelativeOrigo(XOrigo, YOrigo)
         Return scale.Pixels2CentiMillimeter(New Point(x, y))
     End Function
 
@@ -602,7 +602,7 @@ Public Class Rack
         If IsVialPresent(name, vial) Then
             Return vial
         End If
-        Throw New RackTrayException(RackTrayExceptionType.VialNotFound, name)
+        Throw New RackTrayException(RackTrayExceptionType.VialNotPresentInRackTray, name)
     End Function
 
     Public Function IsVialPresent(ByVal name As String) As Boolean
@@ -821,7 +821,7 @@ Public Class Rack
         'the Scale will keep the graphics handle so it will draw to the handle (or the control)
         Dim scale As New Scale(pixelRectangle, myCentiMillimeterRectangle.Size, graphics)
         ' This origin maps the rack's layout location to the top-left of pixelRectangle.
-        scale.SetOrigo(-myCentiMillimeterRectangle.X, -myCentiMillimeterRectangle.Y)
+        scale.SetRelativeOrigo(-myCentiMillimeterRectangle.X, -myCentiMillimeterRectangle.Y)
 
         'draw the rack
         Draw(scale, drawLabels)
@@ -1326,7 +1326,7 @@ Public Class Rack
                         ' Unknown sections are errors only in strict mode; otherwise the whole
                         ' section is stepped over.
                         If strictSyntaxChecking Then
-                            Throw New RackTrayException(RackTrayExceptionType.InvalidSectionNameInRackFile, line)
+                            Throw New RackTrayException(RackTrayExceptionType.UnknownSectionInRackFile, line)
                         Else
                             Call SkipUnknownSection(rackFileStream, line)
                         End If
@@ -1369,7 +1369,7 @@ Public Class Rack
             While de.MoveNext
                 vialType = CType(de.Entry.Value, VialType)
                 If vialType.IsValid = False Then
-                    Throw New RackTrayException(RackTrayExceptionType.InvalidVialSpecificationInRackFile, vialType.VialIdString)
+                    Throw New RackTrayException(RackTrayExceptionType.MissingOrIncompleteVialTypeDefinition, vialType.VialIdString)
                 End If
             End While
 

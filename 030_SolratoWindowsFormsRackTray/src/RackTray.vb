@@ -80,6 +80,66 @@ Partial Public Class RackTray : Inherits System.Windows.Forms.Control
     Public Event SelectedVialChanged(ByVal sender As Object, ByVal e As SelectedVialChangedEventArgs)
     Public Event SampleRackVisibleChanged(ByVal sender As Object, ByVal e As RackVisibleChangedEventArgs)
 
+    Public Sub New()
+        MyBase.New()
+        ' Physical sizes in hundredths of a millimetre: a plate-sized sample rack below a
+        ' reagent rack, with the reagent station on top where the tray type has one.
+        _TRAY_WIDTH = 12800
+        _RACK_SPACING = 400
+        _S51REAGENTSTATION_SIZE = New Size(_TRAY_WIDTH, 2400)
+        _A100REAGENTSTATION_SIZE = New Size(_TRAY_WIDTH, 2400)
+        _REAGENTRACK_SIZE = New Size(_TRAY_WIDTH, 4300)
+        _SAMPLERACK_SIZE = New Size(_TRAY_WIDTH, 8600)
+        _SAMPLEANDREAGENTRACK_SIZE = New Size(_TRAY_WIDTH, _REAGENTRACK_SIZE.Height + _SAMPLERACK_SIZE.Height)
+        mySelectedVials = New SelectedVials(Me)
+        LayoutRackTray(RackTrayTypes.SolratoS51RackTray)
+    End Sub
+
+    ''' <summary>
+    ''' Places empty racks of the types that the tray type holds, top to bottom: station,
+    ''' reagent rack, sample rack. A circular tray holds the circular sample rack and its
+    ''' reagent station on one circle.
+    ''' </summary>
+    Private Sub LayoutRackTray(ByVal rackTrayType As RackTrayTypes)
+        myRackTrayType = rackTrayType
+        Dim stationType As RackType = RackType.S51ReagentStation
+        Dim stationSize As Size = _S51REAGENTSTATION_SIZE
+        Dim sampleType As RackType = RackType.Sample
+        Dim sampleSize As Size = _SAMPLERACK_SIZE
+        Dim y As Integer = 0
+        Select Case rackTrayType
+            Case RackTrayTypes.SolratoA100RackTray
+                stationType = RackType.A100ReagentStation
+                stationSize = _A100REAGENTSTATION_SIZE
+            Case RackTrayTypes.CircularRackTray
+                stationType = RackType.CircularReagentStation
+                sampleType = RackType.CircularSampleRack
+                stationSize = New Size(_TRAY_WIDTH, _TRAY_WIDTH)
+                sampleSize = stationSize
+        End Select
+        Dim station As New Rack(stationType, New Rectangle(New Point(0, 0), stationSize))
+        If rackTrayType = RackTrayTypes.SolratoS51RackTray Or rackTrayType = RackTrayTypes.SolratoA100RackTray Then y = stationSize.Height + _RACK_SPACING
+        Dim reagent As New Rack(RackType.Reagent, New Rectangle(New Point(0, y), _REAGENTRACK_SIZE))
+        If rackTrayType <> RackTrayTypes.SampleRackOnly And rackTrayType <> RackTrayTypes.CircularRackTray Then y += _REAGENTRACK_SIZE.Height
+        Dim sample As New Rack(sampleType, New Rectangle(New Point(0, y), sampleSize))
+        If rackTrayType <> RackTrayTypes.ReagentRackOnly Then y += sampleSize.Height
+        If rackTrayType = RackTrayTypes.CircularRackTray Then y = sampleSize.Height
+
+        _centiMillimeterRectangle = New Rectangle(0, 0, _TRAY_WIDTH, y)
+        myReagentStationRack = ReplaceRack(myReagentStationRack, station.CreateEmptyPlaceholder)
+        myReagentRack = ReplaceRack(myReagentRack, reagent.CreateEmptyPlaceholder)
+        mySampleRack = ReplaceRack(mySampleRack, sample.CreateEmptyPlaceholder)
+        mySelectedVial = Nothing
+        mySelectedVials.Clear()
+        myVialArray = Nothing
+        InvalidateRackTray()
+    End Sub
+
+    Private Function ReplaceRack(ByVal originalRack As Rack, ByVal newRack As Rack) As Rack
+        ChangeRack(originalRack, newRack, True)
+        Return newRack
+    End Function
+
 #End Region
 
 #Region " Properties "
@@ -93,10 +153,13 @@ Partial Public Class RackTray : Inherits System.Windows.Forms.Control
     Browsable(True), _
     Category("Appearance"), _
     DefaultValue(1)>
-    Public Overridable ReadOnly Property RackTrayType() As RackTrayTypes
+    Public Overridable Property RackTrayType() As RackTrayTypes
         Get
             Return myRackTrayType
         End Get
+        Set(ByVal value As RackTrayTypes)
+            LayoutRackTray(value)
+        End Set
     End Property
 
     ''' <summary>
@@ -608,6 +671,18 @@ Partial Public Class RackTray : Inherits System.Windows.Forms.Control
         End Try
     End Function
 
+
+    ''' <summary>
+    ''' Draws the available racks into the rectangle, anchored top left, and returns the pixel
+    ''' size that they take.
+    ''' </summary>
+    Private Sub PrintRack(ByVal graphics As Graphics, ByVal rectangle As Rectangle, ByRef usedSpace As Size)
+        Dim printScale As New Scale(rectangle, _centiMillimeterRectangle.Size, graphics)
+        For Each rack As Rack In New Rack() {myReagentStationRack, myReagentRack, mySampleRack}
+            If rack.IsAvailable Then rack.Draw(printScale, Not myHideLabels)
+        Next
+        usedSpace = printScale.CentiMillimeter2Pixels(_centiMillimeterRectangle).Size
+    End Sub
 
     Public Function HitTest(ByVal x As Integer, ByVal y As Integer, ByRef vial As Vial) As Boolean
         Return HitTest(New Point(x, y), vial)
@@ -1234,7 +1309,7 @@ Partial Public Class RackTray : Inherits System.Windows.Forms.Control
 
                     ' The focus look is drawn only while the control has focus, which is why
                     ' OnGotFocus and OnLostFocus invalidate the selected vial.
-                    If Me.Focused Then mySelectedVial.Draw(myScale, DrawVialFlags.Focused Or DrawVialFlags.Selected)
+                    If Me.Focused Then mySelectedVial.Draw(myScale, DrawVialFlags.Focus Or DrawVialFlags.Selected)
                 End If
 
                 'Pressed vials

@@ -5,43 +5,6 @@ Imports System.Resources
 Imports Solrato.ExceptionManagement
 
 
-''' <summary>
-''' The member names are passed to the base as strings and parsed back by Type, so renaming a
-''' member changes the stored type text.
-''' </summary>
-Public Enum RackTrayExceptionType
-    VialNotPresentInRackTray
-    VialIsNotSelected
-    VialIsLocked
-    VialAnchorVialIsDifferentFromRangeVialAnchor
-    CannotSelectLockedVial
-    RackIsLocked
-    RangeBoxBottomRightMustBeGreaterOrEqualToTopLeft
-    RangeBoxHasNotBeenInitialized
-    InvalidVialAreaType
-    VialTypeNotDefined
-    FirstArgumentMustInheritFromPositionAnchor
-    ArgumentIsNotRange
-    ArgumentOutOfRangeException
-    IndexOutOfRange
-    PointLocatedOnMoreThanOneVial
-    RequiredDimensionMustBeBetween1And30cm
-    RequiredDimensionMustBeBetween5And350cm
-    RangeIsNotCovered
-    RangeIsDegenerated
-    RowHasNeitherLetterNorNumberHeading
-    UnsupportedAngularSegmentWidth
-    UnsupportedAngularSegmentOffset
-    NotSupportedForAssymetricRacks
-    NotSupportedForVialsOnAngularGrid
-    RequiredArgumentIsMissing
-    RackDoesNotSupportMixVials
-    VialRequiredVolumeIsNotAvailableForMixVials
-    VialsAreIncompatibleAndCannotBeSwapped
-    VolumeNoWithinPermittedRange
-    InvalidVialLayout
-    IllegalVialCharacter
-End Enum
 
 
 Public Class RackTrayException

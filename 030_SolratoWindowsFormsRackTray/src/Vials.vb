@@ -56,7 +56,7 @@ Public Class Vials
          currentSortIndex += 1
       Next
 
-      Dim comparer As New Vial.VialComparer(vialSortingMode, sortOrder)
+      Dim comparer As New Vial.VialSortComparer(vialSortingMode, sortOrder)
       Me._vialArray.Sort(comparer)
    End Sub
 
@@ -72,7 +72,7 @@ Public Class Vials
          currentSortIndex += 1
       Next
 
-      Dim comparer As New Vial.VialComparer(rackSortOrder, vialSortingMode, sortOrder)
+      Dim comparer As New Vial.VialSortComparer(rackSortOrder, vialSortingMode, sortOrder)
       Me._vialArray.Sort(comparer)
    End Sub
 
