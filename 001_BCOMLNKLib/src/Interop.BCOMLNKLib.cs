@@ -447,6 +447,12 @@ namespace BCOMLNKLib
                 global::System.Threading.Monitor.Exit(this);
             }
         }
+        event global::BCOMLNKLib._DBComLnkEvents_ConnectionEventHandler global::BCOMLNKLib._DBComLnkEvents_Event.Connection { add { add_Connection(value); } remove { remove_Connection(value); } }
+        event global::BCOMLNKLib._DBComLnkEvents_ExitcodeEventHandler global::BCOMLNKLib._DBComLnkEvents_Event.Exitcode { add { add_Exitcode(value); } remove { remove_Exitcode(value); } }
+        event global::BCOMLNKLib._DBComLnkEvents_StdoutEventHandler global::BCOMLNKLib._DBComLnkEvents_Event.Stdout { add { add_Stdout(value); } remove { remove_Stdout(value); } }
+        event global::BCOMLNKLib._DBComLnkEvents_ProgressEventHandler global::BCOMLNKLib._DBComLnkEvents_Event.Progress { add { add_Progress(value); } remove { remove_Progress(value); } }
+        event global::BCOMLNKLib._DBComLnkEvents_LoadMsgEventHandler global::BCOMLNKLib._DBComLnkEvents_Event.LoadMsg { add { add_LoadMsg(value); } remove { remove_LoadMsg(value); } }
+        event global::BCOMLNKLib._DBComLnkEvents_ErrorEventHandler global::BCOMLNKLib._DBComLnkEvents_Event.Error { add { add_Error(value); } remove { remove_Error(value); } }
         /// <summary>
         /// Wraps the control's IConnectionPointContainer. The cast throws InvalidCastException at
         /// construction if the object does not implement it. No connection point is looked up until
@@ -529,6 +535,40 @@ namespace BCOMLNKLib
         [global::System.Runtime.CompilerServices.MethodImplAttribute(global::System.Runtime.CompilerServices.MethodImplOptions.PreserveSig | global::System.Runtime.CompilerServices.MethodImplOptions.InternalCall, MethodCodeType = global::System.Runtime.CompilerServices.MethodCodeType.Runtime)]
         [global::System.Runtime.InteropServices.DispId(-552)]
         public virtual extern void AboutBox();
+        [global::System.Runtime.InteropServices.DispId(0)]
+        public virtual extern string _Spawn { [return: global::System.Runtime.InteropServices.MarshalAs(global::System.Runtime.InteropServices.UnmanagedType.BStr)] [global::System.Runtime.CompilerServices.MethodImplAttribute(global::System.Runtime.CompilerServices.MethodImplOptions.InternalCall, MethodCodeType = global::System.Runtime.CompilerServices.MethodCodeType.Runtime)] get; [param: global::System.Runtime.InteropServices.MarshalAs(global::System.Runtime.InteropServices.UnmanagedType.BStr)] [global::System.Runtime.CompilerServices.MethodImplAttribute(global::System.Runtime.CompilerServices.MethodImplOptions.InternalCall, MethodCodeType = global::System.Runtime.CompilerServices.MethodCodeType.Runtime)] set; }
+        [global::System.Runtime.InteropServices.DispId(1)]
+        public virtual extern bool Priority { [global::System.Runtime.CompilerServices.MethodImplAttribute(global::System.Runtime.CompilerServices.MethodImplOptions.InternalCall, MethodCodeType = global::System.Runtime.CompilerServices.MethodCodeType.Runtime)] get; [global::System.Runtime.CompilerServices.MethodImplAttribute(global::System.Runtime.CompilerServices.MethodImplOptions.InternalCall, MethodCodeType = global::System.Runtime.CompilerServices.MethodCodeType.Runtime)] set; }
+        [global::System.Runtime.InteropServices.DispId(2)]
+        public virtual extern string AppRootDir { [return: global::System.Runtime.InteropServices.MarshalAs(global::System.Runtime.InteropServices.UnmanagedType.BStr)] [global::System.Runtime.CompilerServices.MethodImplAttribute(global::System.Runtime.CompilerServices.MethodImplOptions.InternalCall, MethodCodeType = global::System.Runtime.CompilerServices.MethodCodeType.Runtime)] get; [param: global::System.Runtime.InteropServices.MarshalAs(global::System.Runtime.InteropServices.UnmanagedType.BStr)] [global::System.Runtime.CompilerServices.MethodImplAttribute(global::System.Runtime.CompilerServices.MethodImplOptions.InternalCall, MethodCodeType = global::System.Runtime.CompilerServices.MethodCodeType.Runtime)] set; }
+        [global::System.Runtime.InteropServices.DispId(3)]
+        public virtual extern short ComPort { [global::System.Runtime.CompilerServices.MethodImplAttribute(global::System.Runtime.CompilerServices.MethodImplOptions.InternalCall, MethodCodeType = global::System.Runtime.CompilerServices.MethodCodeType.Runtime)] get; [global::System.Runtime.CompilerServices.MethodImplAttribute(global::System.Runtime.CompilerServices.MethodImplOptions.InternalCall, MethodCodeType = global::System.Runtime.CompilerServices.MethodCodeType.Runtime)] set; }
+        [global::System.Runtime.InteropServices.DispId(4)]
+        public virtual extern string Spawn { [return: global::System.Runtime.InteropServices.MarshalAs(global::System.Runtime.InteropServices.UnmanagedType.BStr)] [global::System.Runtime.CompilerServices.MethodImplAttribute(global::System.Runtime.CompilerServices.MethodImplOptions.InternalCall, MethodCodeType = global::System.Runtime.CompilerServices.MethodCodeType.Runtime)] get; [param: global::System.Runtime.InteropServices.MarshalAs(global::System.Runtime.InteropServices.UnmanagedType.BStr)] [global::System.Runtime.CompilerServices.MethodImplAttribute(global::System.Runtime.CompilerServices.MethodImplOptions.InternalCall, MethodCodeType = global::System.Runtime.CompilerServices.MethodCodeType.Runtime)] set; }
+        [global::System.Runtime.InteropServices.DispId(5)]
+        public virtual extern string OS9Spawn { [return: global::System.Runtime.InteropServices.MarshalAs(global::System.Runtime.InteropServices.UnmanagedType.BStr)] [global::System.Runtime.CompilerServices.MethodImplAttribute(global::System.Runtime.CompilerServices.MethodImplOptions.InternalCall, MethodCodeType = global::System.Runtime.CompilerServices.MethodCodeType.Runtime)] get; [param: global::System.Runtime.InteropServices.MarshalAs(global::System.Runtime.InteropServices.UnmanagedType.BStr)] [global::System.Runtime.CompilerServices.MethodImplAttribute(global::System.Runtime.CompilerServices.MethodImplOptions.InternalCall, MethodCodeType = global::System.Runtime.CompilerServices.MethodCodeType.Runtime)] set; }
+        [global::System.Runtime.InteropServices.DispId(6)]
+        public virtual extern bool Busy { [global::System.Runtime.CompilerServices.MethodImplAttribute(global::System.Runtime.CompilerServices.MethodImplOptions.InternalCall, MethodCodeType = global::System.Runtime.CompilerServices.MethodCodeType.Runtime)] get; [global::System.Runtime.CompilerServices.MethodImplAttribute(global::System.Runtime.CompilerServices.MethodImplOptions.InternalCall, MethodCodeType = global::System.Runtime.CompilerServices.MethodCodeType.Runtime)] set; }
+        [global::System.Runtime.InteropServices.DispId(7)]
+        public virtual extern short ConnectionState { [global::System.Runtime.CompilerServices.MethodImplAttribute(global::System.Runtime.CompilerServices.MethodImplOptions.InternalCall, MethodCodeType = global::System.Runtime.CompilerServices.MethodCodeType.Runtime)] get; [global::System.Runtime.CompilerServices.MethodImplAttribute(global::System.Runtime.CompilerServices.MethodImplOptions.InternalCall, MethodCodeType = global::System.Runtime.CompilerServices.MethodCodeType.Runtime)] set; }
+        [global::System.Runtime.InteropServices.DispId(8)]
+        public virtual extern bool Killed { [global::System.Runtime.CompilerServices.MethodImplAttribute(global::System.Runtime.CompilerServices.MethodImplOptions.InternalCall, MethodCodeType = global::System.Runtime.CompilerServices.MethodCodeType.Runtime)] get; [global::System.Runtime.CompilerServices.MethodImplAttribute(global::System.Runtime.CompilerServices.MethodImplOptions.InternalCall, MethodCodeType = global::System.Runtime.CompilerServices.MethodCodeType.Runtime)] set; }
+        [global::System.Runtime.InteropServices.DispId(9)]
+        public virtual extern string ClientId { [return: global::System.Runtime.InteropServices.MarshalAs(global::System.Runtime.InteropServices.UnmanagedType.BStr)] [global::System.Runtime.CompilerServices.MethodImplAttribute(global::System.Runtime.CompilerServices.MethodImplOptions.InternalCall, MethodCodeType = global::System.Runtime.CompilerServices.MethodCodeType.Runtime)] get; [param: global::System.Runtime.InteropServices.MarshalAs(global::System.Runtime.InteropServices.UnmanagedType.BStr)] [global::System.Runtime.CompilerServices.MethodImplAttribute(global::System.Runtime.CompilerServices.MethodImplOptions.InternalCall, MethodCodeType = global::System.Runtime.CompilerServices.MethodCodeType.Runtime)] set; }
+        [global::System.Runtime.InteropServices.DispId(10)]
+        public virtual extern bool ProcessingEvent { [global::System.Runtime.CompilerServices.MethodImplAttribute(global::System.Runtime.CompilerServices.MethodImplOptions.InternalCall, MethodCodeType = global::System.Runtime.CompilerServices.MethodCodeType.Runtime)] get; [global::System.Runtime.CompilerServices.MethodImplAttribute(global::System.Runtime.CompilerServices.MethodImplOptions.InternalCall, MethodCodeType = global::System.Runtime.CompilerServices.MethodCodeType.Runtime)] set; }
+        [global::System.Runtime.InteropServices.DispId(11)]
+        public virtual extern string QueueSpawn { [return: global::System.Runtime.InteropServices.MarshalAs(global::System.Runtime.InteropServices.UnmanagedType.BStr)] [global::System.Runtime.CompilerServices.MethodImplAttribute(global::System.Runtime.CompilerServices.MethodImplOptions.InternalCall, MethodCodeType = global::System.Runtime.CompilerServices.MethodCodeType.Runtime)] get; [param: global::System.Runtime.InteropServices.MarshalAs(global::System.Runtime.InteropServices.UnmanagedType.BStr)] [global::System.Runtime.CompilerServices.MethodImplAttribute(global::System.Runtime.CompilerServices.MethodImplOptions.InternalCall, MethodCodeType = global::System.Runtime.CompilerServices.MethodCodeType.Runtime)] set; }
+        [global::System.Runtime.InteropServices.DispId(23)]
+        public virtual extern bool Capture { [global::System.Runtime.CompilerServices.MethodImplAttribute(global::System.Runtime.CompilerServices.MethodImplOptions.InternalCall, MethodCodeType = global::System.Runtime.CompilerServices.MethodCodeType.Runtime)] get; [global::System.Runtime.CompilerServices.MethodImplAttribute(global::System.Runtime.CompilerServices.MethodImplOptions.InternalCall, MethodCodeType = global::System.Runtime.CompilerServices.MethodCodeType.Runtime)] set; }
+        [global::System.Runtime.InteropServices.DispId(24)]
+        public virtual extern string CapturedStdout { [return: global::System.Runtime.InteropServices.MarshalAs(global::System.Runtime.InteropServices.UnmanagedType.BStr)] [global::System.Runtime.CompilerServices.MethodImplAttribute(global::System.Runtime.CompilerServices.MethodImplOptions.InternalCall, MethodCodeType = global::System.Runtime.CompilerServices.MethodCodeType.Runtime)] get; [param: global::System.Runtime.InteropServices.MarshalAs(global::System.Runtime.InteropServices.UnmanagedType.BStr)] [global::System.Runtime.CompilerServices.MethodImplAttribute(global::System.Runtime.CompilerServices.MethodImplOptions.InternalCall, MethodCodeType = global::System.Runtime.CompilerServices.MethodCodeType.Runtime)] set; }
+        public virtual extern event global::BCOMLNKLib._DBComLnkEvents_ConnectionEventHandler Connection;
+        public virtual extern event global::BCOMLNKLib._DBComLnkEvents_ExitcodeEventHandler Exitcode;
+        public virtual extern event global::BCOMLNKLib._DBComLnkEvents_StdoutEventHandler Stdout;
+        public virtual extern event global::BCOMLNKLib._DBComLnkEvents_ProgressEventHandler Progress;
+        public virtual extern event global::BCOMLNKLib._DBComLnkEvents_LoadMsgEventHandler LoadMsg;
+        public virtual extern event global::BCOMLNKLib._DBComLnkEvents_ErrorEventHandler Error;
     }
     /// <summary>
     /// Dispatch-only interface: InterfaceType value 2 is InterfaceIsIDispatch. Member dispatch IDs
@@ -577,6 +617,34 @@ namespace BCOMLNKLib
         [global::System.Runtime.CompilerServices.MethodImplAttribute(global::System.Runtime.CompilerServices.MethodImplOptions.PreserveSig | global::System.Runtime.CompilerServices.MethodImplOptions.InternalCall, MethodCodeType = global::System.Runtime.CompilerServices.MethodCodeType.Runtime)]
         [global::System.Runtime.InteropServices.DispId(-552)]
         void AboutBox();
+        [global::System.Runtime.InteropServices.DispId(0)]
+        string _Spawn { [return: global::System.Runtime.InteropServices.MarshalAs(global::System.Runtime.InteropServices.UnmanagedType.BStr)] get; [param: global::System.Runtime.InteropServices.MarshalAs(global::System.Runtime.InteropServices.UnmanagedType.BStr)] set; }
+        [global::System.Runtime.InteropServices.DispId(1)]
+        bool Priority { get; set; }
+        [global::System.Runtime.InteropServices.DispId(2)]
+        string AppRootDir { [return: global::System.Runtime.InteropServices.MarshalAs(global::System.Runtime.InteropServices.UnmanagedType.BStr)] get; [param: global::System.Runtime.InteropServices.MarshalAs(global::System.Runtime.InteropServices.UnmanagedType.BStr)] set; }
+        [global::System.Runtime.InteropServices.DispId(3)]
+        short ComPort { get; set; }
+        [global::System.Runtime.InteropServices.DispId(4)]
+        string Spawn { [return: global::System.Runtime.InteropServices.MarshalAs(global::System.Runtime.InteropServices.UnmanagedType.BStr)] get; [param: global::System.Runtime.InteropServices.MarshalAs(global::System.Runtime.InteropServices.UnmanagedType.BStr)] set; }
+        [global::System.Runtime.InteropServices.DispId(5)]
+        string OS9Spawn { [return: global::System.Runtime.InteropServices.MarshalAs(global::System.Runtime.InteropServices.UnmanagedType.BStr)] get; [param: global::System.Runtime.InteropServices.MarshalAs(global::System.Runtime.InteropServices.UnmanagedType.BStr)] set; }
+        [global::System.Runtime.InteropServices.DispId(6)]
+        bool Busy { get; set; }
+        [global::System.Runtime.InteropServices.DispId(7)]
+        short ConnectionState { get; set; }
+        [global::System.Runtime.InteropServices.DispId(8)]
+        bool Killed { get; set; }
+        [global::System.Runtime.InteropServices.DispId(9)]
+        string ClientId { [return: global::System.Runtime.InteropServices.MarshalAs(global::System.Runtime.InteropServices.UnmanagedType.BStr)] get; [param: global::System.Runtime.InteropServices.MarshalAs(global::System.Runtime.InteropServices.UnmanagedType.BStr)] set; }
+        [global::System.Runtime.InteropServices.DispId(10)]
+        bool ProcessingEvent { get; set; }
+        [global::System.Runtime.InteropServices.DispId(11)]
+        string QueueSpawn { [return: global::System.Runtime.InteropServices.MarshalAs(global::System.Runtime.InteropServices.UnmanagedType.BStr)] get; [param: global::System.Runtime.InteropServices.MarshalAs(global::System.Runtime.InteropServices.UnmanagedType.BStr)] set; }
+        [global::System.Runtime.InteropServices.DispId(23)]
+        bool Capture { get; set; }
+        [global::System.Runtime.InteropServices.DispId(24)]
+        string CapturedStdout { [return: global::System.Runtime.InteropServices.MarshalAs(global::System.Runtime.InteropServices.UnmanagedType.BStr)] get; [param: global::System.Runtime.InteropServices.MarshalAs(global::System.Runtime.InteropServices.UnmanagedType.BStr)] set; }
     }
     /// <summary>
     /// Outgoing event interface. Its GUID is the one Init passes to FindConnectionPoint.
@@ -612,6 +680,27 @@ namespace BCOMLNKLib
         [global::System.Runtime.CompilerServices.MethodImplAttribute(global::System.Runtime.CompilerServices.MethodImplOptions.PreserveSig | global::System.Runtime.CompilerServices.MethodImplOptions.InternalCall, MethodCodeType = global::System.Runtime.CompilerServices.MethodCodeType.Runtime)]
         [global::System.Runtime.InteropServices.DispId(-608)]
         void Error(short Number, [global::System.Runtime.InteropServices.MarshalAs(global::System.Runtime.InteropServices.UnmanagedType.BStr)] ref string Description, [global::System.Runtime.InteropServices.MarshalAs(global::System.Runtime.InteropServices.UnmanagedType.Error)] int Scode, [global::System.Runtime.InteropServices.MarshalAs(global::System.Runtime.InteropServices.UnmanagedType.BStr)] string Source, [global::System.Runtime.InteropServices.MarshalAs(global::System.Runtime.InteropServices.UnmanagedType.BStr)] string HelpFile, int HelpContext, ref bool CancelDisplay);
+    }
+    /// <summary>
+    /// The coclass interface: the default dispatch interface plus the events of the source interface.
+    /// </summary>
+    [global::System.Runtime.InteropServices.ComImport]
+    [global::System.Runtime.InteropServices.Guid("BD1DCCEA-5B28-11CF-B8C9-00608CC191E2")]
+    [global::System.Runtime.InteropServices.CoClass(typeof(global::BCOMLNKLib.BComLnkClass))]
+    public interface BComLnk : global::BCOMLNKLib._DBComLnk, global::BCOMLNKLib._DBComLnkEvents_Event
+    {
+    }
+    [global::System.Runtime.InteropServices.ComEventInterface(typeof(global::BCOMLNKLib._DBComLnkEvents), typeof(global::BCOMLNKLib._DBComLnkEvents_EventProvider))]
+    [global::System.Runtime.InteropServices.TypeLibType((short)16)]
+    [global::System.Runtime.InteropServices.ComVisible(false)]
+    public interface _DBComLnkEvents_Event
+    {
+        event global::BCOMLNKLib._DBComLnkEvents_ConnectionEventHandler Connection;
+        event global::BCOMLNKLib._DBComLnkEvents_ExitcodeEventHandler Exitcode;
+        event global::BCOMLNKLib._DBComLnkEvents_StdoutEventHandler Stdout;
+        event global::BCOMLNKLib._DBComLnkEvents_ProgressEventHandler Progress;
+        event global::BCOMLNKLib._DBComLnkEvents_LoadMsgEventHandler LoadMsg;
+        event global::BCOMLNKLib._DBComLnkEvents_ErrorEventHandler Error;
     }
     /// <summary>
     /// The handler delegates are hidden from COM; they exist only for .NET subscribers.

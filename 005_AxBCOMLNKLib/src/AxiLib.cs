@@ -5,7 +5,7 @@ namespace AxBCOMLNKLib {
     [System.ComponentModel.DefaultPropertyAttribute("_Spawn")]
     [System.ComponentModel.DefaultEventAttribute("Connection")]
     [System.Windows.Forms.AxHost.ClsidAttribute("{bd1dccec-5b28-11cf-b8c9-00608cc191e2}")]
-    public class AxBComLnk : System.Windows.Forms.AxHost {
+    public class AxBComLnk : AxHost {
         
         /// <summary>
         /// This is the control's dispatch interface. It stays null until AttachInterfaces runs, and
@@ -15,7 +15,7 @@ namespace AxBCOMLNKLib {
         
         private AxBComLnkEventMulticaster eventMulticaster;
         
-        private System.Windows.Forms.AxHost.ConnectionPointCookie cookie;
+        private AxHost.ConnectionPointCookie cookie;
         
         /// <summary>
         /// The GUID passed to the base constructor is the class id AxHost instantiates. It must
@@ -25,7 +25,7 @@ namespace AxBCOMLNKLib {
                 base("bd1dccec-5b28-11cf-b8c9-00608cc191e2") {
             // This registers AboutBox so AxHost can show the control's about dialog, for example
             // from the designer.
-            SetAboutBoxDelegate(new System.Windows.Forms.AxHost.AboutBoxDelegate(this.AboutBox));
+            SetAboutBoxDelegate(new AxHost.AboutBoxDelegate(this.AboutBox));
         }
         
         /// <summary>
@@ -421,7 +421,7 @@ namespace AxBCOMLNKLib {
         protected override void CreateSink() {
             try {
                 this.eventMulticaster = new AxBComLnkEventMulticaster(this);
-                this.cookie = new System.Windows.Forms.AxHost.ConnectionPointCookie(this.ocx, this.eventMulticaster, typeof(BCOMLNKLib._DBComLnkEvents));
+                this.cookie = new AxHost.ConnectionPointCookie(this.ocx, this.eventMulticaster, typeof(BCOMLNKLib._DBComLnkEvents));
             }
             catch (System.Exception) {
             }

@@ -192,7 +192,7 @@ Public NotInheritable Class SampleDataHandler
             Dim command As Command
 
             Dim fieldValueAttribute As XmlAttribute
-            fieldValueAttribute = DirectCast(doc.SelectSingleNode("/MethodBuilderImport"), XmlElement).Attributes.Item("importFileVersion")
+            fieldValueAttribute = DirectCast(doc.SelectSingleNode("/MethodBuilderImport"), XmlElement).Attributes.ItemOf("importFileVersion")
 
             If Not fieldValueAttribute Is Nothing AndAlso Not fieldValueAttribute.Value Is Nothing Then
                 ' Any version text other than exactly "1.0" shows a notice, but reading continues.
@@ -277,6 +277,8 @@ Public NotInheritable Class SampleDataHandler
                 ProgramSettings.SampleInformation = Nothing
             End If
             ProgramSettings.SampleInformation = ds
+            ' The stored data set stays alive; Finally disposes only one that was not stored.
+            ds = Nothing
 
         Finally
             If Not doc Is Nothing Then
@@ -400,6 +402,7 @@ Public NotInheritable Class SampleDataHandler
                 ProgramSettings.SampleInformation = Nothing
             End If
             ProgramSettings.SampleInformation = ds
+            ds = Nothing
 
         Catch ex As Exception
             Return False
@@ -820,7 +823,7 @@ Public NotInheritable Class SampleDataHandler
 #Region "Private - Shared"
 
     Private Shared Function GetXMLAttributeStringValue(ByVal node As XmlNode, ByVal attributeName As String, ByRef value As String) As Boolean
-        Dim attribute As XmlAttribute = node.Attributes.Item(attributeName)
+        Dim attribute As XmlAttribute = node.Attributes.ItemOf(attributeName)
 
         If Not attribute Is Nothing Then
             If Not attribute.Value Is Nothing Then
@@ -837,7 +840,7 @@ Public NotInheritable Class SampleDataHandler
     End Function
 
     Private Shared Function GetXMLAttributeShortValue(ByVal node As XmlNode, ByVal attributeName As String, ByRef value As Int16) As Boolean
-        Dim attribute As XmlAttribute = node.Attributes.Item(attributeName)
+        Dim attribute As XmlAttribute = node.Attributes.ItemOf(attributeName)
 
         If Not attribute Is Nothing Then
             If Not Int16.TryParse(attribute.Value, value) Then
@@ -1384,7 +1387,7 @@ Public NotInheritable Class SampleDataHandler
         End If
     End Sub
 
-    Private Shared Sub VerifyPositionPart2(ByVal rackType As Solrato.SolratoSystem.RackType, ByRef position As String, ByVal commandItem As sampleData.CommandRow, _
+    Private Shared Sub VerifyPositionPart2(ByVal rackType As RackType, ByRef position As String, ByVal commandItem As sampleData.CommandRow, _
         ByVal rowNumber As Int32)
 
         Dim row As String

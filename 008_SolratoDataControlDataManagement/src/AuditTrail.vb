@@ -185,7 +185,7 @@ Public Class AuditTrail
         For Each change As AuditTrailChangeItem In _unsavedAuditTrail.AuditTrailEntrys
             Dim entryList As New XmlSection("<Change></Change>")
             entryList.AddAttribute("Text", change.ChangeDescription)
-            entryList.AddChildNode(COMMENT_XML_NODE, change.Comment, XmlSectionValueNodeType.Text)
+            entryList.AddChildNode(COMMENT_XML_NODE, change.Comment, XmlSectionValueNodeType.String)
             currentSection.AddChildSection(entryList)
         Next
         exportSection.AddChildSection(currentSection)
@@ -205,7 +205,7 @@ Public Class AuditTrail
             For Each fileChange As AuditTrailChangeItem In file.AuditTrailEntrys
                 Dim entry As New XmlSection("<Change></Change>")
                 entry.AddAttribute("Text", fileChange.ChangeDescription)
-                entry.AddChildNode(COMMENT_XML_NODE, fileChange.Comment, XmlSectionValueNodeType.Text)
+                entry.AddChildNode(COMMENT_XML_NODE, fileChange.Comment, XmlSectionValueNodeType.String)
                 change.AddChildSection(entry)
             Next
 

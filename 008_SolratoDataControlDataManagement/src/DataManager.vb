@@ -328,7 +328,7 @@ Public Class DataManager
 			Next
 		End If
 
-		TableSec.AddChildNode("Data", data, XmlSectionValueNodeType.Value)
+		TableSec.AddChildNode("Data", data, XmlSectionValueNodeType.String)
 
 		Return TableSec.Root
 	End Function
@@ -474,11 +474,11 @@ Public Class DataManager
 
 			' Read result file information data
 			_resultFileInformation = New ResultFileInformation
-			_resultFileInformation.OpenResultFileInformation(ResultFile, fileName)
+			ResultFileInformation.OpenResultFileInformation(ResultFile, fileName)
 
 			' Read method data
 			_method = New Method
-			_method.Load(ResultFile)
+			Method.Load(ResultFile)
 
 			' Read environment variables
 			Dim envData As String
@@ -498,14 +498,14 @@ Public Class DataManager
 						' throws.
 						Dim key As String = envData.Split(Chr(61))(0)
 						Dim value As String = envData.Substring(key.Length + 1)
-						_environmentVariables.Add(New EnvironmentVariableItem(key, value))
+						EnvironmentVariables.Add(New EnvironmentVariableItem(key, value))
 					End If
 				Next
 			End If
 
 			' Read AppDataStreams
 			_appDataStreams = New AppDataStreamItemCollection
-			Return_Value = _appDataStreams.Open(ResultFile)
+			Return_Value = AppDataStreams.Open(ResultFile)
 			If Return_Value <> 0 Then
 				Throw New FileIOException(FileIOExceptionType.GenericBDEFailure, New String((Return_Value.ToString.ToCharArray)))
 			End If
@@ -557,7 +557,7 @@ Public Class DataManager
 						Throw New FileIOException(FileIOExceptionType.GenericBDEFailure, New String((Return_Value.ToString).ToCharArray))
 					End If
 
-					_cycles.Add(CycleItem)
+					Cycles.Add(CycleItem)
 				End If
 				' Example: entry 5 of 20 reports 25. The 100 comes only from the Finally
 				' block, which raises it on success and on failure alike.
@@ -598,12 +598,14 @@ Public Class DataManager
 	End Sub
 
 	Public Sub SaveResultFile()
+		If Not ConfirmAuditTrailChanges() Then Return
 		InternalSaveResultFile()
 		RaiseEvent Saved(Me, New SavedEventArgs(TypeOfSave.Save, False))
 	End Sub
 
 	Public Sub SaveResultFileAs(ByVal fileName As String)
 		If Not _allowSaveAs Then Throw New ControlDataManagementException(ControlDataManagementExceptionType.FileOpenedAsReadOnly_CantSave)
+		If Not ConfirmAuditTrailChanges() Then Return
 
 		Dim NewFileName As TransactedFileWriter
 		' Get new filename
@@ -652,6 +654,17 @@ Public Class DataManager
 	End Sub
 
 	''' <summary>
+	''' Before a save by the user, an activated audit trail with unsaved entries is offered for
+	''' review through AskForAuditTrailChanges. False when a handler cancels the save.
+	''' </summary>
+	Private Function ConfirmAuditTrailChanges() As Boolean
+		If Not _auditTrail.Activated OrElse _auditTrail.UnsavedAuditTrail.AuditTrailEntrys.Count = 0 Then Return True
+		Dim args As New AskForAuditTrailEventArgs
+		RaiseEvent AskForAuditTrailChanges(Me, args)
+		Return Not args.Cancel
+	End Function
+
+	''' <summary>
 	''' Unlike InternalSaveResultFile, which creates a fresh storage and writes every cycle,
 	''' this opens the temp file's storage and rewrites only dirty cycles plus the last one.
 	''' Errors are absorbed rather than rethrown.
@@ -677,7 +690,7 @@ Public Class DataManager
 			End If
 
 			' Set file information
-			ReturnValue = _resultFileInformation.Save(StorageID)
+			ReturnValue = ResultFileInformation.Save(StorageID)
 			If ReturnValue <> Nothing Then
 				Throw New FileIOException(FileIOExceptionType.GenericBDEFailure, New String((Bdata2.dGetLastErr).ToString.ToCharArray))
 			End If
@@ -688,7 +701,7 @@ Public Class DataManager
 			End If
 
 			' Save appdata stream items.
-			ReturnValue = _appDataStreams.Save(StorageID)
+			ReturnValue = AppDataStreams.Save(StorageID)
 			If ReturnValue <> 0 Then
 				Throw New FileIOException(FileIOExceptionType.GenericBDEFailure, New String((ReturnValue.ToString).ToCharArray))
 			End If
@@ -781,7 +794,7 @@ Public Class DataManager
 			End If
 
 			' Set file information
-			ReturnValue = _resultFileInformation.Save(ResultFileID)
+			ReturnValue = ResultFileInformation.Save(ResultFileID)
 			If ReturnValue <> Nothing Then
 				Throw New FileIOException(FileIOExceptionType.GenericBDEFailure, New String((Bdata2.dGetLastErr).ToString.ToCharArray))
 			End If
@@ -828,7 +841,7 @@ Public Class DataManager
 			End If
 
 			' Save appdata stream items
-			ReturnValue = _appDataStreams.Save(ResultFileID)
+			ReturnValue = AppDataStreams.Save(ResultFileID)
 
 			If ReturnValue <> 0 Then
 				Throw New FileIOException(FileIOExceptionType.GenericBDEFailure, New String((ReturnValue.ToString).ToCharArray))
@@ -1016,7 +1029,7 @@ Public Class DataManager
 			End If
 
 			' Set file information
-			ReturnValue = _resultFileInformation.Save(ResultFileID)
+			ReturnValue = ResultFileInformation.Save(ResultFileID)
 			If ReturnValue <> Nothing Then
 				Throw New FileIOException(FileIOExceptionType.GenericBDEFailure, New String((ReturnValue.ToString).ToCharArray))
 			End If
@@ -1049,7 +1062,7 @@ Public Class DataManager
 			End If
 
 			' Save appdata stream items
-			ReturnValue = _appDataStreams.Save(ResultFileID)
+			ReturnValue = AppDataStreams.Save(ResultFileID)
 			If ReturnValue <> 0 Then
 				Throw New FileIOException(FileIOExceptionType.GenericBDEFailure, New String((ReturnValue.ToString).ToCharArray))
 			End If
@@ -1195,7 +1208,12 @@ Public Class DataManager
 			Dim PathBuffer As String = New String(vbNullChar, Application.ExecutablePath.Length + 32)
 			' GetShortPathNameA returns the length written, or 0 on failure. On 0 the long
 			' executable path is used instead.
-			Dim L As Integer = APIGetShortPathName(Application.ExecutablePath, PathBuffer, PathBuffer.Length)
+			Dim L As Integer
+			Try
+				L = APIGetShortPathName(Application.ExecutablePath, PathBuffer, PathBuffer.Length)
+			Catch ex As DllNotFoundException
+				' No kernel32 (Mono on Linux): the long path is used, as when the call fails.
+			End Try
 
 			If L = 0 Then
 				PathBuffer = Application.ExecutablePath

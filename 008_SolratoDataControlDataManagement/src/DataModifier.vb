@@ -236,7 +236,7 @@ Public Class DataModifier
         window = cycle.Windows(windowId.ToString)
 
         ' The axis is taken by indexing AxisArray with chartAxisId directly.
-        axis = window.AxisArray.Item(chartAxisId)
+        axis = window.AxisArray(chartAxisId)
 
         ' min and max are applied only when autoScale is False. tickSize is applied only when both
         ' autoScale and autoTick are False. The label is always set.

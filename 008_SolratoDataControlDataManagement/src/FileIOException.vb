@@ -27,6 +27,13 @@ Public Class FileIOException
     End Sub
 
     ''' <summary>
+    ''' One argument, e.g. the engine's return code for GenericBDEFailure, read back as Arguments(0).
+    ''' </summary>
+    Public Sub New(ByVal type As FileIOExceptionType, ByVal argument As String)
+        MyBase.New(type.ToString(), New String() {argument})
+    End Sub
+
+    ''' <summary>
     ''' Gets the type of the file exception.
     ''' </summary>
     Public Shadows ReadOnly Property Type() As FileIOExceptionType

@@ -141,7 +141,7 @@ Public Class SortedCollection
             If _log.IsDebugEnabled Then _log.Debug("Add: after add key=" & key & ControlChars.NewLine & _
                 Me.ToString())
         Else
-            Throw New InvalidArgumentException(InvalidArgumentExceptionType.ArgumentAlreadyExist)
+            Throw New InvalidArgumentException(InvalidArgumentExceptionType.DuplicateKey)
         End If
     End Sub
     ''' <summary>
@@ -170,7 +170,7 @@ Public Class SortedCollection
                                           Me.ToString())
         Else
             ' An unknown key throws.
-            Throw New InvalidArgumentException(InvalidArgumentExceptionType.ArgumentDosntExist)
+            Throw New InvalidArgumentException(InvalidArgumentExceptionType.KeyNotFound)
         End If
     End Sub
     ''' <summary>

@@ -1,5 +1,4 @@
 Imports AxBCOMLNKLib
-Imports VB6 = Microsoft.VisualBasic.Compatibility.VB6
 
 
 ''' <summary>
@@ -432,7 +431,7 @@ Friend Class CalibChFrm
         Call Initalize()
 
         ' This puts backBtn flush against the left edge of nextBtn: 192 - 69 = 123.
-        backBtn.Left = VB6.TwipsToPixelsX(VB6.PixelsToTwipsX(nextBtn.Left) - VB6.PixelsToTwipsX(backBtn.Width))
+        backBtn.Left = nextBtn.Left - backBtn.Width
 
         bSensorOffset = False
         Call UpdateGUI()
@@ -596,7 +595,7 @@ Friend Class CalibChFrm
 
     Private Sub helpBtn_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles HelpBtn.Click
         helpFrm.helpRch.LoadFile(My.Application.Info.DirectoryPath & "\ChipCalibrationHelp.rtf")
-        VB6.ShowForm(helpFrm, VB6.FormShowConstants.Modal, Me)
+        helpFrm.ShowDialog(Me)
     End Sub
 
     Private Sub chipSensorBtn_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles chipSensorBtn.Click

@@ -90,8 +90,15 @@ Friend Module global_Renamed
 	Public Const szCHECK_OPTICAL_UNIT As String = "devstate d"
 
 	''' <summary>
-	''' This is the ANSI entry point. Pass a preallocated buffer such as Space(255) with nSize 255.
+	''' Pass a preallocated buffer such as Space(255) with nSize 255.
 	''' The return value is the number of characters copied, so trim the buffer to that length.
 	''' </summary>
-	Public Declare Function GetPrivateProfileString Lib "kernel32" Alias "GetPrivateProfileStringA" (ByVal lpApplicationName As String, ByVal lpKeyName As String, ByVal lpDefault As String, ByVal lpReturnedString As String, ByVal nSize As Integer, ByVal lpFileName As String) As Integer
+	Public Function GetPrivateProfileString(ByVal lpApplicationName As String, ByVal lpKeyName As String, ByVal lpDefault As String, ByRef lpReturnedString As String, ByVal nSize As Integer, ByVal lpFileName As String) As Integer
+		' The ini file is read through Solrato.IO.IniFile: the value is copied into the buffer,
+		' at most nSize - 1 characters, as the Windows call does.
+		Dim value As String = New Solrato.IO.IniFile(lpFileName, False).GetString(lpApplicationName, lpKeyName, lpDefault)
+		If value.Length >= nSize Then value = value.Substring(0, nSize - 1)
+		lpReturnedString = value
+		Return value.Length
+	End Function
 End Module

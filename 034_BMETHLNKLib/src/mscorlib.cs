@@ -286,6 +286,60 @@ namespace BMETHLNKLib {
         [DispId(38)]
         void FinishRPoint(int UniqueId);
         
+        [DispId(1)]
+        string MethodFile { [return: MarshalAs(UnmanagedType.BStr)] get; [param: MarshalAs(UnmanagedType.BStr)] set; }
+        
+        [DispId(2)]
+        string ResultFile { [return: MarshalAs(UnmanagedType.BStr)] get; [param: MarshalAs(UnmanagedType.BStr)] set; }
+        
+        [DispId(3)]
+        int DefaultNoCrvPts { get; set; }
+        
+        [DispId(4)]
+        int DefaultCrvDX { get; set; }
+        
+        [DispId(5)]
+        bool DefaultCrvMean { get; set; }
+        
+        [DispId(6)]
+        bool Trace { get; set; }
+        
+        [DispId(7)]
+        string Rack1 { [return: MarshalAs(UnmanagedType.BStr)] get; [param: MarshalAs(UnmanagedType.BStr)] set; }
+        
+        [DispId(8)]
+        string Rack2 { [return: MarshalAs(UnmanagedType.BStr)] get; [param: MarshalAs(UnmanagedType.BStr)] set; }
+        
+        [DispId(9)]
+        bool DebugMethodText { get; set; }
+        
+        [DispId(10)]
+        string InstrumentType { [return: MarshalAs(UnmanagedType.BStr)] get; [param: MarshalAs(UnmanagedType.BStr)] set; }
+        
+        [DispId(11)]
+        string SearchPath { [return: MarshalAs(UnmanagedType.BStr)] get; [param: MarshalAs(UnmanagedType.BStr)] set; }
+        
+        [DispId(12)]
+        string SystemDirectory { [return: MarshalAs(UnmanagedType.BStr)] get; [param: MarshalAs(UnmanagedType.BStr)] set; }
+        
+        [DispId(13)]
+        bool AppBusy { get; set; }
+        
+        [DispId(14)]
+        string RackS { [return: MarshalAs(UnmanagedType.BStr)] get; [param: MarshalAs(UnmanagedType.BStr)] set; }
+        
+        [DispId(15)]
+        short ComPort { get; set; }
+        
+        [DispId(16)]
+        short AdjustMode { get; set; }
+        
+        [DispId(17)]
+        int Pause { get; set; }
+        
+        [DispId(18)]
+        short RackMode { get; set; }
+        
         /// <summary>
         /// About boc 
         /// </summary>
@@ -457,6 +511,60 @@ namespace BMETHLNKLib {
         [DispId(38)]
         public virtual extern void FinishRPoint(int UniqueId);
         
+        [DispId(1)]
+        public virtual extern string MethodFile { [return: MarshalAs(UnmanagedType.BStr)] [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType = MethodCodeType.Runtime)] get; [param: MarshalAs(UnmanagedType.BStr)] [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType = MethodCodeType.Runtime)] set; }
+        
+        [DispId(2)]
+        public virtual extern string ResultFile { [return: MarshalAs(UnmanagedType.BStr)] [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType = MethodCodeType.Runtime)] get; [param: MarshalAs(UnmanagedType.BStr)] [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType = MethodCodeType.Runtime)] set; }
+        
+        [DispId(3)]
+        public virtual extern int DefaultNoCrvPts { [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType = MethodCodeType.Runtime)] get; [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType = MethodCodeType.Runtime)] set; }
+        
+        [DispId(4)]
+        public virtual extern int DefaultCrvDX { [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType = MethodCodeType.Runtime)] get; [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType = MethodCodeType.Runtime)] set; }
+        
+        [DispId(5)]
+        public virtual extern bool DefaultCrvMean { [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType = MethodCodeType.Runtime)] get; [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType = MethodCodeType.Runtime)] set; }
+        
+        [DispId(6)]
+        public virtual extern bool Trace { [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType = MethodCodeType.Runtime)] get; [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType = MethodCodeType.Runtime)] set; }
+        
+        [DispId(7)]
+        public virtual extern string Rack1 { [return: MarshalAs(UnmanagedType.BStr)] [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType = MethodCodeType.Runtime)] get; [param: MarshalAs(UnmanagedType.BStr)] [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType = MethodCodeType.Runtime)] set; }
+        
+        [DispId(8)]
+        public virtual extern string Rack2 { [return: MarshalAs(UnmanagedType.BStr)] [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType = MethodCodeType.Runtime)] get; [param: MarshalAs(UnmanagedType.BStr)] [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType = MethodCodeType.Runtime)] set; }
+        
+        [DispId(9)]
+        public virtual extern bool DebugMethodText { [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType = MethodCodeType.Runtime)] get; [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType = MethodCodeType.Runtime)] set; }
+        
+        [DispId(10)]
+        public virtual extern string InstrumentType { [return: MarshalAs(UnmanagedType.BStr)] [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType = MethodCodeType.Runtime)] get; [param: MarshalAs(UnmanagedType.BStr)] [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType = MethodCodeType.Runtime)] set; }
+        
+        [DispId(11)]
+        public virtual extern string SearchPath { [return: MarshalAs(UnmanagedType.BStr)] [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType = MethodCodeType.Runtime)] get; [param: MarshalAs(UnmanagedType.BStr)] [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType = MethodCodeType.Runtime)] set; }
+        
+        [DispId(12)]
+        public virtual extern string SystemDirectory { [return: MarshalAs(UnmanagedType.BStr)] [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType = MethodCodeType.Runtime)] get; [param: MarshalAs(UnmanagedType.BStr)] [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType = MethodCodeType.Runtime)] set; }
+        
+        [DispId(13)]
+        public virtual extern bool AppBusy { [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType = MethodCodeType.Runtime)] get; [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType = MethodCodeType.Runtime)] set; }
+        
+        [DispId(14)]
+        public virtual extern string RackS { [return: MarshalAs(UnmanagedType.BStr)] [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType = MethodCodeType.Runtime)] get; [param: MarshalAs(UnmanagedType.BStr)] [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType = MethodCodeType.Runtime)] set; }
+        
+        [DispId(15)]
+        public virtual extern short ComPort { [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType = MethodCodeType.Runtime)] get; [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType = MethodCodeType.Runtime)] set; }
+        
+        [DispId(16)]
+        public virtual extern short AdjustMode { [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType = MethodCodeType.Runtime)] get; [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType = MethodCodeType.Runtime)] set; }
+        
+        [DispId(17)]
+        public virtual extern int Pause { [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType = MethodCodeType.Runtime)] get; [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType = MethodCodeType.Runtime)] set; }
+        
+        [DispId(18)]
+        public virtual extern short RackMode { [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType = MethodCodeType.Runtime)] get; [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType = MethodCodeType.Runtime)] set; }
+        
         /// <summary>
         /// About boc 
         /// </summary>
@@ -473,5 +581,13 @@ namespace BMETHLNKLib {
     [CoClassAttribute(typeof(BMethLnkClass))]
     [TypeLibTypeAttribute(((short)(4240)))]
     public interface BMethLnk : _DBMethLnk {
+    }
+    
+    /// <summary>
+    /// Event interface of the coclass. The host connects to the events through the
+    /// _DBMethLnkEvents connection point, so no member is declared here.
+    /// </summary>
+    [ComVisible(false)]
+    public interface _DBMethLnkEvents_Event {
     }
 }

@@ -229,7 +229,7 @@ Public NotInheritable Class Utils
     ''' </summary>
     Public Shared Function GetStringFromCurrentPointerToStopChar(ByVal stopChars As Char(), ByVal theStream As StreamReader) As String
         Dim stopCharsArrayList As New ArrayList(stopChars)
-        Dim result As New Text.StringBuilder()
+        Dim result As New StringBuilder()
 
         While Not stopCharsArrayList.Contains(ChrW(theStream.Peek)) And theStream.Peek > 0
             result.Append(CStr(ChrW(theStream.Read)))

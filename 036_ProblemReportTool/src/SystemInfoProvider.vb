@@ -187,7 +187,7 @@ Public Class SystemInfoProvider
         logFileNameAndPath = GetMostRecentlyChangedFile(logFileNameAndPath, logFileNameTemp)
       End If
 
-      path = IO.Path.Combine(rootPath, "AppData" & logName)
+      path = IO.Path.Combine(IO.Path.Combine(rootPath, "AppData"), logName)
       If IO.File.Exists(path) Then
         logFileNameTemp = path
         logFileNameAndPath = GetMostRecentlyChangedFile(logFileNameAndPath, logFileNameTemp)

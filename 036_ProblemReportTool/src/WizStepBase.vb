@@ -123,8 +123,8 @@ Friend Class WizStepBase
 		'Add any initialization after the InitializeComponent() call
 		InitiateStep()
 
-		' Zero keeps the error icon from blinking.
-		_errorProvider.BlinkRate = 0
+		' NeverBlink keeps the error icon from blinking (what a BlinkRate of zero means on .NET; Mono rejects the zero rate).
+		_errorProvider.BlinkStyle = ErrorBlinkStyle.NeverBlink
 	End Sub
 #End Region
 

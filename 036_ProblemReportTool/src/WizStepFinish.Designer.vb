@@ -12,6 +12,8 @@ Partial Class WizStepFinish
     Friend WithEvents _finishMessagePanel As System.Windows.Forms.Panel
     Friend WithEvents _reportFileNameTextbox As System.Windows.Forms.TextBox
     Friend WithEvents _saveButton As System.Windows.Forms.Button
+    Friend WithEvents _previewButton As System.Windows.Forms.Button
+    Friend WithEvents _printButton As System.Windows.Forms.Button
 
     Protected Overrides Sub Dispose(ByVal disposing As Boolean)
         If disposing Then
@@ -46,6 +48,8 @@ Partial Class WizStepFinish
         Me._finishMessagePanel = New System.Windows.Forms.Panel()
         Me._reportFileNameTextbox = New System.Windows.Forms.TextBox()
         Me._saveButton = New System.Windows.Forms.Button()
+        Me._previewButton = New System.Windows.Forms.Button()
+        Me._printButton = New System.Windows.Forms.Button()
         Me._sfdSaveFileDialog = New System.Windows.Forms.SaveFileDialog()
         Me._toolTip = New System.Windows.Forms.ToolTip(Me.components)
         Me._gbxFrame.SuspendLayout()
@@ -59,6 +63,8 @@ Partial Class WizStepFinish
                     Or System.Windows.Forms.AnchorStyles.Right, System.Windows.Forms.AnchorStyles)
         Me._gbxFrame.Controls.Add(Me._finishMessagePanel)
         Me._gbxFrame.Controls.Add(Me._saveButton)
+        Me._gbxFrame.Controls.Add(Me._previewButton)
+        Me._gbxFrame.Controls.Add(Me._printButton)
         Me._gbxFrame.Font = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         Me._gbxFrame.Location = New System.Drawing.Point(0, 0)
         Me._gbxFrame.Name = "_gbxFrame"
@@ -101,6 +107,26 @@ Partial Class WizStepFinish
         Me._saveButton.TabIndex = 2
         Me._saveButton.Text = "&Save"
         Me._toolTip.SetToolTip(Me._saveButton, "Save the collected information to a problem report file")
+        '
+        '_previewButton
+        '
+        Me._previewButton.Anchor = CType((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Left), System.Windows.Forms.AnchorStyles)
+        Me._previewButton.Location = New System.Drawing.Point(86, 202)
+        Me._previewButton.Name = "_previewButton"
+        Me._previewButton.Size = New System.Drawing.Size(72, 24)
+        Me._previewButton.TabIndex = 4
+        Me._previewButton.Text = "Pre&view"
+        Me._toolTip.SetToolTip(Me._previewButton, "Preview the problem report")
+        '
+        '_printButton
+        '
+        Me._printButton.Anchor = CType((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Left), System.Windows.Forms.AnchorStyles)
+        Me._printButton.Location = New System.Drawing.Point(164, 202)
+        Me._printButton.Name = "_printButton"
+        Me._printButton.Size = New System.Drawing.Size(72, 24)
+        Me._printButton.TabIndex = 5
+        Me._printButton.Text = "&Print"
+        Me._toolTip.SetToolTip(Me._printButton, "Print the problem report")
         '
         'WizStepFinish
         '

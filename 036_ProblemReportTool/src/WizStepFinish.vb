@@ -131,7 +131,7 @@ Friend Class WizStepFinish
         End Try
     End Sub
 
-    Private Sub _btnPreview_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub _btnPreview_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles _previewButton.Click
         Try
             Me.Cursor = Cursors.WaitCursor
             Me.Enabled = False
@@ -147,7 +147,7 @@ Friend Class WizStepFinish
         End Try
     End Sub
 
-    Private Sub _btnPrint_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub _btnPrint_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles _printButton.Click
         Try
             PrintInfo()
         Catch Ex As ApplicationException

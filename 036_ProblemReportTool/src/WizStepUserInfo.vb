@@ -58,11 +58,11 @@ Friend Class WizStepUserInfo
         Dim strSet As New ProblemReportDs
         With strSet
             Dim currentInfoType As InformationTypeRow = _
-                .InformationType.AddInformationTypeRow("User Info", OrderNoBaseOne, False)
+                .InformationType.AddInformationTypeRow("User Info", OrderNoBaseOne)
             ' All three items hang off the one "User Info" row created above.
-            .InformationItem.AddInformationItemRow("Reporter", _tbxReported.Text, False, currentInfoType)
-            .InformationItem.AddInformationItemRow("Company", _tbxCompany.Text, False, currentInfoType)
-            .InformationItem.AddInformationItemRow("E-mail", _tbxEmail.Text, False, currentInfoType)
+            .InformationItem.AddInformationItemRow("Reporter", _tbxReported.Text, currentInfoType)
+            .InformationItem.AddInformationItemRow("Company", _tbxCompany.Text, currentInfoType)
+            .InformationItem.AddInformationItemRow("E-mail", _tbxEmail.Text, currentInfoType)
             SendInfo(currentInfoType)
         End With
     End Sub

@@ -165,7 +165,7 @@ Partial Public Class WizardContext
         Me._wizardNavigator.AllowNoValidation = True
         Me._wizardNavigator.Anchor = CType((((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Left) _
                     Or System.Windows.Forms.AnchorStyles.Right)), System.Windows.Forms.AnchorStyles)
-        Me._wizardNavigator.CanNotProceedBehaviour = WizardNavigator.BehaviourOnCanNotProceed.ShowExplanation
+        Me._wizardNavigator.CanNotProceedBehaviour = WizardNavigator.BehaviourOnCanNotProceed.SHOW_PROBLEM_MESSAGE
         Me._wizardNavigator.CanProceed = False
         Me._wizardNavigator.CantProceedExplanation = Nothing
         Me._wizardNavigator.ControlToSetFocusTo = Nothing

@@ -110,7 +110,7 @@ Partial Public Class WizardContext
                 Me._cancelButton.Enabled = True
 
                 Select Case Me._wizardNavigator.CanNotProceedBehaviour
-                    Case BehaviourOnCanNotProceed.DisableNextButton
+                    Case BehaviourOnCanNotProceed.DISABLE_NEXT
                         Me._nextFinishButton.Enabled = Me._currentWizardStep.CanProceed
                         ' Cancel stays enabled on every step except the last. On the last step
                         ' it is enabled only while Finish is disabled, so one way out is
@@ -119,11 +119,11 @@ Partial Public Class WizardContext
 
                     ' In this mode, and in ShowExplanation, Next stays enabled even when the
                     ' step cannot proceed.
-                    Case BehaviourOnCanNotProceed.DoNothing
+                    Case BehaviourOnCanNotProceed.NO_ACTION
                         Me._nextFinishButton.Enabled = True
                         Me._cancelButton.Enabled = True
 
-                    Case BehaviourOnCanNotProceed.ShowExplanation
+                    Case BehaviourOnCanNotProceed.SHOW_PROBLEM_MESSAGE
                         Me._nextFinishButton.Enabled = True
                         Me._cancelButton.Enabled = True
 

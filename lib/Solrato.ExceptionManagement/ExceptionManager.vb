@@ -22,8 +22,8 @@ Public NotInheritable Class ExceptionManager
         End Get
     End Property
 
-    ''' <summary>Logs the exception and shows its message in a message box over the owner.</summary>
-    Public Function ShowDialog(ByVal owner As IWin32Window, ByVal exception As Exception) As DialogResult
+    ''' <summary>Logs the exception and shows its message in a message box over the owner (a window, or Nothing).</summary>
+    Public Function ShowDialog(ByVal owner As Object, ByVal exception As Exception) As DialogResult
         LogException(exception)
         Dim message As ExceptionMessage = GetMessage(exception, False)
         Dim text As New StringBuilder(message.Message)
@@ -31,7 +31,7 @@ Public NotInheritable Class ExceptionManager
         If Not String.IsNullOrEmpty(message.Code) Then text.Append(vbCrLf & vbCrLf & "Error code: " & message.Code)
         Dim caption As String = message.Caption
         If String.IsNullOrEmpty(caption) Then caption = "Error"
-        Return MessageBox.Show(owner, text.ToString(), caption, MessageBoxButtons.OK, MessageBoxIcon.Error)
+        Return MessageBox.Show(TryCast(owner, IWin32Window), text.ToString(), caption, MessageBoxButtons.OK, MessageBoxIcon.Error)
     End Function
 
     Public Sub LogException(ByVal exception As Exception)
@@ -70,8 +70,8 @@ Public NotInheritable Class ExceptionManager
     Private Function GetMessage(ByVal exception As Exception, ByVal detailed As Boolean) As ExceptionMessage
         Dim typeName As String = exception.GetType().FullName
         Dim message As ExceptionMessage = Nothing
-        Dim assemblyFile As String = exception.GetType().Assembly.Location
         Try
+            Dim assemblyFile As String = exception.GetType().Assembly.Location
             If assemblyFile.Length > 0 Then
                 Dim configFile As String = assemblyFile & ".config"
                 Dim handler As IExceptionHandler = GetHandler(ExceptionMessageManager.Instance.GetHandlerTypeName(configFile))

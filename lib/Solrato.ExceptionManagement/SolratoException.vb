@@ -101,7 +101,7 @@ Public Class SolratoException
         If text Is Nothing Then text = String.Empty
         If text.Length > 0 AndAlso Not text.Contains(" ") AndAlso Not text.Contains("{") Then
             ' An identifier such as "FileNotFound" or "File_not_found" becomes a sentence.
-            text = Regex.Replace(text.Replace("_", " "), "(?<=[a-z0-9])(?=[A-Z])", " ").Trim()
+            text = Regex.Replace(text.Replace("_", " "), "(?<=[a-z0-9])(?=[A-Z])|(?<=[A-Z])(?=[A-Z][a-z])", " ").Trim()
             text = text.Substring(0, 1).ToUpper() & text.Substring(1).ToLower()
         End If
         Dim unused As New List(Of String)

@@ -1,0 +1,86 @@
+''' <summary>
+''' A curve of a sensorgram window: its data (BDataCurve) with report points, area points and
+''' keywords. Flow cell, spot and diode come from the curve's keywords.
+''' </summary>
+Public Class CurveItemBase
+    Protected _window As WindowItemBase
+    Protected _bDataCurve As BDataCurve
+    Protected Friend _areaPoints As AreaPointItemCollectionBase
+    Protected Friend _reportPoints As ReportPointItemCollectionBase
+    Protected Friend _keywords As KeywordItemCollectionBase
+
+    Public Sub New(ByVal parentWindow As WindowItemBase)
+        _window = parentWindow
+    End Sub
+
+    Public ReadOnly Property BDataCurve() As BDataCurve
+        Get
+            Return _bDataCurve
+        End Get
+    End Property
+
+    Public ReadOnly Property Name() As String
+        Get
+            Return _bDataCurve.Name
+        End Get
+    End Property
+
+    Private Function KeywordValue(ByVal key As String) As String
+        If _keywords Is Nothing OrElse Not _keywords.ContainsKey(key) Then Return ""
+        Return CType(_keywords(key), KeywordItemBase).Value
+    End Function
+
+    ''' <summary>The value of the Flowcell system keyword ("" when the curve has none).</summary>
+    Public ReadOnly Property FlowCell() As String
+        Get
+            Return KeywordValue(SystemKeywords.Flowcell.ToString())
+        End Get
+    End Property
+
+    ''' <summary>The value of the curve's Spot keyword ("" when the curve has none).</summary>
+    Public ReadOnly Property Spot() As String
+        Get
+            Return KeywordValue("Spot")
+        End Get
+    End Property
+
+    ''' <summary>The value of the Diode system keyword (0 when the curve has none).</summary>
+    Public ReadOnly Property DiodeRow() As Integer
+        Get
+            Return CInt(Val(KeywordValue(SystemKeywords.Diode.ToString())))
+        End Get
+    End Property
+
+    ''' <summary>
+    ''' Recalculates every report point in time order; each point after a baseline point gets its
+    ''' response relative to the latest valid baseline before it.
+    ''' </summary>
+    Public Sub CalculateReportPoints()
+        Dim points As New List(Of ReportPointItemBase)
+        For Each point As ReportPointItemBase In _reportPoints
+            points.Add(point)
+        Next
+        points.Sort(Function(a, b) a.Time.CompareTo(b.Time))
+        Dim baselineDefined As Boolean = False
+        Dim baseline As Double
+        For Each point As ReportPointItemBase In points
+            If point.CalculateReportPoint(baselineDefined, baseline) AndAlso point.IsBaseline Then
+                baselineDefined = True
+                baseline = point.AbsoluteResponse
+            End If
+        Next
+    End Sub
+
+    ''' <summary>
+    ''' Links the curve into a sensorgram chart. The chart library that draws BData curves is not
+    ''' part of this build, so no chart curve is made and -1 is returned.
+    ''' </summary>
+    Public Function CreateLinkedBChartCurve(ByVal chartId As Integer, ByVal curveName As String, ByVal displayOnRightXAxis As Boolean, ByVal color As Integer, ByVal lineWidth As Integer, ByVal showQualityData As Boolean, ByVal lineStyle As Integer) As Integer
+        Return -1
+    End Function
+
+    ''' <summary>Shows the curve in a sensorgram chart; see CreateLinkedBChartCurve.</summary>
+    Public Function DisplayInChart(ByVal chartId As Integer, ByVal curveName As String, ByVal displayOnRightXAxis As Boolean, ByVal color As Integer, ByVal lineWidth As Integer, ByVal showQualityData As Boolean, ByVal lineStyle As Integer, ByVal displayRpt As Boolean, ByVal displayRptId As Boolean) As Integer
+        Return CreateLinkedBChartCurve(chartId, curveName, displayOnRightXAxis, color, lineWidth, showQualityData, lineStyle)
+    End Function
+End Class
