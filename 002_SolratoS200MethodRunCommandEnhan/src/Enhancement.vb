@@ -394,9 +394,9 @@ Public Class Enhancement
         dynamicDataDescriptor = New DynamicDataDescriptor(Id, _
                                                           DynamicDataOwnerType.Command, _
                                                           _DYN_DATA_SOLUTION_NAME, _
-                                                          DynamicDataVaries.Cycle, _
-                                                          DynamicDataScope.Method, _
-                                                          DynamicDataType.Type_String, _
+                                                          DynamicDataVaries.CanVary, _
+                                                          DynamicDataScope.internal, _
+                                                          DynamicDataType.Solution, _
                                                           False, _
                                                           Nothing, 1, "", True, Nothing, SolutionType.Enhancement)
 
@@ -410,18 +410,18 @@ Public Class Enhancement
                                                    MyBase.Name, _
                                                    False, _
                                                    _TEXT_SOLUTION, _
-                                                   FieldDataVisibility.TemplateAndRun).Id
+                                                   FieldDataVisibility.RunSetup).Id
 
 
         ' Enhancement position
         dynamicDataDescriptor = New DynamicDataDescriptor(Id, _
                                                           DynamicDataOwnerType.Command, _
                                                           _DYN_DATA_POS, _
-                                                          DynamicDataVaries.Run, _
-                                                          DynamicDataScope.Method, _
-                                                          DynamicDataType.Type_Position, _
+                                                          DynamicDataVaries.CanVary, _
+                                                          DynamicDataScope.internal, _
+                                                          DynamicDataType.Position, _
                                                           False, _
-                                                          Nothing, 1, "", True, solutionId, SolutionType.None)
+                                                          Nothing, 1, "", True, solutionId, SolutionType.NotASolution)
 
         dataValue = New PositionValue()
         CreateSystemData(dynamicDataDescriptor, dataValue, True)
@@ -430,11 +430,11 @@ Public Class Enhancement
         dynamicDataDescriptor = New DynamicDataDescriptor(Id, _
                                                           DynamicDataOwnerType.Command, _
                                                           _DYN_DATA_VOL, _
-                                                          DynamicDataVaries.Run, _
-                                                          DynamicDataScope.Method, _
-                                                          DynamicDataType.Type_Volume, _
+                                                          DynamicDataVaries.CanVary, _
+                                                          DynamicDataScope.internal, _
+                                                          DynamicDataType.Volume, _
                                                           False, _
-                                                          Nothing, 1, "", True, solutionId, SolutionType.None)
+                                                          Nothing, 1, "", True, solutionId, SolutionType.NotASolution)
 
         dataValue = New IntegerRangeValue()
         ' The volume limits come from the constraints already narrowed by
@@ -447,11 +447,11 @@ Public Class Enhancement
         dynamicDataDescriptor = New DynamicDataDescriptor(Id, _
                                                           DynamicDataOwnerType.Command, _
                                                           _DYN_DATA_OVERFILL, _
-                                                          DynamicDataVaries.Run, _
-                                                          DynamicDataScope.Method, _
-                                                          DynamicDataType.Type_Overfill, _
+                                                          DynamicDataVaries.CanVary, _
+                                                          DynamicDataScope.internal, _
+                                                          DynamicDataType.Overfill, _
                                                           False, _
-                                                          Nothing, 1, "", True, solutionId, SolutionType.None)
+                                                          Nothing, 1, "", True, solutionId, SolutionType.NotASolution)
 
         dataValue = New IntegerRangeValue(MethodManager.Instance.CmdIfcReader.GetOverfill("Inject", 2))
         CreateSystemData(dynamicDataDescriptor, dataValue, True)
@@ -460,46 +460,46 @@ Public Class Enhancement
         dynamicDataDescriptor = New DynamicDataDescriptor(Id, _
                                                           DynamicDataOwnerType.Command, _
                                                           _DYN_DATA_CONTACT_TIME, _
-                                                          DynamicDataVaries.Cycle, _
-                                                          DynamicDataScope.Method, _
-                                                          DynamicDataType.Type_Time, _
+                                                          DynamicDataVaries.CanVary, _
+                                                          DynamicDataScope.internal, _
+                                                          DynamicDataType.Generic, _
                                                           False, _
-                                                          Nothing, 1, "", True, Nothing, SolutionType.None)
+                                                          Nothing, 1, "", True, Nothing, SolutionType.NotASolution)
 
         dataValue = New IntegerRangeValue(CInt(settings.ItemValue(_SETTINGS_CONTACT_TIME)), _
                                           CInt(constraints.ItemValue(_CONSTRAINT_MIN_CONTACT_TIME)), _
                                           CInt(constraints.ItemValue(_CONSTRAINT_MAX_CONTACT_TIME)))
         CreateFieldData(dynamicDataDescriptor, dataValue, MyBase.Name, False, _TEXT_CONTACT_TIME, _
-                        FieldDataVisibility.TemplateAndRun)
+                        FieldDataVisibility.RunSetup)
 
         ' Contact flow
         dynamicDataDescriptor = New DynamicDataDescriptor(Id, _
                                                           DynamicDataOwnerType.Command, _
                                                           _DYN_DATA_FLOW_RATE, _
-                                                          DynamicDataVaries.Cycle, _
-                                                          DynamicDataScope.Method, _
-                                                          DynamicDataType.Type_Time, _
+                                                          DynamicDataVaries.CanVary, _
+                                                          DynamicDataScope.internal, _
+                                                          DynamicDataType.Generic, _
                                                          False, _
-                                                         Nothing, 1, "", True, Nothing, SolutionType.None)
+                                                         Nothing, 1, "", True, Nothing, SolutionType.NotASolution)
 
         dataValue = New IntegerRangeValue(CInt(settings.ItemValue(_SETTINGS_FLOW)), _
                                           CInt(constraints.ItemValue(_CONSTRAINT_MIN_FLOW)), _
                                           CInt(constraints.ItemValue(_CONSTRAINT_MAX_FLOw)))
-        CreateFieldData(dynamicDataDescriptor, dataValue, MyBase.Name, False, _TEXT_FLOW_RATE, FieldDataVisibility.TemplateAndRun)
+        CreateFieldData(dynamicDataDescriptor, dataValue, MyBase.Name, False, _TEXT_FLOW_RATE, FieldDataVisibility.RunSetup)
 
         ' Flow path
         dynamicDataDescriptor = New DynamicDataDescriptor(Id, _
                                                           DynamicDataOwnerType.Command, _
                                                           _DYN_DATA_FLOW_PATH, _
-                                                          DynamicDataVaries.Method, _
-                                                          DynamicDataScope.Method, _
-                                                          DynamicDataType.Type_Time, _
+                                                          DynamicDataVaries.MayNotVary, _
+                                                          DynamicDataScope.internal, _
+                                                          DynamicDataType.Generic, _
                                                         False, _
-                                                        Nothing, 1, "", True, Nothing, SolutionType.None)
+                                                        Nothing, 1, "", True, Nothing, SolutionType.NotASolution)
         ' Created empty. SetFlowPath in Initialize then gives it a value that matches the
         ' detection mode.
         dataValue = New StringValue()
-        CreateFieldData(dynamicDataDescriptor, dataValue, MyBase.Name, False, _TEXT_FLOW_PATH, FieldDataVisibility.TemplateAndRun)
+        CreateFieldData(dynamicDataDescriptor, dataValue, MyBase.Name, False, _TEXT_FLOW_PATH, FieldDataVisibility.RunSetup)
 
         'Predip
         If String.Compare(CStr(settings.ItemValue(_SETTINGS_PREDIP)), _USED_YES, True) = 0 Then
@@ -534,24 +534,24 @@ Public Class Enhancement
         dynamicDataDescriptor = New DynamicDataDescriptor(Id, _
                                                           DynamicDataOwnerType.Command, _
                                                           _DYN_DATA_DISSOCIATION_TIME, _
-                                                          DynamicDataVaries.Method, _
-                                                          DynamicDataScope.Method, _
-                                                          DynamicDataType.Type_Time, _
+                                                          DynamicDataVaries.MayNotVary, _
+                                                          DynamicDataScope.internal, _
+                                                          DynamicDataType.Generic, _
                                                         False, _
-                                                        Nothing, 1, "", True, Nothing, SolutionType.None)
+                                                        Nothing, 1, "", True, Nothing, SolutionType.NotASolution)
         ' Only a default is set, with no min or max. The field is created fixed, and
         ' SetVariableValues has no key that changes that.
         dataValue = New IntegerRangeValue(CInt(settings.ItemValue(_SETTINGS_DISSOCIATION_TIME)))
-        CreateFieldData(dynamicDataDescriptor, dataValue, MyBase.Name, False, _TEXT_DISSOCIATION_TIME, FieldDataVisibility.TemplateAndRun)
+        CreateFieldData(dynamicDataDescriptor, dataValue, MyBase.Name, False, _TEXT_DISSOCIATION_TIME, FieldDataVisibility.RunSetup)
 
         dynamicDataDescriptor = New DynamicDataDescriptor(Id, _
                                                           DynamicDataOwnerType.Command, _
                                                           _DYN_DATA_RPT_DISSOCIATION_END_TIME, _
-                                                          DynamicDataVaries.Run, _
-                                                          DynamicDataScope.Method, _
-                                                          DynamicDataType.Type_Time, _
+                                                          DynamicDataVaries.CanVary, _
+                                                          DynamicDataScope.internal, _
+                                                          DynamicDataType.Generic, _
                                                         False, _
-                                                        Nothing, 1, "", True, Nothing, SolutionType.None)
+                                                        Nothing, 1, "", True, Nothing, SolutionType.NotASolution)
         dataValue = New IntegerRangeValue()
         CreateSystemData(dynamicDataDescriptor, dataValue, True)
 
@@ -601,11 +601,11 @@ Public Class Enhancement
                 dynamicDataDescriptor = New DynamicDataDescriptor(Id, _
                                                                   DynamicDataOwnerType.Command, _
                                                                   _DYN_DATA_STABILIZATION_PERIOD, _
-                                                                  DynamicDataVaries.Cycle, _
-                                                                  DynamicDataScope.Method, _
-                                                                  DynamicDataType.Type_Time, _
+                                                                  DynamicDataVaries.CanVary, _
+                                                                  DynamicDataScope.internal, _
+                                                                  DynamicDataType.Generic, _
                                                                   False, _
-                                                                  Nothing, 3, "", True, Nothing, SolutionType.None)
+                                                                  Nothing, 3, "", True, Nothing, SolutionType.NotASolution)
                 valueData = New IntegerRangeValue(CInt(settings.ItemValue(_SETTINGS_STABILIZATION_PERIOD)), _
                                                   CInt(constraints.ItemValue(_CONSTRAINT_MIN_STABILIZATION_PERIOD)), _
                                                   CInt(constraints.ItemValue(_CONSTRAINT_MAX_STABILIZATION_PERIOD)))
@@ -614,7 +614,7 @@ Public Class Enhancement
                                             MyBase.Name, _
                                             False, _
                                             _TEXT_STABILIZATION_PERIOD, _
-                                             FieldDataVisibility.TemplateAndRun)
+                                             FieldDataVisibility.RunSetup)
             End If
         End If
 
@@ -642,9 +642,9 @@ Public Class Enhancement
                 dynamicDataDescriptor = New DynamicDataDescriptor(Id, _
                                                                   DynamicDataOwnerType.Command, _
                                                                   _DYN_DATA_EXTRA_WASH_W_SOLUTION, _
-                                                                  DynamicDataVaries.Cycle, _
-                                                                  DynamicDataScope.Method, _
-                                                                  DynamicDataType.Type_String, _
+                                                                  DynamicDataVaries.CanVary, _
+                                                                  DynamicDataScope.internal, _
+                                                                  DynamicDataType.Solution, _
                                                                   False, _
                                                                   Nothing, 3, "", True, Nothing, SolutionType.Wash)
 
@@ -655,28 +655,28 @@ Public Class Enhancement
                                                                               MyBase.Name, _
                                                                               False, _
                                                                               _TEXT_EXTRA_WASH_SOLUTION, _
-                                                                              FieldDataVisibility.TemplateAndRun), DataClassifierBase).Id
+                                                                              FieldDataVisibility.RunSetup), DataClassifierBase).Id
 
 
                 dynamicDataDescriptor = New DynamicDataDescriptor(Id, _
                                                         DynamicDataOwnerType.Command, _
                                                         _DYN_DATA_EXTRA_WASH_POS, _
-                                                        DynamicDataVaries.Run, _
-                                                        DynamicDataScope.Method, _
-                                                        DynamicDataType.Type_Position, _
+                                                        DynamicDataVaries.CanVary, _
+                                                        DynamicDataScope.internal, _
+                                                        DynamicDataType.Position, _
                                                         False, _
-                                                        Nothing, 3, "", True, extraWashWithSolutionDataClassifierId, SolutionType.None)
+                                                        Nothing, 3, "", True, extraWashWithSolutionDataClassifierId, SolutionType.NotASolution)
                 valueData = New PositionValue()
                 CreateSystemData(dynamicDataDescriptor, valueData, True)
 
                 dynamicDataDescriptor = New DynamicDataDescriptor(Id, _
                                                         DynamicDataOwnerType.Command, _
                                                         _DYN_DATA_EXTRA_WASH_VOLUME, _
-                                                         DynamicDataVaries.Run, _
-                                                        DynamicDataScope.Method, _
-                                                        DynamicDataType.Type_Volume, _
+                                                         DynamicDataVaries.CanVary, _
+                                                        DynamicDataScope.internal, _
+                                                        DynamicDataType.Volume, _
                                                         False, _
-                                                         Nothing, 3, "", True, extraWashWithSolutionDataClassifierId, SolutionType.None)
+                                                         Nothing, 3, "", True, extraWashWithSolutionDataClassifierId, SolutionType.NotASolution)
 
                 valueData = New IntegerRangeValue()
                 CreateSystemData(dynamicDataDescriptor, valueData, True)
@@ -684,11 +684,11 @@ Public Class Enhancement
                 dynamicDataDescriptor = New DynamicDataDescriptor(Id, _
                                                        DynamicDataOwnerType.Command, _
                                                        _DYN_DATA_EXTRA_WASH_OVERFILL, _
-                                                       DynamicDataVaries.Run, _
-                                                       DynamicDataScope.Method, _
-                                                       DynamicDataType.Type_Overfill, _
+                                                       DynamicDataVaries.CanVary, _
+                                                       DynamicDataScope.internal, _
+                                                       DynamicDataType.Overfill, _
                                                        False, _
-                                                       Nothing, 3, "", True, extraWashWithSolutionDataClassifierId, SolutionType.None)
+                                                       Nothing, 3, "", True, extraWashWithSolutionDataClassifierId, SolutionType.NotASolution)
 
                 valueData = New IntegerRangeValue(MethodManager.Instance.CmdIfcReader.GetOverfill("Washpos", 1))
                 CreateSystemData(dynamicDataDescriptor, valueData, True)
@@ -713,33 +713,33 @@ Public Class Enhancement
             dynamicDataDescriptor = New DynamicDataDescriptor(Id, _
                                                               DynamicDataOwnerType.Command, _
                                                               _DYN_DATA_PREDIP_SOLUTION, _
-                                                              DynamicDataVaries.Run, _
-                                                              DynamicDataScope.Method, _
-                                                              DynamicDataType.Type_String, _
+                                                              DynamicDataVaries.CanVary, _
+                                                              DynamicDataScope.internal, _
+                                                              DynamicDataType.Solution, _
                                                               False, _
-                                                              Nothing, 2, "", True, Nothing, SolutionType.Regen)
+                                                              Nothing, 2, "", True, Nothing, SolutionType.Regeneration)
             valueData = New StringValue()
             Dim predipID As String = CType(CreateSystemData(dynamicDataDescriptor, valueData, True), DataClassifierBase).Id
 
             dynamicDataDescriptor = New DynamicDataDescriptor(Id, _
                                                               DynamicDataOwnerType.Command, _
                                                               _DYN_DATA_PREDIP_POSITION, _
-                                                              DynamicDataVaries.Run, _
-                                                              DynamicDataScope.Method, _
-                                                              DynamicDataType.Type_Position, _
+                                                              DynamicDataVaries.CanVary, _
+                                                              DynamicDataScope.internal, _
+                                                              DynamicDataType.Position, _
                                                               False, _
-                                                              Nothing, 2, "", True, predipID, SolutionType.None)
+                                                              Nothing, 2, "", True, predipID, SolutionType.NotASolution)
             valueData = New PositionValue()
             CreateSystemData(dynamicDataDescriptor, valueData, True)
 
             dynamicDataDescriptor = New DynamicDataDescriptor(Id, _
                                                               DynamicDataOwnerType.Command, _
                                                               _DYN_DATA_PREDIP_VOLUME, _
-                                                              DynamicDataVaries.Run, _
-                                                              DynamicDataScope.Method, _
-                                                              DynamicDataType.Type_Volume, _
+                                                              DynamicDataVaries.CanVary, _
+                                                              DynamicDataScope.internal, _
+                                                              DynamicDataType.Volume, _
                                                               False, _
-                                                              Nothing, 2, "", True, predipID, SolutionType.None)
+                                                              Nothing, 2, "", True, predipID, SolutionType.NotASolution)
             valueData = New IntegerRangeValue()
             ' The range spans the whole Integer domain, so its bounds put no limit on the predip
             ' volume.
@@ -776,6 +776,7 @@ Public Class Enhancement
 
         parts = New KeyValueList()
         parts.Add("INJECT", "")
+        parts.Add("DISSTIME", " - Dissociation Time")
         Return parts
     End Function
 
@@ -1606,8 +1607,8 @@ Public Class Enhancement
             ' Returns only user fields that vary per run or per cycle. System data and fields that
             ' vary by method, such as flow path and dissociation time, are left out.
             If TypeOf d.Value Is FieldData AndAlso _
-                (CType(d.Value, FieldData).DynamicDataDescriptor.Varies = DynamicDataVaries.Run Or _
-                CType(d.Value, FieldData).DynamicDataDescriptor.Varies = DynamicDataVaries.Cycle) Then
+                (CType(d.Value, FieldData).DynamicDataDescriptor.Varies = DynamicDataVaries.CanVary Or _
+                CType(d.Value, FieldData).DynamicDataDescriptor.Varies = DynamicDataVaries.CanVary) Then
                 A.Add(d.Value)
             End If
         Next
@@ -1856,7 +1857,7 @@ Public Class Enhancement
         ' templateOnly checks every field unconditionally. Otherwise, when there is no
         ' user-defined list, the same full check runs first, followed by the run check, which
         ' skips user-defined fields. Both passes append to the same message.
-        If verifyMode = verificationMode.templateOnly Then
+        If verifyMode = verificationMode.runMode Then
             ' Only verify template
             If Not VerifyMethodVariables(True, fieldList, methodValues, userDefinedVariables, message) Then
                 verificationOK = False
@@ -2283,17 +2284,17 @@ Public Class Enhancement
             ' stored as -1 cast to the enum. Every attribute must be present, or the .Value access
             ' fails.
             If node.Attributes("beforeAfter").Value.ToUpper.Equals("BEFORE") Then
-                beforeAfter = CycleAdapter.TypeBeforeAfter.Before
+                beforeAfter = CycleAdapter.TypeBeforeAfter.beforeInject
             ElseIf node.Attributes("beforeAfter").Value.ToUpper.Equals("AFTER") Then
-                beforeAfter = CycleAdapter.TypeBeforeAfter.After
+                beforeAfter = CycleAdapter.TypeBeforeAfter.afterInject
             Else
                 beforeAfter = CType(-1, CycleAdapter.TypeBeforeAfter)
             End If
 
             If node.Attributes("startEnd").Value.ToUpper.Equals("START") Then
-                startEnd = CycleAdapter.TypeStartEnd.Start
+                startEnd = CycleAdapter.TypeStartEnd.injectStart
             ElseIf node.Attributes("startEnd").Value.ToUpper.Equals("END") Then
-                startEnd = CycleAdapter.TypeStartEnd.End_
+                startEnd = CycleAdapter.TypeStartEnd.injectEnd
             Else
                 startEnd = CType(-1, CycleAdapter.TypeStartEnd)
             End If
@@ -2346,10 +2347,10 @@ Public Class Enhancement
             If TypeOf dataClassifier Is FieldData Then
                 fieldData = CType(dataClassifier, FieldData)
 
-                If fieldData.DynamicDataDescriptor.TypeOfData <> DynamicDataType.Type_RateVolume AndAlso _
-                   fieldData.DynamicDataDescriptor.TypeOfData <> DynamicDataType.Type_FlowRateVolumeSeconday AndAlso _
-                    fieldData.DynamicDataDescriptor.TypeOfData <> DynamicDataType.Type_VolumeSecondary AndAlso _
-                    fieldData.DynamicDataDescriptor.TypeOfData <> DynamicDataType.Type_Overfill2 Then
+                If fieldData.DynamicDataDescriptor.TypeOfData <> DynamicDataType.MixVialVolume AndAlso _
+                   fieldData.DynamicDataDescriptor.TypeOfData <> DynamicDataType.MixVialVolume AndAlso _
+                    fieldData.DynamicDataDescriptor.TypeOfData <> DynamicDataType.MixVialVolume AndAlso _
+                    fieldData.DynamicDataDescriptor.TypeOfData <> DynamicDataType.MixVialOverfill Then
                     result.Add(fieldData)
                 End If
             End If

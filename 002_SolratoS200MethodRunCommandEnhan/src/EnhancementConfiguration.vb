@@ -109,7 +109,7 @@ Public Class EnhancementConfigurationHandler : Implements IConfigurationSectionH
 
         ' A commandName element without a value attribute fails here with a null-reference
         ' error, not a ConfigurationErrorsException.
-        Dim name As String = elem.Attributes.Item("value").Value
+        Dim name As String = elem.Attributes("value").Value
         EnhancementConfiguration.Instance.SetCommandName(name)
     End Sub
 
@@ -119,7 +119,7 @@ Public Class EnhancementConfigurationHandler : Implements IConfigurationSectionH
             Throw New ConfigurationErrorsException("Command rule type does not exist.")
         End If
 
-        Dim ruleTypeValue As String = elem.Attributes.Item("value").Value
+        Dim ruleTypeValue As String = elem.Attributes("value").Value
         EnhancementConfiguration.Instance.SetRuleType(ruleTypeValue)
     End Sub
 
@@ -131,8 +131,8 @@ Public Class EnhancementConfigurationHandler : Implements IConfigurationSectionH
         ' Each child of constraints must carry both key and value attributes. If either is
         ' missing, Item returns Nothing and reading Value throws.
         For Each element As System.Xml.XmlNode In elements
-            key = element.Attributes.Item("key").Value
-            value = element.Attributes.Item("value").Value
+            key = element.Attributes("key").Value
+            value = element.Attributes("value").Value
             ConstraintsList.Add(key, value)
         Next
 
@@ -145,8 +145,8 @@ Public Class EnhancementConfigurationHandler : Implements IConfigurationSectionH
 
         Dim key, value As String
         For Each element As System.Xml.XmlNode In elements
-            key = element.Attributes.Item("key").Value
-            value = element.Attributes.Item("value").Value
+            key = element.Attributes("key").Value
+            value = element.Attributes("value").Value
             settingsList.Add(key, value)
         Next
 

@@ -224,7 +224,7 @@ Public Class CarryOver
     ''' </summary>
     Public Overrides Function Verify(ByVal fieldList As KeyValueList, ByVal methodValues As KeyValueList, ByVal userDefinedVariables As StringCollection, ByRef message As System.Text.StringBuilder, ByVal verifyMode As verificationMode) As Boolean
         Dim allOk As Boolean = True
-        If verifyMode = BaseCommand.verificationMode.CheckDefaultValue Then
+        If verifyMode = BaseCommand.verificationMode.runMode Then
             If Not VerifyMethodVariables(True, fieldList, methodValues, userDefinedVariables, message) Then
                 allOk = False
             End If
@@ -242,7 +242,11 @@ Public Class CarryOver
     End Function
 
     Public Overrides Function Verify(ByRef message As System.Text.StringBuilder) As Boolean
-
+        Dim ok As Boolean = True
+        If Not IsFlowRateVariable Then
+            ok = VerifyFieldData(True, _DYN_DATA_FLOW_RATE, "", _VERIFY_MESSAGE_SECTION, _VERIFY_MESSAGE_FLOW_RATE, Nothing, Nothing, Nothing, message) = 0
+        End If
+        Return VerifyFlowPath(True, _VERIFY_MESSAGE_SECTION, _VERIFY_MESSAGE_FLOW_PATH, Nothing, Nothing, Nothing, message) = 0 And ok
     End Function
 
     Public Overrides Function GetRefereableParts() As KeyValueList
@@ -287,8 +291,8 @@ Public Class CarryOver
             If TypeOf myEntry.Value Is FieldData Then
                 ' Only Constant and MethodConstant fields are returned. The two fields created
                 ' in CreateDynamicData are CycleConstant and are not selected.
-                If CType(myEntry.Value, FieldData).DynamicDataDescriptor.Varies = DynamicDataVaries.Constant Or _
-                                    CType(myEntry.Value, FieldData).DynamicDataDescriptor.Varies = DynamicDataVaries.MethodConstant Then
+                If CType(myEntry.Value, FieldData).DynamicDataDescriptor.Varies = DynamicDataVaries.MayNotVary Or _
+                                    CType(myEntry.Value, FieldData).DynamicDataDescriptor.Varies = DynamicDataVaries.MayNotVary Then
                     fields.Add(myEntry.Value)
                 End If
             End If
@@ -445,37 +449,37 @@ Public Class CarryOver
         dynamicDataObject = New DynamicDataDescriptor(Me.Id,
                                                 DynamicDataOwnerType.Command,
                                                 _DYN_DATA_FLOW_RATE,
-                                                DynamicDataVaries.CycleConstant,
-                                                DynamicDataScope.Method,
-                                                DynamicDataType.IntegerRange,
+                                                DynamicDataVaries.CanVary,
+                                                DynamicDataScope.internal,
+                                                DynamicDataType.Generic,
                                                 False,
                                                 Nothing,
                                                 1,
                                                 "CarryOver",
                                                 True,
                                                 Nothing,
-                                                SolutionType.NotDefined)
+                                                SolutionType.NotASolution)
         value = New IntegerRangeValue(CInt(settings.ItemValue(_SETTINGS_FLOW)),
                                  CInt(constraints.ItemValue(_CONSTRAINT_MIN_FLOW)),
                                  CInt(constraints.ItemValue(_CONSTRAINT_MAX_FLOw)))
-        CreateFieldData(dynamicDataObject, value, Me.Name, False, _TEXT_FLOW_RATE, FieldDataVisibility.Visible)
+        CreateFieldData(dynamicDataObject, value, Me.Name, False, _TEXT_FLOW_RATE, FieldDataVisibility.MethodDefinition)
 
         ' Initialise the Flow path
         dynamicDataObject = New DynamicDataDescriptor(Me.Id,
                                                 DynamicDataOwnerType.Command,
                                                 _DYN_DATA_FLOW_PATH,
-                                                DynamicDataVaries.CycleConstant,
-                                                DynamicDataScope.Method,
-                                                DynamicDataType.IntegerRange,
+                                                DynamicDataVaries.CanVary,
+                                                DynamicDataScope.internal,
+                                                DynamicDataType.Generic,
                                                 False,
                                                 Nothing,
                                                 1,
                                                 "CarryOver",
                                                 True,
                                                 Nothing,
-                                                SolutionType.NotDefined)
+                                                SolutionType.NotASolution)
         value = New StringValue
-        CreateFieldData(dynamicDataObject, value, Me.Name, False, _TEXT_FLOW_PATH, FieldDataVisibility.Visible)
+        CreateFieldData(dynamicDataObject, value, Me.Name, False, _TEXT_FLOW_PATH, FieldDataVisibility.MethodDefinition)
 
     End Sub
 
@@ -760,16 +764,16 @@ Public Class CarryOver
             rpCustomName = rpNode.Attributes("name").Value
             rpTime = rpNode.Attributes("time").Value
             If rpNode.Attributes("beforeAfter").Value.ToUpper.Equals("BEFORE") Then
-                rpLocation = CycleAdapter.TypeBeforeAfter.Before
+                rpLocation = CycleAdapter.TypeBeforeAfter.beforeInject
             ElseIf rpNode.Attributes("beforeAfter").Value.ToUpper.Equals("AFTER") Then
-                rpLocation = CycleAdapter.TypeBeforeAfter.After
+                rpLocation = CycleAdapter.TypeBeforeAfter.afterInject
             Else
                 rpLocation = -1
             End If
             If rpNode.Attributes("startEnd").Value.ToUpper.Equals("START") Then
-                rpPosition = CycleAdapter.TypeStartEnd.Start
+                rpPosition = CycleAdapter.TypeStartEnd.injectStart
             ElseIf rpNode.Attributes("startEnd").Value.ToUpper.Equals("END") Then
-                rpPosition = CycleAdapter.TypeStartEnd.End_Renamed
+                rpPosition = CycleAdapter.TypeStartEnd.injectEnd
             Else
                 rpPosition = -1
             End If

@@ -42,7 +42,7 @@ Public Class CarryOverConfigurationHandler
         If node Is Nothing Then
             Throw New ConfigurationErrorsException("Command name does not exist.")
         End If
-        Dim name As String = node.Attributes.Item("value").Value
+        Dim name As String = node.Attributes("value").Value
         CarryOverConfiguration.Instance.SetCarryOverName(name)
     End Sub
 
@@ -51,7 +51,7 @@ Public Class CarryOverConfigurationHandler
         If node Is Nothing Then
             Throw New ConfigurationErrorsException("Command name does not exist.")
         End If
-        Dim ruleTypeValue As String = node.Attributes.Item("value").Value
+        Dim ruleTypeValue As String = node.Attributes("value").Value
         CarryOverConfiguration.Instance.SetRuleType(ruleTypeValue)
     End Sub
 
@@ -67,8 +67,8 @@ Public Class CarryOverConfigurationHandler
         ' Every child node must carry both key and value attributes. Pairs are added in
         ' document order.
         For Each keyValuePair As XmlNode In constraintsNode
-            key = keyValuePair.Attributes.Item("key").Value
-            value = keyValuePair.Attributes.Item("value").Value
+            key = keyValuePair.Attributes("key").Value
+            value = keyValuePair.Attributes("value").Value
             constraints.Add(key, value)
         Next
         CarryOverConfiguration.Instance.SetConstraints(constraints)
@@ -84,8 +84,8 @@ Public Class CarryOverConfigurationHandler
         Dim key As String
         Dim value As String
         For Each keyValuePair As XmlNode In settingsNode
-            key = keyValuePair.Attributes.Item("key").Value
-            value = keyValuePair.Attributes.Item("value").Value
+            key = keyValuePair.Attributes("key").Value
+            value = keyValuePair.Attributes("value").Value
             settings.Add(key, value)
         Next
         CarryOverConfiguration.Instance.SetSettings(settings)

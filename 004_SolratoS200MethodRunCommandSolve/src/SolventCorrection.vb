@@ -371,7 +371,7 @@ Public Class SolventCorrection
 		Dim eResult As Boolean = True
 		' In Run mode the variables are checked unconditionally, including user-defined ones,
 		' and only once.
-		If (verifyMode = verificationMode.Run) Then
+		If (verifyMode = verificationMode.runMode) Then
 			'only verify variables
 			If (Not VerifyMethodVariables(True, fieldList, methodValues, userDefinedVariables, message)) Then	'sk
 				eResult = False
@@ -397,7 +397,10 @@ Public Class SolventCorrection
 	''' </summary>
 	''' <param name="message"> "appended" error message(s) if error.</param>
        Public Overloads Overrides Function Verify(ByRef message As StringBuilder) As Boolean
-
+           If GetDataClassifierObject(_DYN_DATA_FLOW_RATE).IsVariable Then
+               Return VerifyCommandAgainstDetection(_VERIFY_MESSAGE_SECTION, _VERIFY_MESSAGE_INVALID_DETECTION, message) = 0
+           End If
+           Return VerifyMethodVariables(True, Nothing, Nothing, Nothing, message)
        End Function
 	''' <summary>
 	''' Gets refereable parts
@@ -484,8 +487,8 @@ Public Class SolventCorrection
 		For Each d In Me
 			' Only FieldData entries that are Constant or InputVary are returned. The flow
 			' field is created as ResponseAndInputVary, so it is not in this list.
-			If (TypeOf d.Value Is FieldData AndAlso (CType(CType(d.Value, FieldData), FieldData).DynamicDataDescriptor.Varies = DynamicDataVaries.Constant Or _
-			   CType(CType(d.Value, FieldData), FieldData).DynamicDataDescriptor.Varies = DynamicDataVaries.InputVary)) Then
+			If (TypeOf d.Value Is FieldData AndAlso (CType(CType(d.Value, FieldData), FieldData).DynamicDataDescriptor.Varies = DynamicDataVaries.AlwaysVaries Or _
+			   CType(CType(d.Value, FieldData), FieldData).DynamicDataDescriptor.Varies = DynamicDataVaries.MayNotVary)) Then
 				fList.Add(d.Value)
 			End If
 		Next
@@ -629,16 +632,16 @@ Public Class SolventCorrection
            Dim d As New DynamicDataDescriptor(Id, _
                                                 DynamicDataOwnerType.Command, _
                                                 _DYN_DATA_FLOW_RATE, _
-                                                DynamicDataVaries.ResponseAndInputVary, _
-                                                DynamicDataScope.Unique, _
-                                                DynamicDataType.FlowRate, _
+                                                DynamicDataVaries.CanVary, _
+                                                DynamicDataScope.internal, _
+                                                DynamicDataType.Generic, _
                                                 False, _
                                                 Nothing, _
                                                 2, _
                                                 "Inject", _
                                                 True, _
                                                 Nothing, _
-                                                SolutionType.NonSolvent)
+                                                SolutionType.NotASolution)
            ' The default flow and its range come from configuration, after
            ' AdjustConfigurationLimits has run.
            Dim v As ValueBase = New IntegerRangeValue( _
@@ -652,23 +655,23 @@ Public Class SolventCorrection
                Name, _
                False, _
                _TEXT_FLOW_RATE, _
-              FieldDataVisibility.NoVisibility)
+              FieldDataVisibility.MethodDefinition)
            AddDataClassifierObject(flowField.DynamicDataDescriptor.Name, flowField)
 
            'Create data for solution
            d = New DynamicDataDescriptor(Id, _
                DynamicDataOwnerType.Command, _
                _DYN_DATA_SOLUTION_NAME, _
-               DynamicDataVaries.ResponseAndInputVary, _
-               DynamicDataScope.Unique, _
-               DynamicDataType.String, _
+               DynamicDataVaries.CanVary, _
+               DynamicDataScope.internal, _
+               DynamicDataType.Solution, _
                False, _
                Nothing, _
                2, _
                "SolventCorrection", _
                True, _
                Nothing, _
-               SolutionType.Solvent)
+               SolutionType.SolventCorrection)
 
 
            Dim solution As SystemData = New SystemData(d, Nothing)
@@ -686,8 +689,8 @@ Public Class SolventCorrection
            d = New DynamicDataDescriptor(Id, _
                DynamicDataOwnerType.Command, _
                _DYN_DATA_POS, _
-               DynamicDataVaries.Constant, _
-               DynamicDataScope.Unique, _
+               DynamicDataVaries.AlwaysVaries, _
+               DynamicDataScope.internal, _
                DynamicDataType.Position, _
                False, _
                Nothing, _
@@ -695,7 +698,7 @@ Public Class SolventCorrection
                "SolventCorrection", _
                True, _
                dependDynamicDataId, _
-               SolutionType.NonSolvent)
+               SolutionType.NotASolution)
 
            Dim injectPos As SystemData = New SystemData(d, Nothing)
            ' Position and volume are created as variables, so GetParamCode and GetTemplateCode
@@ -709,8 +712,8 @@ Public Class SolventCorrection
            d = New DynamicDataDescriptor(Id, _
                DynamicDataOwnerType.Command, _
                _DYN_DATA_VOLUME, _
-               DynamicDataVaries.Constant, _
-               DynamicDataScope.Unique, _
+               DynamicDataVaries.AlwaysVaries, _
+               DynamicDataScope.internal, _
                DynamicDataType.Volume, _
                False, _
                Nothing, _
@@ -718,13 +721,13 @@ Public Class SolventCorrection
                "SolventCorrection", _
                True, _
                dependDynamicDataId, _
-               SolutionType.NonSolvent)
+               SolutionType.NotASolution)
 
            Dim injVolume As SystemData = New SystemData(d, Nothing)
            injVolume.IsVariable = True
            injVolume.Value = New IntegerRangeValue()
-           CType(injVolume.Value, IntegerRangeValue).Min = CType(SolventCorrectionConfiguration.Instance.Constraints.ItemValue(_CONSTRAINT_MIN_FLOW), Integer)
-           CType(injVolume.Value, IntegerRangeValue).Max = CType(SolventCorrectionConfiguration.Instance.Constraints.ItemValue(_CONSTRAINT_MAX_FLOw), Integer)
+           CType(injVolume.Value, IntegerRangeValue).Min = CType(SolventCorrectionConfiguration.Instance.Constraints.ItemValue(_CONSTRAINT_MIN_VOLUME), Integer)
+           CType(injVolume.Value, IntegerRangeValue).Max = CType(SolventCorrectionConfiguration.Instance.Constraints.ItemValue(_CONSTRAINT_MAX_VOLUME), Integer)
 
            AddDataClassifierObject(injVolume.DynamicDataDescriptor.Name, injVolume)
 
@@ -732,8 +735,8 @@ Public Class SolventCorrection
            d = New DynamicDataDescriptor(Id, _
                DynamicDataOwnerType.Command, _
                _DYN_DATA_OVERFILL, _
-               DynamicDataVaries.Constant, _
-               DynamicDataScope.Unique, _
+               DynamicDataVaries.AlwaysVaries, _
+               DynamicDataScope.internal, _
                DynamicDataType.Overfill, _
                False, _
                Nothing, _
@@ -741,7 +744,7 @@ Public Class SolventCorrection
                "Inject", _
                True, _
                dependDynamicDataId, _
-               SolutionType.NonSolvent)
+               SolutionType.NotASolution)
 
            Dim tempOverfill As SystemData = New SystemData(d, Nothing)
            tempOverfill.IsVariable = True
@@ -912,8 +915,7 @@ Public Class SolventCorrection
                ' is added for a value set in the command.
                If Not field.IsVariable And TypeOf field Is FieldData Then
 
-                   ' Throws InvalidCastException if CycleReference is not a CycleAdapter.
-                   messagearguments = {GuiName, CType(CycleReference, CycleAdapter).name}
+                   messagearguments = {GuiName, CycleReference.name}
                    errorMessage = " " & MessageManager.Instance.GetMessageText(messageSection, _VERIFY_MESSAGE_VALUE_IN_CMD, messagearguments)
                    message.Append(errorMessage)
                End If
@@ -955,7 +957,7 @@ Public Class SolventCorrection
                If Not field.IsVariable And TypeOf field Is FieldData Then
 
                    messagearguments = {GuiName, _
-                       CType(CycleReference, CycleAdapter).name}
+                       CycleReference.name}
                    errorMessage = " " & MessageManager.Instance.GetMessageText(messageSection, _VERIFY_MESSAGE_VALUE_IN_CMD, messagearguments)
                    message.Append(errorMessage)
                End If
@@ -1137,18 +1139,18 @@ Public Class SolventCorrection
 
                'BeforeAfter       
                If configReportPoint.Attributes("beforeAfter").Value.ToUpper.Equals("BEFORE") Then
-                   beforeAfterType = CycleAdapter.TypeBeforeAfter.Before
+                   beforeAfterType = CycleAdapter.TypeBeforeAfter.beforeInject
                ElseIf configReportPoint.Attributes("beforeAfter").Value.ToUpper.Equals("AFTER") Then
-                   beforeAfterType = CycleAdapter.TypeBeforeAfter.After
+                   beforeAfterType = CycleAdapter.TypeBeforeAfter.afterInject
                Else
                    beforeAfterType = CType(-1, CycleAdapter.TypeBeforeAfter)
                End If
 
                'StartEnd          
                If configReportPoint.Attributes("startEnd").Value.ToUpper.Equals("START") Then
-                   startEndType = CycleAdapter.TypeStartEnd.Start
+                   startEndType = CycleAdapter.TypeStartEnd.injectStart
                ElseIf configReportPoint.Attributes("startEnd").Value.ToUpper.Equals("END") Then
-                   startEndType = CycleAdapter.TypeStartEnd.End
+                   startEndType = CycleAdapter.TypeStartEnd.injectEnd
                Else
                    startEndType = CType(-1, CycleAdapter.TypeStartEnd)
                End If

@@ -303,11 +303,11 @@ Public Class BlockDefinitionView
             _InOrderRadioButton.Enabled = False
         End If
 
-        If block.RunOrder = BlockAdapter.runOrderDefinition.InOrder Then
+        If block.RunOrder = BlockAdapter.runOrderDefinition.runOrderOrder Then
             _InOrderRadioButton.Checked = True
-        ElseIf block.RunOrder = BlockAdapter.runOrderDefinition.AsEntered Then
+        ElseIf block.RunOrder = BlockAdapter.runOrderDefinition.runOrderStep Then
             _stepRadioButton.Checked = True
-        ElseIf block.RunOrder = BlockAdapter.runOrderDefinition.Random Then
+        ElseIf block.RunOrder = BlockAdapter.runOrderDefinition.runOrderRandom Then
             _randomRadioButton.Checked = True
         Else
             _log.Error(UNKNOWN_RUN_ORDER_ENCOUNTERED & block.RunOrder.ToString())
@@ -330,11 +330,11 @@ Public Class BlockDefinitionView
             ' radio button shows the stored value of the other.
             _frequencyNumericUpDown.Value = block.Every
             _distributionNumericUpDown.Value = block.Distribute
-            If block.IntervalSettings = BlockAdapter.intervalStatus.Every Then
+            If block.IntervalSettings = BlockAdapter.intervalStatus.statusEvery Then
                 _frequencyRadioButton.Checked = True
                 _frequencyNumericUpDown.Enabled = True
                 _distributionNumericUpDown.Enabled = False
-            ElseIf block.IntervalSettings = BlockAdapter.intervalStatus.Distribute Then
+            ElseIf block.IntervalSettings = BlockAdapter.intervalStatus.statusDistribute Then
                 _distributionRadioButton.Checked = True
                 _frequencyNumericUpDown.Enabled = False
                 _distributionNumericUpDown.Enabled = True
@@ -584,9 +584,9 @@ Public Class BlockDefinitionView
             'Move the selected block based on the pressed button
             If Not _selectedBlock Is Nothing Then
                 If sender Is _moveBlockDownButton Then
-                    MethodManager.Instance.MoveBlock(_selectedBlock.BlockId, MoveDirection.Down)
+                    MethodManager.Instance.MoveBlock(_selectedBlock.BlockId, MoveDirection.RunAfterNextBlock)
                 ElseIf sender Is _moveBlockUpButton Then
-                    MethodManager.Instance.MoveBlock(_selectedBlock.BlockId, MoveDirection.Up)
+                    MethodManager.Instance.MoveBlock(_selectedBlock.BlockId, MoveDirection.RunBeforePreviousBlock)
                 End If
             End If
 
@@ -639,7 +639,7 @@ Public Class BlockDefinitionView
             Dim block As BlockAdapter = _selectedBlock
 
             If sender Is _distributionRadioButton AndAlso CType(sender, RadioButton).Checked Then
-                block.IntervalSettings = BlockAdapter.intervalStatus.Distribute
+                block.IntervalSettings = BlockAdapter.intervalStatus.statusDistribute
                 _frequencyNumericUpDown.Enabled = False
                 _distributionNumericUpDown.Enabled = True
             ElseIf sender Is _frequencyRadioButton AndAlso CType(sender, RadioButton).Checked Then
@@ -656,7 +656,7 @@ Public Class BlockDefinitionView
                     SetReoccurringInComboBox(block)
                     _UIUpdateInProgress = False
                 End If
-                block.IntervalSettings = BlockAdapter.intervalStatus.Every
+                block.IntervalSettings = BlockAdapter.intervalStatus.statusEvery
             End If
 
             ' All four recurrence values are written from the controls, not just the interval
@@ -879,11 +879,11 @@ Public Class BlockDefinitionView
             Dim radioButtonSender As RadioButton = CType(sender, RadioButton)
             If Not _UIUpdateInProgress And Not _selectedBlock Is Nothing Then
                 If radioButtonSender Is _InOrderRadioButton And radioButtonSender.Checked Then
-                    _selectedBlock.RunOrder = BlockAdapter.runOrderDefinition.InOrder
+                    _selectedBlock.RunOrder = BlockAdapter.runOrderDefinition.runOrderOrder
                 ElseIf radioButtonSender Is _randomRadioButton And radioButtonSender.Checked Then
-                    _selectedBlock.RunOrder = BlockAdapter.runOrderDefinition.Random
+                    _selectedBlock.RunOrder = BlockAdapter.runOrderDefinition.runOrderRandom
                 ElseIf radioButtonSender Is _stepRadioButton And radioButtonSender.Checked Then
-                    _selectedBlock.RunOrder = BlockAdapter.runOrderDefinition.AsEntered
+                    _selectedBlock.RunOrder = BlockAdapter.runOrderDefinition.runOrderStep
                 End If
 
                 RefreshAll()

@@ -276,7 +276,7 @@ Partial Public Class BlockLayoutControl
                     End If
                 End If
 
-                If adapter.IntervalSettings = BlockAdapter.intervalStatus.interval Then
+                If adapter.IntervalSettings = BlockAdapter.intervalStatus.statusEvery Then
                     If intervalString Is Nothing Then
                         If adapter.Every = 1 Then
                             intervalString = "Every " & adapter.Every & " cycle."
@@ -290,7 +290,7 @@ Partial Public Class BlockLayoutControl
                             intervalString &= " / every " & adapter.Every & " cycles."
                         End If
                     End If
-                ElseIf adapter.IntervalSettings = BlockAdapter.intervalStatus.distribute Then
+                ElseIf adapter.IntervalSettings = BlockAdapter.intervalStatus.statusDistribute Then
                     If intervalString Is Nothing Then
                         If adapter.Distribute = 1 Then
                             intervalString = "Distribute " & adapter.Distribute & " time."
@@ -353,15 +353,15 @@ Partial Public Class BlockLayoutControl
             End If
 
 
-            If adapter.RunOrder = BlockAdapter.runOrderDefinition.order Then
+            If adapter.RunOrder = BlockAdapter.runOrderDefinition.runOrderOrder Then
 
                 timesString &= " order."
 
-            ElseIf adapter.RunOrder = BlockAdapter.runOrderDefinition.asEntered Then
+            ElseIf adapter.RunOrder = BlockAdapter.runOrderDefinition.runOrderStep Then
 
                 timesString &= " as entered."
 
-            ElseIf adapter.RunOrder = BlockAdapter.runOrderDefinition.random Then
+            ElseIf adapter.RunOrder = BlockAdapter.runOrderDefinition.runOrderRandom Then
 
                 timesString &= " random."
 

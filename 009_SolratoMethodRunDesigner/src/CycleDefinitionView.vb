@@ -114,7 +114,7 @@ Public Class CycleDefinitionView
         Me._cycleTab.TabPages.Remove(_variablesTab)
 
         'Make the Report Point Wizard
-        If MethodManager.Instance.GetReportPointModel = Model.ReportPointModel.NoReportPoint Then
+        If MethodManager.Instance.GetReportPointModel = Model.ReportPointModel.NoReportPoints Then
             ' Once this tab is removed it can never be the selected tab. That keeps the report
             ' point handlers from reaching _reportPointsView, which is then never created.
             Me._cycleTab.TabPages.Remove(Me._reportPointsTab)
@@ -397,7 +397,7 @@ Public Class CycleDefinitionView
         End If
 
         _commandsView.PopulateView(_selectedCycle, True)
-        If Not Model.MethodManager.Instance.GetReportPointModel = Model.ReportPointModel.NoReportPoint Then _reportPointsView.Initialize(_selectedCycle)
+        If Not Model.MethodManager.Instance.GetReportPointModel = Model.ReportPointModel.NoReportPoints Then _reportPointsView.Initialize(_selectedCycle)
         ' _variablesView is always created, so no check is needed, even though its tab has been
         ' removed.
         _variablesView.Initialize(_selectedCycle)
@@ -569,7 +569,7 @@ Public Class CycleDefinitionView
             If _selectedCycle Is Nothing Then Exit Sub
 
             _variablesView.Hide()
-            If Not Model.MethodManager.Instance.GetReportPointModel = Model.ReportPointModel.NoReportPoint Then _reportPointsView.Hide()
+            If Not Model.MethodManager.Instance.GetReportPointModel = Model.ReportPointModel.NoReportPoints Then _reportPointsView.Hide()
             _commandsView.Hide()
 
             If _cycleTab.SelectedTab Is _variablesTab Then

@@ -319,7 +319,7 @@ Partial Class MethodVariablesView
         Me._methodVariableTable.Anchor = CType((((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Bottom) _
                     Or System.Windows.Forms.AnchorStyles.Left) _
                     Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
-        Me._methodVariableTable.ColumnOrder = Solrato.MethodRun.Model.CycleDataTableAdapter.FieldDataOrder.TableOrder
+        Me._methodVariableTable.ColumnOrder = Solrato.MethodRun.Model.CycleDataTableAdapter.FieldDataOrder.Group
         Me._methodVariableTable.CurrentGUIPurpose = Solrato.MethodRun.Designer.EnterVariablesViewPurpose.Development
         Me._methodVariableTable.Location = New System.Drawing.Point(9, 19)
         Me._methodVariableTable.Name = "_methodVariableTable"

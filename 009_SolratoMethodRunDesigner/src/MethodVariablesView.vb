@@ -853,10 +853,10 @@ Public Class MethodVariablesView
     Private Sub _sortAlphabeticallyCheckBox_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles _sortAlphabeticallyCheckBox.CheckedChanged
         Try
             If _sortAlphabeticallyCheckBox.Checked Then
-                _methodVariableTable.ColumnOrder = CycleDataTableAdapter.FieldDataOrder.AlphaOrder
+                _methodVariableTable.ColumnOrder = CycleDataTableAdapter.FieldDataOrder.FieldName
                 _methodVariableTable.UpdateVariablesGridControl()
             Else
-                _methodVariableTable.ColumnOrder = CycleDataTableAdapter.FieldDataOrder.TableOrder
+                _methodVariableTable.ColumnOrder = CycleDataTableAdapter.FieldDataOrder.Group
                 _methodVariableTable.UpdateVariablesGridControl()
             End If
         Catch ex As Exception

@@ -285,7 +285,7 @@ Public Class Overview
                 Next
 
                 ' set report point data
-                If MethodManager.Instance.GetReportPointModel = ReportPointModel.PointsPerCommand Then
+                If MethodManager.Instance.GetReportPointModel = ReportPointModel.RelateToPreviousBaseLine Then
                     ' The report points go in one extra root node after all commands, and only
                     ' under the points-per-command model.
                     Dim reportPointSummaryList As ArrayList = cycleItem.GetReportPointsInformation

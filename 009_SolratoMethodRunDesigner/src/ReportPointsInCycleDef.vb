@@ -300,14 +300,14 @@ Public Class ReportPointsInCycleDef
                 If seconds(row) <> -1 Then
                     .Item(rowStart + row, COL_SECONDS).Text = CStr(seconds(row))
                 End If
-                If beforeAfter(row) = CycleAdapter.TypeBeforeAfter.Before Then
+                If beforeAfter(row) = CycleAdapter.TypeBeforeAfter.beforeInject Then
                     .Item(rowStart + row, COL_BEFOREAFTER).Text = "Before"
-                ElseIf beforeAfter(row) = CycleAdapter.TypeBeforeAfter.After Then
+                ElseIf beforeAfter(row) = CycleAdapter.TypeBeforeAfter.afterInject Then
                     .Item(rowStart + row, COL_BEFOREAFTER).Text = "After"
                 End If
-                If startEnd(row) = CycleAdapter.TypeStartEnd.Start Then
+                If startEnd(row) = CycleAdapter.TypeStartEnd.injectStart Then
                     .Item(rowStart + row, COL_STARTEND).Text = "Start of"
-                ElseIf startEnd(row) = CycleAdapter.TypeStartEnd.End Then
+                ElseIf startEnd(row) = CycleAdapter.TypeStartEnd.injectEnd Then
                     .Item(rowStart + row, COL_STARTEND).Text = "End of"
                 End If
                 injectUID = U1(row) + ":" + U2(row)
@@ -433,11 +433,11 @@ Public Class ReportPointsInCycleDef
 
                 ' -----------------------------------------
                 ' Check BeforeAfter
-                beforeAfter = CycleAdapter.TypeBeforeAfter.Before
+                beforeAfter = CycleAdapter.TypeBeforeAfter.beforeInject
                 If String.Compare(.Item(row, COL_BEFOREAFTER).Text, "Before") = 0 Then
-                    beforeAfter = CycleAdapter.TypeBeforeAfter.Before
+                    beforeAfter = CycleAdapter.TypeBeforeAfter.beforeInject
                 ElseIf String.Compare(.Item(row, COL_BEFOREAFTER).Text, "After") = 0 Then
-                    beforeAfter = CycleAdapter.TypeBeforeAfter.After
+                    beforeAfter = CycleAdapter.TypeBeforeAfter.afterInject
                 Else
                     ' -1 marks "no choice". It is tested again in the emptiness check, and
                     ' PopulateReportPointGrid shows it as an empty cell.
@@ -446,11 +446,11 @@ Public Class ReportPointsInCycleDef
 
                 ' -----------------------------------------
                 ' Check StartEnd
-                startEnd = CycleAdapter.TypeStartEnd.Start
+                startEnd = CycleAdapter.TypeStartEnd.injectStart
                 If String.Compare(.Item(row, COL_STARTEND).Text, "Start of") = 0 Then
-                    startEnd = CycleAdapter.TypeStartEnd.Start
+                    startEnd = CycleAdapter.TypeStartEnd.injectStart
                 ElseIf String.Compare(.Item(row, COL_STARTEND).Text, "End of") = 0 Then
-                    startEnd = CycleAdapter.TypeStartEnd.End
+                    startEnd = CycleAdapter.TypeStartEnd.injectEnd
                 Else
                     startEnd = CType(-1, CycleAdapter.TypeStartEnd)
                 End If

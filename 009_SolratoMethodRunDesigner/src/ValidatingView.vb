@@ -29,7 +29,7 @@ Public Class ValidatingView
         Dim violTextBoxDisplayString As String
         ' VerifyMethod fills sb with the messages. A True result shows only the OK text;
         ' otherwise sb's lines are reformatted below.
-        Dim ruleVioliationInMgr As Boolean = MethodManager.Instance.VerifyMethod(sb)
+        Dim ruleVioliationInMgr As Boolean = MethodManager.Instance.VerifyMethod(sb, VerificationMode.templateMode)
         If ruleVioliationInMgr Then
             violTextBoxDisplayString = MessageManager.Instance.GetMessageText(_VERIFICATION_VIEW, _VERIFICATION_OK)
         Else

@@ -525,7 +525,7 @@ Public Class VariableTable
 				Dim concentrationUnit As String
 				' Concentration and molecule weight headers get the method's unit in
 				' parentheses after the UI text.
-				If CType(node.value, FieldData).DynamicDataDescriptor.TypeOfData = DynamicDataType.Concentration OrElse CType(node.value, FieldData).DynamicDataDescriptor.TypeOfData = DynamicDataType.UtilitarianConcentration Then
+				If CType(node.value, FieldData).DynamicDataDescriptor.TypeOfData = DynamicDataType.Concentration OrElse CType(node.value, FieldData).DynamicDataDescriptor.TypeOfData = DynamicDataType.GenericConcentration Then
 					concentrationUnit = " (" & MethodManager.Instance.MethodSettingConcentrationUnitValue & ")"
 				ElseIf CType(node.value, FieldData).DynamicDataDescriptor.TypeOfData = DynamicDataType.MoleculeWeight Then
 					concentrationUnit = " (" & MethodManager.Instance.MethodSettingMoleculeWeightUnitValue & ")"

@@ -247,7 +247,7 @@ Public Class VariablesInCycleDef
                     End If
 
                     ' Set the basestyle so we always can have the the unselected overriden value available.
-                    If field.DynamicDataDescriptor.Varies = DynamicDataVaries.No Then
+                    If field.DynamicDataDescriptor.Varies = DynamicDataVaries.MayNotVary Then
                         _variablesGridControl.Item(rowCount, 2).BaseStyle = DISABLED_VARIABLE_CHECKBOX_STYLE
                         _gridWrapper.HiddenRow(rowCount, _hideLockedFields)
                     End If

@@ -46,10 +46,7 @@ Public Class CmdIfcReader
 	End Function
 
 
-	''' <summary>
-	''' min is ByVal here, unlike the other range methods, so only max comes back to the caller.
-	''' </summary>
-	Public Function GetDissTimeRange(ByVal cmd As String, ByVal min As Integer, ByRef max As Integer) As Boolean
+	Public Function GetDissTimeRange(ByVal cmd As String, ByRef min As Integer, ByRef max As Integer) As Boolean
 
 		Return _cmdIfcIniReference.GetDissTimeRange(cmd, min, max)
 

@@ -106,12 +106,12 @@ Friend Class CodeGenerator
                 For Each reoccuringBlock As Block In blockCollection.GetBlocks
                     If reoccuringBlock.Reoccurring AndAlso String.Compare(nonReoccuringBlock.Id, reoccuringBlock.BlockWhenStatement.ReoccurringInBlock) = 0 Then
                         rcr = CType(blockGeneratedCodesDictionary.ItemValue(reoccuringBlock.Id), CycleRunList)
-                        ' every is 0 when the interval is resetted, otherwise the Every or
+                        ' every is 0 when the interval is statusNone, otherwise the Every or
                         ' Distribute value. When none of the three states is set it is not
                         ' assigned here, and VB keeps a loop-local Dim's value from the
                         ' previous pass, which is 0 on the first pass.
                         Dim every As Integer
-                        If reoccuringBlock.BlockWhenStatement.IntervalSettings = BlockWhenStatement.IntervalStatus.statusResetted Then
+                        If reoccuringBlock.BlockWhenStatement.IntervalSettings = BlockWhenStatement.IntervalStatus.statusNone Then
                             every = 0
                         ElseIf reoccuringBlock.BlockWhenStatement.IntervalSettings = BlockWhenStatement.IntervalStatus.statusEvery Then
                             every = reoccuringBlock.BlockWhenStatement.Every
@@ -252,7 +252,7 @@ Friend Class CodeGenerator
                     If reoccuringBlock.Reoccurring AndAlso String.Compare(nonReoccuringBlock.Id, reoccuringBlock.BlockWhenStatement.ReoccurringInBlock) = 0 Then
                         rcr = CType(blockGeneratedCodesDictionary.ItemValue(reoccuringBlock.Id), CycleRunList)
                         Dim every As Integer
-                        If reoccuringBlock.BlockWhenStatement.IntervalSettings = BlockWhenStatement.IntervalStatus.statusResetted Then
+                        If reoccuringBlock.BlockWhenStatement.IntervalSettings = BlockWhenStatement.IntervalStatus.statusNone Then
                             every = 0
                         ElseIf reoccuringBlock.BlockWhenStatement.IntervalSettings = BlockWhenStatement.IntervalStatus.statusEvery Then
                             every = reoccuringBlock.BlockWhenStatement.Every

@@ -62,8 +62,8 @@ Public Class ConditionCommand
             ' NullReferenceException.
             For Each element In commandTrueSeq
                 If element.Name.Equals(_COMMAND_ELEMENT_NAME) Then
-                    Dim cmdId As String = element.Attributes.Item(_COMMAND_ID_ATTRIBUTE_NAME).Value
-                    Dim clss As String = element.Attributes.Item(_COMMAND_CLASS_ATTRIBUTE_NAME).Value
+                    Dim cmdId As String = element.Attributes(_COMMAND_ID_ATTRIBUTE_NAME).Value
+                    Dim clss As String = element.Attributes(_COMMAND_CLASS_ATTRIBUTE_NAME).Value
                     Dim cmd As BaseCommand = CommandFactory.Instance.CreateCmdInstance(clss, cmdId)
                     ' The child gets this cycle before Load so it is attached while loading.
                     cmd.CycleReference = Me.CycleReference
@@ -82,8 +82,8 @@ Public Class ConditionCommand
             Dim element As XmlNode
             For Each element In commandFalseSeq
                 If element.Name.Equals(_COMMAND_ELEMENT_NAME) Then
-                    Dim cmdId As String = element.Attributes.Item(_COMMAND_ID_ATTRIBUTE_NAME).Value
-                    Dim clss As String = element.Attributes.Item(_COMMAND_CLASS_ATTRIBUTE_NAME).Value
+                    Dim cmdId As String = element.Attributes(_COMMAND_ID_ATTRIBUTE_NAME).Value
+                    Dim clss As String = element.Attributes(_COMMAND_CLASS_ATTRIBUTE_NAME).Value
                     Dim cmd As BaseCommand = CommandFactory.Instance.CreateCmdInstance(clss, cmdId)
                     cmd.CycleReference = Me.CycleReference
                     cmd.Load(element, methodRunVersion)
@@ -368,17 +368,17 @@ Public Class ConditionCommand
 
     'GenerateMDLCode() excludes the ending statement. 
     'CYCEND is removed; MethodEnd and StablilizationPeriod is added as CustomCommand
-    Friend Function GenerateMDLCode(ByVal rptList As ReportPoints, ByRef cycleCodeObj As CycleCode) As String
+    Friend Overloads Function GenerateMDLCode(ByVal rptList As ReportPoints, ByRef cycleCodeObj As CycleCode) As String
         Dim trueCmdBranch As CustomCommandBranch
         Dim falseCmdBranch As CustomCommandBranch
 
         'Generating the true part
         If _conditionTrueStatus = commandType.cycleEnd Then
-            trueCmdBranch = New CustomCommandBranch(CustomCommandBranch.CustCmdBranchType.cycleEnd)
+            trueCmdBranch = New CustomCommandBranch(CustomCommandBranch.commandType.cycleEnd)
         ElseIf _conditionTrueStatus = commandType.methodEnd Then
-            trueCmdBranch = New CustomCommandBranch(CustomCommandBranch.CustCmdBranchType.methodEnd)
+            trueCmdBranch = New CustomCommandBranch(CustomCommandBranch.commandType.methodEnd)
         ElseIf _conditionTrueStatus = commandType.extraStabilizationPeriod Then
-            trueCmdBranch = New CustomCommandBranch(CustomCommandBranch.CustCmdBranchType.stabilizationPeriod)
+            trueCmdBranch = New CustomCommandBranch(CustomCommandBranch.commandType.stabilizationPeriod)
             trueCmdBranch.mdlCode = GetMDLCodeTrueStabilizationPeriod()
         Else
             Dim truePart As New StringBuilder
@@ -394,19 +394,19 @@ Public Class ConditionCommand
                     truePart.Append(Environment.NewLine)
                 End If
             Next
-            ' A branch made of commands is registered with type exception and carries the joined
+            ' A branch made of commands is registered with type commandStructure and carries the joined
             ' code. Each command is followed by a newline, and an empty branch gives empty code.
-            trueCmdBranch = New CustomCommandBranch(CustomCommandBranch.CustCmdBranchType.exception)
+            trueCmdBranch = New CustomCommandBranch(CustomCommandBranch.commandType.commandStructure)
             trueCmdBranch.mdlCode = truePart.ToString
         End If
 
         'Generating the false part
         If _conditionFalseStatus = commandType.cycleEnd Then
-            falseCmdBranch = New CustomCommandBranch(CustomCommandBranch.CustCmdBranchType.cycleEnd)
+            falseCmdBranch = New CustomCommandBranch(CustomCommandBranch.commandType.cycleEnd)
         ElseIf _conditionFalseStatus = commandType.methodEnd Then
-            falseCmdBranch = New CustomCommandBranch(CustomCommandBranch.CustCmdBranchType.methodEnd)
+            falseCmdBranch = New CustomCommandBranch(CustomCommandBranch.commandType.methodEnd)
         ElseIf _conditionFalseStatus = commandType.extraStabilizationPeriod Then
-            falseCmdBranch = New CustomCommandBranch(CustomCommandBranch.CustCmdBranchType.stabilizationPeriod)
+            falseCmdBranch = New CustomCommandBranch(CustomCommandBranch.commandType.stabilizationPeriod)
             falseCmdBranch.mdlCode = GetMDLCodeFalseStabilizationPeriod()
         Else
             Dim falsePart As New StringBuilder
@@ -422,7 +422,7 @@ Public Class ConditionCommand
                     falsePart.Append(Environment.NewLine)
                 End If
             Next
-            falseCmdBranch = New CustomCommandBranch(CustomCommandBranch.CustCmdBranchType.exception)
+            falseCmdBranch = New CustomCommandBranch(CustomCommandBranch.commandType.commandStructure)
             falseCmdBranch.mdlCode = falsePart.ToString
         End If
 

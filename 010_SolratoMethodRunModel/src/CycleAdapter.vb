@@ -231,7 +231,7 @@ Public Class CycleAdapter
             reportPoint = CType(reportPointList.Item(i), ReportPoint)
             rpInfo = New System.Text.StringBuilder(reportPoint.name)
             rpInfo.Append(" " & CType(reportPoint.time, String) & "s")
-            If reportPoint.beforeAfter = ReportPoint.TypeBeforeAfter.beforeInject Then
+            If reportPoint.beforeAfter = ReportPoint.TypeBeforeAfter.before Then
                 rpInfo.Append(" before")
             ElseIf reportPoint.beforeAfter = ReportPoint.TypeBeforeAfter.after Then
                 rpInfo.Append(" after")

@@ -475,7 +475,7 @@ Friend Class CycleDataTable
 
         For Each varNode In sectionNode
             If varNode.Name.Equals(_VARIABLE_VALUES_SECTION_NAME) Then
-                varName = varNode.Attributes.Item(_VARIABLE_NAME_ATTRIBUTE_NAME).Value
+                varName = varNode.Attributes(_VARIABLE_NAME_ATTRIBUTE_NAME).Value
 
                 LoadVariableValues(varNode, varName, version, loadMethodTemplate)
             End If
@@ -771,17 +771,17 @@ Friend Class CycleDataTable
         For Each dataTableNode In node
             If dataTableNode.Name.Equals(_DATA_TABLE_XML) Then
                 'Read row number and convert to integer
-                row = Integer.Parse(dataTableNode.Attributes.Item(_ROW_XML).Value) - 1
+                row = Integer.Parse(dataTableNode.Attributes(_ROW_XML).Value) - 1
                 If row < 0 OrElse row >= tableCount Then
                     Throw New ImportException(ImportExceptionType.invalidData, _
                                               "CycleDataTable.ImportData: Invalid row index in import file (" & (row + 1).ToString & ").")
                 End If
 
                 For Each dataNode As Xml.XmlNode In dataTableNode
-                    command = dataNode.Attributes.Item(_COMMAND_XML).Value
-                    group = dataNode.Attributes.Item(_GROUP_XML).Value
-                    field = dataNode.Attributes.Item(_FIELD_XML).Value
-                    val = dataNode.Attributes.Item(_VALUE_XML).Value
+                    command = dataNode.Attributes(_COMMAND_XML).Value
+                    group = dataNode.Attributes(_GROUP_XML).Value
+                    field = dataNode.Attributes(_FIELD_XML).Value
+                    val = dataNode.Attributes(_VALUE_XML).Value
 
                     ' GetFieldId matches on the command GUI name, group name and field UI text,
                     ' the same three texts GenerateImportSection writes.

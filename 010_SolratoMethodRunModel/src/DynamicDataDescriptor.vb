@@ -138,7 +138,7 @@ Public Class DynamicDataDescriptor
         ByVal groupName As String, _
         ByVal mandatory As Boolean, _
         ByVal dependsOn As String, _
-        ByVal solution As SolutionType)
+        Optional ByVal solution As SolutionType = SolutionType.NotASolution)
 
         _ownerType = ownerType
         _ownerId = ownerId

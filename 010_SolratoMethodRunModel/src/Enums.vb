@@ -67,6 +67,7 @@ Public Enum MethodGenerationExceptionType As Integer
     reoccuringFailure = 1
     keyValueListFailure = 2
     missingData = 3
+    CycleRunListIsTooLong = 4
 End Enum
 
 Public Enum MoveDirection As Integer

@@ -311,7 +311,7 @@ Public Class MethodRunEngine
 
         key = _currentCycle.ToString & "_" & customCommandId
         runCustComm = CType(_runningCustomCommands.ItemValue(key), RunningCustomCommand)
-        If runCustComm.status = RunningCustomCommand.customCommandStatus.initial Then
+        If runCustComm.status = RunningCustomCommand.customCommandStatus.pending Then
             runCustComm.status = RunningCustomCommand.customCommandStatus.started
 
             _log.Debug("CustCommandStart:  " & customCommandId & ",  " & runCustComm.customCommandLines)
@@ -364,7 +364,7 @@ Public Class MethodRunEngine
                     ' matches to find this command.
                     runCustComm.customCommandFileName = subSeq
                 End If
-            ElseIf custCommand.customCommandBranchType = CustomCommandBranch.commandType.condition Then
+            ElseIf custCommand.customCommandBranchType = CustomCommandBranch.commandType.commandStructure Then
                 If runCustComm.status <> RunningCustomCommand.customCommandStatus.ended Then
                     _log.Debug("CustCommand Command Sequence:  " & customCommandId)
                     mdlCodeSection = custCommand.mdlCode

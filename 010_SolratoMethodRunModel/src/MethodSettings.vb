@@ -791,8 +791,8 @@ Public Class MethodSettings
             For Each node2 In workElement
                 ' Every child must carry both key and value attributes. Attributes.Item returns
                 ' Nothing for a missing attribute, and .Value then throws NullReferenceException.
-                settingName = node2.Attributes.Item( _KEY_ELEMENT_NAME ).Value
-                settingValue = node2.Attributes.Item( _VALUE_ELEMENT_NAME ).Value
+                settingName = node2.Attributes( _KEY_ELEMENT_NAME ).Value
+                settingValue = node2.Attributes( _VALUE_ELEMENT_NAME ).Value
                 setting = CType( settings.ItemValue( settingName ), GenericSetting)
                 If Not setting Is Nothing Then
                     setting.Value =  settingValue

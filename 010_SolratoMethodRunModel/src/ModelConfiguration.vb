@@ -280,10 +280,10 @@ Friend Class ModelConfiguration
         ' CType to the enum performs no range check, so any integer converts without error; an
         ' undefined number is rejected only by the test below.
         _reportPointModel = CType(reportPointModelType, ReportPoints.ReportPointModel)
-        ' Only None and RelateToPreviousBaseLine pass; every other model throws a
+        ' Only NoReportPoints and RelateToPreviousBaseLine pass; every other model throws a
         ' ConfigurationErrorsException. The field is assigned before this test, so after the
         ' throw it still holds the rejected model.
-        If _reportPointModel <> ReportPoints.ReportPointModel.None And _
+        If _reportPointModel <> ReportPoints.ReportPointModel.NoReportPoints And _
             reportPointModel <> ReportPoints.ReportPointModel.RelateToPreviousBaseLine Then
             Throw New System.Configuration.ConfigurationErrorsException("Given report point model is not implemented!")
         End If

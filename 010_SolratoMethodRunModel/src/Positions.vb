@@ -293,8 +293,8 @@ Public Class Positions
             solution = CType(fieldList.ItemValue(solutionFieldId), DataClassifierBase).Value.ToString()
         End If
         solutionTypeValue = CType(fieldList.ItemValue(solutionFieldId), DataClassifierBase).DynamicDataDescriptor.Solution
-        ' Only a field of type SolutionField is accepted as the solution of a position.
-        If CType(fieldList.ItemValue(solutionFieldId), DataClassifierBase).DynamicDataDescriptor.TypeOfData <> DynamicDataType.SolutionField Then
+        ' Only a field of type Solution is accepted as the solution of a position.
+        If CType(fieldList.ItemValue(solutionFieldId), DataClassifierBase).DynamicDataDescriptor.TypeOfData <> DynamicDataType.Solution Then
             Throw New ModelException("The position does not reference to a valid solution!")
         End If
 

@@ -451,7 +451,7 @@ Friend Class ReportPoints
 			commandLine = "RPOFS " & endTime & System.Environment.NewLine
 		End If
 
-		If reportPointItem.baseline = ReportPoint.TypeBaseLine.is Then
+		If reportPointItem.baseline = ReportPoint.TypeBaseLine.yes Then
 			rpPart = "-b"
 		End If
 		If reportPointItem.beforeAfter = ReportPoint.TypeBeforeAfter.before Then
@@ -879,7 +879,7 @@ Friend Class ReportPoints
 
 		' The id must exist, because the value is used without a Nothing check.
 		If CType(_reportPointsCollection.ItemValue(reportPointId), ReportPoint).baseline = _
-				ReportPoint.TypeBaseLine.is Then
+				ReportPoint.TypeBaseLine.yes Then
 			Return True
 		Else
 			Return False

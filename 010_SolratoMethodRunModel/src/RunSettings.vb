@@ -192,7 +192,7 @@ Public Class RunSettings
                                                                                  DynamicDataScope.internal, _
                                                                                  DynamicDataType.Generic, False, _
                                                                                  "", 0, "", _
-                                                                                 True)
+                                                                                 True, Nothing, SolutionType.NotASolution)
 
         _refresh = New FieldData(dynamicDataDesc, Nothing, "", "Refresh")
         _refresh.IsVariable = False
@@ -221,7 +221,7 @@ Public Class RunSettings
                                                                                  DynamicDataScope.internal, _
                                                                                  DynamicDataType.Generic, False, _
                                                                                  "", 0, "", _
-                                                                                 True)
+                                                                                 True, Nothing, SolutionType.NotASolution)
 
         _normalize = New FieldData(dynamicDataDesc, Nothing, "", "Normalize")
         _normalize.IsVariable = False
@@ -249,7 +249,7 @@ Public Class RunSettings
                                                                                  DynamicDataScope.internal, _
                                                                                  DynamicDataType.Generic, False, _
                                                                                  "", 0, "", _
-                                                                                 True)
+                                                                                 True, Nothing, SolutionType.NotASolution)
 
         _changeAllSolutions = New FieldData(dynamicDataDesc, Nothing, "", "Change all solutions")
         _changeAllSolutions.IsVariable = False

@@ -73,6 +73,12 @@ Public Class KeyValueList
         End Get
     End Property
 
+    Default Public Overloads ReadOnly Property Item(ByVal key As String) As Object
+        Get
+            Return ItemValue(key)
+        End Get
+    End Property
+
     ''' <summary>
     ''' With duplicate keys, the getter and setter act on the first match only. A missing key reads
     ''' as Nothing, and a write to it is dropped without adding the key.

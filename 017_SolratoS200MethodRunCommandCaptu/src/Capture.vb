@@ -430,38 +430,38 @@ Public Class Capture
                Id, _
                DynamicDataOwnerType.command, _
                _DYN_DATA_SOLUTION_NAME, _
-               DynamicDataVaries.byCommand, _
-               DynamicDataScope.withinOwner, _
+               DynamicDataVaries.CanVary, _
+               DynamicDataScope.internal, _
                DynamicDataType.solution, _
                False, _
                Nothing, _
-               DynamicDataDescriptor.DEFAULT_DATA_COLLECTION_RATE, _
+               1, _
                "", _
                True, _
                Nothing, _
-               DynamicDataDescriptor.solutionSubTypeCapture _
+               SolutionType.Capture _
            )
            val = New StringValue()
            CType(val, StringValue).Value = CType(settings.ItemValue(_SETTINGS_SOLUTION), String)
            ' The solution's Id becomes the parent of the position, volume and overfill objects
            ' created below.
-           captureSolutionId = CType(CreateFieldData(ddo, val, Name, False, _TEXT_SOLUTION, FieldData.fieldDataVisibilityUser), DataClassifierBase).Id
+           captureSolutionId = CType(CreateFieldData(ddo, val, Name, False, _TEXT_SOLUTION, FieldDataVisibility.MethodDefinition), DataClassifierBase).Id
 
            ' create system data for position
            ddo = New DynamicDataDescriptor( _
                Id, _
                DynamicDataOwnerType.command, _
                _DYN_DATA_POS, _
-               DynamicDataVaries.byCycle, _
-               DynamicDataScope.withinOwner, _
+               DynamicDataVaries.CanVary, _
+               DynamicDataScope.internal, _
                DynamicDataType.position, _
                False, _
                Nothing, _
-               DynamicDataDescriptor.DEFAULT_DATA_COLLECTION_RATE, _
+               1, _
                "", _
                True, _
                captureSolutionId, _
-               DynamicDataDescriptor.solutionSubTypeUnspecified _
+               SolutionType.NotASolution _
            )
            val = New PositionValue()
            CreateSystemData(ddo, val, True)
@@ -471,16 +471,16 @@ Public Class Capture
                Id, _
                DynamicDataOwnerType.command, _
                _DYN_DATA_VOL, _
-               DynamicDataVaries.byCycle, _
-               DynamicDataScope.withinOwner, _
+               DynamicDataVaries.CanVary, _
+               DynamicDataScope.internal, _
                DynamicDataType.volume, _
                False, _
                Nothing, _
-               DynamicDataDescriptor.DEFAULT_DATA_COLLECTION_RATE, _
+               1, _
                "", _
                True, _
                captureSolutionId, _
-               DynamicDataDescriptor.solutionSubTypeUnspecified _
+               SolutionType.NotASolution _
            )
            val = New IntegerRangeValue()
            CType(val, IntegerRangeValue).Min = CType(constraints.ItemValue(_CONSTRAINT_MIN_VOLUME), Integer)
@@ -492,16 +492,16 @@ Public Class Capture
                Id, _
                DynamicDataOwnerType.command, _
                _DYN_DATA_OVERFILL, _
-               DynamicDataVaries.byCycle, _
-               DynamicDataScope.withinOwner, _
+               DynamicDataVaries.CanVary, _
+               DynamicDataScope.internal, _
                DynamicDataType.overfill, _
                False, _
                Nothing, _
-               DynamicDataDescriptor.DEFAULT_DATA_COLLECTION_RATE, _
+               1, _
                "", _
                True, _
                captureSolutionId, _
-               DynamicDataDescriptor.solutionSubTypeUnspecified _
+               SolutionType.NotASolution _
            )
            ' The default overfill is the Inject overfill for the second value.
            ' GetCalculatedSystemDataValues recomputes it and may add the predip share.
@@ -514,23 +514,23 @@ Public Class Capture
                Id, _
                DynamicDataOwnerType.command, _
                _DYN_DATA_CONTACT_TIME, _
-               DynamicDataVaries.byCommand, _
-               DynamicDataScope.withinOwner, _
-               DynamicDataType.time, _
+               DynamicDataVaries.CanVary, _
+               DynamicDataScope.internal, _
+               DynamicDataType.Generic, _
                False, _
                Nothing, _
-               DynamicDataDescriptor.DEFAULT_DATA_COLLECTION_RATE, _
+               1, _
                "", _
                True, _
                Nothing, _
-               DynamicDataDescriptor.solutionSubTypeUnspecified _
+               SolutionType.NotASolution _
            )
            val = New IntegerRangeValue( _
                CType(settings.ItemValue(_SETTINGS_CONTACT_TIME), Integer), _
                CType(constraints.ItemValue(_CONSTRAINT_MIN_CONTACT_TIME), Integer), _
                CType(constraints.ItemValue(_CONSTRAINT_MAX_CONTACT_TIME), Integer) _
            )
-           CreateFieldData(ddo, val, Name, False, _TEXT_CONTACT_TIME, FieldData.fieldDataVisibilityUser)
+           CreateFieldData(ddo, val, Name, False, _TEXT_CONTACT_TIME, FieldDataVisibility.MethodDefinition)
 
            
            ' create field data for flowrate
@@ -538,42 +538,42 @@ Public Class Capture
                Id, _
                DynamicDataOwnerType.command, _
                _DYN_DATA_FLOW_RATE, _
-               DynamicDataVaries.byCycle, _
-               DynamicDataScope.withinOwner, _
-               DynamicDataType.time, _
+               DynamicDataVaries.CanVary, _
+               DynamicDataScope.internal, _
+               DynamicDataType.Generic, _
                False, _
                Nothing, _
-               DynamicDataDescriptor.DEFAULT_DATA_COLLECTION_RATE, _
+               1, _
                "", _
                True, _
                Nothing, _
-               DynamicDataDescriptor.solutionSubTypeUnspecified _
+               SolutionType.NotASolution _
            )
            val = New IntegerRangeValue( _
                CType(settings.ItemValue(_SETTINGS_FLOW), Integer), _
                CType(constraints.ItemValue(_CONSTRAINT_MIN_FLOW), Integer), _
                CType(constraints.ItemValue(_CONSTRAINT_MAX_FLOW), Integer) _
            )
-           CreateFieldData(ddo, val, Name, False, _TEXT_FLOW_RATE, FieldData.fieldDataVisibilityUser)
+           CreateFieldData(ddo, val, Name, False, _TEXT_FLOW_RATE, FieldDataVisibility.MethodDefinition)
 
            ' create field data for flowpath
            ddo = New DynamicDataDescriptor( _
                Id, _
                DynamicDataOwnerType.command, _
                _DYN_DATA_FLOW_PATH, _
-               DynamicDataVaries.byFlowcell, _
-               DynamicDataScope.withinOwner, _
-               DynamicDataType.time, _
+               DynamicDataVaries.MayNotVary, _
+               DynamicDataScope.internal, _
+               DynamicDataType.Generic, _
                False, _
                Nothing, _
-               DynamicDataDescriptor.DEFAULT_DATA_COLLECTION_RATE, _
+               1, _
                "", _
                True, _
                Nothing, _
-               DynamicDataDescriptor.solutionSubTypeUnspecified _
+               SolutionType.NotASolution _
                ) 
            val = New StringValue()
-           CreateFieldData(ddo, val, Name, False, _TEXT_FLOW_PATH, FieldData.fieldDataVisibilityUser)
+           CreateFieldData(ddo, val, Name, False, _TEXT_FLOW_PATH, FieldDataVisibility.MethodDefinition)
 
            ' Settings are compared with "Yes" ignoring case. Any other value, including an empty
            ' one, leaves the option off.
@@ -606,38 +606,38 @@ Public Class Capture
                Id, _
                DynamicDataOwnerType.command, _
                _DYN_DATA_DISSOCIATION_TIME, _
-               DynamicDataVaries.byFlowcell, _
-               DynamicDataScope.withinOwner, _
-               DynamicDataType.time, _
+               DynamicDataVaries.MayNotVary, _
+               DynamicDataScope.internal, _
+               DynamicDataType.Generic, _
                False, _
                Nothing, _
-               DynamicDataDescriptor.DEFAULT_DATA_COLLECTION_RATE, _
+               1, _
                "", _
                True, _
                Nothing, _
-               DynamicDataDescriptor.solutionSubTypeUnspecified _
+               SolutionType.NotASolution _
            )
            ' The dissociation time has no min or max from the constraints, only its default.
            val = New IntegerRangeValue( _
                CType(settings.ItemValue(_SETTINGS_DISSOCIATION_TIME), Integer) _
            )
-           CreateFieldData(ddo, val, Name, False, _TEXT_DISSOCIATION_TIME, FieldData.fieldDataVisibilityUser)
+           CreateFieldData(ddo, val, Name, False, _TEXT_DISSOCIATION_TIME, FieldDataVisibility.MethodDefinition)
 
            ' create system data for report point end of dissociation
            ddo = New DynamicDataDescriptor( _
                Id, _
                DynamicDataOwnerType.command, _
                _DYN_DATA_RPT_DISSOCIATION_END_TIME, _
-               DynamicDataVaries.byCycle, _
-               DynamicDataScope.withinOwner, _
-               DynamicDataType.time, _
+               DynamicDataVaries.CanVary, _
+               DynamicDataScope.internal, _
+               DynamicDataType.Generic, _
                False, _
                Nothing, _
-               DynamicDataDescriptor.DEFAULT_DATA_COLLECTION_RATE, _
+               1, _
                "", _
                True, _
                Nothing, _
-               DynamicDataDescriptor.solutionSubTypeUnspecified _
+               SolutionType.NotASolution _
            )
            val = New IntegerRangeValue()
            CreateSystemData(ddo, val, True)
@@ -698,23 +698,23 @@ Public Class Capture
 				Id, _
 				DynamicDataOwnerType.command, _
 				_DYN_DATA_STABILIZATION_PERIOD, _
-				DynamicDataVaries.byAll, _
-				DynamicDataScope.withinOwner, _
-				DynamicDataType.time, _
+				DynamicDataVaries.MayNotVary, _
+				DynamicDataScope.internal, _
+				DynamicDataType.Generic, _
 				False, _
 				Nothing, _
-				DynamicDataDescriptor.DEFAULT_DATA_COLLECTION_RATE, _
+				3, _
 				"", _
 				True, _
 				Nothing, _
-				DynamicDataDescriptor.solutionSubTypeUnspecified _
+				SolutionType.NotASolution _
 				)
 				val = New IntegerRangeValue( _
 					CType(settings.ItemValue(_SETTINGS_STABILIZATION_PERIOD), Integer), _
 					CType(constraints.ItemValue(_CONSTRAINT_MIN_STABILIZATION_PERIOD), Integer), _
 					CType(constraints.ItemValue(_CONSTRAINT_MAX_STABILIZATION_PERIOD), Integer) _
 				)
-				CreateFieldData(ddo, val, Name, False, _TEXT_STABILIZATION_PERIOD, FieldData.fieldDataVisibilityUser)
+				CreateFieldData(ddo, val, Name, False, _TEXT_STABILIZATION_PERIOD, FieldDataVisibility.MethodDefinition)
 			End If
 		End If
 		
@@ -744,36 +744,36 @@ Public Class Capture
 				   Id, _
 				   DynamicDataOwnerType.command, _
 				   _DYN_DATA_EXTRA_WASH_W_SOLUTION, _
-				   DynamicDataVaries.byAll, _
-				   DynamicDataScope.withinOwner, _
+				   DynamicDataVaries.MayNotVary, _
+				   DynamicDataScope.internal, _
 				   DynamicDataType.solution, _
 				   False, _
 				   Nothing, _
-				   DynamicDataDescriptor.DEFAULT_DATA_COLLECTION_RATE, _
+				   3, _
 				   "", _
 				   True, _
 				   Nothing, _
-				   DynamicDataDescriptor.solutionSubTypeWash _
+				   SolutionType.Wash _
 				)
 				val = New StringValue()
 				CType(val, StringValue).Value = CType(settings.ItemValue(_SETTINGS_EXTRA_WASH_SOLUTION), String)
-				extraWashSolutionId = CType(CreateFieldData(ddo, val, Name, False, _TEXT_EXTRA_WASH_SOLUTION, FieldData.fieldDataVisibilityUser), DataClassifierBase).Id
+				extraWashSolutionId = CType(CreateFieldData(ddo, val, Name, False, _TEXT_EXTRA_WASH_SOLUTION, FieldDataVisibility.MethodDefinition), DataClassifierBase).Id
 
 				' create system data for position
 				ddo = New DynamicDataDescriptor( _
 					Id, _
 					DynamicDataOwnerType.command, _
 					_DYN_DATA_EXTRA_WASH_POS, _
-					DynamicDataVaries.byCycle, _
-					DynamicDataScope.withinOwner, _
+					DynamicDataVaries.CanVary, _
+					DynamicDataScope.internal, _
 					DynamicDataType.position, _
 					False, _
 					Nothing, _
-					DynamicDataDescriptor.DEFAULT_DATA_COLLECTION_RATE, _
+					3, _
 					"", _
 					True, _
 					extraWashSolutionId, _
-					DynamicDataDescriptor.solutionSubTypeUnspecified _
+					SolutionType.NotASolution _
 				)
 				val = New PositionValue()
 				CreateSystemData(ddo, val, True)
@@ -783,16 +783,16 @@ Public Class Capture
 					Id, _
 					DynamicDataOwnerType.command, _
 					_DYN_DATA_EXTRA_WASH_VOLUME, _
-					DynamicDataVaries.byCycle, _
-					DynamicDataScope.withinOwner, _
+					DynamicDataVaries.CanVary, _
+					DynamicDataScope.internal, _
 					DynamicDataType.volume, _
 					False, _
 					Nothing, _
-					DynamicDataDescriptor.DEFAULT_DATA_COLLECTION_RATE, _
+					3, _
 					"", _
 					True, _
 					extraWashSolutionId, _
-					DynamicDataDescriptor.solutionSubTypeUnspecified _
+					SolutionType.NotASolution _
 				)
 				val = New IntegerRangeValue()
 				CreateSystemData(ddo, val, True)
@@ -802,16 +802,16 @@ Public Class Capture
 					Id, _
 					DynamicDataOwnerType.command, _
 					_DYN_DATA_EXTRA_WASH_OVERFILL, _
-					DynamicDataVaries.byCycle, _
-					DynamicDataScope.withinOwner, _
+					DynamicDataVaries.CanVary, _
+					DynamicDataScope.internal, _
 					DynamicDataType.overfill, _
 					False, _
 					Nothing, _
-					DynamicDataDescriptor.DEFAULT_DATA_COLLECTION_RATE, _
+					3, _
 					"", _
 					True, _
 					extraWashSolutionId, _
-					DynamicDataDescriptor.solutionSubTypeUnspecified _
+					SolutionType.NotASolution _
 				)
 				val = New IntegerRangeValue(MethodManager.Instance.CmdIfcReader.GetOverfill("Washpos", 1))
 				CreateSystemData(ddo, val, True)
@@ -841,8 +841,8 @@ Public Class Capture
 				Id, _
 				DynamicDataOwnerType.command, _
 				_DYN_DATA_PREDIP_SOLUTION, _
-				DynamicDataVaries.byCycle, _
-				DynamicDataScope.withinOwner, _
+				DynamicDataVaries.CanVary, _
+				DynamicDataScope.internal, _
 				DynamicDataType.solution, _
 				False, _
 				Nothing, _
@@ -850,7 +850,7 @@ Public Class Capture
 				"", _
 				True, _
 				Nothing, _
-				DynamicDataDescriptor.solutionSubTypePredip _
+				SolutionType.Predip _
 			)
 			val = New StringValue()
 			predipSolutionId = CType(CreateSystemData(ddo, val, True), DataClassifierBase).Id
@@ -860,8 +860,8 @@ Public Class Capture
 				Id, _
 				DynamicDataOwnerType.command, _
 				_DYN_DATA_PREDIP_POSITION, _
-				DynamicDataVaries.byCycle, _
-				DynamicDataScope.withinOwner, _
+				DynamicDataVaries.CanVary, _
+				DynamicDataScope.internal, _
 				DynamicDataType.position, _
 				False, _
 				Nothing, _
@@ -869,7 +869,7 @@ Public Class Capture
 				"", _
 				True, _
 				predipSolutionId, _
-				DynamicDataDescriptor.solutionSubTypeUnspecified _
+				SolutionType.NotASolution _
 			)
 			val = New PositionValue()
 			CreateSystemData(ddo, val, True)
@@ -879,8 +879,8 @@ Public Class Capture
 				Id, _
 				DynamicDataOwnerType.command, _
 				_DYN_DATA_PREDIP_VOLUME, _
-				DynamicDataVaries.byCycle, _
-				DynamicDataScope.withinOwner, _
+				DynamicDataVaries.CanVary, _
+				DynamicDataScope.internal, _
 				DynamicDataType.volume, _
 				False, _
 				Nothing, _
@@ -888,7 +888,7 @@ Public Class Capture
 				"", _
 				True, _
 				predipSolutionId, _
-				DynamicDataDescriptor.solutionSubTypeUnspecified _
+				SolutionType.NotASolution _
 			)
 			val = New IntegerRangeValue()
 			' The predip volume has no real bounds, so any calculated predip volume passes its
@@ -911,6 +911,7 @@ Public Class Capture
 
 		parts = New KeyValueList()
 		parts.Add("INJECT", "")
+		parts.Add("DISSTIME", " - Dissociation Time")
 		Return parts
 	End Function
 
@@ -1489,9 +1490,9 @@ Public Class Capture
 			time = CInt(curReportPoint.Attributes("time").Value)
 
 			If curReportPoint.Attributes("beforeAfter").Value.ToUpper.Equals("BEFORE") Then
-				beforeAfter = CycleAdapter.TypeBeforeAfter.Before
+				beforeAfter = CycleAdapter.TypeBeforeAfter.beforeInject
 			ElseIf curReportPoint.Attributes("beforeAfter").Value.ToUpper.Equals("AFTER") Then
-				beforeAfter = CycleAdapter.TypeBeforeAfter.After
+				beforeAfter = CycleAdapter.TypeBeforeAfter.afterInject
 			Else
 				' Unrecognised text becomes -1 and is passed on to the cycle adapter as is.
 				' The same holds for startEnd and baseline below.
@@ -1499,9 +1500,9 @@ Public Class Capture
 			End If
 
 			If curReportPoint.Attributes("startEnd").Value.ToUpper.Equals("START") Then
-				startEnd = CycleAdapter.TypeStartEnd.Start
+				startEnd = CycleAdapter.TypeStartEnd.injectStart
 			ElseIf curReportPoint.Attributes("startEnd").Value.ToUpper.Equals("END") Then
-				startEnd = CycleAdapter.TypeStartEnd.End1
+				startEnd = CycleAdapter.TypeStartEnd.injectEnd
 			Else
 				startEnd = CType(-1, CycleAdapter.TypeStartEnd)
 			End If
@@ -1635,7 +1636,7 @@ Public Class Capture
            ' that order.
            mdlcode = mdlcode & Chr(13) & Chr(10) & "* Inject " & predipPosition & " " & capturevol & " " & flowRateText & " " & diss
 
-           refPartCode = CycleReference.GenerateReportPointMDLCode(Id, CStr(RefereableParts.ItemValue("INJECT")))
+           refPartCode = CycleReference.GenerateReportPointMDLCode(Id, CStr(RefereableParts.ItemValue("INJECT")), Nothing, contactTimeText)
            disspationReportpdEtime = CType(GetDataClassifierObject(_DYN_DATA_RPT_DISSOCIATION_END_TIME), SystemData).ParameterIdentifier
            ' The dissociation report points are placed from the contact time to the
            ' end-of-dissociation parameter.
@@ -1918,8 +1919,8 @@ Public Class Capture
 			' dissociation time vary by flow cell, and the stabilization period and extra wash
 			' solution vary by all, so none of these are returned.
 			If TypeOf curField.Value Is FieldData Then
-				If CType(CType(curField.Value, FieldData).DynamicDataDescriptor.Varies, Integer) = CType(DynamicDataVaries.byCommand, Integer) _
-					Or CType(CType(curField.Value, FieldData).DynamicDataDescriptor.Varies, Integer) = CType(DynamicDataVaries.byCycle, Integer) Then
+				If CType(CType(curField.Value, FieldData).DynamicDataDescriptor.Varies, Integer) = CType(DynamicDataVaries.CanVary, Integer) _
+					Or CType(CType(curField.Value, FieldData).DynamicDataDescriptor.Varies, Integer) = CType(DynamicDataVaries.CanVary, Integer) Then
 					validFieldList.Add(curField.Value)
 				End If
 			End If
@@ -2214,7 +2215,7 @@ Public Class Capture
 
 		success = True
 		' UserDefined mode checks every field unconditionally.
-		If verifyMode = verificationMode.UserDefined Then
+		If verifyMode = verificationMode.runMode Then
 			If Not VerifyMethodVariables(True, fieldList, methodValues, userDefinedVariables, message) Then
 				success = False
 			End If
@@ -2650,12 +2651,12 @@ Public Class Capture
                If TypeOf dco Is FieldData Then
                    fd = CType(dco, FieldData)
                    ' Contact time, flow rate, flow path, dissociation time and stabilization
-                   ' period are all described with DynamicDataType.time here, so this filter
+                   ' period are all described with DynamicDataType.Generic here, so this filter
                    ' drops them. The solution fields remain.
-                   If fd.DynamicDataDescriptor.TypeOfData <> DynamicDataType.domain _
-                   AndAlso fd.DynamicDataDescriptor.TypeOfData <> DynamicDataType.flowPath _
-                   AndAlso fd.DynamicDataDescriptor.TypeOfData <> DynamicDataType.time _
-                   AndAlso fd.DynamicDataDescriptor.TypeOfData <> DynamicDataType.vialSet Then
+                   If fd.DynamicDataDescriptor.TypeOfData <> DynamicDataType.Generic _
+                   AndAlso fd.DynamicDataDescriptor.TypeOfData <> DynamicDataType.Generic _
+                   AndAlso fd.DynamicDataDescriptor.TypeOfData <> DynamicDataType.Generic _
+                   AndAlso fd.DynamicDataDescriptor.TypeOfData <> DynamicDataType.Generic Then
                        formattedFields.Add(fd)
                    End If
                End If

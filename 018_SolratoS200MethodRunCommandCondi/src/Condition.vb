@@ -509,25 +509,25 @@ Public Class Condition
                 Select Case Value
                     ' 0 is the value of thenStatementType.commandSequence.
                     Case 0
-                        Me.ChangeConditionTrueStatus(commandType.conditionCommandSequence)
+                        Me.ChangeConditionTrueStatus(commandType.commandStructure)
                     Case thenStatementType.exitCycle
-                        Me.ChangeConditionTrueStatus(commandType.exitCycle)
+                        Me.ChangeConditionTrueStatus(commandType.cycleEnd)
                     Case thenStatementType.exitMethod
-                        Me.ChangeConditionTrueStatus(commandType.exitMethod)
+                        Me.ChangeConditionTrueStatus(commandType.methodEnd)
                     Case thenStatementType.stabilizationPeriod
-                        Me.ChangeConditionTrueStatus(commandType.waitCommand)
+                        Me.ChangeConditionTrueStatus(commandType.extraStabilizationPeriod)
                 End Select
                 ' The stored action is read back from the base status rather than taken from
                 ' Value. It therefore always mirrors what ChangeConditionTrueStatus actually left
                 ' in conditionTrueStatus. A Value outside the enum makes no status call, and the
                 ' field is set from the unchanged status.
-                If Me.conditionTrueStatus = commandType.conditionCommandSequence Then
+                If Me.conditionTrueStatus = commandType.commandStructure Then
                     _thenTrueAction = thenStatementType.commandSequence
-                ElseIf Me.conditionTrueStatus = commandType.exitCycle Then
+                ElseIf Me.conditionTrueStatus = commandType.cycleEnd Then
                     _thenTrueAction = thenStatementType.exitCycle
-                ElseIf Me.conditionTrueStatus = commandType.exitMethod Then
+                ElseIf Me.conditionTrueStatus = commandType.methodEnd Then
                     _thenTrueAction = thenStatementType.exitMethod
-                ElseIf Me.conditionTrueStatus = commandType.waitCommand Then
+                ElseIf Me.conditionTrueStatus = commandType.extraStabilizationPeriod Then
                     _thenTrueAction = thenStatementType.stabilizationPeriod
                 End If
                 ' Needs CycleReference to be set; this also runs during LoadConditon.
@@ -545,22 +545,22 @@ Public Class Condition
             If _thenFalseAction <> Value Then
                 Select Case Value
                     Case 0
-                        Me.ChangeConditionFalseStatus(commandType.conditionCommandSequence)
+                        Me.ChangeConditionFalseStatus(commandType.commandStructure)
                     Case thenStatementType.exitCycle
-                        Me.ChangeConditionFalseStatus(commandType.exitCycle)
+                        Me.ChangeConditionFalseStatus(commandType.cycleEnd)
                     Case thenStatementType.exitMethod
-                        Me.ChangeConditionFalseStatus(commandType.exitMethod)
+                        Me.ChangeConditionFalseStatus(commandType.methodEnd)
                     Case thenStatementType.stabilizationPeriod
-                        Me.ChangeConditionFalseStatus(commandType.waitCommand)
+                        Me.ChangeConditionFalseStatus(commandType.extraStabilizationPeriod)
                 End Select
                 ' Mirrors the base status, as in thenTrueAction.
-                If Me.conditionFalseStatus = commandType.conditionCommandSequence Then
+                If Me.conditionFalseStatus = commandType.commandStructure Then
                     _thenFalseAction = thenStatementType.commandSequence
-                ElseIf Me.conditionFalseStatus = commandType.exitCycle Then
+                ElseIf Me.conditionFalseStatus = commandType.cycleEnd Then
                     _thenFalseAction = thenStatementType.exitCycle
-                ElseIf Me.conditionFalseStatus = commandType.exitMethod Then
+                ElseIf Me.conditionFalseStatus = commandType.methodEnd Then
                     _thenFalseAction = thenStatementType.exitMethod
-                ElseIf Me.conditionFalseStatus = commandType.waitCommand Then
+                ElseIf Me.conditionFalseStatus = commandType.extraStabilizationPeriod Then
                     _thenFalseAction = thenStatementType.stabilizationPeriod
                 End If
                 Me.CycleReference.CommandUpdated(Me.Id)
@@ -631,10 +631,10 @@ Public Class Condition
         rrpFirst = MethodManager.Instance.GetResultReportPoint(reportPointToEvaluate, currentCycleString, flowPathToEvaluate)
 
         If rrpFirst Is Nothing Then 'If report point is not evaluated yet.
-            Return ConditionCommand.evaluationStatus.reportPointNotEvaluated
+            Return ConditionCommand.evaluationStatus.missingReportPoint
         End If
 
-        If Me.responseType1 = ResponseType.relative And Not rrpFirst.IsRelativeResponseValid Then
+        If Me.responseType1 = ResponseType.relative And Not rrpFirst.isRelativeResponeValid Then
             MethodManager.Instance.WriteErrorMessage("The condition could not be evaluated, because it is evaluated to a report point with relative response" + Environment.NewLine + _
                                                      "but that report point does not have a valid relative response.")
             Throw New Exception("The condition could not be evaluated, because it is evaluated to a report point with relative response" + Environment.NewLine + _
@@ -654,10 +654,10 @@ Public Class Condition
             rrpSecond = MethodManager.Instance.GetResultReportPoint(reportPointToEvaluate, currentCycleString, flowPathToEvaluate)
 
             If rrpSecond Is Nothing Then 'If report point is not evaluated yet.
-                Return ConditionCommand.evaluationStatus.reportPointNotEvaluated
+                Return ConditionCommand.evaluationStatus.missingReportPoint
             End If
 
-            If Me.responseType2 = ResponseType.relative And Not rrpSecond.IsRelativeResponseValid Then
+            If Me.responseType2 = ResponseType.relative And Not rrpSecond.isRelativeResponeValid Then
                 MethodManager.Instance.WriteErrorMessage("The condition could not be evaluated, because it is evaluated to a report point with relative response" + Environment.NewLine + _
                                                          "but that report point does not have a valid relative response.")
                 Throw New Exception("The condition could not be evaluated, because it is evaluated to a report point with relative response" + Environment.NewLine + _
@@ -678,10 +678,10 @@ Public Class Condition
             rrpThird = MethodManager.Instance.GetResultReportPoint(reportPointToEvaluate, currentCycleString, flowPathToEvaluate)
 
             If rrpThird Is Nothing Then 'If report point is not evaluated yet.
-                Return ConditionCommand.evaluationStatus.reportPointNotEvaluated
+                Return ConditionCommand.evaluationStatus.missingReportPoint
             End If
 
-            If Me.additionalResponseType1 = ResponseType.relative And Not rrpThird.IsRelativeResponseValid Then
+            If Me.additionalResponseType1 = ResponseType.relative And Not rrpThird.isRelativeResponeValid Then
                 MethodManager.Instance.WriteErrorMessage("The condition could not be evaluated, because it is evaluated to a report point with relative response" + Environment.NewLine + _
                                                          "but that report point does not have a valid relative response.")
                 Throw New Exception("The condition could not be evaluated, because it is evaluated to a report point with relative response" + Environment.NewLine + _
@@ -701,10 +701,10 @@ Public Class Condition
                 rrpFourth = MethodManager.Instance.GetResultReportPoint(reportPointToEvaluate, currentCycleString, flowPathToEvaluate)
 
                 If rrpFourth Is Nothing Then 'If report point is not evaluated yet.
-                    Return ConditionCommand.evaluationStatus.reportPointNotEvaluated
+                    Return ConditionCommand.evaluationStatus.missingReportPoint
                 End If
 
-                If Me.additionalResponseType2 = ResponseType.relative And Not rrpFourth.IsRelativeResponseValid Then
+                If Me.additionalResponseType2 = ResponseType.relative And Not rrpFourth.isRelativeResponeValid Then
                     MethodManager.Instance.WriteErrorMessage("The condition could not be evaluated, because it is evaluated to a report point with relative response" + Environment.NewLine + _
                                                              "but that report point does not have a valid relative response.")
                     Throw New Exception("The condition could not be evaluated, because it is evaluated to a report point with relative response" + Environment.NewLine + _
@@ -848,10 +848,10 @@ Public Class Condition
             ' The event log prefix differs only in its second character, which depends on the
             ' result; the rounded expression text follows it.
             MethodManager.Instance.WriteToEventLog("l1;x" + valueStr)
-            Return ConditionCommand.evaluationStatus.conditionEvaluatesTrue
+            Return ConditionCommand.evaluationStatus.conditionTrue
         Else
             MethodManager.Instance.WriteToEventLog("l0;x" + valueStr)
-            Return ConditionCommand.evaluationStatus.conditionEvaluatesFalse
+            Return ConditionCommand.evaluationStatus.conditionFalse
         End If
     End Function
 

@@ -57,7 +57,7 @@ Partial Public Class Other
             ' The descriptor's last argument is the Id of the solution classifier object. The same
             ' pattern repeats in the other two branches.
             solutionIdBuf = Me.GetDataClassifierObject(_DYN_DATA_SOLUTION_NAME).Id
-            _dataId = New DynamicDataDescriptor(Id, DynamicDataOwnerType.Command, _DYN_DATA_CONC, DynamicDataVaries.Yes, DynamicDataScope.Definition, DynamicDataType.Conc, True, "Conc", 1, "", False, solutionIdBuf)
+            _dataId = New DynamicDataDescriptor(Id, DynamicDataOwnerType.Command, _DYN_DATA_CONC, DynamicDataVaries.AlwaysVaries, DynamicDataScope.internal, DynamicDataType.Concentration, True, "Conc", 1, "", False, solutionIdBuf)
             _value = New FloatRangeValue
             ' Min and Max span the whole Double range, so no bound is placed on the entered value.
             ' The same applies to dilution and molecular weight.
@@ -68,7 +68,7 @@ Partial Public Class Other
         ElseIf columnName.Equals(dilutionFactor) Then
 
             solutionIdBuf = Me.GetDataClassifierObject(_DYN_DATA_SOLUTION_NAME).Id
-            _dataId = New DynamicDataDescriptor(Id, DynamicDataOwnerType.Command, _DYN_DATA_DILUTIONFACTOR, DynamicDataVaries.Yes, DynamicDataScope.Definition, DynamicDataType.DilutionFactor, True, "Dilution", 1, "", False, solutionIdBuf)
+            _dataId = New DynamicDataDescriptor(Id, DynamicDataOwnerType.Command, _DYN_DATA_DILUTIONFACTOR, DynamicDataVaries.AlwaysVaries, DynamicDataScope.internal, DynamicDataType.Dilution, True, "Dilution", 1, "", False, solutionIdBuf)
             _value = New FloatRangeValue
             DirectCast(_value, FloatRangeValue).Min = Double.MinValue
             DirectCast(_value, FloatRangeValue).Max = Double.MaxValue
@@ -77,7 +77,7 @@ Partial Public Class Other
         ElseIf columnName.Equals(molecularWeight) Then
 
             solutionIdBuf = Me.GetDataClassifierObject(_DYN_DATA_SOLUTION_NAME).Id
-            _dataId = New DynamicDataDescriptor(Id, DynamicDataOwnerType.Command, _DYN_DATA_MW, DynamicDataVaries.Yes, DynamicDataScope.Definition, DynamicDataType.MolecularWeight, True, "MW", 1, "", False, solutionIdBuf)
+            _dataId = New DynamicDataDescriptor(Id, DynamicDataOwnerType.Command, _DYN_DATA_MW, DynamicDataVaries.AlwaysVaries, DynamicDataScope.internal, DynamicDataType.MoleculeWeight, True, "MW", 1, "", False, solutionIdBuf)
             _value = New FloatRangeValue
             DirectCast(_value, FloatRangeValue).Min = Double.MinValue
             DirectCast(_value, FloatRangeValue).Max = Double.MaxValue
@@ -114,10 +114,10 @@ Partial Public Class Other
             Else
                 ' Only the Text data type gives a text column. Every other DataTypeValue is loaded
                 ' as numeric.
-                If _item.DataTypeValue = Solrato.MethodRun.Model.UserDefinedValues.userDefinedDataTypes.Text Then
-                    LoadUsersDefinedColumn(_columnName, _item.VariableName, Solrato.MethodRun.Designer.UserDefinedColumnsControl.dataTypeValue.textType)
+                If _item.DataTypeValue = Solrato.MethodRun.Model.UserDefinedValues.userDefinedDataTypes.dataTypeText Then
+                    LoadUsersDefinedColumn(_columnName, _item.VariableName, Solrato.MethodRun.Designer.UserDefinedColumnsControl.dataTypeValue.dataValueText)
                 Else
-                    LoadUsersDefinedColumn(_columnName, _item.VariableName, Solrato.MethodRun.Designer.UserDefinedColumnsControl.dataTypeValue.numericType)
+                    LoadUsersDefinedColumn(_columnName, _item.VariableName, Solrato.MethodRun.Designer.UserDefinedColumnsControl.dataTypeValue.dataValueNumeric)
                 End If
             End If
         Next
@@ -139,9 +139,9 @@ Partial Public Class Other
 
         ' Numeric columns get an unbounded FloatRangeValue, and text columns get a StringValue.
         ' The descriptor is built identically in both branches, including its DynamicDataType.
-        If dataValueType = Solrato.MethodRun.Designer.UserDefinedColumnsControl.dataTypeValue.numericType Then
+        If dataValueType = Solrato.MethodRun.Designer.UserDefinedColumnsControl.dataTypeValue.dataValueNumeric Then
             _dataId = New Solrato.MethodRun.Model.DynamicDataDescriptor(Id, DynamicDataOwnerType.Command, variableName, _
-                                            DynamicDataVaries.Yes, DynamicDataScope.Definition, DynamicDataType.DilutionFactor, _
+                                            DynamicDataVaries.AlwaysVaries, DynamicDataScope.internal, DynamicDataType.UserDefinedColumn, _
                                             True, columnName, 5, "userDefinedColumn", False, solutionIdBuf)
 
             _value = New FloatRangeValue()
@@ -151,7 +151,7 @@ Partial Public Class Other
             Me.CreateFieldData(_dataId, _value, Name, True, columnName)
         Else
             _dataId = New DynamicDataDescriptor(Id, DynamicDataOwnerType.Command, variableName, _
-                                            DynamicDataVaries.Yes, DynamicDataScope.Definition, DynamicDataType.DilutionFactor, _
+                                            DynamicDataVaries.AlwaysVaries, DynamicDataScope.internal, DynamicDataType.UserDefinedColumn, _
                                             True, columnName, 5, "userDefinedColumn", False, solutionIdBuf)
 
             _value = New StringValue()

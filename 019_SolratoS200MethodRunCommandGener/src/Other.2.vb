@@ -99,7 +99,7 @@ Partial Public Class Other
                 EnsureValidFlowPath()
 
                 If addReportPoints Then
-                    AddReportPoints()
+                    Me.AddReportPoints()
                 End If
 
                 RaiseEvent PurposeChanged()

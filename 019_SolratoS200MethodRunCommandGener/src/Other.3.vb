@@ -245,8 +245,8 @@ Partial Public Class Other
 
     Public Function AddPredefinedColumns(ByVal columnName As String) As Boolean
 
-        Dim constraints As Integer
-        Dim settings As Integer
+        Dim constraints As KeyValueList
+        Dim settings As KeyValueList
 
         ' The purpose must be one of the three constants before any predefined column is
         ' added. Any other value throws before a field is created.
@@ -283,18 +283,18 @@ Partial Public Class Other
             Dim parameterIdValue As String = GetDataClassifierObject(_DYN_DATA_SOLUTION_NAME).Id
             Dim descriptor As New Solrato.MethodRun.Model.DynamicDataDescriptor( _
                                                                                 Me.Id, _
-                                                                                DynamicDataOwnerType.methodCommand, _
+                                                                                DynamicDataOwnerType.Command, _
                                                                                 _DYN_DATA_CONC, _
-                                                                                DynamicDataVaries.variesIntraCycle, _
-                                                                                DynamicDataScope.solutionScope, _
-                                                                                DynamicDataType._Concentration, _
+                                                                                DynamicDataVaries.AlwaysVaries, _
+                                                                                DynamicDataScope.internal, _
+                                                                                DynamicDataType.Concentration, _
                                                                                 True, _
                                                                                 "Conc", _
                                                                                 1, _
                                                                                 "", _
                                                                                 False, _
                                                                                 parameterIdValue, _
-                                                                                SolutionType.unknown)
+                                                                                SolutionType.NotASolution)
 
 
             ' Min and Max at the Double limits accept any finite value.
@@ -302,12 +302,12 @@ Partial Public Class Other
             CType(value, FloatRangeValue).Min = Double.MinValue
             CType(value, FloatRangeValue).Max = Double.MaxValue
 
-            CreateFieldData(descriptor, value, Name, True, columnNameHere, FieldDataVisibility.Visible)
+            CreateFieldData(descriptor, value, Name, True, columnNameHere, FieldDataVisibility.MethodDefinition)
 
             'Create user defined value
             Dim userDefinedValue As New UserDefinedValues
             userDefinedValue.VariableName = _DYN_DATA_CONC
-            userDefinedValue.DataTypeValue = UserDefinedValues.userDefinedDataTypes.numericValue
+            userDefinedValue.DataTypeValue = UserDefinedValues.userDefinedDataTypes.dataTypeNumeric
             userDefinedValue.PredefinedColumn = True
 
             Me.UserDefinedColumns.Add(columnNameHere, userDefinedValue)
@@ -323,29 +323,29 @@ Partial Public Class Other
             End If
             Dim descriptor As New Solrato.MethodRun.Model.DynamicDataDescriptor( _
                                                                                 Me.Id, _
-                                                                                DynamicDataOwnerType.methodCommand, _
+                                                                                DynamicDataOwnerType.Command, _
                                                                                 _DYN_DATA_DILUTIONFACTOR, _
-                                                                                DynamicDataVaries.variesIntraCycle, _
-                                                                                DynamicDataScope.solutionScope, _
-                                                                                DynamicDataType.DilutionFactor, _
+                                                                                DynamicDataVaries.AlwaysVaries, _
+                                                                                DynamicDataScope.internal, _
+                                                                                DynamicDataType.Dilution, _
                                                                                 True, _
                                                                                 "Dilution", _
                                                                                 1, _
                                                                                 "", _
                                                                                 False, _
                                                                                 parameterIdValue, _
-                                                                                SolutionType.unknown)
+                                                                                SolutionType.NotASolution)
 
 
             Dim value As ValueBase = New FloatRangeValue
             CType(value, FloatRangeValue).Min = Double.MinValue
             CType(value, FloatRangeValue).Max = Double.MaxValue
 
-            CreateFieldData(descriptor, value, Name, True, asName, FieldDataVisibility.Visible)
+            CreateFieldData(descriptor, value, Name, True, asName, FieldDataVisibility.MethodDefinition)
             'Create user defined value
             Dim userDefinedValue As New UserDefinedValues
             userDefinedValue.VariableName = _DYN_DATA_DILUTIONFACTOR
-            userDefinedValue.DataTypeValue = UserDefinedValues.userDefinedDataTypes.numericValue
+            userDefinedValue.DataTypeValue = UserDefinedValues.userDefinedDataTypes.dataTypeNumeric
             userDefinedValue.PredefinedColumn = True
 
             Me.UserDefinedColumns.Add(asName, userDefinedValue)
@@ -362,29 +362,29 @@ Partial Public Class Other
 
             Dim descriptor As New Solrato.MethodRun.Model.DynamicDataDescriptor( _
                                                                                 Me.Id, _
-                                                                                DynamicDataOwnerType.methodCommand, _
+                                                                                DynamicDataOwnerType.Command, _
                                                                                 _DYN_DATA_MW, _
-                                                                                DynamicDataVaries.variesIntraCycle, _
-                                                                                DynamicDataScope.solutionScope, _
-                                                                                DynamicDataType._MolecularWeight, _
+                                                                                DynamicDataVaries.AlwaysVaries, _
+                                                                                DynamicDataScope.internal, _
+                                                                                DynamicDataType.MoleculeWeight, _
                                                                                 True, _
                                                                                 "MW", _
                                                                                 1, _
                                                                                 "", _
                                                                                 False, _
                                                                                 parameterIdValue, _
-                                                                                SolutionType.unknown)
+                                                                                SolutionType.NotASolution)
 
 
             Dim value As ValueBase = New FloatRangeValue()
             CType(value, FloatRangeValue).Min = Double.MinValue
             CType(value, FloatRangeValue).Max = Double.MaxValue
 
-            CreateFieldData(descriptor, value, Name, True, asName, FieldDataVisibility.Visible)
+            CreateFieldData(descriptor, value, Name, True, asName, FieldDataVisibility.MethodDefinition)
             'Create user defined value
             Dim userDefinedValue As New UserDefinedValues
             userDefinedValue.VariableName = _DYN_DATA_MW
-            userDefinedValue.DataTypeValue = UserDefinedValues.userDefinedDataTypes.numericValue
+            userDefinedValue.DataTypeValue = UserDefinedValues.userDefinedDataTypes.dataTypeNumeric
             userDefinedValue.PredefinedColumn = True
 
             Me.UserDefinedColumns.Add(asName, userDefinedValue)
@@ -416,9 +416,9 @@ Partial Public Class Other
                 Dim fd As FieldData = CType(asDc, FieldData)
                 ' Dropping these four types leaves only the command's own fields. The three
                 ' predefined columns carry concentration, molecular weight and dilution factor
-                ' types, and user-defined columns are also typed as dilution factor.
-                If (fd.DynamicDataDescriptor.TypeOfData <> DynamicDataType._Concentration AndAlso fd.DynamicDataDescriptor.TypeOfData <> DynamicDataType.DualVolumePair AndAlso _
-                    fd.DynamicDataDescriptor.TypeOfData <> DynamicDataType._MolecularWeight AndAlso fd.DynamicDataDescriptor.TypeOfData <> DynamicDataType.DilutionFactor) Then
+                ' types, and user-defined columns are typed UserDefinedColumn.
+                If (fd.DynamicDataDescriptor.TypeOfData <> DynamicDataType.Concentration AndAlso fd.DynamicDataDescriptor.TypeOfData <> DynamicDataType.UserDefinedColumn AndAlso _
+                    fd.DynamicDataDescriptor.TypeOfData <> DynamicDataType.MoleculeWeight AndAlso fd.DynamicDataDescriptor.TypeOfData <> DynamicDataType.Dilution) Then
                     retVal.Add(fd)
                 End If
             End If
@@ -459,9 +459,9 @@ Partial Public Class Other
             ' Only predefined columns are listed, keyed by their configured display names.
             If cc.PredefinedColumn Then
 
-                If cc.DataTypeValue = UserDefinedValues.userDefinedDataTypes.textValue Then
+                If cc.DataTypeValue = UserDefinedValues.userDefinedDataTypes.dataTypeText Then
                     valueType = "Text"
-                ElseIf cc.DataTypeValue = UserDefinedValues.userDefinedDataTypes.numericValue Then
+                ElseIf cc.DataTypeValue = UserDefinedValues.userDefinedDataTypes.dataTypeNumeric Then
                     valueType = "Numeric"
                 End If
 
@@ -512,35 +512,35 @@ Partial Public Class Other
         Dim value As ValueBase
         Dim userDefinedValue As UserDefinedValues
         'Create user defined value
-        If dataValueType = UserDefinedColumnsControl.dataTypeValue.Numeric Then
-            ' User columns are typed DynamicDataType.DilutionFactor whether numeric or text,
-            ' so GetCommandOriginalVariables filters them out together with the predefined
+        If dataValueType = UserDefinedColumnsControl.dataTypeValue.dataValueNumeric Then
+            ' User columns are typed DynamicDataType.UserDefinedColumn whether numeric or text,
+            ' so GetCommandOriginalVariables filters them out like the predefined
             ' dilution factor column.
             descriptor = New DynamicDataDescriptor( _
                                                       Me.Id, _
-                                                      DynamicDataOwnerType.methodCommand, _
+                                                      DynamicDataOwnerType.Command, _
                                                       columnNameIncludingPrefix, _
-                                                      DynamicDataVaries.variesIntraCycle, _
-                                                      DynamicDataScope.solutionScope, _
-                                                      DynamicDataType.DilutionFactor, _
+                                                      DynamicDataVaries.AlwaysVaries, _
+                                                      DynamicDataScope.internal, _
+                                                      DynamicDataType.UserDefinedColumn, _
                                                       True, _
                                                       columnName, _
                                                       5, _
                                                       "userDefinedColumn", _
                                                       False, _
                                                       parameterIdValue, _
-                                                      SolutionType.unknown)
+                                                      SolutionType.NotASolution)
 
 
             value = New FloatRangeValue
             CType(value, FloatRangeValue).Min = Double.MinValue
             CType(value, FloatRangeValue).Max = Double.MaxValue
 
-            CreateFieldData(descriptor, value, Name, True, columnName, FieldDataVisibility.Visible)
+            CreateFieldData(descriptor, value, Name, True, columnName, FieldDataVisibility.MethodDefinition)
 
             userDefinedValue = New UserDefinedValues
             userDefinedValue.VariableName = columnNameIncludingPrefix
-            userDefinedValue.DataTypeValue = UserDefinedValues.userDefinedDataTypes.numericValue
+            userDefinedValue.DataTypeValue = UserDefinedValues.userDefinedDataTypes.dataTypeNumeric
             userDefinedValue.PredefinedColumn = False
 
             ' The column is stored under the bare name. Its VariableName holds the prefixed
@@ -549,27 +549,27 @@ Partial Public Class Other
         Else 'Text
             descriptor = New DynamicDataDescriptor( _
                                                       Me.Id, _
-                                                      DynamicDataOwnerType.methodCommand, _
+                                                      DynamicDataOwnerType.Command, _
                                                       columnNameIncludingPrefix, _
-                                                      DynamicDataVaries.variesIntraCycle, _
-                                                      DynamicDataScope.solutionScope, _
-                                                      DynamicDataType.DilutionFactor, _
+                                                      DynamicDataVaries.AlwaysVaries, _
+                                                      DynamicDataScope.internal, _
+                                                      DynamicDataType.UserDefinedColumn, _
                                                       True, _
                                                       columnName, _
                                                       5, _
                                                       "userDefinedColumn", _
                                                       False, _
                                                       parameterIdValue, _
-                                                      SolutionType.unknown)
+                                                      SolutionType.NotASolution)
 
             ' Text columns carry no range.
             value = New StringValue
 
-            CreateFieldData(descriptor, value, Name, True, columnName, FieldDataVisibility.Visible)
+            CreateFieldData(descriptor, value, Name, True, columnName, FieldDataVisibility.MethodDefinition)
 
             userDefinedValue = New UserDefinedValues
             userDefinedValue.VariableName = columnNameIncludingPrefix
-            userDefinedValue.DataTypeValue = UserDefinedValues.userDefinedDataTypes.textValue
+            userDefinedValue.DataTypeValue = UserDefinedValues.userDefinedDataTypes.dataTypeText
             userDefinedValue.PredefinedColumn = False
 
             MyBase.AddUserDefinedColumn(columnName, userDefinedValue)
@@ -596,9 +596,9 @@ Partial Public Class Other
             ' instead.
             If cc.PredefinedColumn = False Then
 
-                If cc.DataTypeValue = UserDefinedValues.userDefinedDataTypes.textValue Then
+                If cc.DataTypeValue = UserDefinedValues.userDefinedDataTypes.dataTypeText Then
                     valueType = "Text"
-                ElseIf cc.DataTypeValue = UserDefinedValues.userDefinedDataTypes.numericValue Then
+                ElseIf cc.DataTypeValue = UserDefinedValues.userDefinedDataTypes.dataTypeNumeric Then
                     valueType = "Numeric"
                 Else
                     ' Only text and numeric types are valid, and any other type throws rather

@@ -236,8 +236,8 @@ Partial Public Class Other
             If TypeOf entry.Value Is FieldData Then
                 ' Only FieldData entries whose Varies is Variable or ValueFromVariable are
                 ' collected, so SystemData entries never appear here even when variable.
-                If CType(entry.Value, FieldData).DynamicDataDescriptor.Varies = DynamicDataVaries.Variable _
-                    Or CType(entry.Value, FieldData).DynamicDataDescriptor.Varies = DynamicDataVaries.ValueFromVariable Then
+                If CType(entry.Value, FieldData).DynamicDataDescriptor.Varies = DynamicDataVaries.CanVary _
+                    Or CType(entry.Value, FieldData).DynamicDataDescriptor.Varies = DynamicDataVaries.CanVary Then
                     dataClassifierList.Add(entry.Value)
                 End If
             End If
@@ -332,7 +332,7 @@ Partial Public Class Other
     ''' </summary>
     Public Overloads Overrides Function Verify(ByVal fieldList As KeyValueList, ByVal methodValues As KeyValueList, ByVal userDefinedVariables As StringCollection, ByRef message As System.Text.StringBuilder, ByVal verifyMode As BaseCommand.verificationMode) As Boolean
         Dim verdict As Boolean = True
-        If verifyMode = verificationMode.VerifyNewData Then
+        If verifyMode = verificationMode.runMode Then
             If (Not (VerifyMethodVariables(True, fieldList, methodValues, userDefinedVariables, message))) Then
                 verdict = False
             End If

@@ -355,7 +355,7 @@ Partial Public Class Other
             ' A unit is appended only for predefined columns holding a concentration or a molecule
             ' weight. It comes from the method-wide unit settings.
             If CType(Me.UserDefinedColumns.Item(i).Value, UserDefinedValues).PredefinedColumn Then
-                If Me.GetDataClassifierObject(varName).DynamicDataDescriptor.TypeOfData = DynamicDataType.NumericalConcentration Or _
+                If Me.GetDataClassifierObject(varName).DynamicDataDescriptor.TypeOfData = DynamicDataType.GenericConcentration Or _
                     Me.GetDataClassifierObject(varName).DynamicDataDescriptor.TypeOfData = DynamicDataType.Concentration Then
 
                     dataValue += " (" & MethodManager.Instance.MethodSettingConcentrationUnitValue & ")"

@@ -10,7 +10,7 @@ Partial Public Class [Other]
     ''' <summary>
     ''' Creates a new field data object of the specified type
     ''' </summary>
-    Private Function CreateFieldData(ByVal dynamicDataObject As DynamicDataDescriptor, ByVal value As ValueBase, ByVal ownerUiText As String, ByVal isVariable As Boolean, ByVal fieldUiText As String, ByVal visibility As FieldDataVisibility) As FieldData
+    Private Function CreateFieldData(ByVal dynamicDataObject As DynamicDataDescriptor, ByVal value As ValueBase, ByVal ownerUiText As String, ByVal isVariable As Boolean, ByVal fieldUiText As String, Optional ByVal visibility As FieldDataVisibility = FieldDataVisibility.MethodDefinition) As FieldData
         ' The new object is registered under its descriptor name. The generate methods later
         ' look it up by that same _DYN_DATA_ name and cast it back to FieldData.
         Dim fd As New FieldData(dynamicDataObject, value, ownerUiText, fieldUiText)
@@ -53,32 +53,32 @@ Partial Public Class [Other]
 
         'The name of the solution to use
         dynDataObject = New DynamicDataDescriptor(Me.Id, _
-                                                  DynamicDataOwnerType.ClassifierHolder, _
+                                                  DynamicDataOwnerType.Command, _
                                                   _DYN_DATA_SOLUTION_NAME, _
-                                                  DynamicDataVaries.Single, _
-                                                  DynamicDataScope.CommandScopeId, _
-                                                  DynamicDataType.Str, _
+                                                  DynamicDataVaries.CanVary, _
+                                                  DynamicDataScope.internal, _
+                                                  DynamicDataType.Solution, _
                                                   True, _
                                                   Nothing, _
                                                   1, _
                                                   "", _
                                                   True, _
                                                   Nothing, _
-                                                  SolutionType.LiquidId)
+                                                  SolutionType.OtherSolution)
         Dim solutionFieldDataId As String
         var = New StringValue()
         DirectCast(var, StringValue).Value = CStr(mySettings.ItemValue(_SETTING_SOLUTION))
         ' The solution field's Id is kept so that the position, volume and overfill
         ' descriptors below can be tied to this solution.
-        solutionFieldDataId = Me.CreateFieldData(dynDataObject, var, Me.Name, False, _TEXT_SOLUTION, FieldDataVisibility.ON).Id
+        solutionFieldDataId = Me.CreateFieldData(dynDataObject, var, Me.Name, False, _TEXT_SOLUTION, FieldDataVisibility.MethodDefinition).Id
 
 
         'The "position" to move the solution to
         dynDataObject = New DynamicDataDescriptor(Me.Id, _
-                                                  DynamicDataOwnerType.ClassifierHolder, _
+                                                  DynamicDataOwnerType.Command, _
                                                   _DYN_DATA_POS, _
-                                                  DynamicDataVaries.Multiple, _
-                                                  DynamicDataScope.CommandScopeId, _
+                                                  DynamicDataVaries.CanVary, _
+                                                  DynamicDataScope.internal, _
                                                   DynamicDataType.Position, _
                                                   True, _
                                                   Nothing, _
@@ -86,7 +86,7 @@ Partial Public Class [Other]
                                                   "", _
                                                   True, _
                                                   solutionFieldDataId, _
-                                                  SolutionType.SolutionUnknown)
+                                                  SolutionType.NotASolution)
 
         ' The position starts with no value and is created as variable.
         var = New PositionValue()
@@ -95,10 +95,10 @@ Partial Public Class [Other]
 
         'The volume to transfer
         dynDataObject = New DynamicDataDescriptor(Me.Id, _
-                                                  DynamicDataOwnerType.ClassifierHolder, _
+                                                  DynamicDataOwnerType.Command, _
                                                   _DYN_DATA_VOL, _
-                                                  DynamicDataVaries.Multiple, _
-                                                  DynamicDataScope.CommandScopeId, _
+                                                  DynamicDataVaries.CanVary, _
+                                                  DynamicDataScope.internal, _
                                                   DynamicDataType.Volume, _
                                                   False, _
                                                   Nothing, _
@@ -106,7 +106,7 @@ Partial Public Class [Other]
                                                   "", _
                                                   True, _
                                                   solutionFieldDataId, _
-                                                  SolutionType.SolutionUnknown)
+                                                  SolutionType.NotASolution)
         ' Volume is a range of default, minimum and maximum taken from settings and
         ' constraints. CInt throws InvalidCastException if a stored value is not numeric.
         var = New IntegerRangeValue(CInt(mySettings.ItemValue(_SETTINGS_VOLUME)), _
@@ -115,10 +115,10 @@ Partial Public Class [Other]
         Me.CreateSystemData(dynDataObject, var, True)
 
         dynDataObject = New DynamicDataDescriptor(Me.Id, _
-                                                  DynamicDataOwnerType.ClassifierHolder, _
+                                                  DynamicDataOwnerType.Command, _
                                                   _DYN_DATA_OVERFILL, _
-                                                  DynamicDataVaries.Multiple, _
-                                                  DynamicDataScope.CommandScopeId, _
+                                                  DynamicDataVaries.CanVary, _
+                                                  DynamicDataScope.internal, _
                                                   DynamicDataType.Overfill, _
                                                   False, _
                                                   Nothing, _
@@ -126,7 +126,7 @@ Partial Public Class [Other]
                                                   "", _
                                                   True, _
                                                   solutionFieldDataId, _
-                                                  SolutionType.SolutionUnknown)
+                                                  SolutionType.NotASolution)
 
         ' Overfill starts at 40 and is not read from the settings or constraints.
         var = New IntegerRangeValue(40)
@@ -134,99 +134,99 @@ Partial Public Class [Other]
 
         'The flow rate to use
         dynDataObject = New DynamicDataDescriptor(Me.Id, _
-                                                  DynamicDataOwnerType.ClassifierHolder, _
+                                                  DynamicDataOwnerType.Command, _
                                                   _DYN_DATA_FLOW, _
-                                                  DynamicDataVaries.Single, _
-                                                  DynamicDataScope.CommandScopeId, _
-                                                  DynamicDataType.FlowRate, _
+                                                  DynamicDataVaries.CanVary, _
+                                                  DynamicDataScope.internal, _
+                                                  DynamicDataType.Generic, _
                                                   False, _
                                                   Nothing, _
                                                   2, _
                                                   "", _
                                                   True, _
                                                   Nothing, _
-                                                  SolutionType.SolutionUnknown)
+                                                  SolutionType.NotASolution)
         ' Flow rate takes its default from the settings and its limits from the constraints,
         ' the same way volume does.
         var = New IntegerRangeValue(CInt(mySettings.ItemValue(_SETTINGS_FLOW)), _
                                     CInt(myConstraints.ItemValue(_CONSTRAINT_MIN_FLOW)), _
                                     CInt(myConstraints.ItemValue(_CONSTRAINT_MAX_FLOW)))
-        Me.CreateFieldData(dynDataObject, var, Me.Name, False, _TEXT_FLOW_RATE, FieldDataVisibility.ON)
+        Me.CreateFieldData(dynDataObject, var, Me.Name, False, _TEXT_FLOW_RATE, FieldDataVisibility.MethodDefinition)
 
 
         'The flow path to use
         dynDataObject = New DynamicDataDescriptor(Me.Id, _
-                                                  DynamicDataOwnerType.ClassifierHolder, _
+                                                  DynamicDataOwnerType.Command, _
                                                   _DYN_DATA_FLOW_PATH, _
-                                                  DynamicDataVaries.FlowPath, _
-                                                  DynamicDataScope.CommandScopeId, _
-                                                  DynamicDataType.FlowRate, _
+                                                  DynamicDataVaries.CanVary, _
+                                                  DynamicDataScope.internal, _
+                                                  DynamicDataType.Generic, _
                                                   False, _
                                                   Nothing, _
                                                   1, _
                                                   "", _
                                                   True, _
                                                   Nothing, _
-                                                  SolutionType.SolutionUnknown)
+                                                  SolutionType.NotASolution)
         var = New StringValue()
-        Me.CreateFieldData(dynDataObject, var, Me.Name, False, _TEXT_FLOW_PATH, FieldDataVisibility.ON)
+        Me.CreateFieldData(dynDataObject, var, Me.Name, False, _TEXT_FLOW_PATH, FieldDataVisibility.MethodDefinition)
 
 
         'The contact time to use
         dynDataObject = New DynamicDataDescriptor(Me.Id, _
-                                                  DynamicDataOwnerType.ClassifierHolder, _
+                                                  DynamicDataOwnerType.Command, _
                                                   _DYN_DATA_CONTACT_TIME, _
-                                                  DynamicDataVaries.Single, _
-                                                  DynamicDataScope.CommandScopeId, _
-                                                  DynamicDataType.FlowRate, _
+                                                  DynamicDataVaries.CanVary, _
+                                                  DynamicDataScope.internal, _
+                                                  DynamicDataType.Generic, _
                                                   False, _
                                                   Nothing, _
                                                   2, _
                                                   "", _
                                                   True, _
                                                   Nothing, _
-                                                  SolutionType.SolutionUnknown)
+                                                  SolutionType.NotASolution)
         var = New IntegerRangeValue(CInt(mySettings.ItemValue(_SETTINGS_CONTACT_TIME)), _
                                     CInt(myConstraints.ItemValue(_CONSTRAINT_MIN_CONTACT_TIME)), _
                                     CInt(myConstraints.ItemValue(_CONSTRAINT_MAX_CONTACT_TIME)))
-        Me.CreateFieldData(dynDataObject, var, Me.Name, False, _TEXT_CONTACT_TIME, FieldDataVisibility.ON)
+        Me.CreateFieldData(dynDataObject, var, Me.Name, False, _TEXT_CONTACT_TIME, FieldDataVisibility.MethodDefinition)
 
 
         'The dissociation time to use
         dynDataObject = New DynamicDataDescriptor(Me.Id, _
-                                                  DynamicDataOwnerType.ClassifierHolder, _
+                                                  DynamicDataOwnerType.Command, _
                                                   _DYN_DATA_DISSOCIATION_TIME, _
-                                                  DynamicDataVaries.Single, _
-                                                  DynamicDataScope.CommandScopeId, _
-                                                  DynamicDataType.FlowRate, _
+                                                  DynamicDataVaries.CanVary, _
+                                                  DynamicDataScope.internal, _
+                                                  DynamicDataType.Generic, _
                                                   False, _
                                                   Nothing, _
                                                   2, _
                                                   "", _
                                                   True, _
                                                   Nothing, _
-                                                  SolutionType.SolutionUnknown)
+                                                  SolutionType.NotASolution)
         var = New IntegerRangeValue(CInt(mySettings.ItemValue(_SETTINGS_DISSOCIATION_TIME)), _
                                     CInt(myConstraints.ItemValue(_CONSTRAINT_MIN_DISSOCIATION_TIME)), _
                                     CInt(myConstraints.ItemValue(_CONSTRAINT_MAX_DISSOCIATION_TIME)))
-        Me.CreateFieldData(dynDataObject, var, Me.Name, False, _TEXT_DISSOCIATION_TIME, FieldDataVisibility.ON)
+        Me.CreateFieldData(dynDataObject, var, Me.Name, False, _TEXT_DISSOCIATION_TIME, FieldDataVisibility.MethodDefinition)
         ' This command always uses a dissociation time.
         _useDissociationTime = True
 
 
         dynDataObject = New DynamicDataDescriptor(Me.Id, _
-                                     DynamicDataOwnerType.ClassifierHolder, _
+                                     DynamicDataOwnerType.Command, _
                                      _DYN_DATA_RPT_DISSOCIATION_END_TIME, _
-                                     DynamicDataVaries.Multiple, _
-                                     DynamicDataScope.CommandScopeId, _
-                                     DynamicDataType.FlowRate, _
+                                     DynamicDataVaries.CanVary, _
+                                     DynamicDataScope.internal, _
+                                     DynamicDataType.Generic, _
                                      False, _
                                      Nothing, _
                                      0, _
                                      "", _
                                      True, _
                                      Nothing, _
-                                     SolutionType.SolutionUnknown)
+                                     SolutionType.NotASolution)
         ' The dissociation end report time starts with no default and no limits. It is created
         ' as variable so it can be referred to by its parameter identifier in the method code.
         var = New IntegerRangeValue()

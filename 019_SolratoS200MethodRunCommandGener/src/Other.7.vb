@@ -36,10 +36,10 @@ Partial Public Class Other
             If (Me.DataClassifierObjectExists(_DYN_DATA_STABILIZATION_PERIOD) = False) Then
 
                 ' Include the field for this command.
-                dynDataDesc = New DynamicDataDescriptor(Me.Id, DynamicDataOwnerType.CommandParameter, _
-                                                        _DYN_DATA_STABILIZATION_PERIOD, DynamicDataVaries.SolutionSpecific, _
-                                                        DynamicDataScope.ForThisVariation, DynamicDataType.IntegerRange, _
-                                                        False, Nothing, 2, String.Empty, True, Nothing, SolutionType.Unassigned)
+                dynDataDesc = New DynamicDataDescriptor(Me.Id, DynamicDataOwnerType.Command, _
+                                                        _DYN_DATA_STABILIZATION_PERIOD, DynamicDataVaries.CanVary, _
+                                                        DynamicDataScope.internal, DynamicDataType.Generic, _
+                                                        False, Nothing, 2, String.Empty, True, Nothing, SolutionType.NotASolution)
 
                 ' Default from the purpose's settings, min and max from its constraints. CType
                 ' throws InvalidCastException on a value that cannot convert to Integer, so a
@@ -47,7 +47,7 @@ Partial Public Class Other
                 Dim dynDataVal As ValueBase = New IntegerRangeValue(CType(currentSettings.ItemValue(_SETTINGS_STABILIZATION_PERIOD), Integer), _
                                                                       CType(currentConstraints.ItemValue(_CONSTRAINT_MIN_STABILIZATION_PERIOD), Integer), _
                                                                       CType(currentConstraints.ItemValue(_CONSTRAINT_MAX_STABILIZATION_PERIOD), Integer))
-                Me.CreateFieldData(dynDataDesc, dynDataVal, Me.Name, False, _TEXT_STABILIZATION_PERIOD, FieldDataVisibility.ViewAndEdit)
+                Me.CreateFieldData(dynDataDesc, dynDataVal, Me.Name, False, _TEXT_STABILIZATION_PERIOD, FieldDataVisibility.MethodDefinition)
             End If
         End If
 
@@ -81,9 +81,9 @@ Partial Public Class Other
 
                 ' Include the extra wash with solution field
                 ' for this command.
-                dynDataDesc = New DynamicDataDescriptor(Me.Id, DynamicDataOwnerType.CommandParameter, _
-                                                       _DYN_DATA_EXTRA_WASH_W_SOLUTION, DynamicDataVaries.SolutionSpecific, _
-                                                       DynamicDataScope.ForThisVariation, DynamicDataType.String, _
+                dynDataDesc = New DynamicDataDescriptor(Me.Id, DynamicDataOwnerType.Command, _
+                                                       _DYN_DATA_EXTRA_WASH_W_SOLUTION, DynamicDataVaries.CanVary, _
+                                                       DynamicDataScope.internal, DynamicDataType.Solution, _
                                                        False, Nothing, 3, String.Empty, True, Nothing, SolutionType.Wash)
 
                 Dim dynDataVal As ValueBase = New StringValue
@@ -91,16 +91,16 @@ Partial Public Class Other
                 ' The id of the new wash solution field becomes the target of the position,
                 ' volume and overfill system fields below, so this field has to be created
                 ' first.
-                Dim solutionSysFieldId As String = (CreateFieldData(dynDataDesc, dynDataVal, Me.Name, False, _TEXT_EXTRA_WASH_SOLUTION, FieldDataVisibility.ViewAndEdit)).Id
+                Dim solutionSysFieldId As String = (CreateFieldData(dynDataDesc, dynDataVal, Me.Name, False, _TEXT_EXTRA_WASH_SOLUTION, FieldDataVisibility.MethodDefinition)).Id
 
                 ' Include all system defined fields that the
                 ' extra wash contains that have the dynamic
                 ' field as a target solution. 
                 ' extra wash postion.
-                dynDataDesc = New DynamicDataDescriptor(Me.Id, DynamicDataOwnerType.CommandParameter, _
-                                                               _DYN_DATA_EXTRA_WASH_POS, DynamicDataVaries.Standard, _
-                                                               DynamicDataScope.ForThisVariation, DynamicDataType.Position, _
-                                                               False, Nothing, 3, String.Empty, True, solutionSysFieldId, SolutionType.Unassigned)
+                dynDataDesc = New DynamicDataDescriptor(Me.Id, DynamicDataOwnerType.Command, _
+                                                               _DYN_DATA_EXTRA_WASH_POS, DynamicDataVaries.CanVary, _
+                                                               DynamicDataScope.internal, DynamicDataType.Position, _
+                                                               False, Nothing, 3, String.Empty, True, solutionSysFieldId, SolutionType.NotASolution)
 
                 ' Position, volume and overfill start from default-constructed values; no
                 ' setting or constraint is read for them.
@@ -108,19 +108,19 @@ Partial Public Class Other
                 Me.CreateSystemData(dynDataDesc, dynDataVal, True)
 
                 ' extra wash volume.
-                dynDataDesc = New DynamicDataDescriptor(Me.Id, DynamicDataOwnerType.CommandParameter, _
-                                                               _DYN_DATA_EXTRA_WASH_VOLUME, DynamicDataVaries.Standard, _
-                                                               DynamicDataScope.ForThisVariation, DynamicDataType.Integer, _
-                                                               False, Nothing, 3, String.Empty, True, solutionSysFieldId, SolutionType.Unassigned)
+                dynDataDesc = New DynamicDataDescriptor(Me.Id, DynamicDataOwnerType.Command, _
+                                                               _DYN_DATA_EXTRA_WASH_VOLUME, DynamicDataVaries.CanVary, _
+                                                               DynamicDataScope.internal, DynamicDataType.Volume, _
+                                                               False, Nothing, 3, String.Empty, True, solutionSysFieldId, SolutionType.NotASolution)
 
                 dynDataVal = New IntegerRangeValue
                 Me.CreateSystemData(dynDataDesc, dynDataVal, True)
 
                 ' extra wash overfill
-                dynDataDesc = New DynamicDataDescriptor(Me.Id, DynamicDataOwnerType.CommandParameter, _
-                                                               _DYN_DATA_EXTRA_WASH_OVERFILL, DynamicDataVaries.Standard, _
-                                                               DynamicDataScope.ForThisVariation, DynamicDataType.Overfill, _
-                                                               False, Nothing, 3, String.Empty, True, solutionSysFieldId, SolutionType.Unassigned)
+                dynDataDesc = New DynamicDataDescriptor(Me.Id, DynamicDataOwnerType.Command, _
+                                                               _DYN_DATA_EXTRA_WASH_OVERFILL, DynamicDataVaries.CanVary, _
+                                                               DynamicDataScope.internal, DynamicDataType.Overfill, _
+                                                               False, Nothing, 3, String.Empty, True, solutionSysFieldId, SolutionType.NotASolution)
 
                 dynDataVal = New IntegerRangeValue
                 Me.CreateSystemData(dynDataDesc, dynDataVal, True)
@@ -201,22 +201,22 @@ Partial Public Class Other
                 ' Include the mix solution field.
 
                 ' Mix solution dyn field
-                dynDataDesc = New DynamicDataDescriptor(Me.Id, DynamicDataOwnerType.CommandParameter, _
-                                                        _DYN_DATA_MIX_WITH_SOLUTION, DynamicDataVaries.SolutionSpecific, _
-                                                        DynamicDataScope.ForThisVariation, DynamicDataType.String, _
-                                                        False, Nothing, 3, String.Empty, True, Nothing, SolutionType.ProbeBlock)
+                dynDataDesc = New DynamicDataDescriptor(Me.Id, DynamicDataOwnerType.Command, _
+                                                        _DYN_DATA_MIX_WITH_SOLUTION, DynamicDataVaries.CanVary, _
+                                                        DynamicDataScope.internal, DynamicDataType.Solution, _
+                                                        False, Nothing, 3, String.Empty, True, Nothing, SolutionType.MixWithSolution)
 
                 Dim dynDataVal As ValueBase = New StringValue
                 DirectCast(dynDataVal, StringValue).Value = CStr(currentSettings.ItemValue(_SETTINGS_MIX_WITH_SOLUTION))
                 ' The mix-with solution field's id is the target for the mix-with position,
                 ' volume and overfill system fields that follow.
-                Dim solutionSysFieldId As String = (CreateFieldData(dynDataDesc, dynDataVal, Me.Name, False, _TEXT_MIX_WITH_SOLUTION, FieldDataVisibility.ViewAndEdit)).Id
+                Dim solutionSysFieldId As String = (CreateFieldData(dynDataDesc, dynDataVal, Me.Name, False, _TEXT_MIX_WITH_SOLUTION, FieldDataVisibility.MethodDefinition)).Id
 
                 ' Mix with fraction
-                dynDataDesc = New DynamicDataDescriptor(Me.Id, DynamicDataOwnerType.CommandParameter, _
-                                                        _DYN_DATA_MIX_WITH_FRACTION, DynamicDataVaries.SolutionSpecific, _
-                                                        DynamicDataScope.ForThisVariation, DynamicDataType.IntegerRange, _
-                                                        False, Nothing, 2, String.Empty, True, Nothing, SolutionType.Unassigned)
+                dynDataDesc = New DynamicDataDescriptor(Me.Id, DynamicDataOwnerType.Command, _
+                                                        _DYN_DATA_MIX_WITH_FRACTION, DynamicDataVaries.CanVary, _
+                                                        DynamicDataScope.internal, DynamicDataType.Generic, _
+                                                        False, Nothing, 2, String.Empty, True, Nothing, SolutionType.NotASolution)
 
                 ' Default comes from the run purpose's settings, bounds from its constraints;
                 ' this field has no target solution. With Purpose = _PURPOSE_SPEED, the
@@ -224,22 +224,22 @@ Partial Public Class Other
                 dynDataVal = New IntegerRangeValue(CType(currentSettings.ItemValue(_SETTINGS_MIX_WITH_FRACTION), Integer), _
                                                                       CType(currentConstraints.ItemValue(_CONSTRAINT_MIN_FRACTION), Integer), _
                                                                       CType(currentConstraints.ItemValue(_CONSTRAINT_MAX_FRACTION), Integer))
-                Me.CreateFieldData(dynDataDesc, dynDataVal, Me.Name, False, _TEXT_MIX_WITH_FRACTION, FieldDataVisibility.ViewAndEdit)
+                Me.CreateFieldData(dynDataDesc, dynDataVal, Me.Name, False, _TEXT_MIX_WITH_FRACTION, FieldDataVisibility.MethodDefinition)
 
                 ' mix with positon
-                dynDataDesc = New DynamicDataDescriptor(Me.Id, DynamicDataOwnerType.CommandParameter, _
-                                                        _DYN_DATA_MIX_WITH_POS, DynamicDataVaries.Standard, _
-                                                        DynamicDataScope.ForThisVariation, DynamicDataType.Position, _
-                                                        False, Nothing, 3, String.Empty, True, solutionSysFieldId, SolutionType.Unassigned)
+                dynDataDesc = New DynamicDataDescriptor(Me.Id, DynamicDataOwnerType.Command, _
+                                                        _DYN_DATA_MIX_WITH_POS, DynamicDataVaries.CanVary, _
+                                                        DynamicDataScope.internal, DynamicDataType.Position, _
+                                                        False, Nothing, 3, String.Empty, True, solutionSysFieldId, SolutionType.NotASolution)
 
                 dynDataVal = New PositionValue
                 Me.CreateSystemData(dynDataDesc, dynDataVal, True)
 
                 ' mix with volume
-                dynDataDesc = New DynamicDataDescriptor(Me.Id, DynamicDataOwnerType.CommandParameter, _
-                                                        _DYN_DATA_MIX_WITH_VOL, DynamicDataVaries.Standard, _
-                                                        DynamicDataScope.ForThisVariation, DynamicDataType.Integer, _
-                                                        False, Nothing, 3, String.Empty, True, solutionSysFieldId, SolutionType.Unassigned)
+                dynDataDesc = New DynamicDataDescriptor(Me.Id, DynamicDataOwnerType.Command, _
+                                                        _DYN_DATA_MIX_WITH_VOL, DynamicDataVaries.CanVary, _
+                                                        DynamicDataScope.internal, DynamicDataType.Volume, _
+                                                        False, Nothing, 3, String.Empty, True, solutionSysFieldId, SolutionType.NotASolution)
 
                 dynDataVal = New IntegerRangeValue
                 ' Only the bounds are set; the volume value itself is left at the
@@ -250,10 +250,10 @@ Partial Public Class Other
                 Me.CreateSystemData(dynDataDesc, dynDataVal, True)
 
                 ' mix with overfill
-                dynDataDesc = New DynamicDataDescriptor(Me.Id, DynamicDataOwnerType.CommandParameter, _
-                                                        _DYN_DATA_MIX_WITH_OVERFILL, DynamicDataVaries.Standard, _
-                                                        DynamicDataScope.ForThisVariation, DynamicDataType.Overfill, _
-                                                        False, Nothing, 3, String.Empty, True, solutionSysFieldId, SolutionType.Unassigned)
+                dynDataDesc = New DynamicDataDescriptor(Me.Id, DynamicDataOwnerType.Command, _
+                                                        _DYN_DATA_MIX_WITH_OVERFILL, DynamicDataVaries.CanVary, _
+                                                        DynamicDataScope.internal, DynamicDataType.Overfill, _
+                                                        False, Nothing, 3, String.Empty, True, solutionSysFieldId, SolutionType.NotASolution)
 
                 ' Fixed overfill value, not read from settings or constraints. Overfill for
                 ' solution 2 uses the same literal.
@@ -261,10 +261,10 @@ Partial Public Class Other
                 Me.CreateSystemData(dynDataDesc, dynDataVal, True)
 
                 ' Mix solution sys field
-                dynDataDesc = New DynamicDataDescriptor(Me.Id, DynamicDataOwnerType.CommandParameter, _
-                                                        _DYN_DATA_MIX_SOLUTION, DynamicDataVaries.SolutionSpecific, _
-                                                        DynamicDataScope.ForThisVariation, DynamicDataType.String, _
-                                                        False, Nothing, 3, String.Empty, True, Nothing, SolutionType.System)
+                dynDataDesc = New DynamicDataDescriptor(Me.Id, DynamicDataOwnerType.Command, _
+                                                        _DYN_DATA_MIX_SOLUTION, DynamicDataVaries.CanVary, _
+                                                        DynamicDataScope.internal, DynamicDataType.Solution, _
+                                                        False, Nothing, 3, String.Empty, True, Nothing, SolutionType.Mix)
 
                 dynDataVal = New StringValue
                 DirectCast(dynDataVal, StringValue).Value = "Mix"
@@ -276,19 +276,19 @@ Partial Public Class Other
                 solutionSysFieldId = (Me.CreateSystemData(dynDataDesc, dynDataVal, True)).Id
 
                 ' Mix solution with positon
-                dynDataDesc = New DynamicDataDescriptor(Me.Id, DynamicDataOwnerType.CommandParameter, _
-                                                        _DYN_DATA_MIX_POS, DynamicDataVaries.Standard, _
-                                                        DynamicDataScope.ForThisVariation, DynamicDataType.Position, _
-                                                        False, Nothing, 3, String.Empty, True, solutionSysFieldId, SolutionType.Unassigned)
+                dynDataDesc = New DynamicDataDescriptor(Me.Id, DynamicDataOwnerType.Command, _
+                                                        _DYN_DATA_MIX_POS, DynamicDataVaries.CanVary, _
+                                                        DynamicDataScope.internal, DynamicDataType.Position, _
+                                                        False, Nothing, 3, String.Empty, True, solutionSysFieldId, SolutionType.NotASolution)
 
                 dynDataVal = New PositionValue
                 Me.CreateSystemData(dynDataDesc, dynDataVal, True)
 
                 ' mix solution with volume
-                dynDataDesc = New DynamicDataDescriptor(Me.Id, DynamicDataOwnerType.CommandParameter, _
-                                                        _DYN_DATA_MIX_VOL, DynamicDataVaries.Standard, _
-                                                        DynamicDataScope.ForThisVariation, DynamicDataType.Integer, _
-                                                        False, Nothing, 3, String.Empty, True, solutionSysFieldId, SolutionType.Unassigned)
+                dynDataDesc = New DynamicDataDescriptor(Me.Id, DynamicDataOwnerType.Command, _
+                                                        _DYN_DATA_MIX_VOL, DynamicDataVaries.CanVary, _
+                                                        DynamicDataScope.internal, DynamicDataType.Volume, _
+                                                        False, Nothing, 3, String.Empty, True, solutionSysFieldId, SolutionType.NotASolution)
 
                 dynDataVal = New IntegerRangeValue
                 CType(dynDataVal, IntegerRangeValue).Min = CType(currentConstraints.ItemValue(_CONSTRAINT_MIN_VOLUME), Integer)
@@ -296,10 +296,10 @@ Partial Public Class Other
                 Me.CreateSystemData(dynDataDesc, dynDataVal, True)
 
                 ' total mix volume
-                dynDataDesc = New DynamicDataDescriptor(Me.Id, DynamicDataOwnerType.CommandParameter, _
-                                                        _DYN_DATA_TOTAL_MIX_VOL, DynamicDataVaries.Standard, _
-                                                        DynamicDataScope.ForThisVariation, DynamicDataType.TotalVolume, _
-                                                        False, Nothing, 3, String.Empty, True, solutionSysFieldId, SolutionType.Unassigned)
+                dynDataDesc = New DynamicDataDescriptor(Me.Id, DynamicDataOwnerType.Command, _
+                                                        _DYN_DATA_TOTAL_MIX_VOL, DynamicDataVaries.CanVary, _
+                                                        DynamicDataScope.internal, DynamicDataType.MixVialVolume, _
+                                                        False, Nothing, 3, String.Empty, True, solutionSysFieldId, SolutionType.NotASolution)
 
                 dynDataVal = New IntegerRangeValue
                 ' Total mix volume has its own bounds, separate from the per-solution volume
@@ -309,10 +309,10 @@ Partial Public Class Other
                 Me.CreateSystemData(dynDataDesc, dynDataVal, True)
 
                 ' mix solution with overfill
-                dynDataDesc = New DynamicDataDescriptor(Me.Id, DynamicDataOwnerType.CommandParameter, _
-                                                        _DYN_DATA_MIX_OVERFILL, DynamicDataVaries.Standard, _
-                                                        DynamicDataScope.ForThisVariation, DynamicDataType.Overfill, _
-                                                        False, Nothing, 3, String.Empty, True, solutionSysFieldId, SolutionType.Unassigned)
+                dynDataDesc = New DynamicDataDescriptor(Me.Id, DynamicDataOwnerType.Command, _
+                                                        _DYN_DATA_MIX_OVERFILL, DynamicDataVaries.CanVary, _
+                                                        DynamicDataScope.internal, DynamicDataType.Overfill, _
+                                                        False, Nothing, 3, String.Empty, True, solutionSysFieldId, SolutionType.NotASolution)
 
                 ' Mix overfill and mix vial overfill each read their value from the command
                 ' interface reader with the same arguments.
@@ -320,10 +320,10 @@ Partial Public Class Other
                 Me.CreateSystemData(dynDataDesc, dynDataVal, True)
 
                 ' mix solution mix vial with overfill
-                dynDataDesc = New DynamicDataDescriptor(Me.Id, DynamicDataOwnerType.CommandParameter, _
-                                                        _DYN_DATA_MIX_VIAL_OVERFILL, DynamicDataVaries.Standard, _
-                                                        DynamicDataScope.ForThisVariation, DynamicDataType.Vial, _
-                                                        False, Nothing, 3, String.Empty, True, solutionSysFieldId, SolutionType.Unassigned)
+                dynDataDesc = New DynamicDataDescriptor(Me.Id, DynamicDataOwnerType.Command, _
+                                                        _DYN_DATA_MIX_VIAL_OVERFILL, DynamicDataVaries.CanVary, _
+                                                        DynamicDataScope.internal, DynamicDataType.MixVialOverfill, _
+                                                        False, Nothing, 3, String.Empty, True, solutionSysFieldId, SolutionType.NotASolution)
 
                 dynDataVal = New IntegerRangeValue(MethodManager.Instance.CmdIfcReader.GetOverfill(_COMMAND_MIX, 5))
                 Me.CreateSystemData(dynDataDesc, dynDataVal, True)
@@ -361,21 +361,21 @@ Partial Public Class Other
         If (includeCoInject = True) Then
             'contact time2
             'Contact time 2 - field
-            dynDataDesc = New DynamicDataDescriptor(Me.Id, DynamicDataOwnerType.CommandParameter, _
-                                                    _DYN_DATA_CONTACT_TIME2, DynamicDataVaries.SolutionSpecific, _
-                                                    DynamicDataScope.ForThisVariation, DynamicDataType.IntegerRange, _
-                                                    False, Nothing, 2, String.Empty, True, Nothing, SolutionType.Unassigned)
+            dynDataDesc = New DynamicDataDescriptor(Me.Id, DynamicDataOwnerType.Command, _
+                                                    _DYN_DATA_CONTACT_TIME2, DynamicDataVaries.CanVary, _
+                                                    DynamicDataScope.internal, DynamicDataType.Generic, _
+                                                    False, Nothing, 2, String.Empty, True, Nothing, SolutionType.NotASolution)
 
             Dim dynDataVal As ValueBase = New IntegerRangeValue(CInt(currentSettings.ItemValue(_SETTINGS_CONTACT_TIME2)), _
                                                       CType(currentConstraints.ItemValue(_CONSTRAINT_MIN_CONTACT_TIME2), Integer), _
                                                       CType(currentConstraints.ItemValue(_CONSTRAINT_MAX_CONTACT_TIME2), Integer))
-            Me.CreateFieldData(dynDataDesc, dynDataVal, Me.Name, False, _TEXT_CONTACT_TIME_2, FieldDataVisibility.ViewAndEdit)
+            Me.CreateFieldData(dynDataDesc, dynDataVal, Me.Name, False, _TEXT_CONTACT_TIME_2, FieldDataVisibility.MethodDefinition)
 
             ' End injection(s) - system field.
-            dynDataDesc = New DynamicDataDescriptor(Me.Id, DynamicDataOwnerType.CommandParameter, _
-                                                    _DYN_DATA_RPT_COINJECT_END_TIME, DynamicDataVaries.Standard, _
-                                                    DynamicDataScope.ForThisVariation, DynamicDataType.IntegerRange, _
-                                                    False, Nothing, 0, String.Empty, True, Nothing, SolutionType.Unassigned)
+            dynDataDesc = New DynamicDataDescriptor(Me.Id, DynamicDataOwnerType.Command, _
+                                                    _DYN_DATA_RPT_COINJECT_END_TIME, DynamicDataVaries.CanVary, _
+                                                    DynamicDataScope.internal, DynamicDataType.Generic, _
+                                                    False, Nothing, 0, String.Empty, True, Nothing, SolutionType.NotASolution)
 
             ' The end injection(s) field starts from a default IntegerRangeValue and has no
             ' target solution.
@@ -386,34 +386,34 @@ Partial Public Class Other
             Me.RemoveDataClassifierObject(_DYN_DATA_SOLUTION_NAME2)
             ' Position 2, volume 2 and overfill 2 take this field's id as their target, so
             ' this field must be created before them.
-            dynDataDesc = New DynamicDataDescriptor(Me.Id, DynamicDataOwnerType.CommandParameter, _
-                                                    _DYN_DATA_SOLUTION_NAME2, DynamicDataVaries.SolutionSpecific, _
-                                                    DynamicDataScope.ForThisVariation, DynamicDataType.String, _
-                                                    True, Nothing, 1, String.Empty, True, Nothing, SolutionType.Sample2)
+            dynDataDesc = New DynamicDataDescriptor(Me.Id, DynamicDataOwnerType.Command, _
+                                                    _DYN_DATA_SOLUTION_NAME2, DynamicDataVaries.CanVary, _
+                                                    DynamicDataScope.internal, DynamicDataType.Solution, _
+                                                    True, Nothing, 1, String.Empty, True, Nothing, SolutionType.OtherSolution)
 
             ' Create solution2 field value with value from settings.
             dynDataVal = New StringValue
             DirectCast(dynDataVal, StringValue).Value = CStr(currentSettings.ItemValue(_SETTING_SOLUTION2))
 
             ' Create Solution2 data field and get the id.
-            Dim solutionSysFieldId2 As String = (CreateFieldData(dynDataDesc, dynDataVal, Me.Name, False, _TEXT_SOLUTION_2, FieldDataVisibility.ViewAndEdit)).Id
+            Dim solutionSysFieldId2 As String = (CreateFieldData(dynDataDesc, dynDataVal, Me.Name, False, _TEXT_SOLUTION_2, FieldDataVisibility.MethodDefinition)).Id
 
             ' Now Create the Solution 2 position dependent on Solution 2
             ' field being there. (Position 2 field.)
-            dynDataDesc = New DynamicDataDescriptor(Me.Id, DynamicDataOwnerType.CommandParameter, _
-                                                           _DYN_DATA_POS2, DynamicDataVaries.Standard, _
-                                                           DynamicDataScope.ForThisVariation, DynamicDataType.Position, _
-                                                           True, Nothing, 1, String.Empty, True, solutionSysFieldId2, SolutionType.Unassigned)
+            dynDataDesc = New DynamicDataDescriptor(Me.Id, DynamicDataOwnerType.Command, _
+                                                           _DYN_DATA_POS2, DynamicDataVaries.CanVary, _
+                                                           DynamicDataScope.internal, DynamicDataType.Position, _
+                                                           True, Nothing, 1, String.Empty, True, solutionSysFieldId2, SolutionType.NotASolution)
 
             dynDataVal = New PositionValue
             Me.CreateSystemData(dynDataDesc, dynDataVal, True)
 
             ' Create the volume for solution 2
             Me.RemoveDataClassifierObject(_DYN_DATA_VOL2)
-            dynDataDesc = New DynamicDataDescriptor(Me.Id, DynamicDataOwnerType.CommandParameter, _
-                                                    _DYN_DATA_VOL2, DynamicDataVaries.Standard, _
-                                                    DynamicDataScope.ForThisVariation, DynamicDataType.Integer, _
-                                                    False, Nothing, 1, String.Empty, True, solutionSysFieldId2, SolutionType.Unassigned)
+            dynDataDesc = New DynamicDataDescriptor(Me.Id, DynamicDataOwnerType.Command, _
+                                                    _DYN_DATA_VOL2, DynamicDataVaries.CanVary, _
+                                                    DynamicDataScope.internal, DynamicDataType.Volume, _
+                                                    False, Nothing, 1, String.Empty, True, solutionSysFieldId2, SolutionType.NotASolution)
 
 
             dynDataVal = New IntegerRangeValue(CType(currentConstraints.ItemValue(_SETTINGS_VOLUME), Integer), _
@@ -423,10 +423,10 @@ Partial Public Class Other
 
             ' Create a system field for the overfill of solution 2
             Me.RemoveDataClassifierObject(_DYN_DATA_OVERFILL2)
-            dynDataDesc = New DynamicDataDescriptor(Me.Id, DynamicDataOwnerType.CommandParameter, _
-                                                    _DYN_DATA_OVERFILL2, DynamicDataVaries.Standard, _
-                                                    DynamicDataScope.ForThisVariation, DynamicDataType.Overfill, _
-                                                    False, Nothing, 1, String.Empty, True, solutionSysFieldId2, SolutionType.Unassigned)
+            dynDataDesc = New DynamicDataDescriptor(Me.Id, DynamicDataOwnerType.Command, _
+                                                    _DYN_DATA_OVERFILL2, DynamicDataVaries.CanVary, _
+                                                    DynamicDataScope.internal, DynamicDataType.Overfill, _
+                                                    False, Nothing, 1, String.Empty, True, solutionSysFieldId2, SolutionType.NotASolution)
 
             ' Same literal as the mix-with overfill; no setting or constraint is read.
             dynDataVal = New IntegerRangeValue(40)
@@ -485,10 +485,10 @@ Partial Public Class Other
                 Dim currentSettings As KeyValueList = GetCurrentSettings()
 
                 ' Include the field for this command.
-                dynDataDesc = New DynamicDataDescriptor(Me.Id, DynamicDataOwnerType.CommandParameter, _
-                                                        _DYN_DATA_MIX_STABILIZATION_PERIOD, DynamicDataVaries.SolutionSpecific, _
-                                                        DynamicDataScope.ForThisVariation, DynamicDataType.IntegerRange, _
-                                                        False, Nothing, 3, String.Empty, True, Nothing, SolutionType.Unassigned)
+                dynDataDesc = New DynamicDataDescriptor(Me.Id, DynamicDataOwnerType.Command, _
+                                                        _DYN_DATA_MIX_STABILIZATION_PERIOD, DynamicDataVaries.CanVary, _
+                                                        DynamicDataScope.internal, DynamicDataType.Generic, _
+                                                        False, Nothing, 3, String.Empty, True, Nothing, SolutionType.NotASolution)
 
                 ' Default from the purpose's settings, min and max from its constraints; all
                 ' three values go through the same Integer conversion as the other range
@@ -496,7 +496,7 @@ Partial Public Class Other
                 Dim dynDataVal As ValueBase = New IntegerRangeValue(CType(currentSettings.ItemValue(_SETTINGS_MIX_STABILIZATION_PERIOD), Integer), _
                                                                       CType(currentConstraints.ItemValue(_CONSTRAINT_MIN_MIX_STABILIZATION_PERIOD), Integer), _
                                                                       CType(currentConstraints.ItemValue(_CONSTRAINT_MAX_MIX_STABILIZATION_PERIOD), Integer))
-                Me.CreateFieldData(dynDataDesc, dynDataVal, Me.Name, False, _TEXT_MIX_STABILIZATION_PERIOD, FieldDataVisibility.ViewAndEdit)
+                Me.CreateFieldData(dynDataDesc, dynDataVal, Me.Name, False, _TEXT_MIX_STABILIZATION_PERIOD, FieldDataVisibility.MethodDefinition)
             End If
         End If
 
@@ -521,17 +521,17 @@ Partial Public Class Other
                 Dim currentSettings As KeyValueList = GetCurrentSettings()
 
                 ' Include the field for this command.
-                dynDataDesc = New DynamicDataDescriptor(Me.Id, DynamicDataOwnerType.CommandParameter, _
-                                                        _DYN_DATA_DISSOCIATION_TIME, DynamicDataVaries.SolutionSpecific, _
-                                                        DynamicDataScope.ForThisVariation, DynamicDataType.IntegerRange, _
-                                                        False, Nothing, 2, String.Empty, True, Nothing, SolutionType.Unassigned)
+                dynDataDesc = New DynamicDataDescriptor(Me.Id, DynamicDataOwnerType.Command, _
+                                                        _DYN_DATA_DISSOCIATION_TIME, DynamicDataVaries.CanVary, _
+                                                        DynamicDataScope.internal, DynamicDataType.Generic, _
+                                                        False, Nothing, 2, String.Empty, True, Nothing, SolutionType.NotASolution)
 
                 ' Default and bounds come from the same run purpose. With Purpose =
                 ' _PURPOSE_QUALITY they are read from QualitySettings and ConstraintsQuality.
                 Dim dynDataVal As ValueBase = New IntegerRangeValue(CType(currentSettings.ItemValue(_SETTINGS_DISSOCIATION_TIME), Integer), _
                                                                       CType(currentConstraints.ItemValue(_CONSTRAINT_MIN_DISSOCIATION_TIME), Integer), _
                                                                       CType(currentConstraints.ItemValue(_CONSTRAINT_MAX_DISSOCIATION_TIME), Integer))
-                Me.CreateFieldData(dynDataDesc, dynDataVal, Me.Name, False, _TEXT_DISSOCIATION_TIME, FieldDataVisibility.ViewAndEdit)
+                Me.CreateFieldData(dynDataDesc, dynDataVal, Me.Name, False, _TEXT_DISSOCIATION_TIME, FieldDataVisibility.MethodDefinition)
             End If
         Else
             Me.RemoveDataClassifierObject(_DYN_DATA_DISSOCIATION_TIME)

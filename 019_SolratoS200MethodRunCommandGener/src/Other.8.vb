@@ -160,7 +160,7 @@ Partial Public Class Other
                     Me.RemoveDataClassifierObject(_DYN_DATA_PREDIP_POSITION)
                     Me.RemoveDataClassifierObject(_DYN_DATA_PREDIP_VOLUME)
                 End If
-                ' With mix, the predip fields use SolutionType.BufferFirstKnown. Any plain
+                ' With mix, the predip fields use SolutionType.PredipOtherSolution. Any plain
                 ' predip fields are removed first, so at most one of the two sets exists.
                 If Not Me.DataClassifierObjectExists(_DYN_DATA_MIX_WITH_PREDIP_SOLUTION) Then
                     Dim desc As DynamicDataDescriptor
@@ -170,16 +170,16 @@ Partial Public Class Other
                     desc = New DynamicDataDescriptor(Me.Id, _
                         DynamicDataOwnerType.Command, _
                         _DYN_DATA_MIX_WITH_PREDIP_SOLUTION, _
-                        DynamicDataVaries.Variable, _
-                        DynamicDataScope.Cycle, _
+                        DynamicDataVaries.CanVary, _
+                        DynamicDataScope.internal, _
                         DynamicDataType.Solution, _
                         False, _
                         Nothing, _
-                        DynamicDataDescriptor.ColourCandidate.Unset, _
+                        2, _
                         String.Empty, _
                         True, _
                         Nothing, _
-                        SolutionType.BufferFirstKnown)
+                        SolutionType.PredipOtherSolution)
 
                     data = New StringValue
                     ' The new solution field's Id is passed into the position and volume
@@ -189,16 +189,16 @@ Partial Public Class Other
                     desc = New DynamicDataDescriptor(Me.Id, _
                         DynamicDataOwnerType.Command, _
                         _DYN_DATA_MIX_WITH_PREDIP_POSITION, _
-                        DynamicDataVaries.Variable, _
-                        DynamicDataScope.Cycle, _
+                        DynamicDataVaries.CanVary, _
+                        DynamicDataScope.internal, _
                         DynamicDataType.Position, _
                         False, _
                         Nothing, _
-                        DynamicDataDescriptor.ColourCandidate.Unset, _
+                        2, _
                         String.Empty, _
                         True, _
                         id, _
-                        SolutionType.Unknown)
+                        SolutionType.NotASolution)
 
                     data = New PositionValue
                     Me.CreateSystemData(desc, data, True)
@@ -206,16 +206,16 @@ Partial Public Class Other
                     desc = New DynamicDataDescriptor(Me.Id, _
                         DynamicDataOwnerType.Command, _
                         _DYN_DATA_MIX_WITH_PREDIP_VOLUME, _
-                        DynamicDataVaries.Variable, _
-                        DynamicDataScope.Cycle, _
-                        DynamicDataType.Vol, _
+                        DynamicDataVaries.CanVary, _
+                        DynamicDataScope.internal, _
+                        DynamicDataType.Volume, _
                         False, _
                         Nothing, _
-                        DynamicDataDescriptor.ColourCandidate.Unset, _
+                        2, _
                         String.Empty, _
                         True, _
                         id, _
-                        SolutionType.Unknown)
+                        SolutionType.NotASolution)
 
                     ' The predip volume starts with the full Integer range as its limits.
                     ' UpdateConstraintValues does not set limits on it.
@@ -240,12 +240,12 @@ Partial Public Class Other
                     desc = New DynamicDataDescriptor(Me.Id, _
                         DynamicDataOwnerType.Command, _
                         _DYN_DATA_PREDIP_SOLUTION, _
-                        DynamicDataVaries.Variable, _
-                        DynamicDataScope.Cycle, _
+                        DynamicDataVaries.CanVary, _
+                        DynamicDataScope.internal, _
                         DynamicDataType.Solution, _
                         False, _
                         Nothing, _
-                        DynamicDataDescriptor.ColourCandidate.Unset, _
+                        2, _
                         String.Empty, _
                         True, _
                         Nothing, _
@@ -257,16 +257,16 @@ Partial Public Class Other
                     desc = New DynamicDataDescriptor(Me.Id, _
                         DynamicDataOwnerType.Command, _
                         _DYN_DATA_PREDIP_POSITION, _
-                        DynamicDataVaries.Variable, _
-                        DynamicDataScope.Cycle, _
+                        DynamicDataVaries.CanVary, _
+                        DynamicDataScope.internal, _
                         DynamicDataType.Position, _
                         False, _
                         Nothing, _
-                        DynamicDataDescriptor.ColourCandidate.Unset, _
+                        2, _
                         String.Empty, _
                         True, _
                         id, _
-                        SolutionType.Unknown)
+                        SolutionType.NotASolution)
 
                     data = New PositionValue
                     Me.CreateSystemData(desc, data, True)
@@ -274,16 +274,16 @@ Partial Public Class Other
                     desc = New DynamicDataDescriptor(Me.Id, _
                         DynamicDataOwnerType.Command, _
                         _DYN_DATA_PREDIP_VOLUME, _
-                        DynamicDataVaries.Variable, _
-                        DynamicDataScope.Cycle, _
-                        DynamicDataType.Vol, _
+                        DynamicDataVaries.CanVary, _
+                        DynamicDataScope.internal, _
+                        DynamicDataType.Volume, _
                         False, _
                         Nothing, _
-                        DynamicDataDescriptor.ColourCandidate.Unset, _
+                        2, _
                         String.Empty, _
                         True, _
                         id, _
-                        SolutionType.Unknown)
+                        SolutionType.NotASolution)
 
                     data = New IntegerRangeValue
                     CType(data, IntegerRangeValue).Min = Int32.MinValue
@@ -313,12 +313,12 @@ Partial Public Class Other
                 desc = New DynamicDataDescriptor(Me.Id, _
                     DynamicDataOwnerType.Command, _
                     _DYN_DATA_PREDIP_SOLUTION_2, _
-                    DynamicDataVaries.Variable, _
-                    DynamicDataScope.Cycle, _
+                    DynamicDataVaries.CanVary, _
+                    DynamicDataScope.internal, _
                     DynamicDataType.Solution, _
                     False, _
                     Nothing, _
-                    DynamicDataDescriptor.ColourCandidate.Unset, _
+                    2, _
                     String.Empty, _
                     True, _
                     Nothing, _
@@ -330,16 +330,16 @@ Partial Public Class Other
                 desc = New DynamicDataDescriptor(Me.Id, _
                     DynamicDataOwnerType.Command, _
                     _DYN_DATA_PREDIP_POSITION_2, _
-                    DynamicDataVaries.Variable, _
-                    DynamicDataScope.Cycle, _
+                    DynamicDataVaries.CanVary, _
+                    DynamicDataScope.internal, _
                     DynamicDataType.Position, _
                     False, _
                     Nothing, _
-                    DynamicDataDescriptor.ColourCandidate.Unset, _
+                    2, _
                     String.Empty, _
                     True, _
                     id, _
-                    SolutionType.Unknown)
+                    SolutionType.NotASolution)
 
                 data = New PositionValue
                 Me.CreateSystemData(desc, data, True)
@@ -347,16 +347,16 @@ Partial Public Class Other
                 desc = New DynamicDataDescriptor(Me.Id, _
                     DynamicDataOwnerType.Command, _
                     _DYN_DATA_PREDIP_VOLUME_2, _
-                    DynamicDataVaries.Variable, _
-                    DynamicDataScope.Cycle, _
-                    DynamicDataType.Vol, _
+                    DynamicDataVaries.CanVary, _
+                    DynamicDataScope.internal, _
+                    DynamicDataType.Volume, _
                     False, _
                     Nothing, _
-                    DynamicDataDescriptor.ColourCandidate.Unset, _
+                    2, _
                     String.Empty, _
                     True, _
                     id, _
-                    SolutionType.Unknown)
+                    SolutionType.NotASolution)
 
                 data = New IntegerRangeValue
                 CType(data, IntegerRangeValue).Min = Int32.MinValue

@@ -49,11 +49,11 @@ Partial Public Class Other
 
         'only do verification if no field for volume is a variable of method data. 
         'these values will be verified in verify method data elsewhere.
-        If ((Not IsFieldUserDefined(userDefinedVariables, DynamicDataKeys.CONTACT_TIME)) And _
-            (Not IsFieldUserDefined(userDefinedVariables, DynamicDataKeys.FLOW))) Or _
+        If ((Not IsFieldUserDefined(userDefinedVariables, _DYN_DATA_CONTACT_TIME)) And _
+            (Not IsFieldUserDefined(userDefinedVariables, _DYN_DATA_FLOW))) Or _
             unconditionalVerification Then
 
-            fieldItem = CType(GetDataClassifierObject(DynamicDataKeys.FLOW), FieldData)
+            fieldItem = CType(GetDataClassifierObject(_DYN_DATA_FLOW), FieldData)
             If fieldItem.IsVariable Then
                 ' The stored value must be numeric text, or CInt throws InvalidCastException.
                 flow = CInt(CStr(fieldList.ItemValue(fieldItem.Id)))
@@ -61,7 +61,7 @@ Partial Public Class Other
                 flow = FlowRate
             End If
 
-            fieldItem = CType(GetDataClassifierObject(DynamicDataKeys.CONTACT_TIME), FieldData)
+            fieldItem = CType(GetDataClassifierObject(_DYN_DATA_CONTACT_TIME), FieldData)
             If fieldItem.IsVariable Then
                 contactTimeValue = CInt(CStr(fieldList.ItemValue(fieldItem.Id)))
             Else
@@ -74,7 +74,7 @@ Partial Public Class Other
             ' and 2.5 becomes 2.
             calculatedVol = CInt((contactTimeValue * flow) / 60)
 
-            With CType(GetDataClassifierObject(DynamicDataKeys.VOL), SystemData).Value
+            With CType(GetDataClassifierObject(_DYN_DATA_VOL), SystemData).Value
                 verifyCalculatedValue = .Verify(calculatedVol, buffer)
             End With
 
@@ -85,7 +85,7 @@ Partial Public Class Other
                 verifyMessage = MessageManager.Instance.GetMessageText(messageSection, messageKey, GuiName, CStr(calculatedVol))
                 message.Append(verifyMessage & " " _
                                & buffer.ToString & " " _
-                               & MessageManager.Instance.GetMessageText(messageSection, VERIFY_MESSAGE_VALUE_IN_CMD, GuiName, CycleReference.name) & Environment.NewLine)
+                               & MessageManager.Instance.GetMessageText(messageSection, _VERIFY_MESSAGE_VALUE_IN_CMD, GuiName, CycleReference.name) & Environment.NewLine)
             End If
 
         End If
@@ -126,18 +126,18 @@ Partial Public Class Other
 
         'only do verification if no field for volume is a variable of method data. 
         'these values will be verified in verify method data elsewhere.
-        If ((Not IsFieldUserDefined(userDefinedVariables, DynamicDataKeys.CONTACT_TIME2)) And _
-            (Not IsFieldUserDefined(userDefinedVariables, DynamicDataKeys.FLOW))) Or _
+        If ((Not IsFieldUserDefined(userDefinedVariables, _DYN_DATA_CONTACT_TIME2)) And _
+            (Not IsFieldUserDefined(userDefinedVariables, _DYN_DATA_FLOW))) Or _
             unconditionalVerification Then
 
-            fieldItem = CType(GetDataClassifierObject(DynamicDataKeys.FLOW), FieldData)
+            fieldItem = CType(GetDataClassifierObject(_DYN_DATA_FLOW), FieldData)
             If fieldItem.IsVariable Then
                 flow = CInt(CStr(fieldList.ItemValue(fieldItem.Id)))
             Else
                 flow = FlowRate
             End If
 
-            fieldItem = CType(GetDataClassifierObject(DynamicDataKeys.CONTACT_TIME2), FieldData)
+            fieldItem = CType(GetDataClassifierObject(_DYN_DATA_CONTACT_TIME2), FieldData)
             If fieldItem.IsVariable Then
                 contactTimeValue = CInt(CStr(fieldList.ItemValue(fieldItem.Id)))
             Else
@@ -146,7 +146,7 @@ Partial Public Class Other
 
             calculatedVol = CInt((contactTimeValue * flow) / 60)
 
-            With CType(GetDataClassifierObject(DynamicDataKeys.VOL2), SystemData).Value
+            With CType(GetDataClassifierObject(_DYN_DATA_VOL2), SystemData).Value
                 verifyCalculatedValue = .Verify(calculatedVol, buffer)
             End With
 
@@ -201,19 +201,19 @@ Partial Public Class Other
 
         'only do verification if no field for volume is a variable of method data. 
         'these values will be verified in verify method data elsewhere.
-        If ((Not IsFieldUserDefined(userDefinedVariables, DynamicDataKeys.CONTACT_TIME)) And _
-            (Not IsFieldUserDefined(userDefinedVariables, DynamicDataKeys.FLOW)) And _
-            (Not IsFieldUserDefined(userDefinedVariables, DynamicDataKeys.MIX_WITH_FRACTION))) Or _
+        If ((Not IsFieldUserDefined(userDefinedVariables, _DYN_DATA_CONTACT_TIME)) And _
+            (Not IsFieldUserDefined(userDefinedVariables, _DYN_DATA_FLOW)) And _
+            (Not IsFieldUserDefined(userDefinedVariables, _DYN_DATA_MIX_WITH_FRACTION))) Or _
             unconditionalVerification Then
 
-            fieldItem = CType(GetDataClassifierObject(DynamicDataKeys.FLOW), FieldData)
+            fieldItem = CType(GetDataClassifierObject(_DYN_DATA_FLOW), FieldData)
             If fieldItem.IsVariable Then
                 flow = CInt(CStr(fieldList.ItemValue(fieldItem.Id)))
             Else
                 flow = FlowRate
             End If
 
-            fieldItem = CType(GetDataClassifierObject(DynamicDataKeys.CONTACT_TIME), FieldData)
+            fieldItem = CType(GetDataClassifierObject(_DYN_DATA_CONTACT_TIME), FieldData)
             If fieldItem.IsVariable Then
                 contactTimeValue = CInt(CStr(fieldList.ItemValue(fieldItem.Id)))
             Else
@@ -222,7 +222,7 @@ Partial Public Class Other
 
             calculatedVol = CInt((contactTimeValue * flow) / 60)
 
-            With CType(GetDataClassifierObject(DynamicDataKeys.MIX_VOL), SystemData).Value
+            With CType(GetDataClassifierObject(_DYN_DATA_MIX_VOL), SystemData).Value
                 verifyCalculatedValue = .Verify(calculatedVol, buffer)
             End With
 
@@ -236,7 +236,7 @@ Partial Public Class Other
             ' The total mix volume is checked only when the mix volume passed, so one call
             ' appends at most one message. Both failures use mixMessageKey.
             If successfulVerification Then
-                fieldItem = CType(GetDataClassifierObject(DynamicDataKeys.MIX_WITH_FRACTION), FieldData)
+                fieldItem = CType(GetDataClassifierObject(_DYN_DATA_MIX_WITH_FRACTION), FieldData)
                 If fieldItem.IsVariable Then
                     mixWith = CInt(CStr(fieldList.ItemValue(fieldItem.Id)))
                 Else
@@ -245,19 +245,19 @@ Partial Public Class Other
 
                 ' The overfills are taken from the QUALITY command only for the Quality
                 ' purpose. Every other purpose uses the SPEED command's overfills.
-                If Purpose.Equals(PurposeValues.QUALITY) Then
-                    washPostOverfill = MethodManager.Instance.CmdIfcReader.GetOverfill(CommandKeys.QUALITY, 2)
-                    washpreOverfill = MethodManager.Instance.CmdIfcReader.GetOverfill(CommandKeys.QUALITY, 1)
+                If Purpose.Equals(_PURPOSE_QUALITY) Then
+                    washPostOverfill = MethodManager.Instance.CmdIfcReader.GetOverfill(_COMMAND_QUALITY, 2)
+                    washpreOverfill = MethodManager.Instance.CmdIfcReader.GetOverfill(_COMMAND_QUALITY, 1)
                 Else
-                    washPostOverfill = MethodManager.Instance.CmdIfcReader.GetOverfill(CommandKeys.SPEED, 2)
-                    washpreOverfill = MethodManager.Instance.CmdIfcReader.GetOverfill(CommandKeys.SPEED, 1)
+                    washPostOverfill = MethodManager.Instance.CmdIfcReader.GetOverfill(_COMMAND_SPEED, 2)
+                    washpreOverfill = MethodManager.Instance.CmdIfcReader.GetOverfill(_COMMAND_SPEED, 1)
                 End If
 
                 'mixVol + washpreOverfill + washpostOverfill + 10 
                 calculatedVol = calculatedVol + washPostOverfill + washpreOverfill + 10
                 ' At this point calculatedVol holds the total mix volume: mix volume + post
                 ' overfill + pre overfill + 10. For example, 60 + 20 + 15 + 10 gives 105.
-                With CType(GetDataClassifierObject(DynamicDataKeys.TOTAL_MIX_VOL), SystemData).Value
+                With CType(GetDataClassifierObject(_DYN_DATA_TOTAL_MIX_VOL), SystemData).Value
                     verifyCalculatedValue = .Verify(calculatedVol, buffer)
                 End With
 
@@ -294,7 +294,7 @@ Partial Public Class Other
         Dim flowPathValuePresentInValidValues As Boolean
         Dim flowPathValue As String
 
-        flowPathValue = CType(CType(GetDataClassifierObject(DynamicDataKeys.FLOW_PATH), FieldData).Value, StringValue).Value
+        flowPathValue = CType(CType(GetDataClassifierObject(_DYN_DATA_FLOW_PATH), FieldData).Value, StringValue).Value
         flowPathValuePresentInValidValues = GetCurrentFlowPathValues().Contains(flowPathValue)
 
         If Not flowPathValuePresentInValidValues Then
@@ -304,13 +304,13 @@ Partial Public Class Other
 
             ' The detection value is upper-cased before the comparison, so the mode constants
             ' match only if they are upper case.
-            If detection.Value.ToString.ToUpper.Equals(MethodRunConstants.DETECTION_SINGLE) Then
+            If detection.Value.ToString.ToUpper.Equals(_DETECTION_SINGLE) Then
                 Me.FlowPath = "-"
 
-            ElseIf detection.Value.ToString.ToUpper.Equals(MethodRunConstants.DETECTION_DUAL) Then
+            ElseIf detection.Value.ToString.ToUpper.Equals(_DETECTION_DUAL) Then
                 Me.FlowPath = "Both"
 
-            ElseIf detection.Value.ToString.ToUpper.Equals(MethodRunConstants.DETECTION_MULTI) Then
+            ElseIf detection.Value.ToString.ToUpper.Equals(_DETECTION_MULTI) Then
 
                 'The given flowpath value is NOT valid. If only for example flowpath 1 is available and flowpath 2 is configured,
                 'the aller study will need to be changed. Solution: in case the given flowpath is not available, set the flowpath
@@ -343,10 +343,12 @@ Partial Public Class Other
         Dim currentCycleAdapter As CycleAdapter
         Dim reportPoints As ArrayList
 
-        ' Only the CoInject purpose uses the co-inject list. Every other purpose gets the
-        ' general list.
-        If Purpose.Equals(PurposeValues.COINJECT) Then
+        ' Only the CoInject purpose uses the co-inject list and a mixing step the mix-inject list.
+        ' Every other step gets the general list.
+        If Purpose.Equals(_PURPOSE_COINJECT) Then
             reportPoints = OtherConfiguration.Instance.CoInjectReportPoints
+        ElseIf UseMix Then
+            reportPoints = OtherConfiguration.Instance.MixInjectReportPoints
         Else
             reportPoints = OtherConfiguration.Instance.GeneralReportPoints
         End If
@@ -366,9 +368,9 @@ Partial Public Class Other
             time = CInt(node.Attributes("time").Value)
 
             If node.Attributes("beforeAfter").Value.ToUpper.Equals("BEFORE") Then
-                beforeAfter = CycleAdapter.TypeBeforeAfter.Before
+                beforeAfter = CycleAdapter.TypeBeforeAfter.beforeInject
             ElseIf node.Attributes("beforeAfter").Value.ToUpper.Equals("AFTER") Then
-                beforeAfter = CycleAdapter.TypeBeforeAfter.After
+                beforeAfter = CycleAdapter.TypeBeforeAfter.afterInject
             Else
                 ' A value other than BEFORE or AFTER is passed on as -1. The same applies to
                 ' startEnd and baseline. All three comparisons ignore case.
@@ -376,9 +378,9 @@ Partial Public Class Other
             End If
 
             If node.Attributes("startEnd").Value.ToUpper.Equals("START") Then
-                startEnd = CycleAdapter.TypeStartEnd.Start
+                startEnd = CycleAdapter.TypeStartEnd.injectStart
             ElseIf node.Attributes("startEnd").Value.ToUpper.Equals("END") Then
-                startEnd = CycleAdapter.TypeStartEnd.EndCmd
+                startEnd = CycleAdapter.TypeStartEnd.injectEnd
             Else
                 startEnd = CType(-1, CycleAdapter.TypeStartEnd)
             End If
@@ -470,19 +472,19 @@ Partial Public Class Other
         ' ranges taken from each purpose's own command.
         MethodManager.Instance.CmdIfcReader.GetFlowRange(flowStart, flowEnd)
         'Adjust min limit
-        If CInt(constraints.ItemValue(ConfigurationConstraintsKeys.MIN_FLOW)) < flowStart Then
-            constraints.ItemValue(ConfigurationConstraintsKeys.MIN_FLOW) = flowStart
+        If CInt(constraints.ItemValue(_CONSTRAINT_MIN_FLOW)) < flowStart Then
+            constraints.ItemValue(_CONSTRAINT_MIN_FLOW) = flowStart
         End If
         'Adjust max limit
-        If CInt(constraints.ItemValue(ConfigurationConstraintsKeys.MAX_FLOW)) > flowEnd Then
-            constraints.ItemValue(ConfigurationConstraintsKeys.MAX_FLOW) = flowEnd
+        If CInt(constraints.ItemValue(_CONSTRAINT_MAX_FLOW)) > flowEnd Then
+            constraints.ItemValue(_CONSTRAINT_MAX_FLOW) = flowEnd
         End If
 
 
         ' The allowed volume is the overlap of the WASHPOS part 1 range and this command's
         ' part 2 range. For example, 10–500 and 20–250 give 20–250.
-        MethodManager.Instance.CmdIfcReader.GetVolRange(CommandKeys.WASHPOS, washpreStart, washpreEnd, 1)
-        MethodManager.Instance.CmdIfcReader.GetVolRange(CommandKeys.QUALITY, volStart, volEnd, 2)
+        MethodManager.Instance.CmdIfcReader.GetVolRange(_COMMAND_WASHPOS, washpreStart, washpreEnd, 1)
+        MethodManager.Instance.CmdIfcReader.GetVolRange(_COMMAND_QUALITY, volStart, volEnd, 2)
         'Get the overall limits on volume by checking: 
         '1) Overfill on solution 1
         '2) Normal command data range
@@ -494,77 +496,77 @@ Partial Public Class Other
         End If
 
         'Adjust min limit
-        If CInt(constraints.ItemValue(ConfigurationConstraintsKeys.MIN_VOLUME)) < volStart Then
-            constraints.ItemValue(ConfigurationConstraintsKeys.MIN_VOLUME) = volStart
+        If CInt(constraints.ItemValue(_CONSTRAINT_MIN_VOLUME)) < volStart Then
+            constraints.ItemValue(_CONSTRAINT_MIN_VOLUME) = volStart
         End If
         'Adjust max limit
-        If CInt(constraints.ItemValue(ConfigurationConstraintsKeys.MAX_VOLUME)) > volEnd Then
-            constraints.ItemValue(ConfigurationConstraintsKeys.MAX_VOLUME) = volEnd
+        If CInt(constraints.ItemValue(_CONSTRAINT_MAX_VOLUME)) > volEnd Then
+            constraints.ItemValue(_CONSTRAINT_MAX_VOLUME) = volEnd
         End If
 
 
         'Calculate the max contact time based on flow and volume
-        flowStart = CInt(constraints.ItemValue(ConfigurationConstraintsKeys.MIN_FLOW))
+        flowStart = CInt(constraints.ItemValue(_CONSTRAINT_MIN_FLOW))
         ' The maximum contact time is the time needed to fill the maximum volume at the
         ' slowest allowed flow: floor(MAX_VOLUME * 60 / MIN_FLOW). For example, 250 * 60 / 10
         ' gives 1500. It reads the already clamped MIN_FLOW and MAX_VOLUME, so the flow and
         ' volume steps above must run first. A MIN_FLOW of 0 yields Infinity, and CInt then
         ' throws OverflowException.
-        contactTimeMaxSec = CInt(Math.Floor(CInt(constraints.ItemValue(ConfigurationConstraintsKeys.MAX_VOLUME)) * 60 / flowStart))
+        contactTimeMaxSec = CInt(Math.Floor(CInt(constraints.ItemValue(_CONSTRAINT_MAX_VOLUME)) * 60 / flowStart))
 
         'Adjust max limit
-        If CInt(constraints.ItemValue(ConfigurationConstraintsKeys.MAX_CONTACT_TIME)) > contactTimeMaxSec Then
-            constraints.ItemValue(ConfigurationConstraintsKeys.MAX_CONTACT_TIME) = contactTimeMaxSec
+        If CInt(constraints.ItemValue(_CONSTRAINT_MAX_CONTACT_TIME)) > contactTimeMaxSec Then
+            constraints.ItemValue(_CONSTRAINT_MAX_CONTACT_TIME) = contactTimeMaxSec
         End If
 
 
         ' From here on, volStart and volEnd hold time ranges, not volumes. The same reuse
         ' applies to the mix volume range further down.
-        MethodManager.Instance.CmdIfcReader.GetTimeRange(CommandKeys.QUALITY, volStart, volEnd, 1)
+        MethodManager.Instance.CmdIfcReader.GetTimeRange(_COMMAND_QUALITY, volStart, volEnd, 1)
         'Adjust min limit
-        If CInt(constraints.ItemValue(ConfigurationConstraintsKeys.MIN_DISSOCIATION_TIME)) < volStart Then
-            constraints.ItemValue(ConfigurationConstraintsKeys.MIN_DISSOCIATION_TIME) = volStart
+        If CInt(constraints.ItemValue(_CONSTRAINT_MIN_DISSOCIATION_TIME)) < volStart Then
+            constraints.ItemValue(_CONSTRAINT_MIN_DISSOCIATION_TIME) = volStart
         End If
         'Adjust max limit
-        If CInt(constraints.ItemValue(ConfigurationConstraintsKeys.MAX_DISSOCIATION_TIME)) > volEnd Then
-            constraints.ItemValue(ConfigurationConstraintsKeys.MAX_DISSOCIATION_TIME) = volEnd
+        If CInt(constraints.ItemValue(_CONSTRAINT_MAX_DISSOCIATION_TIME)) > volEnd Then
+            constraints.ItemValue(_CONSTRAINT_MAX_DISSOCIATION_TIME) = volEnd
         End If
 
 
         ' The stabilization period is bounded by the WAIT command's time range, and the same
         ' range is applied to all three purposes.
-        MethodManager.Instance.CmdIfcReader.GetTimeRange(CommandKeys.WAIT, volStart, volEnd)
+        MethodManager.Instance.CmdIfcReader.GetTimeRange(_COMMAND_WAIT, volStart, volEnd)
         'Adjust min limit
-        If CInt(constraints.ItemValue(ConfigurationConstraintsKeys.MIN_STABILIZATION_PERIOD)) < volStart Then
-            constraints.ItemValue(ConfigurationConstraintsKeys.MIN_STABILIZATION_PERIOD) = volStart
+        If CInt(constraints.ItemValue(_CONSTRAINT_MIN_STABILIZATION_PERIOD)) < volStart Then
+            constraints.ItemValue(_CONSTRAINT_MIN_STABILIZATION_PERIOD) = volStart
         End If
         'Adjust max limit
-        If CInt(constraints.ItemValue(ConfigurationConstraintsKeys.MAX_STABILIZATION_PERIOD)) > volEnd Then
-            constraints.ItemValue(ConfigurationConstraintsKeys.MAX_STABILIZATION_PERIOD) = volEnd
+        If CInt(constraints.ItemValue(_CONSTRAINT_MAX_STABILIZATION_PERIOD)) > volEnd Then
+            constraints.ItemValue(_CONSTRAINT_MAX_STABILIZATION_PERIOD) = volEnd
         End If
 
 
         ' The mix fraction and total mix volume limits are narrowed only for Quality and
         ' Speed. The CoInject list gets no mix limits.
-        MethodManager.Instance.CmdIfcReader.GetDefinedParameterIntegerRange(CommandKeys.MIX, CommandKeys.MIX_RATIO, mixMin, mixMax)
+        MethodManager.Instance.CmdIfcReader.GetDefinedParameterIntegerRange(_COMMAND_MIX, _COMMAND_MIX_RATIO, mixMin, mixMax)
         'Adjust min limit
-        If CInt(constraints.ItemValue(ConfigurationConstraintsKeys.MIN_FRACTION)) < mixMin Then
-            constraints.ItemValue(ConfigurationConstraintsKeys.MIN_FRACTION) = mixMin
+        If CInt(constraints.ItemValue(_CONSTRAINT_MIN_FRACTION)) < mixMin Then
+            constraints.ItemValue(_CONSTRAINT_MIN_FRACTION) = mixMin
         End If
         'Adjust max limit
-        If CInt(constraints.ItemValue(ConfigurationConstraintsKeys.MAX_FRACTION)) > mixMax Then
-            constraints.ItemValue(ConfigurationConstraintsKeys.MAX_FRACTION) = mixMax
+        If CInt(constraints.ItemValue(_CONSTRAINT_MAX_FRACTION)) > mixMax Then
+            constraints.ItemValue(_CONSTRAINT_MAX_FRACTION) = mixMax
         End If
 
 
-        MethodManager.Instance.CmdIfcReader.GetDefinedParameterIntegerRange(CommandKeys.MIX, CommandKeys.MIX_VOLUME, volStart, volEnd)
+        MethodManager.Instance.CmdIfcReader.GetDefinedParameterIntegerRange(_COMMAND_MIX, _COMMAND_MIX_VOLUME, volStart, volEnd)
         'Adjust min limit
-        If CInt(constraints.ItemValue(ConfigurationConstraintsKeys.MIN_TOTAL_MIX_VOLUME)) < volStart Then
-            constraints.ItemValue(ConfigurationConstraintsKeys.MIN_TOTAL_MIX_VOLUME) = volStart
+        If CInt(constraints.ItemValue(_CONSTRAINT_MIN_TOTAL_MIX_VOLUME)) < volStart Then
+            constraints.ItemValue(_CONSTRAINT_MIN_TOTAL_MIX_VOLUME) = volStart
         End If
         'Adjust max limit
-        If CInt(constraints.ItemValue(ConfigurationConstraintsKeys.MAX_TOTAL_MIX_VOLUME)) > volEnd Then
-            constraints.ItemValue(ConfigurationConstraintsKeys.MAX_TOTAL_MIX_VOLUME) = volEnd
+        If CInt(constraints.ItemValue(_CONSTRAINT_MAX_TOTAL_MIX_VOLUME)) > volEnd Then
+            constraints.ItemValue(_CONSTRAINT_MAX_TOTAL_MIX_VOLUME) = volEnd
         End If
 
 
@@ -576,17 +578,17 @@ Partial Public Class Other
 
         MethodManager.Instance.CmdIfcReader.GetFlowRange(flowStart, flowEnd)
         'Adjust min limit
-        If CInt(constraints.ItemValue(ConfigurationConstraintsKeys.MIN_FLOW)) < flowStart Then
-            constraints.ItemValue(ConfigurationConstraintsKeys.MIN_FLOW) = flowStart
+        If CInt(constraints.ItemValue(_CONSTRAINT_MIN_FLOW)) < flowStart Then
+            constraints.ItemValue(_CONSTRAINT_MIN_FLOW) = flowStart
         End If
         'Adjust max limit
-        If CInt(constraints.ItemValue(ConfigurationConstraintsKeys.MAX_FLOW)) > flowEnd Then
-            constraints.ItemValue(ConfigurationConstraintsKeys.MAX_FLOW) = flowEnd
+        If CInt(constraints.ItemValue(_CONSTRAINT_MAX_FLOW)) > flowEnd Then
+            constraints.ItemValue(_CONSTRAINT_MAX_FLOW) = flowEnd
         End If
 
 
-        MethodManager.Instance.CmdIfcReader.GetVolRange(CommandKeys.WASHPOS, washpreStart, washpreEnd, 1)
-        MethodManager.Instance.CmdIfcReader.GetVolRange(CommandKeys.SPEED, volStart, volEnd, 2)
+        MethodManager.Instance.CmdIfcReader.GetVolRange(_COMMAND_WASHPOS, washpreStart, washpreEnd, 1)
+        MethodManager.Instance.CmdIfcReader.GetVolRange(_COMMAND_SPEED, volStart, volEnd, 2)
         'Get the overall limits on volume by checking: 
         '1) Overfill on solution 1
         '2) Normal command data range
@@ -598,66 +600,66 @@ Partial Public Class Other
         End If
 
         'Adjust min limit
-        If CInt(constraints.ItemValue(ConfigurationConstraintsKeys.MIN_VOLUME)) < volStart Then
-            constraints.ItemValue(ConfigurationConstraintsKeys.MIN_VOLUME) = volStart
+        If CInt(constraints.ItemValue(_CONSTRAINT_MIN_VOLUME)) < volStart Then
+            constraints.ItemValue(_CONSTRAINT_MIN_VOLUME) = volStart
         End If
         'Adjust max limit
-        If CInt(constraints.ItemValue(ConfigurationConstraintsKeys.MAX_VOLUME)) > volEnd Then
-            constraints.ItemValue(ConfigurationConstraintsKeys.MAX_VOLUME) = volEnd
+        If CInt(constraints.ItemValue(_CONSTRAINT_MAX_VOLUME)) > volEnd Then
+            constraints.ItemValue(_CONSTRAINT_MAX_VOLUME) = volEnd
         End If
 
 
         'Calculate the max contact time based on flow and volume
-        flowStart = CInt(constraints.ItemValue(ConfigurationConstraintsKeys.MIN_FLOW))
-        contactTimeMaxSec = CInt(Math.Floor(CInt(constraints.ItemValue(ConfigurationConstraintsKeys.MAX_VOLUME)) * 60 / flowStart))
+        flowStart = CInt(constraints.ItemValue(_CONSTRAINT_MIN_FLOW))
+        contactTimeMaxSec = CInt(Math.Floor(CInt(constraints.ItemValue(_CONSTRAINT_MAX_VOLUME)) * 60 / flowStart))
 
         'Adjust max limit
-        If CInt(constraints.ItemValue(ConfigurationConstraintsKeys.MAX_CONTACT_TIME)) > contactTimeMaxSec Then
-            constraints.ItemValue(ConfigurationConstraintsKeys.MAX_CONTACT_TIME) = contactTimeMaxSec
+        If CInt(constraints.ItemValue(_CONSTRAINT_MAX_CONTACT_TIME)) > contactTimeMaxSec Then
+            constraints.ItemValue(_CONSTRAINT_MAX_CONTACT_TIME) = contactTimeMaxSec
         End If
 
 
-        MethodManager.Instance.CmdIfcReader.GetTimeRange(CommandKeys.SPEED, volStart, volEnd, 1)
+        MethodManager.Instance.CmdIfcReader.GetTimeRange(_COMMAND_SPEED, volStart, volEnd, 1)
         'Adjust min limit
-        If CInt(constraints.ItemValue(ConfigurationConstraintsKeys.MIN_DISSOCIATION_TIME)) < volStart Then
-            constraints.ItemValue(ConfigurationConstraintsKeys.MIN_DISSOCIATION_TIME) = volStart
+        If CInt(constraints.ItemValue(_CONSTRAINT_MIN_DISSOCIATION_TIME)) < volStart Then
+            constraints.ItemValue(_CONSTRAINT_MIN_DISSOCIATION_TIME) = volStart
         End If
         'Adjust max limit
-        If CInt(constraints.ItemValue(ConfigurationConstraintsKeys.MAX_DISSOCIATION_TIME)) > volEnd Then
-            constraints.ItemValue(ConfigurationConstraintsKeys.MAX_DISSOCIATION_TIME) = volEnd
+        If CInt(constraints.ItemValue(_CONSTRAINT_MAX_DISSOCIATION_TIME)) > volEnd Then
+            constraints.ItemValue(_CONSTRAINT_MAX_DISSOCIATION_TIME) = volEnd
         End If
 
 
-        MethodManager.Instance.CmdIfcReader.GetTimeRange(CommandKeys.WAIT, volStart, volEnd)
+        MethodManager.Instance.CmdIfcReader.GetTimeRange(_COMMAND_WAIT, volStart, volEnd)
         'Adjust min limit
-        If CInt(constraints.ItemValue(ConfigurationConstraintsKeys.MIN_STABILIZATION_PERIOD)) < volStart Then
-            constraints.ItemValue(ConfigurationConstraintsKeys.MIN_STABILIZATION_PERIOD) = volStart
+        If CInt(constraints.ItemValue(_CONSTRAINT_MIN_STABILIZATION_PERIOD)) < volStart Then
+            constraints.ItemValue(_CONSTRAINT_MIN_STABILIZATION_PERIOD) = volStart
         End If
         'Adjust max limit
-        If CInt(constraints.ItemValue(ConfigurationConstraintsKeys.MAX_STABILIZATION_PERIOD)) > volEnd Then
-            constraints.ItemValue(ConfigurationConstraintsKeys.MAX_STABILIZATION_PERIOD) = volEnd
+        If CInt(constraints.ItemValue(_CONSTRAINT_MAX_STABILIZATION_PERIOD)) > volEnd Then
+            constraints.ItemValue(_CONSTRAINT_MAX_STABILIZATION_PERIOD) = volEnd
         End If
 
 
-        MethodManager.Instance.CmdIfcReader.GetDefinedParameterIntegerRange(CommandKeys.MIX, CommandKeys.MIX_RATIO, mixMin, mixMax)
+        MethodManager.Instance.CmdIfcReader.GetDefinedParameterIntegerRange(_COMMAND_MIX, _COMMAND_MIX_RATIO, mixMin, mixMax)
         'Adjust min limit
-        If CInt(constraints.ItemValue(ConfigurationConstraintsKeys.MIN_FRACTION)) < mixMin Then
-            constraints.ItemValue(ConfigurationConstraintsKeys.MIN_FRACTION) = mixMin
+        If CInt(constraints.ItemValue(_CONSTRAINT_MIN_FRACTION)) < mixMin Then
+            constraints.ItemValue(_CONSTRAINT_MIN_FRACTION) = mixMin
         End If
         'Adjust max limit
-        If CInt(constraints.ItemValue(ConfigurationConstraintsKeys.MAX_FRACTION)) > mixMax Then
-            constraints.ItemValue(ConfigurationConstraintsKeys.MAX_FRACTION) = mixMax
+        If CInt(constraints.ItemValue(_CONSTRAINT_MAX_FRACTION)) > mixMax Then
+            constraints.ItemValue(_CONSTRAINT_MAX_FRACTION) = mixMax
         End If
 
 
-        MethodManager.Instance.CmdIfcReader.GetDefinedParameterIntegerRange(CommandKeys.MIX, CommandKeys.MIX_VOLUME, volStart, volEnd)
+        MethodManager.Instance.CmdIfcReader.GetDefinedParameterIntegerRange(_COMMAND_MIX, _COMMAND_MIX_VOLUME, volStart, volEnd)
         'Adjust min limit
-        If CInt(constraints.ItemValue(ConfigurationConstraintsKeys.MIN_TOTAL_MIX_VOLUME)) < volStart Then
-            constraints.ItemValue(ConfigurationConstraintsKeys.MIN_TOTAL_MIX_VOLUME) = volStart
+        If CInt(constraints.ItemValue(_CONSTRAINT_MIN_TOTAL_MIX_VOLUME)) < volStart Then
+            constraints.ItemValue(_CONSTRAINT_MIN_TOTAL_MIX_VOLUME) = volStart
         End If
         'Adjust max limit
-        If CInt(constraints.ItemValue(ConfigurationConstraintsKeys.MAX_TOTAL_MIX_VOLUME)) > volEnd Then
-            constraints.ItemValue(ConfigurationConstraintsKeys.MAX_TOTAL_MIX_VOLUME) = volEnd
+        If CInt(constraints.ItemValue(_CONSTRAINT_MAX_TOTAL_MIX_VOLUME)) > volEnd Then
+            constraints.ItemValue(_CONSTRAINT_MAX_TOTAL_MIX_VOLUME) = volEnd
         End If
 
 
@@ -669,17 +671,17 @@ Partial Public Class Other
 
         MethodManager.Instance.CmdIfcReader.GetFlowRange(flowStart, flowEnd)
         'Adjust min limit
-        If CInt(constraints.ItemValue(ConfigurationConstraintsKeys.MIN_FLOW)) < flowStart Then
-            constraints.ItemValue(ConfigurationConstraintsKeys.MIN_FLOW) = flowStart
+        If CInt(constraints.ItemValue(_CONSTRAINT_MIN_FLOW)) < flowStart Then
+            constraints.ItemValue(_CONSTRAINT_MIN_FLOW) = flowStart
         End If
         'Adjust max limit
-        If CInt(constraints.ItemValue(ConfigurationConstraintsKeys.MAX_FLOW)) > flowEnd Then
-            constraints.ItemValue(ConfigurationConstraintsKeys.MAX_FLOW) = flowEnd
+        If CInt(constraints.ItemValue(_CONSTRAINT_MAX_FLOW)) > flowEnd Then
+            constraints.ItemValue(_CONSTRAINT_MAX_FLOW) = flowEnd
         End If
 
 
-        MethodManager.Instance.CmdIfcReader.GetVolRange(CommandKeys.WASHPOS, washpreStart, washpreEnd, 1)
-        MethodManager.Instance.CmdIfcReader.GetVolRange(CommandKeys.COINJECT, volStart, volEnd, 2)
+        MethodManager.Instance.CmdIfcReader.GetVolRange(_COMMAND_WASHPOS, washpreStart, washpreEnd, 1)
+        MethodManager.Instance.CmdIfcReader.GetVolRange(_COMMAND_COINJECT, volStart, volEnd, 2)
         'Get the overall limits on volume by checking: 
         '1) Overfill on solution 1
         '2) Normal command data range
@@ -691,30 +693,30 @@ Partial Public Class Other
         End If
 
         'Adjust min limit
-        If CInt(constraints.ItemValue(ConfigurationConstraintsKeys.MIN_VOLUME)) < volStart Then
-            constraints.ItemValue(ConfigurationConstraintsKeys.MIN_VOLUME) = volStart
+        If CInt(constraints.ItemValue(_CONSTRAINT_MIN_VOLUME)) < volStart Then
+            constraints.ItemValue(_CONSTRAINT_MIN_VOLUME) = volStart
         End If
         'Adjust max limit
-        If CInt(constraints.ItemValue(ConfigurationConstraintsKeys.MAX_VOLUME)) > volEnd Then
-            constraints.ItemValue(ConfigurationConstraintsKeys.MAX_VOLUME) = volEnd
+        If CInt(constraints.ItemValue(_CONSTRAINT_MAX_VOLUME)) > volEnd Then
+            constraints.ItemValue(_CONSTRAINT_MAX_VOLUME) = volEnd
         End If
 
 
         'Calculate the max contact time based on flow and volume
-        flowStart = CInt(constraints.ItemValue(ConfigurationConstraintsKeys.MIN_FLOW))
-        contactTimeMaxSec = CInt(Math.Floor(CInt(constraints.ItemValue(ConfigurationConstraintsKeys.MAX_VOLUME)) * 60 / flowStart))
+        flowStart = CInt(constraints.ItemValue(_CONSTRAINT_MIN_FLOW))
+        contactTimeMaxSec = CInt(Math.Floor(CInt(constraints.ItemValue(_CONSTRAINT_MAX_VOLUME)) * 60 / flowStart))
 
         'Adjust max limit
-        If CInt(constraints.ItemValue(ConfigurationConstraintsKeys.MAX_CONTACT_TIME)) > contactTimeMaxSec Then
-            constraints.ItemValue(ConfigurationConstraintsKeys.MAX_CONTACT_TIME) = contactTimeMaxSec
+        If CInt(constraints.ItemValue(_CONSTRAINT_MAX_CONTACT_TIME)) > contactTimeMaxSec Then
+            constraints.ItemValue(_CONSTRAINT_MAX_CONTACT_TIME) = contactTimeMaxSec
         End If
 
 
-        MethodManager.Instance.CmdIfcReader.GetVolRange(CommandKeys.WASHPOS, washpreStart, washpreEnd, 1)
+        MethodManager.Instance.CmdIfcReader.GetVolRange(_COMMAND_WASHPOS, washpreStart, washpreEnd, 1)
         ' The second co-inject solution uses part 4 of the COINJECT volume range, again
         ' intersected with the WASHPOS part 1 range. The result goes into the MIN_VOLUME2 and
         ' MAX_VOLUME2 limits.
-        MethodManager.Instance.CmdIfcReader.GetVolRange(CommandKeys.COINJECT, volStart, volEnd, 4)
+        MethodManager.Instance.CmdIfcReader.GetVolRange(_COMMAND_COINJECT, volStart, volEnd, 4)
         'Get the overall limits on volume by checking: 
         '1) Overfill on solution 1
         '2) Normal command data range
@@ -726,46 +728,46 @@ Partial Public Class Other
         End If
 
         'Adjust min limit
-        If CInt(constraints.ItemValue(ConfigurationConstraintsKeys.MIN_VOLUME2)) < volStart Then
-            constraints.ItemValue(ConfigurationConstraintsKeys.MIN_VOLUME2) = volStart
+        If CInt(constraints.ItemValue(_CONSTRAINT_MIN_VOLUME2)) < volStart Then
+            constraints.ItemValue(_CONSTRAINT_MIN_VOLUME2) = volStart
         End If
         'Adjust max limit
-        If CInt(constraints.ItemValue(ConfigurationConstraintsKeys.MAX_VOLUME2)) > volEnd Then
-            constraints.ItemValue(ConfigurationConstraintsKeys.MAX_VOLUME2) = volEnd
+        If CInt(constraints.ItemValue(_CONSTRAINT_MAX_VOLUME2)) > volEnd Then
+            constraints.ItemValue(_CONSTRAINT_MAX_VOLUME2) = volEnd
         End If
 
 
         'Calculate the max contact time based on flow and volume
-        flowStart = CInt(constraints.ItemValue(ConfigurationConstraintsKeys.MIN_FLOW))
+        flowStart = CInt(constraints.ItemValue(_CONSTRAINT_MIN_FLOW))
         ' MAX_CONTACT_TIME2 is derived from MAX_VOLUME2 and the same clamped MIN_FLOW as the
         ' first solution. The same rules apply, including the throw when MIN_FLOW is 0.
-        contactTimeMaxSec = CInt(Math.Floor(CInt(constraints.ItemValue(ConfigurationConstraintsKeys.MAX_VOLUME2)) * 60 / flowStart))
+        contactTimeMaxSec = CInt(Math.Floor(CInt(constraints.ItemValue(_CONSTRAINT_MAX_VOLUME2)) * 60 / flowStart))
 
         'Adjust max limit
-        If CInt(constraints.ItemValue(ConfigurationConstraintsKeys.MAX_CONTACT_TIME2)) > contactTimeMaxSec Then
-            constraints.ItemValue(ConfigurationConstraintsKeys.MAX_CONTACT_TIME2) = contactTimeMaxSec
+        If CInt(constraints.ItemValue(_CONSTRAINT_MAX_CONTACT_TIME2)) > contactTimeMaxSec Then
+            constraints.ItemValue(_CONSTRAINT_MAX_CONTACT_TIME2) = contactTimeMaxSec
         End If
 
 
-        MethodManager.Instance.CmdIfcReader.GetTimeRange(CommandKeys.COINJECT, volStart, volEnd, 1)
+        MethodManager.Instance.CmdIfcReader.GetTimeRange(_COMMAND_COINJECT, volStart, volEnd, 1)
         'Adjust min limit
-        If CInt(constraints.ItemValue(ConfigurationConstraintsKeys.MIN_DISSOCIATION_TIME)) < volStart Then
-            constraints.ItemValue(ConfigurationConstraintsKeys.MIN_DISSOCIATION_TIME) = volStart
+        If CInt(constraints.ItemValue(_CONSTRAINT_MIN_DISSOCIATION_TIME)) < volStart Then
+            constraints.ItemValue(_CONSTRAINT_MIN_DISSOCIATION_TIME) = volStart
         End If
         'Adjust max limit
-        If CInt(constraints.ItemValue(ConfigurationConstraintsKeys.MAX_DISSOCIATION_TIME)) > volEnd Then
-            constraints.ItemValue(ConfigurationConstraintsKeys.MAX_DISSOCIATION_TIME) = volEnd
+        If CInt(constraints.ItemValue(_CONSTRAINT_MAX_DISSOCIATION_TIME)) > volEnd Then
+            constraints.ItemValue(_CONSTRAINT_MAX_DISSOCIATION_TIME) = volEnd
         End If
 
 
-        MethodManager.Instance.CmdIfcReader.GetTimeRange(CommandKeys.WAIT, volStart, volEnd)
+        MethodManager.Instance.CmdIfcReader.GetTimeRange(_COMMAND_WAIT, volStart, volEnd)
         'Adjust min limit
-        If CInt(constraints.ItemValue(ConfigurationConstraintsKeys.MIN_STABILIZATION_PERIOD)) < volStart Then
-            constraints.ItemValue(ConfigurationConstraintsKeys.MIN_STABILIZATION_PERIOD) = volStart
+        If CInt(constraints.ItemValue(_CONSTRAINT_MIN_STABILIZATION_PERIOD)) < volStart Then
+            constraints.ItemValue(_CONSTRAINT_MIN_STABILIZATION_PERIOD) = volStart
         End If
         'Adjust max limit
-        If CInt(constraints.ItemValue(ConfigurationConstraintsKeys.MAX_STABILIZATION_PERIOD)) > volEnd Then
-            constraints.ItemValue(ConfigurationConstraintsKeys.MAX_STABILIZATION_PERIOD) = volEnd
+        If CInt(constraints.ItemValue(_CONSTRAINT_MAX_STABILIZATION_PERIOD)) > volEnd Then
+            constraints.ItemValue(_CONSTRAINT_MAX_STABILIZATION_PERIOD) = volEnd
         End If
 
     End Sub

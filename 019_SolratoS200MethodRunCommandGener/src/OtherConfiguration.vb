@@ -28,6 +28,7 @@ Public Class OtherConfiguration
 
     Private _generalReportPoints As ArrayList
     Private _coInjectReportPoints As ArrayList
+    Private _mixInjectReportPoints As ArrayList
 
     Private _predefinedColumns As KeyValueList
 
@@ -211,6 +212,12 @@ Public Class OtherConfiguration
         End Get
     End Property
 
+    Friend ReadOnly Property MixInjectReportPoints() As ArrayList
+        Get
+            Return _mixInjectReportPoints
+        End Get
+    End Property
+
     ''' <summary>
     ''' A list of PredefinedColumn names (key, value)
     ''' </summary>
@@ -311,6 +318,10 @@ Public Class OtherConfiguration
 
     Friend Sub SetCoInjectReportPoints(ByVal reportPointsList As ArrayList)
         _coInjectReportPoints = reportPointsList
+    End Sub
+
+    Friend Sub SetMixInjectReportPoints(ByVal reportPointsList As ArrayList)
+        _mixInjectReportPoints = reportPointsList
     End Sub
 
 

@@ -232,6 +232,7 @@ Public Class OtherConfigurationHandler
 
             End If
         Next
+        OtherConfiguration.Instance.SetMixInjectReportPoints(ReportPointsList)
 
     End Sub
 

@@ -339,25 +339,25 @@ Partial Public Class Other
 
         Select Case enumType
 
-            Case OtherFieldTypes.SolutionName
+            Case FieldDataType.solution
                 returnValue = GetDataClassifierObject(_DYN_DATA_SOLUTION_NAME)
 
-            Case OtherFieldTypes.SolutionName2
+            Case FieldDataType.solution2
                 returnValue = GetDataClassifierObject(_DYN_DATA_SOLUTION_NAME2)
 
-            Case OtherFieldTypes.FlowRate
+            Case FieldDataType.flowRate
                 returnValue = GetDataClassifierObject(_DYN_DATA_FLOW)
 
-            Case OtherFieldTypes.ContactTime
+            Case FieldDataType.contactTime
                 returnValue = GetDataClassifierObject(_DYN_DATA_CONTACT_TIME)
 
-            Case OtherFieldTypes.DissociationTime
+            Case FieldDataType.dissociationTime
                 returnValue = GetDataClassifierObject(_DYN_DATA_DISSOCIATION_TIME)
 
-            Case OtherFieldTypes.ExtraWashWith
+            Case FieldDataType.extraWashWith
                 returnValue = GetDataClassifierObject(_DYN_DATA_EXTRA_WASH_W_SOLUTION)
 
-            Case OtherFieldTypes.StabilizationPeriod
+            Case FieldDataType.stabilizationPeriod
                 returnValue = GetDataClassifierObject(_DYN_DATA_STABILIZATION_PERIOD)
 
         End Select

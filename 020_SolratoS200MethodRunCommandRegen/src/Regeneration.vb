@@ -916,7 +916,7 @@ Public Class Regeneration
     Public Overrides Function Verify(ByVal fieldList As Solrato.MethodRun.Util.KeyValueList, ByVal methodValues As Solrato.MethodRun.Util.KeyValueList, ByVal userDefinedVariables As System.Collections.Specialized.StringCollection, ByRef message As System.Text.StringBuilder, ByVal verifyMode As BaseCommand.verificationMode) As Boolean
         Dim ok As Boolean = True
 
-        If verifyMode = verificationMode.run Then
+        If verifyMode = verificationMode.runMode Then
             If (Not VerifyMethodVariables(True, fieldList, methodValues, userDefinedVariables, message)) Then
                 ok = False
             End If
@@ -986,7 +986,7 @@ Public Class Regeneration
         Dim entry As DictionaryEntry
         For Each entry In Me
             If TypeOf entry.Value Is FieldData Then
-                If CType(entry.Value, FieldData).DynamicDataDescriptor.Varies = DynamicDataVaries.Constant Or CType(entry.Value, FieldData).DynamicDataDescriptor.Varies = DynamicDataVaries.WhenChanged Then
+                If CType(entry.Value, FieldData).DynamicDataDescriptor.Varies = DynamicDataVaries.CanVary Or CType(entry.Value, FieldData).DynamicDataDescriptor.Varies = DynamicDataVaries.CanVary Then
                     ' Don't add datafields with Initial.
                     fieldDataList.Add(entry.Value)
                 End If
@@ -1057,7 +1057,7 @@ Public Class Regeneration
         Dim dummy2 As Integer
 
         Dim sampleClass As String = CommandSample.Sample.ClassName
-        sampleSpecificInformation = CType(CycleReference.GetCommandSpecificValues(Cycle.searchOrder.StoredValue, _
+        sampleSpecificInformation = CType(CycleReference.GetCommandSpecificValues(Cycle.searchOrder.searchNearestBefore, _
                                                                        sampleClass, _
                                                                        Id, _
                                                                        commandValues, _
@@ -1442,10 +1442,10 @@ Public Class Regeneration
         For i As Integer = 0 To rpList.Count - 1
             Dim fd As Solrato.MethodRun.Model.FieldData = TryCast(CType(rpList.Item(i).Value, DataClassifierBase), FieldData)
             If Not fd Is Nothing Then
-                If fd.DynamicDataDescriptor.TypeOfData <> DynamicDataType.po _
-                AndAlso fd.DynamicDataDescriptor.TypeOfData <> DynamicDataType.reportpoint _
-                AndAlso fd.DynamicDataDescriptor.TypeOfData <> DynamicDataType.classifier _
-                AndAlso fd.DynamicDataDescriptor.TypeOfData <> DynamicDataType.destinationSave Then
+                If fd.DynamicDataDescriptor.TypeOfData <> DynamicDataType.Position _
+                AndAlso fd.DynamicDataDescriptor.TypeOfData <> DynamicDataType.UserDefinedColumn _
+                AndAlso fd.DynamicDataDescriptor.TypeOfData <> DynamicDataType.UserDefinedColumn _
+                AndAlso fd.DynamicDataDescriptor.TypeOfData <> DynamicDataType.UserDefinedColumn Then
 
                     variables.Add(fd)
                 End If
@@ -1497,34 +1497,34 @@ Public Class Regeneration
         dynamicDataObject = New DynamicDataDescriptor(Id, _
                                                       DynamicDataOwnerType.Command, _
                                                       _DYN_DATA_SOLUTION_NAME, _
-                                                      DynamicDataVaries.WhenChanged, _
-                                                      DynamicDataScope.Commandspecific, _
-                                                      DynamicDataType.string, _
+                                                      DynamicDataVaries.CanVary, _
+                                                      DynamicDataScope.internal, _
+                                                      DynamicDataType.Solution, _
                                                       False, _
                                                       Nothing, _
                                                       1, _
                                                       String.Empty, _
                                                       True, _
                                                       Nothing, _
-                                                      SolutionType.regenerationSolution)
+                                                      SolutionType.Regeneration)
         valueObject = New StringValue
         CType(valueObject, StringValue).Value = CStr(settings.ItemValue(_SETTINGS_SOLUTION))
-        Dim regenspId As String = CType(CreateFieldData(dynamicDataObject, valueObject, Name, False, _TEXT_SOLUTION, FieldDataVisibility.Show), FieldData).Id
+        Dim regenspId As String = CType(CreateFieldData(dynamicDataObject, valueObject, Name, False, _TEXT_SOLUTION, FieldDataVisibility.MethodDefinition), FieldData).Id
 
         ' Position
         dynamicDataObject = New DynamicDataDescriptor(Id, _
                                                       DynamicDataOwnerType.Command, _
                                                       _DYN_DATA_POS, _
-                                                      DynamicDataVaries.Constant, _
-                                                      DynamicDataScope.Commandspecific, _
-                                                      DynamicDataType.PumpPosition, _
+                                                      DynamicDataVaries.CanVary, _
+                                                      DynamicDataScope.internal, _
+                                                      DynamicDataType.Position, _
                                                       False, _
                                                       Nothing, _
                                                       1, _
                                                       String.Empty, _
                                                       True, _
                                                       regenspId, _
-                                                      SolutionType.noSolution)
+                                                      SolutionType.NotASolution)
         valueObject = New PositionValue
         CreateSystemData(dynamicDataObject, valueObject, True)
 
@@ -1532,8 +1532,8 @@ Public Class Regeneration
         dynamicDataObject = New DynamicDataDescriptor(Id, _
                                                       DynamicDataOwnerType.Command, _
                                                       _DYN_DATA_SAMPLE_VOL, _
-                                                      DynamicDataVaries.Constant, _
-                                                      DynamicDataScope.Commandspecific, _
+                                                      DynamicDataVaries.CanVary, _
+                                                      DynamicDataScope.internal, _
                                                       DynamicDataType.Volume, _
                                                       False, _
                                                       Nothing, _
@@ -1541,7 +1541,7 @@ Public Class Regeneration
                                                       String.Empty, _
                                                       True, _
                                                       Nothing, _
-                                                      SolutionType.noSolution)
+                                                      SolutionType.NotASolution)
         valueObject = New IntegerRangeValue
         CType(valueObject, IntegerRangeValue).Min = CInt(regenerationConstraints.ItemValue(_CONSTRAINT_MIN_REGVOLUME))
         CType(valueObject, IntegerRangeValue).Max = CInt(regenerationConstraints.ItemValue(_CONSTRAINT_MAX_REGVOLUME))
@@ -1551,8 +1551,8 @@ Public Class Regeneration
         dynamicDataObject = New DynamicDataDescriptor(Id, _
                                                       DynamicDataOwnerType.Command, _
                                                       _DYN_DATA_REGVOL, _
-                                                      DynamicDataVaries.Constant, _
-                                                      DynamicDataScope.Commandspecific, _
+                                                      DynamicDataVaries.CanVary, _
+                                                      DynamicDataScope.internal, _
                                                       DynamicDataType.Volume, _
                                                       False, _
                                                       Nothing, _
@@ -1560,7 +1560,7 @@ Public Class Regeneration
                                                       String.Empty, _
                                                       True, _
                                                       regenspId, _
-                                                      SolutionType.noSolution)
+                                                      SolutionType.NotASolution)
         valueObject = New IntegerRangeValue
         CType(valueObject, IntegerRangeValue).Min = CInt(regenerationConstraints.ItemValue(_CONSTRAINT_MIN_REGVOLUME))
         CType(valueObject, IntegerRangeValue).Max = CInt(regenerationConstraints.ItemValue(_CONSTRAINT_MAX_REGVOLUME))
@@ -1570,8 +1570,8 @@ Public Class Regeneration
         dynamicDataObject = New DynamicDataDescriptor(Id, _
                                                       DynamicDataOwnerType.Command, _
                                                       _DYN_DATA_SAMPLEVOL, _
-                                                      DynamicDataVaries.Constant, _
-                                                      DynamicDataScope.Commandspecific, _
+                                                      DynamicDataVaries.CanVary, _
+                                                      DynamicDataScope.internal, _
                                                       DynamicDataType.Volume, _
                                                       False, _
                                                       Nothing, _
@@ -1579,7 +1579,7 @@ Public Class Regeneration
                                                       String.Empty, _
                                                       True, _
                                                       Nothing, _
-                                                      SolutionType.noSolution)
+                                                      SolutionType.NotASolution)
         valueObject = New IntegerRangeValue
         CType(valueObject, IntegerRangeValue).Min = CInt(regenerationConstraints.ItemValue(_CONSTRAINT_MIN_REGVOLUME))
         CType(valueObject, IntegerRangeValue).Max = CInt(regenerationConstraints.ItemValue(_CONSTRAINT_MAX_REGVOLUME))
@@ -1589,8 +1589,8 @@ Public Class Regeneration
         dynamicDataObject = New DynamicDataDescriptor(Id, _
                                                       DynamicDataOwnerType.Command, _
                                                       _DYN_DATA_OVERFILL, _
-                                                      DynamicDataVaries.Constant, _
-                                                      DynamicDataScope.Commandspecific, _
+                                                      DynamicDataVaries.CanVary, _
+                                                      DynamicDataScope.internal, _
                                                       DynamicDataType.Overfill, _
                                                       False, _
                                                       Nothing, _
@@ -1598,7 +1598,7 @@ Public Class Regeneration
                                                       String.Empty, _
                                                       True, _
                                                       regenspId, _
-                                                      SolutionType.noSolution)
+                                                      SolutionType.NotASolution)
         ' Starting value only; GetCalculatedSystemDataValues computes the overfill used in the
         ' run.
         Const overfill As Integer = 10
@@ -1609,56 +1609,56 @@ Public Class Regeneration
         dynamicDataObject = New DynamicDataDescriptor(Id, _
                                                       DynamicDataOwnerType.Command, _
                                                       _DYN_DATA_CONTACT_TIME, _
-                                                      DynamicDataVaries.WhenChanged, _
-                                                      DynamicDataScope.Commandspecific, _
-                                                      DynamicDataType.SampleNameAndContactTime, _
+                                                      DynamicDataVaries.CanVary, _
+                                                      DynamicDataScope.internal, _
+                                                      DynamicDataType.Generic, _
                                                       False, _
                                                       Nothing, _
                                                       1, _
                                                       String.Empty, _
                                                       True, _
                                                       Nothing, _
-                                                      SolutionType.noSolution)
+                                                      SolutionType.NotASolution)
         valueObject = New IntegerRangeValue(CInt(settings.ItemValue(_SETTINGS_CONTACT_TIME)), _
                                             CInt(regenerationConstraints.ItemValue(_CONSTRAINT_MIN_CONTACT_TIME)), _
                                             CInt(regenerationConstraints.ItemValue(_CONSTRAINT_MAX_CONTACT_TIME)))
-        CreateFieldData(dynamicDataObject, valueObject, Name, False, _TEXT_CONTACT_TIME, FieldDataVisibility.Show)
+        CreateFieldData(dynamicDataObject, valueObject, Name, False, _TEXT_CONTACT_TIME, FieldDataVisibility.MethodDefinition)
 
         ' Flow rate
         dynamicDataObject = New DynamicDataDescriptor(Id, _
                                                       DynamicDataOwnerType.Command, _
                                                       _DYN_DATA_FLOW_RATE, _
-                                                      DynamicDataVaries.WhenChanged, _
-                                                      DynamicDataScope.Commandspecific, _
-                                                      DynamicDataType.SampleNameAndContactTime, _
+                                                      DynamicDataVaries.CanVary, _
+                                                      DynamicDataScope.internal, _
+                                                      DynamicDataType.Generic, _
                                                       False, _
                                                       Nothing, _
                                                       1, _
                                                       String.Empty, _
                                                       True, _
                                                       Nothing, _
-                                                      SolutionType.noSolution)
+                                                      SolutionType.NotASolution)
         valueObject = New IntegerRangeValue(CInt(settings.ItemValue(_SETTINGS_FLOW_RATE)), _
                                             CInt(regenerationConstraints.ItemValue(_CONSTRAINT_MIN_FLOW_RATE)), _
                                             CInt(regenerationConstraints.ItemValue(_CONSTRAINT_MAX_FLOW_RATE)))
-        CreateFieldData(dynamicDataObject, valueObject, Name, False, _TEXT_FLOW_RATE, FieldDataVisibility.Show)
+        CreateFieldData(dynamicDataObject, valueObject, Name, False, _TEXT_FLOW_RATE, FieldDataVisibility.MethodDefinition)
 
         ' Flow path
         dynamicDataObject = New DynamicDataDescriptor(Id, _
                                                       DynamicDataOwnerType.Command, _
                                                       _DYN_DATA_FLOW_PATH, _
-                                                      DynamicDataVaries.initial, _
-                                                      DynamicDataScope.Commandspecific, _
-                                                      DynamicDataType.SampleNameAndContactTime, _
+                                                      DynamicDataVaries.MayNotVary, _
+                                                      DynamicDataScope.internal, _
+                                                      DynamicDataType.Generic, _
                                                       False, _
                                                       Nothing, _
                                                       1, _
                                                       String.Empty, _
                                                       True, _
                                                       Nothing, _
-                                                      SolutionType.noSolution)
+                                                      SolutionType.NotASolution)
         valueObject = New StringValue
-        CreateFieldData(dynamicDataObject, valueObject, Name, False, _TEXT_FLOW_PATH, FieldDataVisibility.Show)
+        CreateFieldData(dynamicDataObject, valueObject, Name, False, _TEXT_FLOW_PATH, FieldDataVisibility.MethodDefinition)
 
         ' Check if high viscosity solution should be used
         If String.Compare(CType(settings.ItemValue(_SETTINGS_HIGH_VISCOSITY_SOLUTION), String), _USED_YES, True) = 0 Then
@@ -1719,20 +1719,20 @@ Public Class Regeneration
             Dim dynamicDataObject As DynamicDataDescriptor = New DynamicDataDescriptor(Id, _
                                                                                        DynamicDataOwnerType.Command, _
                                                                                        _DYN_DATA_STABILIZATION_PERIOD, _
-                                                                                       DynamicDataVaries.WhenChanged, _
-                                                                                       DynamicDataScope.Commandspecific, _
-                                                                                       DynamicDataType.SampleNameAndContactTime, _
+                                                                                       DynamicDataVaries.CanVary, _
+                                                                                       DynamicDataScope.internal, _
+                                                                                       DynamicDataType.Generic, _
                                                                                        False, _
                                                                                        Nothing, _
                                                                                        3, _
                                                                                        String.Empty, _
                                                                                        True, _
                                                                                        Nothing, _
-                                                                                       SolutionType.noSolution)
+                                                                                       SolutionType.NotASolution)
             Dim valueObject As ValueBase = New IntegerRangeValue(CInt(settings.ItemValue(_SETTINGS_STABILIZATION_PERIOD)), _
                                                                  CInt(regenerationConstraints.ItemValue(_CONSTRAINT_MIN_STABILIZATION_PERIOD)), _
                                                                  CInt(regenerationConstraints.ItemValue(_CONSTRAINT_MAX_STABILIZATION_PERIOD)))
-            CreateFieldData(dynamicDataObject, valueObject, Name, False, _TEXT_STABILIZATION_PERIOD, FieldDataVisibility.Show)
+            CreateFieldData(dynamicDataObject, valueObject, Name, False, _TEXT_STABILIZATION_PERIOD, FieldDataVisibility.MethodDefinition)
         End If
     End Sub
 
@@ -1762,9 +1762,9 @@ Public Class Regeneration
                 Dim dynamicDataObject As DynamicDataDescriptor = New DynamicDataDescriptor(Id, _
                                                                                            DynamicDataOwnerType.Command, _
                                                                                            _DYN_DATA_EXTRA_WASH_W_SOLUTION, _
-                                                                                           DynamicDataVaries.WhenChanged, _
-                                                                                           DynamicDataScope.Commandspecific, _
-                                                                                           DynamicDataType.string, _
+                                                                                           DynamicDataVaries.CanVary, _
+                                                                                           DynamicDataScope.internal, _
+                                                                                           DynamicDataType.Solution, _
                                                                                            False, _
                                                                                            Nothing, _
                                                                                            3, _
@@ -1774,22 +1774,22 @@ Public Class Regeneration
                                                                                            SolutionType.Wash)
                 Dim valueObject As ValueBase = New StringValue
                 CType(valueObject, StringValue).Value = CStr(settings.ItemValue(_SETTINGS_EXTRA_WASH_SOLUTION))
-                Dim regenspId As String = CType(CreateFieldData(dynamicDataObject, valueObject, Name, False, _TEXT_EXTRA_WASH_SOLUTION, FieldDataVisibility.Show), FieldData).Id
+                Dim regenspId As String = CType(CreateFieldData(dynamicDataObject, valueObject, Name, False, _TEXT_EXTRA_WASH_SOLUTION, FieldDataVisibility.MethodDefinition), FieldData).Id
 
                 ' Wash pos
                 dynamicDataObject = New DynamicDataDescriptor(Id, _
                                                               DynamicDataOwnerType.Command, _
                                                               _DYN_DATA_EXTRA_WASH_POS, _
-                                                              DynamicDataVaries.Constant, _
-                                                              DynamicDataScope.Commandspecific, _
-                                                              DynamicDataType.PumpPosition, _
+                                                              DynamicDataVaries.CanVary, _
+                                                              DynamicDataScope.internal, _
+                                                              DynamicDataType.Position, _
                                                               False, _
                                                               Nothing, _
                                                               3, _
                                                               String.Empty, _
                                                               True, _
                                                               regenspId, _
-                                                              SolutionType.noSolution)
+                                                              SolutionType.NotASolution)
                 valueObject = New PositionValue
                 CreateSystemData(dynamicDataObject, valueObject, True)
 
@@ -1797,8 +1797,8 @@ Public Class Regeneration
                 dynamicDataObject = New DynamicDataDescriptor(Id, _
                                                               DynamicDataOwnerType.Command, _
                                                               _DYN_DATA_EXTRA_WASH_VOLUME, _
-                                                              DynamicDataVaries.Constant, _
-                                                              DynamicDataScope.Commandspecific, _
+                                                              DynamicDataVaries.CanVary, _
+                                                              DynamicDataScope.internal, _
                                                               DynamicDataType.Volume, _
                                                               False, _
                                                               Nothing, _
@@ -1806,7 +1806,7 @@ Public Class Regeneration
                                                               String.Empty, _
                                                               True, _
                                                               Nothing, _
-                                                              SolutionType.noSolution)
+                                                              SolutionType.NotASolution)
                 valueObject = New IntegerRangeValue
                 CreateSystemData(dynamicDataObject, valueObject, True)
 
@@ -1814,8 +1814,8 @@ Public Class Regeneration
                 dynamicDataObject = New DynamicDataDescriptor(Id, _
                                                               DynamicDataOwnerType.Command, _
                                                               _DYN_DATA_EXTRA_WASH_OVERFILL, _
-                                                              DynamicDataVaries.Constant, _
-                                                              DynamicDataScope.Commandspecific, _
+                                                              DynamicDataVaries.CanVary, _
+                                                              DynamicDataScope.internal, _
                                                               DynamicDataType.Overfill, _
                                                               False, _
                                                               Nothing, _
@@ -1823,7 +1823,7 @@ Public Class Regeneration
                                                               String.Empty, _
                                                               True, _
                                                               regenspId, _
-                                                              SolutionType.noSolution)
+                                                              SolutionType.NotASolution)
                 valueObject = New IntegerRangeValue(MethodManager.Instance.CmdIfcReader.GetOverfill(_MDL_WASHPOS, 1))
                 CreateSystemData(dynamicDataObject, valueObject, True)
             End If
@@ -1857,16 +1857,16 @@ Public Class Regeneration
             Dim dynamicDataObject As DynamicDataDescriptor = New DynamicDataDescriptor(Id, _
                                                                       DynamicDataOwnerType.Command, _
                                                                       _DYN_DATA_PREDIP_SOLUTION, _
-                                                                      DynamicDataVaries.Constant, _
-                                                                      DynamicDataScope.Commandspecific, _
-                                                                      DynamicDataType.string, _
+                                                                      DynamicDataVaries.CanVary, _
+                                                                      DynamicDataScope.internal, _
+                                                                      DynamicDataType.Solution, _
                                                                       False, _
                                                                       Nothing, _
                                                                       2, _
                                                                       String.Empty, _
                                                                       True, _
                                                                       Nothing, _
-                                                                      SolutionType.nofix)
+                                                                      SolutionType.Predip)
             Dim valueObject As ValueBase = New StringValue()
             Dim predipId As String = CType(CreateSystemData(dynamicDataObject, valueObject, True), SystemData).Id
 
@@ -1874,16 +1874,16 @@ Public Class Regeneration
             dynamicDataObject = New DynamicDataDescriptor(Id, _
                                                           DynamicDataOwnerType.Command, _
                                                           _DYN_DATA_PREDIP_POSITION, _
-                                                          DynamicDataVaries.Constant, _
-                                                          DynamicDataScope.Commandspecific, _
-                                                          DynamicDataType.PumpPosition, _
+                                                          DynamicDataVaries.CanVary, _
+                                                          DynamicDataScope.internal, _
+                                                          DynamicDataType.Position, _
                                                           False, _
                                                           Nothing, _
                                                           2, _
                                                           String.Empty, _
                                                           True, _
                                                           predipId, _
-                                                          SolutionType.noSolution)
+                                                          SolutionType.NotASolution)
             valueObject = New PositionValue
             CreateSystemData(dynamicDataObject, valueObject, True)
 
@@ -1891,8 +1891,8 @@ Public Class Regeneration
             dynamicDataObject = New DynamicDataDescriptor(Id, _
                                                           DynamicDataOwnerType.Command, _
                                                           _DYN_DATA_PREDIP_VOLUME, _
-                                                          DynamicDataVaries.Constant, _
-                                                          DynamicDataScope.Commandspecific, _
+                                                          DynamicDataVaries.CanVary, _
+                                                          DynamicDataScope.internal, _
                                                           DynamicDataType.Volume, _
                                                           False, _
                                                           Nothing, _
@@ -1900,7 +1900,7 @@ Public Class Regeneration
                                                           String.Empty, _
                                                           True, _
                                                           predipId, _
-                                                          SolutionType.noSolution)
+                                                          SolutionType.NotASolution)
             valueObject = New IntegerRangeValue
             ' The predip volume accepts any Integer, so its range check never rejects a value.
             CType(valueObject, IntegerRangeValue).Min = Integer.MinValue
@@ -2435,18 +2435,18 @@ Public Class Regeneration
             pointName = reportPointsXML.Attributes("name").Value
             time = CType(reportPointsXML.Attributes("time").Value, Integer)
             If CType(reportPointsXML.Attributes("beforeAfter").Value.ToUpper, String).Equals("BEFORE") Then
-                beforeAfter = CycleAdapter.TypeBeforeAfter.before
+                beforeAfter = CycleAdapter.TypeBeforeAfter.beforeInject
             ElseIf CType(reportPointsXML.Attributes("beforeAfter").Value.ToUpper, String).Equals("AFTER") Then
-                beforeAfter = CycleAdapter.TypeBeforeAfter.after
+                beforeAfter = CycleAdapter.TypeBeforeAfter.afterInject
             Else
                 'Exception
                 beforeAfter = CType(-1, CycleAdapter.TypeBeforeAfter)
             End If
 
             If CType(reportPointsXML.Attributes("startEnd").Value.ToUpper, String).Equals("START") Then
-                startEnd = CycleAdapter.TypeStartEnd.start
+                startEnd = CycleAdapter.TypeStartEnd.injectStart
             ElseIf CType(reportPointsXML.Attributes("startEnd").Value.ToUpper, String).Equals("END") Then
-                startEnd = CycleAdapter.TypeStartEnd.[end]
+                startEnd = CycleAdapter.TypeStartEnd.injectEnd
             Else
                 ' Exception
                 startEnd = CType(-1, CycleAdapter.TypeStartEnd)

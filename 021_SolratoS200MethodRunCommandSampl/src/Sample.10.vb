@@ -193,7 +193,7 @@ Partial Public Class Sample
                 ' Concentration and Cstart columns share the method's concentration unit. Or
                 ' does not short-circuit, so both comparisons always run.
                 If MyBase.GetDataClassifierObject(fieldVariableName).DynamicDataDescriptor.TypeOfData = _
-                        Solrato.MethodRun.Model.DynamicDataType.ConcentrationData Or MyBase.GetDataClassifierObject(fieldVariableName).DynamicDataDescriptor.TypeOfData = Solrato.MethodRun.Model.DynamicDataType.Cstart Then
+                        Solrato.MethodRun.Model.DynamicDataType.Concentration Or MyBase.GetDataClassifierObject(fieldVariableName).DynamicDataDescriptor.TypeOfData = Solrato.MethodRun.Model.DynamicDataType.Concentration Then
                     key.Append(" (" & MethodManager.Instance.MethodSettingConcentrationUnitValue & ")")
                 ElseIf MyBase.GetDataClassifierObject(fieldVariableName).DynamicDataDescriptor.TypeOfData = Solrato.MethodRun.Model.DynamicDataType.MoleculeWeight Then
                     key.Append(" (" & MethodManager.Instance.MethodSettingMoleculeWeightUnitValue & ")")

@@ -127,11 +127,11 @@ Partial Public Class Sample
                 ' column.
                 If CType(variableValuesList.Item(i).Value, String).IndexOf("#", CType(variableValuesList.Item(i).Value, String).Length - 1, StringComparison.InvariantCulture) > -1 Then
                     Dim newValue As String = CType(variableValuesList.Item(i).Value, String).Remove(CType(variableValuesList.Item(i).Value, String).Length - 1, 1)
-                    If Not AddUsersDefinedColumn(newValue, Designer.UserDefinedColumnsControl.dataTypeValue.Number, extraInfo) Then
+                    If Not AddUsersDefinedColumn(newValue, Designer.UserDefinedColumnsControl.dataTypeValue.dataValueNumeric, extraInfo) Then
                         Throw New System.Exception("Not possible to create the userDefinedColumn")
                     End If
                 Else
-                    If Not AddUsersDefinedColumn(CStr(variableValuesList.Item(i).Value), Designer.UserDefinedColumnsControl.dataTypeValue.String, extraInfo) Then
+                    If Not AddUsersDefinedColumn(CStr(variableValuesList.Item(i).Value), Designer.UserDefinedColumnsControl.dataTypeValue.dataValueText, extraInfo) Then
                         Throw New System.Exception("Not possible to create the userDefinedColumn")
                     End If
                 End If
@@ -375,10 +375,10 @@ Partial Public Class Sample
             ' remaining columns are Number or, for any other type, String.
             If userDefinedvalue.PredefinedColumn Then
                 LoadPredefinedColumns(columnName)
-            ElseIf userDefinedvalue.DataTypeValue = Model.UserDefinedValues.userDefinedDataTypes.Number Then
-                LoadUsersDefinedColumn(columnName, userDefinedvalue.VariableName, Designer.UserDefinedColumnsControl.dataTypeValue.Number)
+            ElseIf userDefinedvalue.DataTypeValue = Model.UserDefinedValues.userDefinedDataTypes.dataTypeNumeric Then
+                LoadUsersDefinedColumn(columnName, userDefinedvalue.VariableName, Designer.UserDefinedColumnsControl.dataTypeValue.dataValueNumeric)
             Else
-                LoadUsersDefinedColumn(columnName, userDefinedvalue.VariableName, Designer.UserDefinedColumnsControl.dataTypeValue.String)
+                LoadUsersDefinedColumn(columnName, userDefinedvalue.VariableName, Designer.UserDefinedColumnsControl.dataTypeValue.dataValueText)
             End If
         Next
 
@@ -389,20 +389,20 @@ Partial Public Class Sample
         ' User columns are attached to the same data classifier as the sample name variable.
         Dim dataClassifierId As String = Me.GetDataClassifierObject(_DYN_DATA_SAMPLE_NAME).Id
         Dim dynamicDataDescriptor As Model.DynamicDataDescriptor
-        If dataValueType = Designer.UserDefinedColumnsControl.dataTypeValue.Number Then
-            dynamicDataDescriptor = New Model.DynamicDataDescriptor(Me.Id, Model.DynamicDataOwnerType.Command, variableName, Model.DynamicDataVaries.Const, Model.DynamicDataScope.Method, Model.DynamicDataType.SampleFreeVariables, True, columnName, 5, _COMMAND_USER_DEFINED_COLUMN, False, dataClassifierId, Model.SolutionType.Empty)
+        If dataValueType = Designer.UserDefinedColumnsControl.dataTypeValue.dataValueNumeric Then
+            dynamicDataDescriptor = New Model.DynamicDataDescriptor(Me.Id, Model.DynamicDataOwnerType.Command, variableName, Model.DynamicDataVaries.CanVary, Model.DynamicDataScope.internal, Model.DynamicDataType.UserDefinedColumn, True, columnName, 5, _COMMAND_USER_DEFINED_COLUMN, False, dataClassifierId, Model.SolutionType.NotASolution)
             Dim freeValue As Model.FloatRangeValue = New Model.FloatRangeValue()
             ' The full Double range means a numeric user column has no limits.
             freeValue.Min = Double.MinValue
             freeValue.Max = Double.MaxValue
 
-            Me.CreateFieldData(dynamicDataDescriptor, freeValue, Me.Name, True, columnName, Model.FieldDataVisibility.Visible)
+            Me.CreateFieldData(dynamicDataDescriptor, freeValue, Me.Name, True, columnName, Model.FieldDataVisibility.MethodDefinition)
         Else
             ' The descriptor is the same as for a numeric column, and only the value object
             ' differs.
-            dynamicDataDescriptor = New Model.DynamicDataDescriptor(Me.Id, Model.DynamicDataOwnerType.Command, variableName, Model.DynamicDataVaries.Const, Model.DynamicDataScope.Method, Model.DynamicDataType.SampleFreeVariables, True, columnName, 5, _COMMAND_USER_DEFINED_COLUMN, False, dataClassifierId, Model.SolutionType.Empty)
+            dynamicDataDescriptor = New Model.DynamicDataDescriptor(Me.Id, Model.DynamicDataOwnerType.Command, variableName, Model.DynamicDataVaries.CanVary, Model.DynamicDataScope.internal, Model.DynamicDataType.UserDefinedColumn, True, columnName, 5, _COMMAND_USER_DEFINED_COLUMN, False, dataClassifierId, Model.SolutionType.NotASolution)
             Dim freeValue As Model.StringValue = New Model.StringValue()
-            Me.CreateFieldData(dynamicDataDescriptor, freeValue, Me.Name, True, columnName, Model.FieldDataVisibility.Visible)
+            Me.CreateFieldData(dynamicDataDescriptor, freeValue, Me.Name, True, columnName, Model.FieldDataVisibility.MethodDefinition)
         End If
         ' This function returns True on every path that completes.
         Return True

@@ -41,8 +41,8 @@ Partial Public Class Sample
                 Dim sampleDataObjectId As String = GetDataClassifierObject(_DYN_DATA_SAMPLE_NAME).Id
                 Dim dynamicDataDescriptor As DynamicDataDescriptor = New DynamicDataDescriptor( _
                             Id, DynamicDataOwnerType.Command, _DYN_DATA_CONC, _
-                            DynamicDataVaries.ForEachSampleSolution, DynamicDataScope.Method, _
-                            DynamicDataType.FloatRange, True, _
+                            DynamicDataVaries.CanVary, DynamicDataScope.internal, _
+                            DynamicDataType.Concentration, True, _
                             _UITEXT_DECIDED_BY_SAMPLE_SOLUTION, 1, "", False, sampleDataObjectId, SolutionType.Sample)
                 Dim vf1 As New FloatRangeValue()
                 ' A range from Double.MinValue to Double.MaxValue sets no bounds, so any finite
@@ -55,15 +55,15 @@ Partial Public Class Sample
                                 Name, _
                                 True, _
                                 concentration, _
-                                FieldDataVisibility.Defined)
+                                FieldDataVisibility.MethodDefinition)
                 Return True
 
             Case dilution
                 Dim sampleDataObjectId As String = GetDataClassifierObject(_DYN_DATA_SAMPLE_NAME).Id
                 Dim dynamicDataDescriptor As DynamicDataDescriptor = New DynamicDataDescriptor( _
                             Id, DynamicDataOwnerType.Command, _DYN_DATA_DILUTIONFACTOR, _
-                            DynamicDataVaries.ForEachSampleSolution, DynamicDataScope.Method, _
-                            DynamicDataType.Disable, True, _
+                            DynamicDataVaries.CanVary, DynamicDataScope.internal, _
+                            DynamicDataType.UserDefinedColumn, True, _
                             _UITEXT_DECIDED_BY_SAMPLE_SOLUTION, 1, "", False, sampleDataObjectId, SolutionType.Sample)
                 Dim vf1 As New FloatRangeValue()
                 vf1.Min = Double.MinValue
@@ -74,15 +74,15 @@ Partial Public Class Sample
                                 Name, _
                                 True, _
                                 dilution, _
-                                FieldDataVisibility.Defined)
+                                FieldDataVisibility.MethodDefinition)
                 Return True
 
             Case dif
                 Dim sampleDataObjectId As String = GetDataClassifierObject(_DYN_DATA_SAMPLE_NAME).Id
                 Dim dynamicDataDescriptor As DynamicDataDescriptor = New DynamicDataDescriptor( _
                             Id, DynamicDataOwnerType.Command, _DYN_DATA_DIFF_COEFICIENT, _
-                            DynamicDataVaries.ForEachSampleSolution, DynamicDataScope.Method, _
-                            DynamicDataType.Disable, True, _
+                            DynamicDataVaries.CanVary, DynamicDataScope.internal, _
+                            DynamicDataType.UserDefinedColumn, True, _
                             _UITEXT_DECIDED_BY_SAMPLE_SOLUTION, 1, "", False, sampleDataObjectId, SolutionType.Sample)
                 Dim vf1 As New FloatRangeValue()
                 vf1.Min = Double.MinValue
@@ -93,15 +93,15 @@ Partial Public Class Sample
                                 Name, _
                                 True, _
                                 dif, _
-                                FieldDataVisibility.Defined)
+                                FieldDataVisibility.MethodDefinition)
                 Return True
 
             Case blank
                 Dim sampleDataObjectId As String = GetDataClassifierObject(_DYN_DATA_SAMPLE_NAME).Id
                 Dim dynamicDataDescriptor As DynamicDataDescriptor = New DynamicDataDescriptor( _
                             Id, DynamicDataOwnerType.Command, _DYN_DATA_BLANK, _
-                            DynamicDataVaries.ForEachSampleSolution, DynamicDataScope.Method, _
-                            DynamicDataType.Disable, True, _
+                            DynamicDataVaries.CanVary, DynamicDataScope.internal, _
+                            DynamicDataType.UserDefinedColumn, True, _
                             _UITEXT_DECIDED_BY_SAMPLE_SOLUTION, 1, "", False, sampleDataObjectId, SolutionType.Sample)
                 ' The blank column holds free text, so it gets a StringValue with no range.
                 Dim vf1 As New StringValue()
@@ -112,15 +112,15 @@ Partial Public Class Sample
                                 Name, _
                                 True, _
                                 blank, _
-                                FieldDataVisibility.Defined)
+                                FieldDataVisibility.MethodDefinition)
                 Return True
 
             Case molecularWeigth
                 Dim sampleDataObjectId As String = GetDataClassifierObject(_DYN_DATA_SAMPLE_NAME).Id
                 Dim dynamicDataDescriptor As DynamicDataDescriptor = New DynamicDataDescriptor( _
                             Id, DynamicDataOwnerType.Command, _DYN_DATA_MW, _
-                            DynamicDataVaries.ForEachSampleSolution, DynamicDataScope.Method, _
-                            DynamicDataType.MolecularWeight, True, _
+                            DynamicDataVaries.CanVary, DynamicDataScope.internal, _
+                            DynamicDataType.MoleculeWeight, True, _
                             _UITEXT_DECIDED_BY_SAMPLE_SOLUTION, 1, "", False, sampleDataObjectId, SolutionType.Sample)
                 Dim vf1 As New FloatRangeValue()
                 vf1.Min = Double.MinValue
@@ -132,15 +132,15 @@ Partial Public Class Sample
                                 Name, _
                                 True, _
                                 molecularWeigth, _
-                                FieldDataVisibility.Defined)
+                                FieldDataVisibility.MethodDefinition)
                 Return True
 
             Case concB
                 Dim sampleDataObjectId As String = GetDataClassifierObject(_DYN_DATA_SAMPLE_NAME).Id
                 Dim dynamicDataDescriptor As DynamicDataDescriptor = New DynamicDataDescriptor( _
                             Id, DynamicDataOwnerType.Command, _DYN_DATA_CONC_B, _
-                            DynamicDataVaries.ForEachSampleSolution, DynamicDataScope.Method, _
-                            DynamicDataType.FloatRange, True, _
+                            DynamicDataVaries.CanVary, DynamicDataScope.internal, _
+                            DynamicDataType.Concentration, True, _
                             _UITEXT_CONCB_CALIBRATION, 1, "", False, sampleDataObjectId, SolutionType.Sample)
                 Dim vf1 As New FloatRangeValue()
                 vf1.Min = Double.MinValue
@@ -151,15 +151,15 @@ Partial Public Class Sample
                                 Name, _
                                 True, _
                                 concB, _
-                                FieldDataVisibility.Defined)
+                                FieldDataVisibility.MethodDefinition)
                 Return True
 
             Case concA
                 Dim sampleDataObjectId As String = GetDataClassifierObject(_DYN_DATA_SAMPLE_NAME).Id
                 Dim dynamicDataDescriptor As DynamicDataDescriptor = New DynamicDataDescriptor( _
                             Id, DynamicDataOwnerType.Command, _DYN_DATA_CONC_A, _
-                            DynamicDataVaries.ForEachSampleSolution, DynamicDataScope.Method, _
-                            DynamicDataType.FloatRange, True, _
+                            DynamicDataVaries.CanVary, DynamicDataScope.internal, _
+                            DynamicDataType.Concentration, True, _
                             _UITEXT_CONCA_VARIABLE, 1, "", False, sampleDataObjectId, SolutionType.Sample)
                 Dim vf1 As New FloatRangeValue()
                 vf1.Min = Double.MinValue
@@ -170,15 +170,15 @@ Partial Public Class Sample
                                 Name, _
                                 True, _
                                 concA, _
-                                FieldDataVisibility.Defined)
+                                FieldDataVisibility.MethodDefinition)
                 Return True
 
             Case concBFix
                 Dim sampleDataObjectId As String = GetDataClassifierObject(_DYN_DATA_SAMPLE_NAME).Id
                 Dim dynamicDataDescriptor As DynamicDataDescriptor = New DynamicDataDescriptor( _
                             Id, DynamicDataOwnerType.Command, _DYN_DATA_CONC_B_FIX, _
-                            DynamicDataVaries.ForEachSampleSolution, DynamicDataScope.Method, _
-                            DynamicDataType.FloatRange, True, _
+                            DynamicDataVaries.CanVary, DynamicDataScope.internal, _
+                            DynamicDataType.Concentration, True, _
                             _UITEXT_CONCB_FIX, 1, "", False, sampleDataObjectId, SolutionType.Sample)
                 Dim vf1 As New FloatRangeValue()
                 vf1.Min = Double.MinValue
@@ -189,15 +189,15 @@ Partial Public Class Sample
                                 Name, _
                                 True, _
                                 concBFix, _
-                                FieldDataVisibility.Defined)
+                                FieldDataVisibility.MethodDefinition)
                 Return True
 
             Case conc1
                 Dim sampleDataObjectId As String = GetDataClassifierObject(_DYN_DATA_SAMPLE_NAME).Id
                 Dim dynamicDataDescriptor As DynamicDataDescriptor = New DynamicDataDescriptor( _
                             Id, DynamicDataOwnerType.Command, _DYN_DATA_CONC_1, _
-                            DynamicDataVaries.ForEachSampleSolution, DynamicDataScope.Method, _
-                            DynamicDataType.FloatRange, True, _
+                            DynamicDataVaries.CanVary, DynamicDataScope.internal, _
+                            DynamicDataType.Concentration, True, _
                             _UITEXT_CONC_1, 1, "", False, sampleDataObjectId, SolutionType.Sample)
                 Dim vf1 As New FloatRangeValue()
                 vf1.Min = Double.MinValue
@@ -209,7 +209,7 @@ Partial Public Class Sample
                                 Name, _
                                 True, _
                                 conc1, _
-                                FieldDataVisibility.Defined)
+                                FieldDataVisibility.MethodDefinition)
 
 
                 Return True
@@ -218,8 +218,8 @@ Partial Public Class Sample
                 Dim sampleDataObjectId As String = GetDataClassifierObject(_DYN_DATA_SAMPLE_NAME).Id
                 Dim dynamicDataDescriptor As DynamicDataDescriptor = New DynamicDataDescriptor( _
                             Id, DynamicDataOwnerType.Command, _DYN_DATA_CONC_2, _
-                            DynamicDataVaries.ForEachSampleSolution, DynamicDataScope.Method, _
-                            DynamicDataType.FloatRange, True, _
+                            DynamicDataVaries.CanVary, DynamicDataScope.internal, _
+                            DynamicDataType.Concentration, True, _
                             _UITEXT_CONC_2, 1, "", False, sampleDataObjectId, SolutionType.Sample)
                 Dim vf1 As New FloatRangeValue()
                 vf1.Min = Double.MinValue
@@ -230,15 +230,15 @@ Partial Public Class Sample
                                 Name, _
                                 True, _
                                 conc2, _
-                                FieldDataVisibility.Defined)
+                                FieldDataVisibility.MethodDefinition)
                 Return True
 
             Case MW1
                 Dim sampleDataObjectId As String = GetDataClassifierObject(_DYN_DATA_SAMPLE_NAME).Id
                 Dim dynamicDataDescriptor As DynamicDataDescriptor = New DynamicDataDescriptor( _
                             Id, DynamicDataOwnerType.Command, _DYN_DATA_MW_1, _
-                            DynamicDataVaries.ForEachSampleSolution, DynamicDataScope.Method, _
-                            DynamicDataType.MolecularWeight, True, _
+                            DynamicDataVaries.CanVary, DynamicDataScope.internal, _
+                            DynamicDataType.MoleculeWeight, True, _
                             _UITEXT_MW1, 1, "", False, sampleDataObjectId, SolutionType.Sample)
                 Dim vf1 As New FloatRangeValue()
                 vf1.Min = Double.MinValue
@@ -249,15 +249,15 @@ Partial Public Class Sample
                                 Name, _
                                 True, _
                                 MW1, _
-                                FieldDataVisibility.Defined)
+                                FieldDataVisibility.MethodDefinition)
                 Return True
 
             Case MW2
                 Dim sampleDataObjectId As String = GetDataClassifierObject(_DYN_DATA_SAMPLE_NAME).Id
                 Dim dynamicDataDescriptor As DynamicDataDescriptor = New DynamicDataDescriptor( _
                             Id, DynamicDataOwnerType.Command, _DYN_DATA_MW_2, _
-                            DynamicDataVaries.ForEachSampleSolution, DynamicDataScope.Method, _
-                            DynamicDataType.MolecularWeight, True, _
+                            DynamicDataVaries.CanVary, DynamicDataScope.internal, _
+                            DynamicDataType.MoleculeWeight, True, _
                             _UITEXT_MW2, 1, "", False, sampleDataObjectId, SolutionType.Sample)
                 Dim vf1 As New FloatRangeValue()
                 vf1.Min = Double.MinValue
@@ -269,7 +269,7 @@ Partial Public Class Sample
                                 Name, _
                                 True, _
                                 MW2, _
-                                FieldDataVisibility.Defined)
+                                FieldDataVisibility.MethodDefinition)
 
                 Return True
             ' An unknown column name is not an error. The caller just gets False.
@@ -423,7 +423,7 @@ Partial Public Class Sample
                     ByVal ownerUiText As String, _
                     ByVal isVariable As Boolean, _
                     ByVal fieldUiText As String, _
-                    ByVal visibility As FieldDataVisibility) As FieldData
+                    Optional ByVal visibility As FieldDataVisibility = FieldDataVisibility.MethodDefinition) As FieldData
 
         Dim data As FieldData = New FieldData(dynamicDataObject, value, ownerUiText, fieldUiText)
 
@@ -467,8 +467,8 @@ Partial Public Class Sample
         'Sample Name 
            dynamicDataDescriptor = New DynamicDataDescriptor( _
                        Id, DynamicDataOwnerType.Command, _DYN_DATA_SAMPLE_NAME, _
-                       DynamicDataVaries.ForSampleSolutionInRack, DynamicDataScope.Method, _
-                       DynamicDataType.None, True, Nothing, 1, "", True, Nothing, SolutionType.Sample)
+                       DynamicDataVaries.CanVary, DynamicDataScope.internal, _
+                       DynamicDataType.Solution, True, Nothing, 1, "", True, Nothing, SolutionType.Sample)
 
         Dim valueFile As ValueBase
         Dim dataClass As String
@@ -482,7 +482,7 @@ Partial Public Class Sample
         valueFile = New StringValue()
             CType(valueFile, StringValue).Value = CType(settings.ItemValue(_SETTINGS_SOLUTION), String)
             solutionField = CreateFieldData( _
-                    dynamicDataDescriptor, valueFile, Name, True, _TEXT_SOLUTION, FieldDataVisibility.Defined)
+                    dynamicDataDescriptor, valueFile, Name, True, _TEXT_SOLUTION, FieldDataVisibility.MethodDefinition)
             ' The solution field's Id is the data class for position, volume and overfill, which
             ' ties those values to the sample solution. Contact time, dissociation time and flow
             ' pass Nothing here instead.
@@ -491,7 +491,7 @@ Partial Public Class Sample
         'Position
         dynamicDataDescriptor = New DynamicDataDescriptor( _
                Id, DynamicDataOwnerType.Command, _DYN_DATA_POS, _
-               DynamicDataVaries.ForSampleSolutionInRack, DynamicDataScope.Method, _
+               DynamicDataVaries.CanVary, DynamicDataScope.internal, _
                DynamicDataType.Position, True, Nothing, 1, "", True, dataClass, SolutionType.Sample)
 
         ' Position is system data of the sample solution and starts with a default PositionValue.
@@ -502,8 +502,8 @@ Partial Public Class Sample
         'Volume
         dynamicDataDescriptor = New DynamicDataDescriptor( _
                            Id, DynamicDataOwnerType.Command, _DYN_DATA_VOL, _
-                           DynamicDataVaries.ForEachSampleSolution, DynamicDataScope.Method, _
-                           DynamicDataType.IntegerRange, False, Nothing, 1, "", True, dataClass, SolutionType.Sample)
+                           DynamicDataVaries.CanVary, DynamicDataScope.internal, _
+                           DynamicDataType.Generic, False, Nothing, 1, "", True, dataClass, SolutionType.Sample)
         ' Volume gets a default plus min and max limits, and all three are read from the
         ' constraints list.
         valueFile = New IntegerRangeValue( _
@@ -516,7 +516,7 @@ Partial Public Class Sample
         'Overfill 
         dynamicDataDescriptor = New DynamicDataDescriptor( _
                           Id, DynamicDataOwnerType.Command, _DYN_DATA_OVERFILL, _
-                          DynamicDataVaries.ForEachSampleSolution, DynamicDataScope.Method, _
+                          DynamicDataVaries.CanVary, DynamicDataScope.internal, _
                           DynamicDataType.Volume, False, Nothing, 1, "", True, dataClass, SolutionType.Sample)
         ' Overfill gets only the fixed default _DEFAULT_OVER_FILL and no limits from the
         ' constraints.
@@ -527,8 +527,8 @@ Partial Public Class Sample
         'Contact Time
         dynamicDataDescriptor = New DynamicDataDescriptor( _
                     Id, DynamicDataOwnerType.Command, _DYN_DATA_CONTACT_TIME, _
-                    DynamicDataVaries.ForEachBindCycle, DynamicDataScope.Method, _
-                    DynamicDataType.Time, False, Nothing, 1, "", True, Nothing, SolutionType.Sample)
+                    DynamicDataVaries.CanVary, DynamicDataScope.internal, _
+                    DynamicDataType.Generic, False, Nothing, 1, "", True, Nothing, SolutionType.Sample)
         ' Contact time varies for each bind cycle, not for each sample solution, and is bounded by
         ' the contact time constraints.
         valueFile = New IntegerRangeValue( _
@@ -536,28 +536,28 @@ Partial Public Class Sample
           CType(constraints.ItemValue(_CONSTRAINT_MIN_CONTACT_TIME), Integer), _
           CType(constraints.ItemValue(_CONSTRAINT_MAX_CONTACT_TIME), Integer))
         CreateFieldData( _
-                    dynamicDataDescriptor, valueFile, Name, False, _TEXT_CONTACT_TIME, FieldDataVisibility.Defined)
+                    dynamicDataDescriptor, valueFile, Name, False, _TEXT_CONTACT_TIME, FieldDataVisibility.MethodDefinition)
 
         'Dissociation Time
         dynamicDataDescriptor = New DynamicDataDescriptor( _
                     Id, DynamicDataOwnerType.Command, _DYN_DATA_DISSOCIATION_TIME, _
-                    DynamicDataVaries.ForEachBindCycle, DynamicDataScope.Method, _
-                    DynamicDataType.Time, False, Nothing, 1, "", True, Nothing, SolutionType.Sample)
+                    DynamicDataVaries.CanVary, DynamicDataScope.internal, _
+                    DynamicDataType.Generic, False, Nothing, 1, "", True, Nothing, SolutionType.Sample)
         valueFile = New IntegerRangeValue( _
           CType(settings.ItemValue(_SETTINGS_DISSOCIATION_TIME), Integer), _
           CType(constraints.ItemValue(_CONSTRAINT_MIN_DISSOCIATION_TIME), Integer), _
           CType(constraints.ItemValue(_CONSTRAINT_MAX_DISSOCIATION_TIME), Integer))
 
         CreateFieldData( _
-            dynamicDataDescriptor, valueFile, Name, False, _TEXT_DISSOCIATION_TIME, FieldDataVisibility.Defined)
+            dynamicDataDescriptor, valueFile, Name, False, _TEXT_DISSOCIATION_TIME, FieldDataVisibility.MethodDefinition)
         ' Creating the dissociation time field always switches dissociation time on.
         _useDissociationTime = True
 
         'Dissociation End Time
         dynamicDataDescriptor = New DynamicDataDescriptor( _
                     Id, DynamicDataOwnerType.Command, _DYN_DATA_RPT_DISSOCIATION_END_TIME, _
-                    DynamicDataVaries.ForEachSampleSolution, DynamicDataScope.Method, _
-                    DynamicDataType.Time, False, Nothing, 1, "", True, Nothing, SolutionType.Sample)
+                    DynamicDataVaries.CanVary, DynamicDataScope.internal, _
+                    DynamicDataType.Generic, False, Nothing, 1, "", True, Nothing, SolutionType.Sample)
         ' Dissociation end time starts with an empty range value and is system data, so it is not
         ' shown as a field.
         valueFile = New IntegerRangeValue()
@@ -566,8 +566,8 @@ Partial Public Class Sample
 
         'Flow
         dynamicDataDescriptor = New DynamicDataDescriptor(Id, DynamicDataOwnerType.Command, _DYN_DATA_FLOW, _
-                    DynamicDataVaries.ForEachBindCycle, DynamicDataScope.Method, _
-                    DynamicDataType.Time, False, Nothing, 1, "", True, Nothing, CType(Nothing, SolutionType))
+                    DynamicDataVaries.CanVary, DynamicDataScope.internal, _
+                    DynamicDataType.Generic, False, Nothing, 1, "", True, Nothing, CType(Nothing, SolutionType))
 
         'Flow field
         valueFile = New IntegerRangeValue( _
@@ -576,16 +576,16 @@ Partial Public Class Sample
           CType(constraints.ItemValue(_CONSTRAINT_MAX_FLOW), Integer))
         ' The flow and flow path descriptors pass CType(Nothing, SolutionType), which is the
         ' enum's default value, not SolutionType.Sample.
-        CreateFieldData(dynamicDataDescriptor, valueFile, Name, False, _TEXT_FLOW_RATE, FieldDataVisibility.Defined)
+        CreateFieldData(dynamicDataDescriptor, valueFile, Name, False, _TEXT_FLOW_RATE, FieldDataVisibility.MethodDefinition)
 
         'Flow Path field
         dynamicDataDescriptor = New DynamicDataDescriptor(Id, DynamicDataOwnerType.Command, _DYN_DATA_FLOW_PATH, _
-                        DynamicDataVaries.ForEachSampleSolution, DynamicDataScope.Method, _
-                        DynamicDataType.Time, False, Nothing, 1, "", True, Nothing, CType(Nothing, SolutionType))
+                        DynamicDataVaries.CanVary, DynamicDataScope.internal, _
+                        DynamicDataType.Generic, False, Nothing, 1, "", True, Nothing, CType(Nothing, SolutionType))
 
         valueFile = New StringValue()
 
-        CreateFieldData(dynamicDataDescriptor, valueFile, Name, False, _TEXT_FLOW_PATH, FieldDataVisibility.Defined)
+        CreateFieldData(dynamicDataDescriptor, valueFile, Name, False, _TEXT_FLOW_PATH, FieldDataVisibility.MethodDefinition)
 
         ' The comparison is case-insensitive because both sides are upper-cased with the invariant
         ' culture. The Update call gets the same value as the flag in both branches, so the fields

@@ -39,10 +39,10 @@ Partial Public Class Sample
             ' nothing, so values already edited are kept and no second set of entries is made.
             If Not Me.DataClassifierObjectExists(_DYN_DATA_SAMPLE_A_NAME) Then
                 ' The name entry has no parent and carries the solution type; the entries
-                ' hanging under it use SolutionType.None.
-                du = New DynamicDataDescriptor(Me.Id, DynamicDataOwnerType.Sample, _DYN_DATA_SAMPLE_A_NAME, DynamicDataVaries.NeverSame, _
-                    DynamicDataScope.Local, DynamicDataType.String, False, Nothing, 1, "", True, _
-                    Nothing, SolutionType.SolutionA)
+                ' hanging under it use SolutionType.NotASolution.
+                du = New DynamicDataDescriptor(Me.Id, DynamicDataOwnerType.Command, _DYN_DATA_SAMPLE_A_NAME, DynamicDataVaries.CanVary, _
+                    DynamicDataScope.internal, DynamicDataType.Solution, False, Nothing, 1, "", True, _
+                    Nothing, SolutionType.FlankingSolution)
                 vb = New StringValue
                 ' The flanking-solution name starts with the default name from the current
                 ' settings.
@@ -52,36 +52,36 @@ Partial Public Class Sample
                 ' The Id returned for the flanking-solution name becomes the parent of the
                 ' position, overfill, first-volume and contact-time entries below, so the name
                 ' must be created before any of them.
-                solutionA_name_Parent = CreateFieldData(du, vb, Name, False, _TEXT_SOLUTION_A, FieldDataVisibility.Visible).Id
+                solutionA_name_Parent = CreateFieldData(du, vb, Name, False, _TEXT_SOLUTION_A, FieldDataVisibility.MethodDefinition).Id
 
 
-                du = New DynamicDataDescriptor(Me.Id, DynamicDataOwnerType.Sample, _DYN_DATA_SAMPLE_A_POS, DynamicDataVaries.NeverFalse, _
-                    DynamicDataScope.Local, DynamicDataType.Position, False, Nothing, 1, "", True, _
-                    solutionA_name_Parent, SolutionType.None)
+                du = New DynamicDataDescriptor(Me.Id, DynamicDataOwnerType.Command, _DYN_DATA_SAMPLE_A_POS, DynamicDataVaries.CanVary, _
+                    DynamicDataScope.internal, DynamicDataType.Position, False, Nothing, 1, "", True, _
+                    solutionA_name_Parent, SolutionType.NotASolution)
                 vb = New PositionValue
                 CreateSystemData(du, vb, True)
 
-                du = New DynamicDataDescriptor(Me.Id, DynamicDataOwnerType.Sample, _DYN_DATA_SAMPLE_A_OVERFILL, DynamicDataVaries.NeverFalse, _
-                    DynamicDataScope.Local, DynamicDataType.Integer1_50, False, Nothing, 1, "", True, _
-                    solutionA_name_Parent, SolutionType.None)
+                du = New DynamicDataDescriptor(Me.Id, DynamicDataOwnerType.Command, _DYN_DATA_SAMPLE_A_OVERFILL, DynamicDataVaries.CanVary, _
+                    DynamicDataScope.internal, DynamicDataType.Overfill, False, Nothing, 1, "", True, _
+                    solutionA_name_Parent, SolutionType.NotASolution)
                 ' The overfill gets a fixed value of 40 with no bounds taken from the
                 ' constraints.
                 vb = New IntegerRangeValue(40)
                 CreateSystemData(du, vb, True)
 
 
-                du = New DynamicDataDescriptor(Me.Id, DynamicDataOwnerType.Sample, _DYN_DATA_SAMPLE_A_FIRST_VOL, DynamicDataVaries.NeverFalse, _
-                    DynamicDataScope.Local, DynamicDataType.Integer0_5000, False, Nothing, 1, "", True, _
-                    solutionA_name_Parent, SolutionType.None)
+                du = New DynamicDataDescriptor(Me.Id, DynamicDataOwnerType.Command, _DYN_DATA_SAMPLE_A_FIRST_VOL, DynamicDataVaries.CanVary, _
+                    DynamicDataScope.internal, DynamicDataType.Volume, False, Nothing, 1, "", True, _
+                    solutionA_name_Parent, SolutionType.NotASolution)
                 ' The first volume starts at a fixed 2 rather than a settings default, bounded
                 ' by the constraint minimum and maximum.
                 vb = New IntegerRangeValue(2, CInt(constraints.ItemValue(_CONSTRAINT_MIN_SOLUTION_A_FIRST_VOLUME)), _
                                            CInt(constraints.ItemValue(_CONSTRAINT_MAX_SOLUTION_A_FIRST_VOLUME)))
                 CreateSystemData(du, vb, True)
 
-                du = New DynamicDataDescriptor(Me.Id, DynamicDataOwnerType.Sample, _DYN_DATA_SAMPLE_A_FIRST_CONTACT_TIME, DynamicDataVaries.NeverSame, _
-                    DynamicDataScope.Local, DynamicDataType.IntegerTime, False, Nothing, 1, "", True, _
-                    solutionA_name_Parent, SolutionType.None)
+                du = New DynamicDataDescriptor(Me.Id, DynamicDataOwnerType.Command, _DYN_DATA_SAMPLE_A_FIRST_CONTACT_TIME, DynamicDataVaries.CanVary, _
+                    DynamicDataScope.internal, DynamicDataType.Generic, False, Nothing, 1, "", True, _
+                    solutionA_name_Parent, SolutionType.NotASolution)
 
                 ' Contact times start from the settings defaults and are bounded by the
                 ' constraint minimum and maximum.
@@ -90,15 +90,15 @@ Partial Public Class Sample
                                            CInt(constraints.ItemValue(_CONSTRAINT_MAX_SOLUTION_A_FIRST_CONTACT_TIME)))
                 ' The contact times are visible input fields, while position, overfill and
                 ' first volume are hidden system data.
-                CreateFieldData(du, vb, Name, False, _TEXT_SOLUTION_A_FIRST_CONTACT_TIME, FieldDataVisibility.Visible)
+                CreateFieldData(du, vb, Name, False, _TEXT_SOLUTION_A_FIRST_CONTACT_TIME, FieldDataVisibility.MethodDefinition)
 
-                du = New DynamicDataDescriptor(Me.Id, DynamicDataOwnerType.Sample, _DYN_DATA_SAMPLE_A_SECOND_CONTACT_TIME, _
-                                               DynamicDataVaries.NeverSame, DynamicDataScope.Local, DynamicDataType.IntegerTime, _
-                                               False, Nothing, 1, "", True, solutionA_name_Parent, SolutionType.None)
+                du = New DynamicDataDescriptor(Me.Id, DynamicDataOwnerType.Command, _DYN_DATA_SAMPLE_A_SECOND_CONTACT_TIME, _
+                                               DynamicDataVaries.CanVary, DynamicDataScope.internal, DynamicDataType.Generic, _
+                                               False, Nothing, 1, "", True, solutionA_name_Parent, SolutionType.NotASolution)
                 vb = New IntegerRangeValue(CInt(gvSettings.ItemValue(_SETTINGS_SOLUTION_A_SECOND_CONTACT_TIME)), _
                                            CInt(constraints.ItemValue(_CONSTRAINT_MIN_SOLUTION_A_SECOND_CONTACT_TIME)), _
                                            CInt(constraints.ItemValue(_CONSTRAINT_MAX_SOLUTION_A_SECOND_CONTACT_TIME)))
-                CreateFieldData(du, vb, Name, False, _TEXT_SOLUTION_A_SECOND_CONTACT_TIME, FieldDataVisibility.Visible)
+                CreateFieldData(du, vb, Name, False, _TEXT_SOLUTION_A_SECOND_CONTACT_TIME, FieldDataVisibility.MethodDefinition)
             End If
 
         Else
@@ -152,88 +152,88 @@ Partial Public Class Sample
             Dim sampleNameDataClassifierID As String = GetDataClassifierObject(_DYN_DATA_SAMPLE_NAME).Id
 
 
-            du = New DynamicDataDescriptor(Me.Id, DynamicDataOwnerType.Sample, _
-                               _DYN_DATA_SAMPLE_MIX_VOL, DynamicDataVaries.NeverFalse, _
-                               DynamicDataScope.Local, DynamicDataType.Integer5_1500, False, Nothing, 1, "", True, _
-                               sampleNameDataClassifierID, SolutionType.None)
+            du = New DynamicDataDescriptor(Me.Id, DynamicDataOwnerType.Command, _
+                               _DYN_DATA_SAMPLE_MIX_VOL, DynamicDataVaries.CanVary, _
+                               DynamicDataScope.internal, DynamicDataType.MixVialVolume, False, Nothing, 1, "", True, _
+                               sampleNameDataClassifierID, SolutionType.NotASolution)
             ' The mix volume is bounded by the minimum and maximum volume constraints.
             vb = New IntegerRangeValue(CInt(constraints.ItemValue(_SETTINGS_VOLUME)), _
                                        CInt(constraints.ItemValue(_CONSTRAINT_MIN_VOLUME)), _
                                        CInt(constraints.ItemValue(_CONSTRAINT_MAX_VOLUME)))
             CreateSystemData(du, vb, True)
 
-            du = New DynamicDataDescriptor(Me.Id, DynamicDataOwnerType.Sample, _
-                               _DYN_DATA_SAMPLE_MIX_OVERFILL, DynamicDataVaries.NeverFalse, _
-                               DynamicDataScope.Local, DynamicDataType.Integer2_100, False, Nothing, 1, "", True, _
-                               sampleNameDataClassifierID, SolutionType.None)
+            du = New DynamicDataDescriptor(Me.Id, DynamicDataOwnerType.Command, _
+                               _DYN_DATA_SAMPLE_MIX_OVERFILL, DynamicDataVaries.CanVary, _
+                               DynamicDataScope.internal, DynamicDataType.MixVialOverfill, False, Nothing, 1, "", True, _
+                               sampleNameDataClassifierID, SolutionType.NotASolution)
             vb = New IntegerRangeValue(40)
             CreateSystemData(du, vb, True)
 
-            du = New DynamicDataDescriptor(Me.Id, DynamicDataOwnerType.Sample, _
-                _DYN_DATA_ACID_NAME, DynamicDataVaries.NeverSame, _
-                DynamicDataScope.Local, DynamicDataType.String, True, Nothing, 1, "", True, _
-                Nothing, SolutionType.AcidSolution)
+            du = New DynamicDataDescriptor(Me.Id, DynamicDataOwnerType.Command, _
+                _DYN_DATA_ACID_NAME, DynamicDataVaries.CanVary, _
+                DynamicDataScope.internal, DynamicDataType.Solution, True, Nothing, 1, "", True, _
+                Nothing, SolutionType.OtherSolution)
             vb = New StringValue
             Dim acid_name_Parent As String = Nothing
             ' The acid name starts empty, unlike the flanking and neutralization names, which
             ' start from settings defaults.
-            acid_name_Parent = CreateFieldData(du, vb, Name, False, _TEXT_ACID_SOLUTION, FieldDataVisibility.Visible).Id
+            acid_name_Parent = CreateFieldData(du, vb, Name, False, _TEXT_ACID_SOLUTION, FieldDataVisibility.MethodDefinition).Id
 
             ' The acidification time has no parent, so it does not hang under the acid name
             ' like the acid position, volume and overfill do.
-            du = New DynamicDataDescriptor(Me.Id, DynamicDataOwnerType.Sample, _
-                _DYN_DATA_ACIDIFICATION_TIME, DynamicDataVaries.NeverSame, _
-                DynamicDataScope.Local, DynamicDataType.IntegerTime, False, Nothing, 1, "", True, _
-                Nothing, SolutionType.None)
+            du = New DynamicDataDescriptor(Me.Id, DynamicDataOwnerType.Command, _
+                _DYN_DATA_ACIDIFICATION_TIME, DynamicDataVaries.CanVary, _
+                DynamicDataScope.internal, DynamicDataType.Generic, False, Nothing, 1, "", True, _
+                Nothing, SolutionType.NotASolution)
             vb = New IntegerRangeValue(CInt(constraints.ItemValue(_SETTINGS_ACIDIFICATION_TIME)), _
                                        CInt(constraints.ItemValue(_CONSTRAINT_MIN_ACIDIFICATION_TIME)), _
                                        CInt(constraints.ItemValue(_CONSTRAINT_MAX_ACIDIFICATION_TIME)))
             ' The acidification time is a visible field with its label; the acid position,
             ' volume and overfill below are hidden system data.
-            CreateFieldData(du, vb, Name, False, _TEXT_ACIDIDIFICATION_TIME, FieldDataVisibility.Visible)
+            CreateFieldData(du, vb, Name, False, _TEXT_ACIDIDIFICATION_TIME, FieldDataVisibility.MethodDefinition)
 
-            du = New DynamicDataDescriptor(Me.Id, DynamicDataOwnerType.Sample, _
-                _DYN_DATA_ACID_POS, DynamicDataVaries.NeverFalse, _
-                DynamicDataScope.Local, DynamicDataType.Position, True, Nothing, 1, "", True, _
-                acid_name_Parent, SolutionType.None)
+            du = New DynamicDataDescriptor(Me.Id, DynamicDataOwnerType.Command, _
+                _DYN_DATA_ACID_POS, DynamicDataVaries.CanVary, _
+                DynamicDataScope.internal, DynamicDataType.Position, True, Nothing, 1, "", True, _
+                acid_name_Parent, SolutionType.NotASolution)
             vb = New PositionValue
             CreateSystemData(du, vb, True)
 
-            du = New DynamicDataDescriptor(Me.Id, DynamicDataOwnerType.Sample, _
-                _DYN_DATA_ACID_VOL, DynamicDataVaries.NeverFalse, _
-                DynamicDataScope.Local, DynamicDataType.Integer0_5000, False, Nothing, 1, "", True, _
-                acid_name_Parent, SolutionType.None)
+            du = New DynamicDataDescriptor(Me.Id, DynamicDataOwnerType.Command, _
+                _DYN_DATA_ACID_VOL, DynamicDataVaries.CanVary, _
+                DynamicDataScope.internal, DynamicDataType.Volume, False, Nothing, 1, "", True, _
+                acid_name_Parent, SolutionType.NotASolution)
             ' The acid volume uses its own acid minimum and maximum constraints.
             vb = New IntegerRangeValue(CInt(constraints.ItemValue(_SETTINGS_VOLUME)), _
                                        CInt(constraints.ItemValue(_CONSTRAINT_MIN_ACID_VOLUME)), _
                                        CInt(constraints.ItemValue(_CONSTRAINT_MAX_ACID_VOLUME)))
             CreateSystemData(du, vb, True)
 
-            du = New DynamicDataDescriptor(Me.Id, DynamicDataOwnerType.Sample, _
-                _DYN_DATA_ACID_OVERFILL, DynamicDataVaries.NeverFalse, _
-                DynamicDataScope.Local, DynamicDataType.Integer1_50, False, Nothing, 1, "", True, _
-                acid_name_Parent, SolutionType.None)
+            du = New DynamicDataDescriptor(Me.Id, DynamicDataOwnerType.Command, _
+                _DYN_DATA_ACID_OVERFILL, DynamicDataVaries.CanVary, _
+                DynamicDataScope.internal, DynamicDataType.Overfill, False, Nothing, 1, "", True, _
+                acid_name_Parent, SolutionType.NotASolution)
             ' The acid overfill starts at _GUESSED_DEADVOLUME_IN_MIX_VIAL (20) instead of 40,
             ' which keeps it at half the mix overfill default of 40 set above.
             vb = New IntegerRangeValue(_GUESSED_DEADVOLUME_IN_MIX_VIAL)
             CreateSystemData(du, vb, True)
 
-            du = New DynamicDataDescriptor(Me.Id, DynamicDataOwnerType.Sample, _
-                _DYN_DATA_NEUTRALIZATION_NAME, DynamicDataVaries.NeverSame, _
-                DynamicDataScope.Local, DynamicDataType.String, True, Nothing, 1, "", True, _
-                Nothing, SolutionType.AcidSolution)
+            du = New DynamicDataDescriptor(Me.Id, DynamicDataOwnerType.Command, _
+                _DYN_DATA_NEUTRALIZATION_NAME, DynamicDataVaries.CanVary, _
+                DynamicDataScope.internal, DynamicDataType.Solution, True, Nothing, 1, "", True, _
+                Nothing, SolutionType.OtherSolution)
             vb = New StringValue
             ' The neutralization solution name starts from the settings default.
             CType(vb, StringValue).Value = CStr(gvSettings.ItemValue(_SETTINGS_NEUTRALIZATION_SOLUTION))
             Dim neutralization_name_Parent As String = Nothing
             ' This Id is the parent of the neutralization position, volume and overfill
             ' entries, so the name must be created first.
-            neutralization_name_Parent = CreateFieldData(du, vb, Name, False, _TEXT_NEUTRALIZATION_SOLUTION, FieldDataVisibility.Visible).Id
+            neutralization_name_Parent = CreateFieldData(du, vb, Name, False, _TEXT_NEUTRALIZATION_SOLUTION, FieldDataVisibility.MethodDefinition).Id
 
-            du = New DynamicDataDescriptor(Me.Id, DynamicDataOwnerType.Sample, _
-                _DYN_DATA_NEUTRALIZATION_POS, DynamicDataVaries.NeverFalse, _
-                DynamicDataScope.Local, DynamicDataType.Position, True, Nothing, 1, "", True, _
-                neutralization_name_Parent, SolutionType.None)
+            du = New DynamicDataDescriptor(Me.Id, DynamicDataOwnerType.Command, _
+                _DYN_DATA_NEUTRALIZATION_POS, DynamicDataVaries.CanVary, _
+                DynamicDataScope.internal, DynamicDataType.Position, True, Nothing, 1, "", True, _
+                neutralization_name_Parent, SolutionType.NotASolution)
             vb = New PositionValue
             CreateSystemData(du, vb, True)
 
@@ -241,10 +241,10 @@ Partial Public Class Sample
             ' created under the same key.
             RemoveDataClassifierObject(_DYN_DATA_NEUTRALIZATION_VOL)
 
-            du = New DynamicDataDescriptor(Me.Id, DynamicDataOwnerType.Sample, _
-                    _DYN_DATA_NEUTRALIZATION_VOL, DynamicDataVaries.NeverFalse, _
-                    DynamicDataScope.Local, DynamicDataType.Integer0_5000, False, Nothing, 1, "", True, _
-                    neutralization_name_Parent, SolutionType.None)
+            du = New DynamicDataDescriptor(Me.Id, DynamicDataOwnerType.Command, _
+                    _DYN_DATA_NEUTRALIZATION_VOL, DynamicDataVaries.CanVary, _
+                    DynamicDataScope.internal, DynamicDataType.Volume, False, Nothing, 1, "", True, _
+                    neutralization_name_Parent, SolutionType.NotASolution)
             ' The neutralization volume uses its own neutralization minimum and maximum
             ' constraints.
             vb = New IntegerRangeValue(CInt(constraints.ItemValue(_SETTINGS_VOLUME)), _
@@ -252,17 +252,17 @@ Partial Public Class Sample
                     CInt(constraints.ItemValue(_CONSTRAINT_MAX_NEUTRALIZATION_VOLUME)))
             CreateSystemData(du, vb, True)
 
-            du = New DynamicDataDescriptor(Me.Id, DynamicDataOwnerType.Sample, _
-                _DYN_DATA_NEUTRALIZATION_OVERFILL, DynamicDataVaries.NeverFalse, _
-                DynamicDataScope.Local, DynamicDataType.Integer1_50, False, Nothing, 1, "", True, _
-                neutralization_name_Parent, SolutionType.None)
+            du = New DynamicDataDescriptor(Me.Id, DynamicDataOwnerType.Command, _
+                _DYN_DATA_NEUTRALIZATION_OVERFILL, DynamicDataVaries.CanVary, _
+                DynamicDataScope.internal, DynamicDataType.Overfill, False, Nothing, 1, "", True, _
+                neutralization_name_Parent, SolutionType.NotASolution)
             vb = New IntegerRangeValue(40)
             CreateSystemData(du, vb, True)
 
-            du = New DynamicDataDescriptor(Me.Id, DynamicDataOwnerType.Sample, _
-                _DYN_DATA_MERGED_INJECTION_TOT_VOL, DynamicDataVaries.NeverFalse, _
-                DynamicDataScope.Local, DynamicDataType.IntegerTime, False, Nothing, 1, "", True, _
-                Nothing, SolutionType.None)
+            du = New DynamicDataDescriptor(Me.Id, DynamicDataOwnerType.Command, _
+                _DYN_DATA_MERGED_INJECTION_TOT_VOL, DynamicDataVaries.CanVary, _
+                DynamicDataScope.internal, DynamicDataType.Generic, False, Nothing, 1, "", True, _
+                Nothing, SolutionType.NotASolution)
             ' Only the bounds come from the constraints; no starting value is given for the
             ' merged injection total volume.
             vb = New IntegerRangeValue()
@@ -290,10 +290,10 @@ Partial Public Class Sample
         If (usePredipAcidSolution = True) Then 'show predip acid fields
             If Not Me.DataClassifierObjectExists(_DYN_DATA_PREDIP_ACID_NAME) Then
 
-                Dim du As New DynamicDataDescriptor(Me.Id, DynamicDataOwnerType.Sample, _
-                                                    _DYN_DATA_PREDIP_ACID_NAME, DynamicDataVaries.NeverFalse, _
-                                                    DynamicDataScope.Local, DynamicDataType.String, False, Nothing, 2, "", True, _
-                                                    Nothing, SolutionType.PreDipAcidSolution)
+                Dim du As New DynamicDataDescriptor(Me.Id, DynamicDataOwnerType.Command, _
+                                                    _DYN_DATA_PREDIP_ACID_NAME, DynamicDataVaries.CanVary, _
+                                                    DynamicDataScope.internal, DynamicDataType.Solution, False, Nothing, 2, "", True, _
+                                                    Nothing, SolutionType.PredipOtherSolution)
                 Dim vb As ValueBase = New StringValue
 
                 Dim predipAcidNameParent As String = Nothing
@@ -302,17 +302,17 @@ Partial Public Class Sample
                 ' the position and volume below.
                 predipAcidNameParent = CreateSystemData(du, vb, True).Id
 
-                du = New DynamicDataDescriptor(Me.Id, DynamicDataOwnerType.Sample, _
-                                               _DYN_DATA_PREDIP_ACID_POS, DynamicDataVaries.NeverFalse, _
-                                               DynamicDataScope.Local, DynamicDataType.Position, False, Nothing, 2, "", True, _
-                                               predipAcidNameParent, SolutionType.None)
+                du = New DynamicDataDescriptor(Me.Id, DynamicDataOwnerType.Command, _
+                                               _DYN_DATA_PREDIP_ACID_POS, DynamicDataVaries.CanVary, _
+                                               DynamicDataScope.internal, DynamicDataType.Position, False, Nothing, 2, "", True, _
+                                               predipAcidNameParent, SolutionType.NotASolution)
                 vb = New PositionValue
                 CreateSystemData(du, vb, True)
 
-                du = New DynamicDataDescriptor(Me.Id, DynamicDataOwnerType.Sample, _
-                                               _DYN_DATA_PREDIP_ACID_VOL, DynamicDataVaries.NeverFalse, _
-                                               DynamicDataScope.Local, DynamicDataType.Integer0_5000, False, Nothing, 2, "", True, _
-                                               predipAcidNameParent, SolutionType.None)
+                du = New DynamicDataDescriptor(Me.Id, DynamicDataOwnerType.Command, _
+                                               _DYN_DATA_PREDIP_ACID_VOL, DynamicDataVaries.CanVary, _
+                                               DynamicDataScope.internal, DynamicDataType.Volume, False, Nothing, 2, "", True, _
+                                               predipAcidNameParent, SolutionType.NotASolution)
                 vb = New IntegerRangeValue()
                 ' The range value itself puts no bound on the pre-dip acid volume, since Min
                 ' and Max span the whole Integer range.
@@ -340,10 +340,10 @@ Partial Public Class Sample
         If (useNeutralizationSolution = True) Then 'show predip neutralization fields
             If Not Me.DataClassifierObjectExists(_DYN_DATA_PREDIP_NEUTR_NAME) Then
 
-                Dim du As New DynamicDataDescriptor(Me.Id, DynamicDataOwnerType.Sample, _
-                                                    _DYN_DATA_PREDIP_NEUTR_NAME, DynamicDataVaries.NeverFalse, _
-                                                    DynamicDataScope.Local, DynamicDataType.String, False, Nothing, 2, "", True, _
-                                                    Nothing, SolutionType.PreDipAcidSolution)
+                Dim du As New DynamicDataDescriptor(Me.Id, DynamicDataOwnerType.Command, _
+                                                    _DYN_DATA_PREDIP_NEUTR_NAME, DynamicDataVaries.CanVary, _
+                                                    DynamicDataScope.internal, DynamicDataType.Solution, False, Nothing, 2, "", True, _
+                                                    Nothing, SolutionType.PredipOtherSolution)
                 Dim vb As ValueBase = New StringValue
 
                 Dim predipAcidNameParent As String = Nothing
@@ -351,17 +351,17 @@ Partial Public Class Sample
                 ' its Id is the parent of the position and volume.
                 predipAcidNameParent = CreateSystemData(du, vb, True).Id
 
-                du = New DynamicDataDescriptor(Me.Id, DynamicDataOwnerType.Sample, _
-                                               _DYN_DATA_PREDIP_NEUTR_POS, DynamicDataVaries.NeverFalse, _
-                                               DynamicDataScope.Local, DynamicDataType.Position, False, Nothing, 2, "", True, _
-                                               predipAcidNameParent, SolutionType.None)
+                du = New DynamicDataDescriptor(Me.Id, DynamicDataOwnerType.Command, _
+                                               _DYN_DATA_PREDIP_NEUTR_POS, DynamicDataVaries.CanVary, _
+                                               DynamicDataScope.internal, DynamicDataType.Position, False, Nothing, 2, "", True, _
+                                               predipAcidNameParent, SolutionType.NotASolution)
                 vb = New PositionValue
                 CreateSystemData(du, vb, True)
 
-                du = New DynamicDataDescriptor(Me.Id, DynamicDataOwnerType.Sample, _
-                                               _DYN_DATA_PREDIP_NEUTR_VOL, DynamicDataVaries.NeverFalse, _
-                                               DynamicDataScope.Local, DynamicDataType.Integer0_5000, False, Nothing, 2, "", True, _
-                                               predipAcidNameParent, SolutionType.None)
+                du = New DynamicDataDescriptor(Me.Id, DynamicDataOwnerType.Command, _
+                                               _DYN_DATA_PREDIP_NEUTR_VOL, DynamicDataVaries.CanVary, _
+                                               DynamicDataScope.internal, DynamicDataType.Volume, False, Nothing, 2, "", True, _
+                                               predipAcidNameParent, SolutionType.NotASolution)
                 vb = New IntegerRangeValue()
                 ' As for the pre-dip acid volume, the range value puts no bound on this
                 ' volume.

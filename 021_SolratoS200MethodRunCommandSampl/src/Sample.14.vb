@@ -395,8 +395,8 @@ Partial Public Class Sample
    ' calls with True.
    If Not DataClassifierObjectExists(_DYN_DATA_STABILIZATION_PERIOD) Then
     dynamicDataDescriptor = New DynamicDataDescriptor(Id, DynamicDataOwnerType.Command, _DYN_DATA_STABILIZATION_PERIOD, _
-      DynamicDataVaries.Variable, DynamicDataScope.Command, DynamicDataType.Seconds, False, Nothing, 4, _
-      "", True, Nothing, SolutionType.Unknown)
+      DynamicDataVaries.CanVary, DynamicDataScope.internal, DynamicDataType.Generic, False, Nothing, 4, _
+      "", True, Nothing, SolutionType.NotASolution)
 
     ' The default value comes from the settings list, and the allowed minimum and maximum come
     ' from the constraints list.
@@ -405,7 +405,7 @@ Partial Public Class Sample
       CInt(currentConstraints.ItemValue(_CONSTRAINT_MAX_STABILIZATION_PERIOD)))
 
     CreateFieldData(dynamicDataDescriptor, rangeValue, Name, False, _TEXT_STABILIZATION_PERIOD, _
-      FieldDataVisibility.Automatic)
+      FieldDataVisibility.MethodDefinition)
    End If
   End If
  End Sub
@@ -429,7 +429,7 @@ Partial Public Class Sample
    ' are created again, and existing values are kept.
    If Not DataClassifierObjectExists(_DYN_DATA_EXTRA_WASH_W_SOLUTION) Then
     dynamicDataDescriptor = New DynamicDataDescriptor(Id, DynamicDataOwnerType.Command, _DYN_DATA_EXTRA_WASH_W_SOLUTION, _
-      DynamicDataVaries.Variable, DynamicDataScope.Command, DynamicDataType.Solution, False, Nothing, 4, _
+      DynamicDataVaries.CanVary, DynamicDataScope.internal, DynamicDataType.Solution, False, Nothing, 4, _
       "", True, Nothing, SolutionType.Wash)
     Dim fieldValue As ValueBase = New StringValue()
     DirectCast(fieldValue, StringValue).Value = CStr(currentSettings.ItemValue(_SETTINGS_EXTRA_WASH_SOLUTION))
@@ -437,10 +437,10 @@ Partial Public Class Sample
     ' The solution field is created first because its Id links the position, volume and overfill
     ' entries created below.
     Dim solutionId As String = DirectCast(CreateFieldData(dynamicDataDescriptor, fieldValue, _
-      Name, False, _TEXT_EXTRA_WASH_SOLUTION, FieldDataVisibility.Automatic), DataClassifierBase).Id
+      Name, False, _TEXT_EXTRA_WASH_SOLUTION, FieldDataVisibility.MethodDefinition), DataClassifierBase).Id
     dynamicDataDescriptor = New DynamicDataDescriptor(Id, DynamicDataOwnerType.Command, _DYN_DATA_EXTRA_WASH_POS, _
-      DynamicDataVaries.Fixed, DynamicDataScope.Command, DynamicDataType.Position, False, Nothing, 4, _
-      "", True, solutionId, SolutionType.Unknown)
+      DynamicDataVaries.CanVary, DynamicDataScope.internal, DynamicDataType.Position, False, Nothing, 4, _
+      "", True, solutionId, SolutionType.NotASolution)
 
     fieldValue = New PositionValue
 
@@ -448,8 +448,8 @@ Partial Public Class Sample
 
 
     dynamicDataDescriptor = New DynamicDataDescriptor(Id, DynamicDataOwnerType.Command, _DYN_DATA_EXTRA_WASH_VOLUME, _
-      DynamicDataVaries.Fixed, DynamicDataScope.Command, DynamicDataType.MicroLiters, False, Nothing, 4, _
-      "", True, solutionId, SolutionType.Unknown)
+      DynamicDataVaries.CanVary, DynamicDataScope.internal, DynamicDataType.Volume, False, Nothing, 4, _
+      "", True, solutionId, SolutionType.NotASolution)
 
     fieldValue = New IntegerRangeValue()
 
@@ -457,8 +457,8 @@ Partial Public Class Sample
 
 
     dynamicDataDescriptor = New DynamicDataDescriptor(Id, DynamicDataOwnerType.Command, _DYN_DATA_EXTRA_WASH_OVERFILL, _
-      DynamicDataVaries.Fixed, DynamicDataScope.Command, DynamicDataType.OverFill, False, Nothing, 3, _
-      "", True, solutionId, SolutionType.Unknown)
+      DynamicDataVaries.CanVary, DynamicDataScope.internal, DynamicDataType.OverFill, False, Nothing, 3, _
+      "", True, solutionId, SolutionType.NotASolution)
 
 
     ' The overfill default is read for the "Washpos" command, also when the script later writes

@@ -83,30 +83,30 @@ Partial Public Class Sample
                 ' the last argument of the position, volume and overfill descriptors that
                 ' follow, linking them to it.
                 fld = New DynamicDataDescriptor(Me.Id, _
-                    DynamicDataOwnerType.COMMAND, _
+                    DynamicDataOwnerType.Command, _
                     _DYN_DATA_MIX_WITH_SOLUTION, _
-                    DynamicDataVaries.VARIES, _
-                    DynamicDataScope.HARDWARE, _
-                    DynamicDataType.STRING, _
+                    DynamicDataVaries.CanVary, _
+                    DynamicDataScope.internal, _
+                    DynamicDataType.Solution, _
                     False, _
                     Nothing, _
                     3, _
                     "", _
                     True, _
                     Nothing, _
-                    SolutionType.RUNNING_BUFFER_1)
+                    SolutionType.MixWithSolution)
                 Dim mixWithSolution As ValueBase = New StringValue()
                 DirectCast(mixWithSolution, StringValue).Value = CType(settings.ItemValue(_SETTINGS_MIX_WITH_SOLUTION), String)
                 ' The user-editable solution starts from the settings default. The Id is taken
                 ' from the created field data, so the cast to DataClassifierBase must hold for
                 ' whatever CreateFieldData returns.
-                mixWithSolutionIdentifier = CType(Me.CreateFieldData(fld, mixWithSolution, Me.Name, False, _TEXT_MIX_WITH_SOLUTION, FieldDataVisibility.USED_IN_HARDWARE_METHOD), DataClassifierBase).Id
+                mixWithSolutionIdentifier = CType(Me.CreateFieldData(fld, mixWithSolution, Me.Name, False, _TEXT_MIX_WITH_SOLUTION, FieldDataVisibility.MethodDefinition), DataClassifierBase).Id
 
                 fld = New DynamicDataDescriptor(Me.Id, _
-                    DynamicDataOwnerType.COMMAND, _
+                    DynamicDataOwnerType.Command, _
                     _DYN_DATA_MIX_WITH_POS, _
-                    DynamicDataVaries.FIXED, _
-                    DynamicDataScope.HARDWARE, _
+                    DynamicDataVaries.CanVary, _
+                    DynamicDataScope.internal, _
                     DynamicDataType.POSITION, _
                     False, _
                     Nothing, _
@@ -118,10 +118,10 @@ Partial Public Class Sample
                 Me.CreateSystemData(fld, pos, True)
 
                 fld = New DynamicDataDescriptor(Me.Id, _
-                    DynamicDataOwnerType.COMMAND, _
+                    DynamicDataOwnerType.Command, _
                     _DYN_DATA_MIX_WITH_VOL, _
-                    DynamicDataVaries.FIXED, _
-                    DynamicDataScope.HARDWARE, _
+                    DynamicDataVaries.CanVary, _
+                    DynamicDataScope.internal, _
                     DynamicDataType.VOLUME, _
                     False, _
                     Nothing, _
@@ -140,10 +140,10 @@ Partial Public Class Sample
 
 
                 fld = New DynamicDataDescriptor(Me.Id, _
-                    DynamicDataOwnerType.COMMAND, _
+                    DynamicDataOwnerType.Command, _
                     _DYN_DATA_MIX_WITH_OVERFILL, _
-                    DynamicDataVaries.FIXED, _
-                    DynamicDataScope.HARDWARE, _
+                    DynamicDataVaries.CanVary, _
+                    DynamicDataScope.internal, _
                     DynamicDataType.OVERFILL, _
                     False, _
                     Nothing, _
@@ -161,27 +161,27 @@ Partial Public Class Sample
                 ' mixWithPoatisionIdentifier, links the mix position, volume, total volume and
                 ' both overfill fields below, so it must be created before them.
                 fld = New DynamicDataDescriptor(Me.Id, _
-                    DynamicDataOwnerType.COMMAND, _
+                    DynamicDataOwnerType.Command, _
                     _DYN_DATA_MIX_SOLUTION, _
-                    DynamicDataVaries.FIXED, _
-                    DynamicDataScope.HARDWARE, _
-                    DynamicDataType.STRING, _
+                    DynamicDataVaries.CanVary, _
+                    DynamicDataScope.internal, _
+                    DynamicDataType.Solution, _
                     False, _
                     Nothing, _
                     3, _
                     "", _
                     True, _
                     Nothing, _
-                    SolutionType.DEFAULT)
+                    SolutionType.Mix)
                 Dim mixSolutionDef As ValueBase = New StringValue()
                 DirectCast(mixSolutionDef, StringValue).Value = "Mix"
                 mixWithPoatisionIdentifier = CType(Me.CreateSystemData(fld, mixSolutionDef, True), DataClassifierBase).Id
 
                 fld = New DynamicDataDescriptor(Me.Id, _
-                    DynamicDataOwnerType.COMMAND, _
+                    DynamicDataOwnerType.Command, _
                     _DYN_DATA_MIX_POS, _
-                    DynamicDataVaries.FIXED, _
-                    DynamicDataScope.HARDWARE, _
+                    DynamicDataVaries.CanVary, _
+                    DynamicDataScope.internal, _
                     DynamicDataType.POSITION, _
                     False, _
                     Nothing, _
@@ -193,10 +193,10 @@ Partial Public Class Sample
                 Me.CreateSystemData(fld, posdef, True)
 
                 fld = New DynamicDataDescriptor(Me.Id, _
-                    DynamicDataOwnerType.COMMAND, _
+                    DynamicDataOwnerType.Command, _
                     _DYN_DATA_MIX_VOL, _
-                    DynamicDataVaries.FIXED, _
-                    DynamicDataScope.HARDWARE, _
+                    DynamicDataVaries.CanVary, _
+                    DynamicDataScope.internal, _
                     DynamicDataType.VOLUME, _
                     False, _
                     Nothing, _
@@ -213,11 +213,11 @@ Partial Public Class Sample
                 Me.CreateSystemData(fld, voldef, True)
 
                 fld = New DynamicDataDescriptor(Me.Id, _
-                    DynamicDataOwnerType.COMMAND, _
+                    DynamicDataOwnerType.Command, _
                     _DYN_DATA_TOTAL_MIX_VOL, _
-                    DynamicDataVaries.FIXED, _
-                    DynamicDataScope.HARDWARE, _
-                    DynamicDataType.TOTAL_MIX_VOLUME, _
+                    DynamicDataVaries.CanVary, _
+                    DynamicDataScope.internal, _
+                    DynamicDataType.MixVialVolume, _
                     False, _
                     Nothing, _
                     3, _
@@ -232,10 +232,10 @@ Partial Public Class Sample
                 End With
                 Me.CreateSystemData(fld, totalVol, True)
                 fld = New DynamicDataDescriptor(Me.Id, _
-                    DynamicDataOwnerType.COMMAND, _
+                    DynamicDataOwnerType.Command, _
                     _DYN_DATA_MIX_OVERFILL, _
-                    DynamicDataVaries.FIXED, _
-                    DynamicDataScope.HARDWARE, _
+                    DynamicDataVaries.CanVary, _
+                    DynamicDataScope.internal, _
                     DynamicDataType.OVERFILL, _
                     False, _
                     Nothing, _
@@ -247,11 +247,11 @@ Partial Public Class Sample
                 Me.CreateSystemData(fld, defver, True)
 
                 fld = New DynamicDataDescriptor(Me.Id, _
-                    DynamicDataOwnerType.COMMAND, _
+                    DynamicDataOwnerType.Command, _
                     _DYN_DATA_MIX_VIAL_OVERFILL, _
-                    DynamicDataVaries.FIXED, _
-                    DynamicDataScope.HARDWARE, _
-                    DynamicDataType.MIX_VIAL_OVERFILL, _
+                    DynamicDataVaries.CanVary, _
+                    DynamicDataScope.internal, _
+                    DynamicDataType.MixVialOverfill, _
                     False, _
                     Nothing, _
                     3, _
@@ -266,11 +266,11 @@ Partial Public Class Sample
                 ' is user-editable, with its default from settings and its bounds from
                 ' constraints.
                 fld = New DynamicDataDescriptor(Me.Id, _
-                    DynamicDataOwnerType.COMMAND, _
+                    DynamicDataOwnerType.Command, _
                     _DYN_DATA_MIX_WITH_FRACTION, _
-                    DynamicDataVaries.VARIES, _
-                    DynamicDataScope.HARDWARE, _
-                    DynamicDataType.INTEGER_RANGE, _
+                    DynamicDataVaries.CanVary, _
+                    DynamicDataScope.internal, _
+                    DynamicDataType.Generic, _
                     False, _
                     Nothing, _
                     3, _
@@ -283,7 +283,7 @@ Partial Public Class Sample
                 CInt(settings.ItemValue(_SETTINGS_MIX_WITH_FRACTION)), _
                 CInt(constraints.ItemValue(_CONSTRAINT_MIN_FRACTION)), _
                 CInt(constraints.ItemValue(_CONSTRAINT_MAX_FRACTION)))
-                Me.CreateFieldData(fld, fraction, Me.Name, False, _TEXT_MIX_WITH_FRACTION, FieldDataVisibility.USED_IN_HARDWARE_METHOD)
+                Me.CreateFieldData(fld, fraction, Me.Name, False, _TEXT_MIX_WITH_FRACTION, FieldDataVisibility.MethodDefinition)
 
                 ' Predip fields are refreshed in both branches, after the mix fields have been
                 ' removed or fully created, so they always see the final mix state.
@@ -324,11 +324,11 @@ Partial Public Class Sample
         Else
             If Not Me.DataClassifierObjectExists(_DYN_DATA_MIX_STABILIZATION_PERIOD) Then
                 fld = New DynamicDataDescriptor(Me.Id, _
-                    DynamicDataOwnerType.COMMAND, _
+                    DynamicDataOwnerType.Command, _
                     _DYN_DATA_MIX_STABILIZATION_PERIOD, _
-                    DynamicDataVaries.VARIES, _
-                    DynamicDataScope.HARDWARE, _
-                    DynamicDataType.INTEGER_RANGE, _
+                    DynamicDataVaries.CanVary, _
+                    DynamicDataScope.internal, _
+                    DynamicDataType.Generic, _
                     False, _
                     Nothing, _
                     3, _
@@ -341,7 +341,7 @@ Partial Public Class Sample
                     CInt(settings.ItemValue(_SETTINGS_MIX_STABILIZATION_PERIOD)), _
                     CInt(constraints.ItemValue(_CONSTRAINT_MIN_MIX_STABILIZATION_PERIOD)), _
                     CInt(constraints.ItemValue(_CONSTRAINT_MAX_MIX_STABILIZATION_PERIOD)))
-                Me.CreateFieldData(fld, stabLevel, Me.Name, False, _TEXT_MIX_STABILIZATION_PERIOD, FieldDataVisibility.USED_IN_HARDWARE_METHOD)
+                Me.CreateFieldData(fld, stabLevel, Me.Name, False, _TEXT_MIX_STABILIZATION_PERIOD, FieldDataVisibility.MethodDefinition)
             End If
         End If
     End Sub
@@ -368,27 +368,27 @@ Partial Public Class Sample
                 ' The solution field is created first, because its Id links the value,
                 ' position and volume fields that follow.
                 fld = New DynamicDataDescriptor(Me.Id, _
-                DynamicDataOwnerType.COMMAND, _
+                DynamicDataOwnerType.Command, _
                 _DYN_DATA_ADAPTIVE_WASH_SOLUTION, _
-                DynamicDataVaries.VARIES, _
-                DynamicDataScope.HARDWARE, _
-                DynamicDataType.STRING, _
+                DynamicDataVaries.CanVary, _
+                DynamicDataScope.internal, _
+                DynamicDataType.Solution, _
                 False, _
                 Nothing, _
                 6, _
                 "", _
                 True, _
-                Nothing, SolutionType.RUNNING_BUFFER_2)
+                Nothing, SolutionType.Wash)
                 Dim solution As ValueBase = New StringValue()
                 DirectCast(solution, StringValue).Value = CType(settings.ItemValue(_SETTINGS_ADAPTIVE_WASH_SOLUTION), String)
-                Dim adaptiveSolutionIdentifier As String = CType(Me.CreateFieldData(fld, solution, Me.Name, False, _TEXT_ADAPTIVE_WASH_SOLUTION, FieldDataVisibility.USED_IN_HARDWARE_METHOD), DataClassifierBase).Id
+                Dim adaptiveSolutionIdentifier As String = CType(Me.CreateFieldData(fld, solution, Me.Name, False, _TEXT_ADAPTIVE_WASH_SOLUTION, FieldDataVisibility.MethodDefinition), DataClassifierBase).Id
 
                 fld = New DynamicDataDescriptor(Me.Id, _
-                DynamicDataOwnerType.COMMAND, _
+                DynamicDataOwnerType.Command, _
                 _DYN_DATA_ADAPTIVE_WASH_VALUE, _
-                DynamicDataVaries.VARIES, _
-                DynamicDataScope.HARDWARE, _
-                DynamicDataType.INTEGER_RANGE, _
+                DynamicDataVaries.CanVary, _
+                DynamicDataScope.internal, _
+                DynamicDataType.Generic, _
                 False, _
                 Nothing, _
                 6, _
@@ -399,13 +399,13 @@ Partial Public Class Sample
                 CInt(settings.ItemValue(_SETTINGS_ADAPTIVE_WASH_VALUE)), _
                 CInt(constraints.ItemValue(_CONSTRAINT_MIN_ADAPTIVE_WASH_LIMIT)), _
                 CInt(constraints.ItemValue(_CONSTRAINT_MAX_ADAPTIVE_WASH_LIMIT)))
-                Me.CreateFieldData(fld, fraction, Me.Name, False, _TEXT_ADAPTIVE_WASH_VALUE, FieldDataVisibility.USED_IN_HARDWARE_METHOD)
+                Me.CreateFieldData(fld, fraction, Me.Name, False, _TEXT_ADAPTIVE_WASH_VALUE, FieldDataVisibility.MethodDefinition)
 
                 fld = New DynamicDataDescriptor(Me.Id, _
-                    DynamicDataOwnerType.COMMAND, _
+                    DynamicDataOwnerType.Command, _
                     _DYN_DATA_ADAPTIVE_WASH_POSITION, _
-                    DynamicDataVaries.FIXED, _
-                    DynamicDataScope.HARDWARE, _
+                    DynamicDataVaries.CanVary, _
+                    DynamicDataScope.internal, _
                     DynamicDataType.POSITION, _
                     False, _
                     Nothing, _
@@ -417,10 +417,10 @@ Partial Public Class Sample
                 Me.CreateSystemData(fld, pos, True)
 
                 fld = New DynamicDataDescriptor(Me.Id, _
-                    DynamicDataOwnerType.COMMAND, _
+                    DynamicDataOwnerType.Command, _
                     _DYN_DATA_ADAPTIVE_WASH_VOLUME, _
-                    DynamicDataVaries.FIXED, _
-                    DynamicDataScope.HARDWARE, _
+                    DynamicDataVaries.CanVary, _
+                    DynamicDataScope.internal, _
                     DynamicDataType.VOLUME, _
                     False, _
                     Nothing, _
@@ -455,11 +455,11 @@ Partial Public Class Sample
                 settings = Me.GetCurrentSettings
 
                 fld = New DynamicDataDescriptor(Me.Id, _
-                    DynamicDataOwnerType.COMMAND, _
+                    DynamicDataOwnerType.Command, _
                     _DYN_DATA_DISSOCIATION_TIME, _
-                    DynamicDataVaries.VARIES, _
-                    DynamicDataScope.HARDWARE, _
-                    DynamicDataType.INTEGER_RANGE, _
+                    DynamicDataVaries.CanVary, _
+                    DynamicDataScope.internal, _
+                    DynamicDataType.Generic, _
                     False, _
                     Nothing, _
                     2, _
@@ -470,7 +470,7 @@ Partial Public Class Sample
                     CInt(settings.ItemValue(_SETTINGS_DISSOCIATION_TIME)), _
                     CInt(constraints.ItemValue(_CONSTRAINT_MIN_DISSOCIATION_TIME)), _
                     CInt(constraints.ItemValue(_CONSTRAINT_MAX_DISSOCIATION_TIME)))
-                Me.CreateFieldData(fld, dissocationTime, Me.Name, False, _TEXT_DISSOCIATION_TIME, FieldDataVisibility.USED_IN_HARDWARE_METHOD)
+                Me.CreateFieldData(fld, dissocationTime, Me.Name, False, _TEXT_DISSOCIATION_TIME, FieldDataVisibility.MethodDefinition)
 
             End If
         Else
@@ -495,11 +495,11 @@ Partial Public Class Sample
 
         If flowRateCanVary Then
             fld = New DynamicDataDescriptor(Me.Id, _
-                DynamicDataOwnerType.COMMAND, _
+                DynamicDataOwnerType.Command, _
                 _DYN_DATA_FLOW, _
-                DynamicDataVaries.VARIES, _
-                DynamicDataScope.HARDWARE, _
-                DynamicDataType.INTEGER_RANGE, _
+                DynamicDataVaries.CanVary, _
+                DynamicDataScope.internal, _
+                DynamicDataType.Generic, _
                 False, _
                 Nothing, _
                 1, _
@@ -512,14 +512,14 @@ Partial Public Class Sample
                 flow, _
                 CInt(constraints.ItemValue(_CONSTRAINT_MIN_FLOW)), _
                 CInt(constraints.ItemValue(_CONSTRAINT_MAX_FLOW)))
-            Me.CreateFieldData(fld, flowValue, Me.Name, False, _TEXT_FLOW_RATE, FieldDataVisibility.USED_IN_HARDWARE_METHOD)
+            Me.CreateFieldData(fld, flowValue, Me.Name, False, _TEXT_FLOW_RATE, FieldDataVisibility.MethodDefinition)
         Else
             fld = New DynamicDataDescriptor(Me.Id, _
-                DynamicDataOwnerType.COMMAND, _
+                DynamicDataOwnerType.Command, _
                 _DYN_DATA_FLOW, _
-                DynamicDataVaries.CONSTANT, _
-                DynamicDataScope.HARDWARE, _
-                DynamicDataType.INTEGER_RANGE, _
+                DynamicDataVaries.CanVary, _
+                DynamicDataScope.internal, _
+                DynamicDataType.Generic, _
                 False, _
                 Nothing, _
                  1, _
@@ -530,7 +530,7 @@ Partial Public Class Sample
                 flow, _
                 CInt(constraints.ItemValue(_CONSTRAINT_MIN_FLOW)), _
                 CInt(constraints.ItemValue(_CONSTRAINT_MAX_FLOW)))
-            Me.CreateFieldData(fld, flowValue, Me.Name, False, _TEXT_FLOW_RATE, FieldDataVisibility.USED_IN_HARDWARE_METHOD)
+            Me.CreateFieldData(fld, flowValue, Me.Name, False, _TEXT_FLOW_RATE, FieldDataVisibility.MethodDefinition)
         End If
     End Sub
 

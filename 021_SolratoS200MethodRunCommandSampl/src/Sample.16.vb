@@ -45,14 +45,14 @@ Partial Public Class Sample
                     ' Mix with predip
                     Dim predipSolutionDesc As New _
                       DynamicDataDescriptor(Id, _
-                                            DynamicDataOwnerType.Sample, _
+                                            DynamicDataOwnerType.Command, _
                                             _DYN_DATA_MIX_WITH_PREDIP_SOLUTION, _
-                                            DynamicDataVaries.[True], _
-                                            DynamicDataScope.CommandWide, _
-                                            DynamicDataType.String, _
+                                            DynamicDataVaries.CanVary, _
+                                            DynamicDataScope.internal, _
+                                            DynamicDataType.Solution, _
                                             False, _
                                             Nothing, _
-                                            2, "", True, Nothing, SolutionType.MixWithPredip)
+                                            2, "", True, Nothing, SolutionType.PredipOtherSolution)
                     Dim solValue As ValueBase = New StringValue()
                     ' The solution must be created first, because its Id is passed as the last
                     ' descriptor argument of the position and volume objects that belong to it.
@@ -60,10 +60,10 @@ Partial Public Class Sample
 
                     Dim predipPositionDesc As New _
                       DynamicDataDescriptor(Id, _
-                                            DynamicDataOwnerType.Sample, _
+                                            DynamicDataOwnerType.Command, _
                                             _DYN_DATA_MIX_WITH_PREDIP_POSITION, _
-                                            DynamicDataVaries.[True], _
-                                            DynamicDataScope.CommandWide, _
+                                            DynamicDataVaries.CanVary, _
+                                            DynamicDataScope.internal, _
                                             DynamicDataType.Position, _
                                             False, _
                                             Nothing, _
@@ -74,10 +74,10 @@ Partial Public Class Sample
 
                     Dim predipVolumeDesc As New _
                       DynamicDataDescriptor(Id, _
-                                            DynamicDataOwnerType.Sample, _
+                                            DynamicDataOwnerType.Command, _
                                             _DYN_DATA_MIX_WITH_PREDIP_VOLUME, _
-                                            DynamicDataVaries.[True], _
-                                            DynamicDataScope.CommandWide, _
+                                            DynamicDataVaries.CanVary, _
+                                            DynamicDataScope.internal, _
                                             DynamicDataType.Volume, _
                                             False, _
                                             Nothing, _
@@ -112,11 +112,11 @@ Partial Public Class Sample
                     ' the predip is 'common' for all steps in the sample
                     Dim predipSolutionDesc As New _
                       DynamicDataDescriptor(Id, _
-                                            DynamicDataOwnerType.Sample, _
+                                            DynamicDataOwnerType.Command, _
                                             _DYN_DATA_PREDIP_SOLUTION, _
-                                            DynamicDataVaries.[True], _
-                                            DynamicDataScope.CommandWide, _
-                                            DynamicDataType.String, _
+                                            DynamicDataVaries.CanVary, _
+                                            DynamicDataScope.internal, _
+                                            DynamicDataType.Solution, _
                                             False, _
                                             Nothing, _
                                             2, "", True, Nothing, SolutionType.Predip)
@@ -125,10 +125,10 @@ Partial Public Class Sample
 
                     Dim predipVolumeDesc As New _
                       DynamicDataDescriptor(Id, _
-                                            DynamicDataOwnerType.Sample, _
+                                            DynamicDataOwnerType.Command, _
                                             _DYN_DATA_PREDIP_VOLUME, _
-                                            DynamicDataVaries.[True], _
-                                            DynamicDataScope.CommandWide, _
+                                            DynamicDataVaries.CanVary, _
+                                            DynamicDataScope.internal, _
                                             DynamicDataType.Volume, _
                                             False, _
                                             Nothing, _
@@ -146,10 +146,10 @@ Partial Public Class Sample
                         ' volume.
                         Dim predipPositionDesc As New _
                           DynamicDataDescriptor(Id, _
-                                                DynamicDataOwnerType.Sample, _
+                                                DynamicDataOwnerType.Command, _
                                                 _DYN_DATA_PREDIP_POSITION & "_#" & CStr(i), _
-                                                DynamicDataVaries.[True], _
-                                                DynamicDataScope.CommandWide, _
+                                                DynamicDataVaries.CanVary, _
+                                                DynamicDataScope.internal, _
                                                 DynamicDataType.Position, _
                                                 False, _
                                                 Nothing, _
@@ -164,11 +164,11 @@ Partial Public Class Sample
                         ' neither Mix with, nor single cycle
                         Dim predipSolutionDesc As New _
                           DynamicDataDescriptor(Id, _
-                                                DynamicDataOwnerType.Sample, _
+                                                DynamicDataOwnerType.Command, _
                                                 _DYN_DATA_PREDIP_SOLUTION, _
-                                                DynamicDataVaries.[True], _
-                                                DynamicDataScope.CommandWide, _
-                                                DynamicDataType.String, _
+                                                DynamicDataVaries.CanVary, _
+                                                DynamicDataScope.internal, _
+                                                DynamicDataType.Solution, _
                                                 False, _
                                                 Nothing, _
                                                 2, "", True, Nothing, SolutionType.Predip)
@@ -177,10 +177,10 @@ Partial Public Class Sample
 
                         Dim predipPositionDesc As New _
                           DynamicDataDescriptor(Id, _
-                                                DynamicDataOwnerType.Sample, _
+                                                DynamicDataOwnerType.Command, _
                                                 _DYN_DATA_PREDIP_POSITION, _
-                                                DynamicDataVaries.[True], _
-                                                DynamicDataScope.CommandWide, _
+                                                DynamicDataVaries.CanVary, _
+                                                DynamicDataScope.internal, _
                                                 DynamicDataType.Position, _
                                                 False, _
                                                 Nothing, _
@@ -190,10 +190,10 @@ Partial Public Class Sample
 
                         Dim predipVolumeDesc As New _
                           DynamicDataDescriptor(Id, _
-                                                DynamicDataOwnerType.Sample, _
+                                                DynamicDataOwnerType.Command, _
                                                 _DYN_DATA_PREDIP_VOLUME, _
-                                                DynamicDataVaries.[True], _
-                                                DynamicDataScope.CommandWide, _
+                                                DynamicDataVaries.CanVary, _
+                                                DynamicDataScope.internal, _
                                                 DynamicDataType.Volume, _
                                                 False, _
                                                 Nothing, _

@@ -109,7 +109,7 @@ Partial Public Class Sample
     If Not UseSingleCycleKinetics Then
       ' The position column is cycle-scoped Int data owned by this command. Its last argument is
       ' the Id of the sample-name field.
-      Dim ddd = New DynamicDataDescriptor(Id, DynamicDataOwnerType.Command, _DYN_DATA_POS, DynamicDataVaries.Constant, DynamicDataScope.Cycle, DynamicDataType.Int, True, Nothing, 1, "", True, GetDataClassifierObject(_DYN_DATA_SAMPLE_NAME).Id)
+      Dim ddd = New DynamicDataDescriptor(Id, DynamicDataOwnerType.Command, _DYN_DATA_POS, DynamicDataVaries.CanVary, DynamicDataScope.internal, DynamicDataType.Position, True, Nothing, 1, "", True, GetDataClassifierObject(_DYN_DATA_SAMPLE_NAME).Id)
       Dim valueBase As ValueBase = New PositionValue()
       CreateSystemData(ddd, valueBase, True)
     End If

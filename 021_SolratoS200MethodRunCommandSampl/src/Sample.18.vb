@@ -338,9 +338,9 @@ Partial Public Class Sample
                         defaultTime = CInt(reportPoint.Attributes("time").Value)
                         ' BEFORE or AFTER command
                         If (String.Compare(reportPoint.Attributes("beforeAfter").Value, "BEFORE", StringComparison.OrdinalIgnoreCase) = 0) Then
-                            defaultBeforeAfter = CycleAdapter.TypeBeforeAfter.BEFORE
+                            defaultBeforeAfter = CycleAdapter.TypeBeforeAfter.beforeInject
                         ElseIf (String.Compare(reportPoint.Attributes("beforeAfter").Value, "AFTER", StringComparison.OrdinalIgnoreCase) = 0) Then
-                            defaultBeforeAfter = CycleAdapter.TypeBeforeAfter.AFTER
+                            defaultBeforeAfter = CycleAdapter.TypeBeforeAfter.afterInject
                         Else
                             ' A value other than BEFORE or AFTER is passed on as -1 rather
                             ' than rejected. The same holds for startEnd and baseline below.
@@ -348,9 +348,9 @@ Partial Public Class Sample
                         End If
                         ' START or END cycle point
                         If (String.Compare(reportPoint.Attributes("startEnd").Value, "START", StringComparison.OrdinalIgnoreCase) = 0) Then
-                            defaultStartEnd = CycleAdapter.TypeStartEnd.START
+                            defaultStartEnd = CycleAdapter.TypeStartEnd.injectStart
                         ElseIf (String.Compare(reportPoint.Attributes("startEnd").Value, "END", StringComparison.OrdinalIgnoreCase) = 0) Then
-                            defaultStartEnd = CycleAdapter.TypeStartEnd.END
+                            defaultStartEnd = CycleAdapter.TypeStartEnd.injectEnd
                         Else
                             defaultStartEnd = CType(-1, CycleAdapter.TypeStartEnd)
                         End If
@@ -401,17 +401,17 @@ Partial Public Class Sample
                 defaultTime = CInt(reportPoint.Attributes("time").Value)
                 ' BEFORE or AFTER command
                 If (String.Compare(reportPoint.Attributes("beforeAfter").Value, "BEFORE", StringComparison.OrdinalIgnoreCase) = 0) Then
-                    defaultBeforeAfter = CycleAdapter.TypeBeforeAfter.BEFORE
+                    defaultBeforeAfter = CycleAdapter.TypeBeforeAfter.beforeInject
                 ElseIf (String.Compare(reportPoint.Attributes("beforeAfter").Value, "AFTER", StringComparison.OrdinalIgnoreCase) = 0) Then
-                    defaultBeforeAfter = CycleAdapter.TypeBeforeAfter.AFTER
+                    defaultBeforeAfter = CycleAdapter.TypeBeforeAfter.afterInject
                 Else
                     defaultBeforeAfter = CType(-1, CycleAdapter.TypeBeforeAfter)
                 End If
                 ' START or END cycle point
                 If (String.Compare(reportPoint.Attributes("startEnd").Value, "START", StringComparison.OrdinalIgnoreCase) = 0) Then
-                    defaultStartEnd = CycleAdapter.TypeStartEnd.START
+                    defaultStartEnd = CycleAdapter.TypeStartEnd.injectStart
                 ElseIf (String.Compare(reportPoint.Attributes("startEnd").Value, "END", StringComparison.OrdinalIgnoreCase) = 0) Then
-                    defaultStartEnd = CycleAdapter.TypeStartEnd.END
+                    defaultStartEnd = CycleAdapter.TypeStartEnd.injectEnd
                 Else
                     defaultStartEnd = CType(-1, CycleAdapter.TypeStartEnd)
                 End If
@@ -476,11 +476,11 @@ Partial Public Class Sample
             ' unit.
             If DirectCast(Me.UserDefinedColumns.Item(index).Value, UserDefinedValues).PredefinedColumn = True Then
                 If (GetDataClassifierObject(anUserDefineColumn).DynamicDataDescriptor.TypeOfData = DynamicDataType.CONCENTRATION OrElse _
-                    GetDataClassifierObject(anUserDefineColumn).DynamicDataDescriptor.TypeOfData = DynamicDataType.TEXT) Then
+                    GetDataClassifierObject(anUserDefineColumn).DynamicDataDescriptor.TypeOfData = DynamicDataType.Concentration) Then
 
                     columnText.Append(" (" & MethodManager.Instance.MethodSettingConcentrationUnitValue & ")")
 
-                ElseIf (GetDataClassifierObject(anUserDefineColumn).DynamicDataDescriptor.TypeOfData = DynamicDataType.WEIGHT) Then
+                ElseIf (GetDataClassifierObject(anUserDefineColumn).DynamicDataDescriptor.TypeOfData = DynamicDataType.MoleculeWeight) Then
                     columnText.Append(" (" & MethodManager.Instance.MethodSettingMoleculeWeightUnitValue & ")")
                 End If
             End If

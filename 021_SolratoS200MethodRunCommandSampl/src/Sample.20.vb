@@ -338,11 +338,11 @@ Partial Public Class Sample
 
 #Region "Event handlers"
 
-  Protected Sub DataClassifierObjectAdded(ByVal sender As BaseCommand, ByVal data As DataClassifierBase) Handles MyBase.DataClassifierObjectAdded
+  Protected Sub DataClassifierObjectAdded(ByVal sender As BaseCommand, ByVal data As DataClassifierBase) Handles MyBase.DataClassifierObjectAddedEvent
 
   End Sub
 
-  Protected Sub DataClassifierObjectRemoved(ByVal sender As BaseCommand, ByVal data As DataClassifierBase) Handles MyBase.DataClassifierObjectRemoved
+  Protected Sub DataClassifierObjectRemoved(ByVal sender As BaseCommand, ByVal data As DataClassifierBase) Handles MyBase.DataClassifierObjectRemovedEvent
 
   End Sub
 
@@ -350,7 +350,7 @@ Partial Public Class Sample
   ''' Any change to any classifier object raises VariableStatusChanged. Subscribers cannot tell
   ''' which object changed.
   ''' </summary>
-  Protected Sub DataClassifierObjectChanged(ByVal sender As BaseCommand, ByVal data As DataClassifierBase) Handles MyBase.DataClassifierObjectChanged
+  Protected Sub DataClassifierObjectChanged(ByVal sender As BaseCommand, ByVal data As DataClassifierBase) Handles MyBase.DataClassifierObjectChangedEvent
     RaiseEvent VariableStatusChanged()
   End Sub
 

@@ -22,14 +22,14 @@ Partial Public Class Sample
                             Return False
                         End If
                         sampleClassifierId = GetDataClassifierObject(Me._DYN_DATA_SAMPLE_NAME).Id
-                        descriptor = New DynamicDataDescriptor(Me.Id, DynamicDataOwnerType.Sample, Me._DYN_DATA_CONC, DynamicDataVaries.Varying, DynamicDataScope.NotSet, DynamicDataType.FLOAT, True, "Conc", 1, "", False, sampleClassifierId)
+                        descriptor = New DynamicDataDescriptor(Me.Id, DynamicDataOwnerType.Command, Me._DYN_DATA_CONC, DynamicDataVaries.AlwaysVaries, DynamicDataScope.internal, DynamicDataType.Concentration, True, "Conc", 1, "", False, sampleClassifierId)
                         Dim fValue1 As New FloatRangeValue
                         fValue1.Min = Double.MinValue
                         fValue1.Max = Double.MaxValue
                         Me.CreateFieldData(descriptor, fValue1, Me.Name, True, colName)
                         Dim itemToAdd2 As New UserDefinedValues
                         itemToAdd2.VariableName = Me._DYN_DATA_CONC
-                        itemToAdd2.DataTypeValue = UserDefinedValues.userDefinedDataTypes.Number
+                        itemToAdd2.DataTypeValue = UserDefinedValues.userDefinedDataTypes.dataTypeNumeric
                         itemToAdd2.PredefinedColumn = True
                         UserDefinedColumns.Add(colName, itemToAdd2)
                     End If
@@ -40,14 +40,14 @@ Partial Public Class Sample
                     If UserDefinedColumns.Contains(colName) Then
                         Return False
                     End If
-                    descriptor = New DynamicDataDescriptor(Me.Id, DynamicDataOwnerType.Sample, Me._DYN_DATA_DILUTIONFACTOR, DynamicDataVaries.Varying, DynamicDataScope.NotSet, DynamicDataType.RATIO, True, "Dilution", 1, "", False, sampleClassifierId)
+                    descriptor = New DynamicDataDescriptor(Me.Id, DynamicDataOwnerType.Command, Me._DYN_DATA_DILUTIONFACTOR, DynamicDataVaries.AlwaysVaries, DynamicDataScope.internal, DynamicDataType.UserDefinedColumn, True, "Dilution", 1, "", False, sampleClassifierId)
                     Dim fValue1 As New FloatRangeValue
                     fValue1.Min = Double.MinValue
                     fValue1.Max = Double.MaxValue
                     Me.CreateFieldData(descriptor, fValue1, Me.Name, True, colName)
                     Dim itemToAdd As New UserDefinedValues
                     itemToAdd.VariableName = Me._DYN_DATA_DILUTIONFACTOR
-                    itemToAdd.DataTypeValue = UserDefinedValues.userDefinedDataTypes.Number
+                    itemToAdd.DataTypeValue = UserDefinedValues.userDefinedDataTypes.dataTypeNumeric
                     itemToAdd.PredefinedColumn = True
                     UserDefinedColumns.Add(colName, itemToAdd)
 
@@ -57,14 +57,14 @@ Partial Public Class Sample
                         Return False
                     End If
                     sampleClassifierId = GetDataClassifierObject(Me._DYN_DATA_SAMPLE_NAME).Id
-                    descriptor = New DynamicDataDescriptor(Me.Id, DynamicDataOwnerType.Sample, Me._DYN_DATA_MW, DynamicDataVaries.Varying, DynamicDataScope.NotSet, DynamicDataType.MASS, True, "MW", 1, "", False, sampleClassifierId)
+                    descriptor = New DynamicDataDescriptor(Me.Id, DynamicDataOwnerType.Command, Me._DYN_DATA_MW, DynamicDataVaries.AlwaysVaries, DynamicDataScope.internal, DynamicDataType.MoleculeWeight, True, "MW", 1, "", False, sampleClassifierId)
                     Dim fValue1 As New FloatRangeValue
                     fValue1.Min = Double.MinValue
                     fValue1.Max = Double.MaxValue
                     Me.CreateFieldData(descriptor, fValue1, Me.Name, True, colName)
                     Dim itemToAdd1 As New UserDefinedValues
                     itemToAdd1.VariableName = Me._DYN_DATA_MW
-                    itemToAdd1.DataTypeValue = UserDefinedValues.userDefinedDataTypes.Number
+                    itemToAdd1.DataTypeValue = UserDefinedValues.userDefinedDataTypes.dataTypeNumeric
                     itemToAdd1.PredefinedColumn = True
                     UserDefinedColumns.Add(colName, itemToAdd1)
                 Case PreDefinedColumnType.concBCalibration.ToString()
@@ -73,14 +73,14 @@ Partial Public Class Sample
                         Return False
                     End If
                     sampleClassifierId = GetDataClassifierObject(Me._DYN_DATA_SAMPLE_NAME).Id
-                    descriptor = New DynamicDataDescriptor(Me.Id, DynamicDataOwnerType.Sample, Me._DYN_DATA_CONC_B, DynamicDataVaries.Varying, DynamicDataScope.NotSet, DynamicDataType.CONCENTRATION, True, "ConcB-calibration", 1, "", False, sampleClassifierId)
+                    descriptor = New DynamicDataDescriptor(Me.Id, DynamicDataOwnerType.Command, Me._DYN_DATA_CONC_B, DynamicDataVaries.AlwaysVaries, DynamicDataScope.internal, DynamicDataType.CONCENTRATION, True, "ConcB-calibration", 1, "", False, sampleClassifierId)
                     Dim fValue1 As New FloatRangeValue
                     fValue1.Min = Double.MinValue
                     fValue1.Max = Double.MaxValue
                     Me.CreateFieldData(descriptor, fValue1, Me.Name, True, colName)
                     Dim itemToAddCB As New UserDefinedValues
                     itemToAddCB.VariableName = Me._DYN_DATA_CONC_B
-                    itemToAddCB.DataTypeValue = UserDefinedValues.userDefinedDataTypes.Number
+                    itemToAddCB.DataTypeValue = UserDefinedValues.userDefinedDataTypes.dataTypeNumeric
                     itemToAddCB.PredefinedColumn = True
                     UserDefinedColumns.Add(colName, itemToAddCB)
 
@@ -90,14 +90,14 @@ Partial Public Class Sample
                         Return False
                     End If
                     sampleClassifierId = GetDataClassifierObject(Me._DYN_DATA_SAMPLE_NAME).Id
-                    descriptor = New DynamicDataDescriptor(Me.Id, DynamicDataOwnerType.Sample, Me._DYN_DATA_CONC_A, DynamicDataVaries.Varying, DynamicDataScope.NotSet, DynamicDataType.CONCENTRATION, True, "ConcA-variable", 1, "", False, sampleClassifierId)
+                    descriptor = New DynamicDataDescriptor(Me.Id, DynamicDataOwnerType.Command, Me._DYN_DATA_CONC_A, DynamicDataVaries.AlwaysVaries, DynamicDataScope.internal, DynamicDataType.CONCENTRATION, True, "ConcA-variable", 1, "", False, sampleClassifierId)
                     Dim fValue1 As New FloatRangeValue
                     fValue1.Min = Double.MinValue
                     fValue1.Max = Double.MaxValue
                     Me.CreateFieldData(descriptor, fValue1, Me.Name, True, colName)
                     Dim itemToAddCA As New UserDefinedValues
                     itemToAddCA.VariableName = Me._DYN_DATA_CONC_A
-                    itemToAddCA.DataTypeValue = UserDefinedValues.userDefinedDataTypes.Number
+                    itemToAddCA.DataTypeValue = UserDefinedValues.userDefinedDataTypes.dataTypeNumeric
                     itemToAddCA.PredefinedColumn = True
                     UserDefinedColumns.Add(colName, itemToAddCA)
                 Case PreDefinedColumnType.concBFix.ToString()
@@ -106,14 +106,14 @@ Partial Public Class Sample
                         Return False
                     End If
                     sampleClassifierId = GetDataClassifierObject(Me._DYN_DATA_SAMPLE_NAME).Id
-                    descriptor = New DynamicDataDescriptor(Me.Id, DynamicDataOwnerType.Sample, Me._DYN_DATA_CONC_B_FIX, DynamicDataVaries.Varying, DynamicDataScope.NotSet, DynamicDataType.CONCENTRATION, True, "ConcB-fix", 1, "", False, sampleClassifierId)
+                    descriptor = New DynamicDataDescriptor(Me.Id, DynamicDataOwnerType.Command, Me._DYN_DATA_CONC_B_FIX, DynamicDataVaries.AlwaysVaries, DynamicDataScope.internal, DynamicDataType.CONCENTRATION, True, "ConcB-fix", 1, "", False, sampleClassifierId)
                     Dim fValue1 As New FloatRangeValue
                     fValue1.Min = Double.MinValue
                     fValue1.Max = Double.MaxValue
                     Me.CreateFieldData(descriptor, fValue1, Me.Name, True, colName)
                     Dim itemToAddCBFIX As New UserDefinedValues
                     itemToAddCBFIX.VariableName = Me._DYN_DATA_CONC_B_FIX
-                    itemToAddCBFIX.DataTypeValue = UserDefinedValues.userDefinedDataTypes.Number
+                    itemToAddCBFIX.DataTypeValue = UserDefinedValues.userDefinedDataTypes.dataTypeNumeric
                     itemToAddCBFIX.PredefinedColumn = True
                     UserDefinedColumns.Add(colName, itemToAddCBFIX)
 
@@ -124,14 +124,14 @@ Partial Public Class Sample
                             Return False
                         End If
                         sampleClassifierId = GetDataClassifierObject(Me._DYN_DATA_SAMPLE_NAME).Id
-                        descriptor = New DynamicDataDescriptor(Me.Id, DynamicDataOwnerType.Sample, Me._DYN_DATA_CONC_1, DynamicDataVaries.Varying, DynamicDataScope.NotSet, DynamicDataType.CONCENTRATION, True, "Conc1", 1, "", False, sampleClassifierId)
+                        descriptor = New DynamicDataDescriptor(Me.Id, DynamicDataOwnerType.Command, Me._DYN_DATA_CONC_1, DynamicDataVaries.AlwaysVaries, DynamicDataScope.internal, DynamicDataType.CONCENTRATION, True, "Conc1", 1, "", False, sampleClassifierId)
                         Dim fValue1 As New FloatRangeValue
                         fValue1.Min = Double.MinValue
                         fValue1.Max = Double.MaxValue
                         Me.CreateFieldData(descriptor, fValue1, Me.Name, True, colName)
                         Dim Conc1ToAdd As New UserDefinedValues
                         Conc1ToAdd.VariableName = Me._DYN_DATA_CONC_1
-                        Conc1ToAdd.DataTypeValue = UserDefinedValues.userDefinedDataTypes.Number
+                        Conc1ToAdd.DataTypeValue = UserDefinedValues.userDefinedDataTypes.dataTypeNumeric
                         Conc1ToAdd.PredefinedColumn = True
                         UserDefinedColumns.Add(colName, Conc1ToAdd)
                     End If
@@ -143,14 +143,14 @@ Partial Public Class Sample
                             Return False
                         End If
                         sampleClassifierId = GetDataClassifierObject(Me._DYN_DATA_SAMPLE_NAME).Id
-                        descriptor = New DynamicDataDescriptor(Me.Id, DynamicDataOwnerType.Sample, Me._DYN_DATA_CONC_2, DynamicDataVaries.Varying, DynamicDataScope.NotSet, DynamicDataType.CONCENTRATION, True, "Conc2", 1, "", False, sampleClassifierId)
+                        descriptor = New DynamicDataDescriptor(Me.Id, DynamicDataOwnerType.Command, Me._DYN_DATA_CONC_2, DynamicDataVaries.AlwaysVaries, DynamicDataScope.internal, DynamicDataType.CONCENTRATION, True, "Conc2", 1, "", False, sampleClassifierId)
                         Dim fValue1 As New FloatRangeValue
                         fValue1.Min = Double.MinValue
                         fValue1.Max = Double.MaxValue
                         Me.CreateFieldData(descriptor, fValue1, Me.Name, True, colName)
                         Dim Conc2ToAdd As New UserDefinedValues
                         Conc2ToAdd.VariableName = Me._DYN_DATA_CONC_2
-                        Conc2ToAdd.DataTypeValue = UserDefinedValues.userDefinedDataTypes.Number
+                        Conc2ToAdd.DataTypeValue = UserDefinedValues.userDefinedDataTypes.dataTypeNumeric
                         Conc2ToAdd.PredefinedColumn = True
                         UserDefinedColumns.Add(colName, Conc2ToAdd)
                     End If
@@ -160,14 +160,14 @@ Partial Public Class Sample
                         Return False
                     End If
                     sampleClassifierId = GetDataClassifierObject(Me._DYN_DATA_SAMPLE_NAME).Id
-                    descriptor = New DynamicDataDescriptor(Me.Id, DynamicDataOwnerType.Sample, Me._DYN_DATA_MW_1, DynamicDataVaries.Varying, DynamicDataScope.NotSet, DynamicDataType.MASS, True, "MW1", 1, "", False, sampleClassifierId)
+                    descriptor = New DynamicDataDescriptor(Me.Id, DynamicDataOwnerType.Command, Me._DYN_DATA_MW_1, DynamicDataVaries.AlwaysVaries, DynamicDataScope.internal, DynamicDataType.MoleculeWeight, True, "MW1", 1, "", False, sampleClassifierId)
                     Dim fValue1 As New FloatRangeValue
                     fValue1.Min = Double.MinValue
                     fValue1.Max = Double.MaxValue
                     Me.CreateFieldData(descriptor, fValue1, Me.Name, True, colName)
                     Dim itemToAdd21 As New UserDefinedValues
                     itemToAdd21.VariableName = Me._DYN_DATA_MW_1
-                    itemToAdd21.DataTypeValue = UserDefinedValues.userDefinedDataTypes.Number
+                    itemToAdd21.DataTypeValue = UserDefinedValues.userDefinedDataTypes.dataTypeNumeric
                     itemToAdd21.PredefinedColumn = True
                     UserDefinedColumns.Add(colName, itemToAdd21)
                 Case PreDefinedColumnType.mw2.ToString()
@@ -176,14 +176,14 @@ Partial Public Class Sample
                         Return False
                     End If
                     sampleClassifierId = GetDataClassifierObject(Me._DYN_DATA_SAMPLE_NAME).Id
-                    descriptor = New DynamicDataDescriptor(Me.Id, DynamicDataOwnerType.Sample, Me._DYN_DATA_MW_2, DynamicDataVaries.Varying, DynamicDataScope.NotSet, DynamicDataType.MASS, True, "MW2", 1, "", False, sampleClassifierId)
+                    descriptor = New DynamicDataDescriptor(Me.Id, DynamicDataOwnerType.Command, Me._DYN_DATA_MW_2, DynamicDataVaries.AlwaysVaries, DynamicDataScope.internal, DynamicDataType.MoleculeWeight, True, "MW2", 1, "", False, sampleClassifierId)
                     Dim fValue1 As New FloatRangeValue
                     fValue1.Min = Double.MinValue
                     fValue1.Max = Double.MaxValue
                     Me.CreateFieldData(descriptor, fValue1, Me.Name, True, colName)
                     Dim itemToAdd22 As New UserDefinedValues
                     itemToAdd22.VariableName = Me._DYN_DATA_MW_2
-                    itemToAdd22.DataTypeValue = UserDefinedValues.userDefinedDataTypes.Number
+                    itemToAdd22.DataTypeValue = UserDefinedValues.userDefinedDataTypes.dataTypeNumeric
                     itemToAdd22.PredefinedColumn = True
                     UserDefinedColumns.Add(colName, itemToAdd22)
 
@@ -194,12 +194,12 @@ Partial Public Class Sample
                 Case PreDefinedColumnType.concentrationKinj1.ToString()
                     If UseSingleCycleKinetics AndAlso _numberOfKinjects >= 1 Then
                         sampleClassifierId = GetDataClassifierObject(Me._DYN_DATA_SAMPLE_NAME).Id
-                        descriptor = New DynamicDataDescriptor(Me.Id, DynamicDataOwnerType.Sample, "sample_pos_#" & 1, DynamicDataVaries.Varying, DynamicDataScope.NotSet, DynamicDataType.POSITION, True, Nothing, 1, "", True, sampleClassifierId)
+                        descriptor = New DynamicDataDescriptor(Me.Id, DynamicDataOwnerType.Command, "sample_pos_#" & 1, DynamicDataVaries.AlwaysVaries, DynamicDataScope.internal, DynamicDataType.POSITION, True, Nothing, 1, "", True, sampleClassifierId)
                         Dim pValue As ValueBase
                         pValue = New PositionValue
                         Me.CreateSystemData(descriptor, pValue, True)
 
-                        descriptor = New DynamicDataDescriptor(Me.Id, DynamicDataOwnerType.Sample, "sample_conc_#" & 1, DynamicDataVaries.Varying, DynamicDataScope.NotSet, DynamicDataType.FLOAT, True, "Conc_#" & 1, 1, "", False, sampleClassifierId)
+                        descriptor = New DynamicDataDescriptor(Me.Id, DynamicDataOwnerType.Command, "sample_conc_#" & 1, DynamicDataVaries.AlwaysVaries, DynamicDataScope.internal, DynamicDataType.Concentration, True, "Conc_#" & 1, 1, "", False, sampleClassifierId)
                         Dim fValue1 As New FloatRangeValue
                         fValue1.Min = Double.MinValue
                         fValue1.Max = Double.MaxValue
@@ -207,7 +207,7 @@ Partial Public Class Sample
                         Me.CreateFieldData(descriptor, fValue1, Me.Name, True, colName)
                         Dim itemToAdd2 As New UserDefinedValues
                         itemToAdd2.VariableName = "sample_conc_#" & 1
-                        itemToAdd2.DataTypeValue = UserDefinedValues.userDefinedDataTypes.Number
+                        itemToAdd2.DataTypeValue = UserDefinedValues.userDefinedDataTypes.dataTypeNumeric
                         itemToAdd2.PredefinedColumn = True
                         UserDefinedColumns.Add(colName, itemToAdd2)
                     End If
@@ -215,12 +215,12 @@ Partial Public Class Sample
                 Case PreDefinedColumnType.concentrationKinj2.ToString
                     If _numberOfKinjects >= 2 AndAlso UseSingleCycleKinetics Then
                         sampleClassifierId = GetDataClassifierObject(Me._DYN_DATA_SAMPLE_NAME).Id
-                        descriptor = New DynamicDataDescriptor(Me.Id, DynamicDataOwnerType.Sample, "sample_pos_#" & 2, DynamicDataVaries.Varying, DynamicDataScope.NotSet, DynamicDataType.POSITION, True, Nothing, 1, "", True, sampleClassifierId)
+                        descriptor = New DynamicDataDescriptor(Me.Id, DynamicDataOwnerType.Command, "sample_pos_#" & 2, DynamicDataVaries.AlwaysVaries, DynamicDataScope.internal, DynamicDataType.POSITION, True, Nothing, 1, "", True, sampleClassifierId)
                         Dim pValue As ValueBase
                         pValue = New PositionValue
                         Me.CreateSystemData(descriptor, pValue, True)
 
-                        descriptor = New DynamicDataDescriptor(Me.Id, DynamicDataOwnerType.Sample, "sample_conc_#" & 2, DynamicDataVaries.Varying, DynamicDataScope.NotSet, DynamicDataType.FLOAT, True, "Conc_#" & 2, 1, "", False, sampleClassifierId)
+                        descriptor = New DynamicDataDescriptor(Me.Id, DynamicDataOwnerType.Command, "sample_conc_#" & 2, DynamicDataVaries.AlwaysVaries, DynamicDataScope.internal, DynamicDataType.Concentration, True, "Conc_#" & 2, 1, "", False, sampleClassifierId)
                         Dim fValue1 As New FloatRangeValue
                         fValue1.Min = Double.MinValue
                         fValue1.Max = Double.MaxValue
@@ -228,7 +228,7 @@ Partial Public Class Sample
                         Me.CreateFieldData(descriptor, fValue1, Me.Name, True, colName)
                         Dim itemToAdd2 As New UserDefinedValues
                         itemToAdd2.VariableName = "sample_conc_#" & 2
-                        itemToAdd2.DataTypeValue = UserDefinedValues.userDefinedDataTypes.Number
+                        itemToAdd2.DataTypeValue = UserDefinedValues.userDefinedDataTypes.dataTypeNumeric
                         itemToAdd2.PredefinedColumn = True
                         UserDefinedColumns.Add(colName, itemToAdd2)
                     End If
@@ -236,12 +236,12 @@ Partial Public Class Sample
                 Case PreDefinedColumnType.concentrationKinj3.ToString()
                     If _numberOfKinjects >= 3 AndAlso UseSingleCycleKinetics Then
                         sampleClassifierId = GetDataClassifierObject(Me._DYN_DATA_SAMPLE_NAME).Id
-                        descriptor = New DynamicDataDescriptor(Me.Id, DynamicDataOwnerType.Sample, "sample_pos_#" & 3, DynamicDataVaries.Varying, DynamicDataScope.NotSet, DynamicDataType.POSITION, True, Nothing, 1, "", True, sampleClassifierId)
+                        descriptor = New DynamicDataDescriptor(Me.Id, DynamicDataOwnerType.Command, "sample_pos_#" & 3, DynamicDataVaries.AlwaysVaries, DynamicDataScope.internal, DynamicDataType.POSITION, True, Nothing, 1, "", True, sampleClassifierId)
                         Dim pValue As ValueBase
                         pValue = New PositionValue
                         Me.CreateSystemData(descriptor, pValue, True)
 
-                        descriptor = New DynamicDataDescriptor(Me.Id, DynamicDataOwnerType.Sample, "sample_conc_#" & 3, DynamicDataVaries.Varying, DynamicDataScope.NotSet, DynamicDataType.FLOAT, True, "Conc_#" & 3, 1, "", False, sampleClassifierId)
+                        descriptor = New DynamicDataDescriptor(Me.Id, DynamicDataOwnerType.Command, "sample_conc_#" & 3, DynamicDataVaries.AlwaysVaries, DynamicDataScope.internal, DynamicDataType.Concentration, True, "Conc_#" & 3, 1, "", False, sampleClassifierId)
                         Dim fValue1 As New FloatRangeValue
                         fValue1.Min = Double.MinValue
                         fValue1.Max = Double.MaxValue
@@ -249,7 +249,7 @@ Partial Public Class Sample
                         Me.CreateFieldData(descriptor, fValue1, Me.Name, True, colName)
                         Dim itemToAdd2 As New UserDefinedValues
                         itemToAdd2.VariableName = "sample_conc_#" & 3
-                        itemToAdd2.DataTypeValue = UserDefinedValues.userDefinedDataTypes.Number
+                        itemToAdd2.DataTypeValue = UserDefinedValues.userDefinedDataTypes.dataTypeNumeric
                         itemToAdd2.PredefinedColumn = True
                         UserDefinedColumns.Add(colName, itemToAdd2)
                     End If
@@ -257,12 +257,12 @@ Partial Public Class Sample
                 Case PreDefinedColumnType.concentrationKinj4.ToString()
                     If _numberOfKinjects >= 4 AndAlso UseSingleCycleKinetics Then
                         sampleClassifierId = GetDataClassifierObject(Me._DYN_DATA_SAMPLE_NAME).Id
-                        descriptor = New DynamicDataDescriptor(Me.Id, DynamicDataOwnerType.Sample, "sample_pos_#" & 4, DynamicDataVaries.Varying, DynamicDataScope.NotSet, DynamicDataType.POSITION, True, Nothing, 1, "", True, sampleClassifierId)
+                        descriptor = New DynamicDataDescriptor(Me.Id, DynamicDataOwnerType.Command, "sample_pos_#" & 4, DynamicDataVaries.AlwaysVaries, DynamicDataScope.internal, DynamicDataType.POSITION, True, Nothing, 1, "", True, sampleClassifierId)
                         Dim pValue As ValueBase
                         pValue = New PositionValue
                         Me.CreateSystemData(descriptor, pValue, True)
 
-                        descriptor = New DynamicDataDescriptor(Me.Id, DynamicDataOwnerType.Sample, "sample_conc_#" & 4, DynamicDataVaries.Varying, DynamicDataScope.NotSet, DynamicDataType.FLOAT, True, "Conc_#" & 4, 1, "", False, sampleClassifierId)
+                        descriptor = New DynamicDataDescriptor(Me.Id, DynamicDataOwnerType.Command, "sample_conc_#" & 4, DynamicDataVaries.AlwaysVaries, DynamicDataScope.internal, DynamicDataType.Concentration, True, "Conc_#" & 4, 1, "", False, sampleClassifierId)
                         Dim fValue1 As New FloatRangeValue
                         fValue1.Min = Double.MinValue
                         fValue1.Max = Double.MaxValue
@@ -270,7 +270,7 @@ Partial Public Class Sample
                         Me.CreateFieldData(descriptor, fValue1, Me.Name, True, colName)
                         Dim itemToAdd2 As New UserDefinedValues
                         itemToAdd2.VariableName = "sample_conc_#" & 4
-                        itemToAdd2.DataTypeValue = UserDefinedValues.userDefinedDataTypes.Number
+                        itemToAdd2.DataTypeValue = UserDefinedValues.userDefinedDataTypes.dataTypeNumeric
                         itemToAdd2.PredefinedColumn = True
                         UserDefinedColumns.Add(colName, itemToAdd2)
                     End If
@@ -278,12 +278,12 @@ Partial Public Class Sample
                 Case PreDefinedColumnType.concentrationKinj5.ToString()
                     If _numberOfKinjects >= 5 AndAlso UseSingleCycleKinetics Then
                         sampleClassifierId = GetDataClassifierObject(Me._DYN_DATA_SAMPLE_NAME).Id
-                        descriptor = New DynamicDataDescriptor(Me.Id, DynamicDataOwnerType.Sample, "sample_pos_#" & 5, DynamicDataVaries.Varying, DynamicDataScope.NotSet, DynamicDataType.POSITION, True, Nothing, 1, "", True, sampleClassifierId)
+                        descriptor = New DynamicDataDescriptor(Me.Id, DynamicDataOwnerType.Command, "sample_pos_#" & 5, DynamicDataVaries.AlwaysVaries, DynamicDataScope.internal, DynamicDataType.POSITION, True, Nothing, 1, "", True, sampleClassifierId)
                         Dim pValue As ValueBase
                         pValue = New PositionValue
                         Me.CreateSystemData(descriptor, pValue, True)
 
-                        descriptor = New DynamicDataDescriptor(Me.Id, DynamicDataOwnerType.Sample, "sample_conc_#" & 5, DynamicDataVaries.Varying, DynamicDataScope.NotSet, DynamicDataType.FLOAT, True, "Conc_#" & 5, 1, "", False, sampleClassifierId)
+                        descriptor = New DynamicDataDescriptor(Me.Id, DynamicDataOwnerType.Command, "sample_conc_#" & 5, DynamicDataVaries.AlwaysVaries, DynamicDataScope.internal, DynamicDataType.Concentration, True, "Conc_#" & 5, 1, "", False, sampleClassifierId)
                         Dim fValue1 As New FloatRangeValue
                         fValue1.Min = Double.MinValue
                         fValue1.Max = Double.MaxValue
@@ -291,7 +291,7 @@ Partial Public Class Sample
                         Me.CreateFieldData(descriptor, fValue1, Me.Name, True, colName)
                         Dim itemToAdd2 As New UserDefinedValues
                         itemToAdd2.VariableName = "sample_conc_#" & 5
-                        itemToAdd2.DataTypeValue = UserDefinedValues.userDefinedDataTypes.Number
+                        itemToAdd2.DataTypeValue = UserDefinedValues.userDefinedDataTypes.dataTypeNumeric
                         itemToAdd2.PredefinedColumn = True
                         UserDefinedColumns.Add(colName, itemToAdd2)
                     End If
@@ -299,12 +299,12 @@ Partial Public Class Sample
                 Case PreDefinedColumnType.concentrationKinj6.ToString()
                     If _numberOfKinjects >= 6 AndAlso UseSingleCycleKinetics Then
                         sampleClassifierId = GetDataClassifierObject(Me._DYN_DATA_SAMPLE_NAME).Id
-                        descriptor = New DynamicDataDescriptor(Me.Id, DynamicDataOwnerType.Sample, "sample_pos_#" & 6, DynamicDataVaries.Varying, DynamicDataScope.NotSet, DynamicDataType.POSITION, True, Nothing, 1, "", True, sampleClassifierId)
+                        descriptor = New DynamicDataDescriptor(Me.Id, DynamicDataOwnerType.Command, "sample_pos_#" & 6, DynamicDataVaries.AlwaysVaries, DynamicDataScope.internal, DynamicDataType.POSITION, True, Nothing, 1, "", True, sampleClassifierId)
                         Dim pValue As ValueBase
                         pValue = New PositionValue
                         Me.CreateSystemData(descriptor, pValue, True)
 
-                        descriptor = New DynamicDataDescriptor(Me.Id, DynamicDataOwnerType.Sample, "sample_conc_#" & 6, DynamicDataVaries.Varying, DynamicDataScope.NotSet, DynamicDataType.FLOAT, True, "Conc_#" & 6, 1, "", False, sampleClassifierId)
+                        descriptor = New DynamicDataDescriptor(Me.Id, DynamicDataOwnerType.Command, "sample_conc_#" & 6, DynamicDataVaries.AlwaysVaries, DynamicDataScope.internal, DynamicDataType.Concentration, True, "Conc_#" & 6, 1, "", False, sampleClassifierId)
                         Dim fValue1 As New FloatRangeValue
                         fValue1.Min = Double.MinValue
                         fValue1.Max = Double.MaxValue
@@ -312,7 +312,7 @@ Partial Public Class Sample
                         Me.CreateFieldData(descriptor, fValue1, Me.Name, True, colName)
                         Dim itemToAdd2 As New UserDefinedValues
                         itemToAdd2.VariableName = "sample_conc_#" & 6
-                        itemToAdd2.DataTypeValue = UserDefinedValues.userDefinedDataTypes.Number
+                        itemToAdd2.DataTypeValue = UserDefinedValues.userDefinedDataTypes.dataTypeNumeric
                         itemToAdd2.PredefinedColumn = True
                         UserDefinedColumns.Add(colName, itemToAdd2)
                     End If
@@ -320,12 +320,12 @@ Partial Public Class Sample
                 Case PreDefinedColumnType.concentrationKinj7.ToString()
                     If _numberOfKinjects >= 7 AndAlso UseSingleCycleKinetics Then
                         sampleClassifierId = GetDataClassifierObject(Me._DYN_DATA_SAMPLE_NAME).Id
-                        descriptor = New DynamicDataDescriptor(Me.Id, DynamicDataOwnerType.Sample, "sample_pos_#" & 7, DynamicDataVaries.Varying, DynamicDataScope.NotSet, DynamicDataType.POSITION, True, Nothing, 1, "", True, sampleClassifierId)
+                        descriptor = New DynamicDataDescriptor(Me.Id, DynamicDataOwnerType.Command, "sample_pos_#" & 7, DynamicDataVaries.AlwaysVaries, DynamicDataScope.internal, DynamicDataType.POSITION, True, Nothing, 1, "", True, sampleClassifierId)
                         Dim pValue As ValueBase
                         pValue = New PositionValue
                         Me.CreateSystemData(descriptor, pValue, True)
 
-                        descriptor = New DynamicDataDescriptor(Me.Id, DynamicDataOwnerType.Sample, "sample_conc_#" & 7, DynamicDataVaries.Varying, DynamicDataScope.NotSet, DynamicDataType.FLOAT, True, "Conc_#" & 7, 1, "", False, sampleClassifierId)
+                        descriptor = New DynamicDataDescriptor(Me.Id, DynamicDataOwnerType.Command, "sample_conc_#" & 7, DynamicDataVaries.AlwaysVaries, DynamicDataScope.internal, DynamicDataType.Concentration, True, "Conc_#" & 7, 1, "", False, sampleClassifierId)
                         Dim fValue1 As New FloatRangeValue
                         fValue1.Min = Double.MinValue
                         fValue1.Max = Double.MaxValue
@@ -333,7 +333,7 @@ Partial Public Class Sample
                         Me.CreateFieldData(descriptor, fValue1, Me.Name, True, colName)
                         Dim itemToAdd2 As New UserDefinedValues
                         itemToAdd2.VariableName = "sample_conc_#" & 7
-                        itemToAdd2.DataTypeValue = UserDefinedValues.userDefinedDataTypes.Number
+                        itemToAdd2.DataTypeValue = UserDefinedValues.userDefinedDataTypes.dataTypeNumeric
                         itemToAdd2.PredefinedColumn = True
                         UserDefinedColumns.Add(colName, itemToAdd2)
                     End If
@@ -341,12 +341,12 @@ Partial Public Class Sample
                 Case PreDefinedColumnType.concentrationKinj8.ToString()
                     If _numberOfKinjects >= 8 AndAlso UseSingleCycleKinetics Then
                         sampleClassifierId = GetDataClassifierObject(Me._DYN_DATA_SAMPLE_NAME).Id
-                        descriptor = New DynamicDataDescriptor(Me.Id, DynamicDataOwnerType.Sample, "sample_pos_#" & 8, DynamicDataVaries.Varying, DynamicDataScope.NotSet, DynamicDataType.POSITION, True, Nothing, 1, "", True, sampleClassifierId)
+                        descriptor = New DynamicDataDescriptor(Me.Id, DynamicDataOwnerType.Command, "sample_pos_#" & 8, DynamicDataVaries.AlwaysVaries, DynamicDataScope.internal, DynamicDataType.POSITION, True, Nothing, 1, "", True, sampleClassifierId)
                         Dim pValue As ValueBase
                         pValue = New PositionValue
                         Me.CreateSystemData(descriptor, pValue, True)
 
-                        descriptor = New DynamicDataDescriptor(Me.Id, DynamicDataOwnerType.Sample, "sample_conc_#" & 8, DynamicDataVaries.Varying, DynamicDataScope.NotSet, DynamicDataType.FLOAT, True, "Conc_#" & 8, 1, "", False, sampleClassifierId)
+                        descriptor = New DynamicDataDescriptor(Me.Id, DynamicDataOwnerType.Command, "sample_conc_#" & 8, DynamicDataVaries.AlwaysVaries, DynamicDataScope.internal, DynamicDataType.Concentration, True, "Conc_#" & 8, 1, "", False, sampleClassifierId)
                         Dim fValue1 As New FloatRangeValue
                         fValue1.Min = Double.MinValue
                         fValue1.Max = Double.MaxValue
@@ -354,19 +354,19 @@ Partial Public Class Sample
                         Me.CreateFieldData(descriptor, fValue1, Me.Name, True, colName)
                         Dim itemToAdd2 As New UserDefinedValues
                         itemToAdd2.VariableName = "sample_conc_#" & 8
-                        itemToAdd2.DataTypeValue = UserDefinedValues.userDefinedDataTypes.Number
+                        itemToAdd2.DataTypeValue = UserDefinedValues.userDefinedDataTypes.dataTypeNumeric
                         itemToAdd2.PredefinedColumn = True
                         UserDefinedColumns.Add(colName, itemToAdd2)
                     End If
                 Case PreDefinedColumnType.concentrationKinj9.ToString()
                     If _numberOfKinjects = 9 AndAlso UseSingleCycleKinetics Then
                         sampleClassifierId = GetDataClassifierObject(Me._DYN_DATA_SAMPLE_NAME).Id
-                        descriptor = New DynamicDataDescriptor(Me.Id, DynamicDataOwnerType.Sample, "sample_pos_#" & 9, DynamicDataVaries.Varying, DynamicDataScope.NotSet, DynamicDataType.POSITION, True, Nothing, 1, "", True, sampleClassifierId)
+                        descriptor = New DynamicDataDescriptor(Me.Id, DynamicDataOwnerType.Command, "sample_pos_#" & 9, DynamicDataVaries.AlwaysVaries, DynamicDataScope.internal, DynamicDataType.POSITION, True, Nothing, 1, "", True, sampleClassifierId)
                         Dim pValue As ValueBase
                         pValue = New PositionValue
                         Me.CreateSystemData(descriptor, pValue, True)
 
-                        descriptor = New DynamicDataDescriptor(Me.Id, DynamicDataOwnerType.Sample, "sample_conc_#" & 9, DynamicDataVaries.Varying, DynamicDataScope.NotSet, DynamicDataType.FLOAT, True, "Conc_#" & 9, 1, "", False, sampleClassifierId)
+                        descriptor = New DynamicDataDescriptor(Me.Id, DynamicDataOwnerType.Command, "sample_conc_#" & 9, DynamicDataVaries.AlwaysVaries, DynamicDataScope.internal, DynamicDataType.Concentration, True, "Conc_#" & 9, 1, "", False, sampleClassifierId)
                         Dim fValue1 As New FloatRangeValue
                         fValue1.Min = Double.MinValue
                         fValue1.Max = Double.MaxValue
@@ -374,7 +374,7 @@ Partial Public Class Sample
                         Me.CreateFieldData(descriptor, fValue1, Me.Name, True, colName)
                         Dim itemToAdd2 As New UserDefinedValues
                         itemToAdd2.VariableName = "sample_conc_#" & 9
-                        itemToAdd2.DataTypeValue = UserDefinedValues.userDefinedDataTypes.Number
+                        itemToAdd2.DataTypeValue = UserDefinedValues.userDefinedDataTypes.dataTypeNumeric
                         itemToAdd2.PredefinedColumn = True
                         UserDefinedColumns.Add(colName, itemToAdd2)
                     End If
@@ -387,14 +387,14 @@ Partial Public Class Sample
                     If UserDefinedColumns.Contains(colName) Then
                         Return False
                     End If
-                    descriptor = New DynamicDataDescriptor(Me.Id, DynamicDataOwnerType.Sample, Me._DYN_DATA_DIFF_COEFICIENT, DynamicDataVaries.Varying, DynamicDataScope.NotSet, DynamicDataType.RATIO, True, "D", 1, "", False, sampleClassifierId)
+                    descriptor = New DynamicDataDescriptor(Me.Id, DynamicDataOwnerType.Command, Me._DYN_DATA_DIFF_COEFICIENT, DynamicDataVaries.AlwaysVaries, DynamicDataScope.internal, DynamicDataType.UserDefinedColumn, True, "D", 1, "", False, sampleClassifierId)
                     Dim fValue1 As New FloatRangeValue
                     fValue1.Min = Double.MinValue
                     fValue1.Max = Double.MaxValue
                     Me.CreateFieldData(descriptor, fValue1, Me.Name, True, colName)
                     Dim itemToAddDiffCoef As New UserDefinedValues
                     itemToAddDiffCoef.VariableName = Me._DYN_DATA_DIFF_COEFICIENT
-                    itemToAddDiffCoef.DataTypeValue = UserDefinedValues.userDefinedDataTypes.Number
+                    itemToAddDiffCoef.DataTypeValue = UserDefinedValues.userDefinedDataTypes.dataTypeNumeric
                     itemToAddDiffCoef.PredefinedColumn = True
                     UserDefinedColumns.Add(colName, itemToAddDiffCoef)
 
@@ -404,12 +404,12 @@ Partial Public Class Sample
                     If UserDefinedColumns.Contains(colName) Then
                         Return False
                     End If
-                    descriptor = New DynamicDataDescriptor(Me.Id, DynamicDataOwnerType.Sample, Me._DYN_DATA_BLANK, DynamicDataVaries.Varying, DynamicDataScope.NotSet, DynamicDataType.RATIO, True, "Blank", 1, "", False, sampleClassifierId)
+                    descriptor = New DynamicDataDescriptor(Me.Id, DynamicDataOwnerType.Command, Me._DYN_DATA_BLANK, DynamicDataVaries.AlwaysVaries, DynamicDataScope.internal, DynamicDataType.UserDefinedColumn, True, "Blank", 1, "", False, sampleClassifierId)
                     Dim tfValue As New StringValue
                     Me.CreateFieldData(descriptor, tfValue, Me.Name, True, colName)
                     Dim itemToCreateBlank As New UserDefinedValues
                     itemToCreateBlank.VariableName = Me._DYN_DATA_BLANK
-                    itemToCreateBlank.DataTypeValue = UserDefinedValues.userDefinedDataTypes.alphanumerical
+                    itemToCreateBlank.DataTypeValue = UserDefinedValues.userDefinedDataTypes.dataTypeText
                     itemToCreateBlank.PredefinedColumn = True
                     UserDefinedColumns.Add(colName, itemToCreateBlank)
                 Case Else
@@ -417,7 +417,7 @@ Partial Public Class Sample
             End Select
             Return True
         Catch exc As Exception
-            LogHelper.Error("Error while adding a column ", exc)
+            AddToLog("Error while adding a column " & exc.Message, logType.commandError)
             Throw exc
         End Try
     End Function

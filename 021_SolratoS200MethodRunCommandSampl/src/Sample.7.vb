@@ -67,31 +67,31 @@ Partial Public Class Sample
         Dim fieldUnitValue As String = GetDataClassifierObject(_DYN_DATA_SAMPLE_NAME).Id
         ' Only numeric columns get a FloatRangeValue. Any other dataTypeValue takes the text
         ' branch.
-        If dataValueType = UserDefinedColumnsControl.dataTypeValue.flNumeric Then
-            Dim newDyndController As New DynamicDataDescriptor(Me.Id, DynamicDataOwnerType.Command, solution, DynamicDataVaries.Any, DynamicDataScope.NotApplicable, DynamicDataType.SetTextNumeric, True, columnName, 5, _COMMAND_USER_DEFINED_COLUMN, False, fieldUnitValue, SolutionType.None)
+        If dataValueType = UserDefinedColumnsControl.dataTypeValue.dataValueNumeric Then
+            Dim newDyndController As New DynamicDataDescriptor(Me.Id, DynamicDataOwnerType.Command, solution, DynamicDataVaries.CanVary, DynamicDataScope.internal, DynamicDataType.UserDefinedColumn, True, columnName, 5, _COMMAND_USER_DEFINED_COLUMN, False, fieldUnitValue, SolutionType.NotASolution)
 
             Dim newFloatRangeValue As New FloatRangeValue()
             ' The range is unbounded, so any Double value is accepted for a numeric column.
             newFloatRangeValue.Min = Double.MinValue
             newFloatRangeValue.Max = Double.MaxValue
-            CreateFieldData(newDyndController, newFloatRangeValue, Me.Name, True, columnName, FieldDataVisibility.Visible)
+            CreateFieldData(newDyndController, newFloatRangeValue, Me.Name, True, columnName, FieldDataVisibility.MethodDefinition)
 
             Dim valueColumn As New UserDefinedValues
             valueColumn.VariableName = solution
-            valueColumn.DataTypeValue = UserDefinedValues.userDefinedDataTypes.flNumeric
+            valueColumn.DataTypeValue = UserDefinedValues.userDefinedDataTypes.dataTypeNumeric
             valueColumn.PredefinedColumn = False
             MyBase.AddUserDefinedColumn(columnName, valueColumn)
         Else
             ' Same descriptor as the numeric branch. Only the value object and DataTypeValue
             ' differ.
-            Dim newDyndController As New DynamicDataDescriptor(Me.Id, DynamicDataOwnerType.Command, solution, DynamicDataVaries.Any, DynamicDataScope.NotApplicable, DynamicDataType.SetTextNumeric, True, columnName, 5, _COMMAND_USER_DEFINED_COLUMN, False, fieldUnitValue, SolutionType.None)
+            Dim newDyndController As New DynamicDataDescriptor(Me.Id, DynamicDataOwnerType.Command, solution, DynamicDataVaries.CanVary, DynamicDataScope.internal, DynamicDataType.UserDefinedColumn, True, columnName, 5, _COMMAND_USER_DEFINED_COLUMN, False, fieldUnitValue, SolutionType.NotASolution)
 
             Dim newStringValue As New Solrato.MethodRun.Model.StringValue()
-            CreateFieldData(newDyndController, newStringValue, Me.Name, True, columnName, FieldDataVisibility.Visible)
+            CreateFieldData(newDyndController, newStringValue, Me.Name, True, columnName, FieldDataVisibility.MethodDefinition)
 
             Dim valueColumn As New UserDefinedValues
             valueColumn.VariableName = solution
-            valueColumn.DataTypeValue = UserDefinedValues.userDefinedDataTypes.flText
+            valueColumn.DataTypeValue = UserDefinedValues.userDefinedDataTypes.dataTypeText
             valueColumn.PredefinedColumn = False
             MyBase.AddUserDefinedColumn(columnName, valueColumn)
         End If
@@ -111,9 +111,9 @@ Partial Public Class Sample
             ' Predefined columns are left out here. GetPredefinedVariableColumns returns exactly
             ' the entries skipped by this check.
             If Not valueColumn.PredefinedColumn Then 'add only sample user defined columns
-                If valueColumn.DataTypeValue = UserDefinedValues.userDefinedDataTypes.flText Then
+                If valueColumn.DataTypeValue = UserDefinedValues.userDefinedDataTypes.dataTypeText Then
                     dataType = "Text"
-                ElseIf valueColumn.DataTypeValue = UserDefinedValues.userDefinedDataTypes.flNumeric Then
+                ElseIf valueColumn.DataTypeValue = UserDefinedValues.userDefinedDataTypes.dataTypeNumeric Then
                     dataType = "Numeric"
                 End If
                 sampleColumns.Add(CStr(Me.UserDefinedColumns.Item(indexCol).Key), dataType)
@@ -131,9 +131,9 @@ Partial Public Class Sample
         For indexCol As Integer = 0 To (Me.UserDefinedColumns.Count - 1) Step 1
             Dim valueColumn As UserDefinedValues = CType(Me.UserDefinedColumns.Item(indexCol).Value, UserDefinedValues)
             If valueColumn.PredefinedColumn Then ' Predefined Column
-                If valueColumn.DataTypeValue = UserDefinedValues.userDefinedDataTypes.flText Then
+                If valueColumn.DataTypeValue = UserDefinedValues.userDefinedDataTypes.dataTypeText Then
                     dataType = "Text"
-                ElseIf valueColumn.DataTypeValue = UserDefinedValues.userDefinedDataTypes.flNumeric Then
+                ElseIf valueColumn.DataTypeValue = UserDefinedValues.userDefinedDataTypes.dataTypeNumeric Then
                     dataType = "Numeric"
                 End If
                 predefColumns.Add(CStr(Me.UserDefinedColumns.Item(indexCol).Key), dataType)
@@ -168,13 +168,13 @@ Partial Public Class Sample
                 dataType = dynData.DynamicDataDescriptor.TypeOfData
                 Select Case dataType
                     ' Sample name and comment fields are never offered as variables.
-                    Case DynamicDataType.SampleName, DynamicDataType.HasComment
+                    Case DynamicDataType.Solution, DynamicDataType.Solution
                         Continue For
                 End Select
                 Select Case dataType
                     ' Columns made by AddUsersDefinedColumn use SetTextNumeric, so they never
                     ' appear among the original variables.
-                    Case DynamicDataType.SetTextNumeric, DynamicDataType.SetTextAlphaNumeric 'userdefined columns
+                    Case DynamicDataType.UserDefinedColumn, DynamicDataType.UserDefinedColumn 'userdefined columns
                         Continue For
                 End Select
                 variables.Add(dynData)

@@ -374,8 +374,8 @@ Partial Public Class Sample
             If TypeOf myDictionaryEntry.Value Is FieldData Then
                 ' Or evaluates both comparisons, so DynamicDataDescriptor is read twice for each
                 ' entry.
-                If CType(myDictionaryEntry.Value, FieldData).DynamicDataDescriptor.Varies = DynamicDataVaries.External Or _
-                CType(myDictionaryEntry.Value, FieldData).DynamicDataDescriptor.Varies = DynamicDataVaries.AutomaticVariation Then
+                If CType(myDictionaryEntry.Value, FieldData).DynamicDataDescriptor.Varies = DynamicDataVaries.CanVary Or _
+                CType(myDictionaryEntry.Value, FieldData).DynamicDataDescriptor.Varies = DynamicDataVaries.CanVary Then
                     arrayList.Add(myDictionaryEntry.Value)
                 End If
             End If
@@ -542,7 +542,7 @@ Partial Public Class Sample
     Public Overloads Overrides Function Verify(ByVal fieldList As KeyValueList, ByVal methodValues As KeyValueList, ByVal userDefinedVariables As StringCollection, ByRef message As StringBuilder, ByVal verifyMode As BaseCommand.verificationMode) As Boolean
         Dim returnValue As Boolean = True
 
-        If verifyMode = BaseCommand.verificationMode.Run Then
+        If verifyMode = BaseCommand.verificationMode.runMode Then
             If Not Me.VerifyMethodVariables(True, fieldList, methodValues, userDefinedVariables, message) Then
                 returnValue = False
             End If

@@ -582,6 +582,17 @@ Partial Public Class Sample
     Private Const _TEXT_SOLUTION_A_FIRST_CONTACT_TIME As String = "Pre-sample contact time"
     Private Const _TEXT_SOLUTION_A_SECOND_CONTACT_TIME As String = "Post-sample contact time"
 
+    ' Keyword patterns of the predefined evaluation columns, and the fixed sample overfill (ul).
+    Private Const _UITEXT_DECIDED_BY_SAMPLE_SOLUTION As String = "Sample"
+    Private Const _UITEXT_CONCB_CALIBRATION As String = "ConcB"
+    Private Const _UITEXT_CONCA_VARIABLE As String = "ConcA"
+    Private Const _UITEXT_CONCB_FIX As String = "ConcBFix"
+    Private Const _UITEXT_CONC_1 As String = "Conc1"
+    Private Const _UITEXT_CONC_2 As String = "Conc2"
+    Private Const _UITEXT_MW1 As String = "MW1"
+    Private Const _UITEXT_MW2 As String = "MW2"
+    Private Const _DEFAULT_OVER_FILL As Integer = 20
+
 
 #End Region
 

@@ -240,8 +240,7 @@ Public Class SampleConfigurationHandler
         Dim value As String
         Dim key As String
         ' -1 is a marker value, so at least one injects name must parse to 0 or more. For names
-        ' "1", "3" and "5" the maximum becomes 5. The maximum is only used for this check and is
-        ' not stored.
+        ' "1", "3" and "5" the maximum becomes 5. The maximum is stored as MaxNoOfConcPerCycle.
         Dim maxNumberOfKinjects As Integer = -1
 
         For Each rConcentrationCyclesNode In section
@@ -271,6 +270,7 @@ Public Class SampleConfigurationHandler
             Throw New ConfigurationErrorsException("The max number concentration of cycles could not be set!")
         End If
         SampleConfiguration.Instance.SetNumberOfKinjectSettings(injectsColumns)
+        SampleConfiguration.Instance.SetMaxNoOfConcPerCycle(maxNumberOfKinjects)
 
         Dim defaultNode As XmlNode = section.SelectSingleNode("numberOfKinjects/default")
         If defaultNode Is Nothing Then
