@@ -1,7 +1,7 @@
 ' Stands in for the S200 instrument behind the COM links on one port: its configuration, file
 ' store, dock, rack tray, thermostats, pump and standby, and the OS-9 commands the program spawns
-' (sequence, DOCK, devstate, evpump, standby, config, rawdata, blulg, temp_o, temp_t, reset,
-' degas, vacuum), each answering in the form its parser reads, with an exit code.
+' (sequence, DOCK, devstate, evpump, standby, config, rawdata, led_set, blulg, temp_o, temp_t,
+' reset, degas, vacuum), each answering in the form its parser reads, with an exit code.
 
 Namespace SimulatedInstrument
 
@@ -32,6 +32,7 @@ Namespace SimulatedInstrument
         Private ReadOnly _analysis As Thermostat
         Private ReadOnly _rack As Thermostat
         Private _docked As Boolean
+        Private _bandPosition As Integer
         Private _trayLoaded As Boolean
         Private _rack1Id As Integer = 31
         Private _rack2Id As Integer = 31
@@ -54,10 +55,20 @@ Namespace SimulatedInstrument
                                            "rack_1_file=.rack", "rack_2_file=.rack", "default_intensity=50",
                                            "intensity=50", "door_lock=0", "therm_o_default=25",
                                            "therm_t_default=20", "prototype_rack=0", "degas=Sanwa",
-                                           "use_vacuum=False", "led_last_current=120"}
+                                           "use_vacuum=False", "led_last_current=120", "chipload_data=0,0",
+                                           "chipload_offset=0", "therm_air_calib=8017,3003,1311"}
                 Dim parts() As String = setting.Split("="c)
                 _config(parts(0)) = parts(1)
             Next
+            ' The detector settings DipCheck reads, as rawdata reads the detector: one diode row per
+            ' flow cell (the calibration rows), DipPixels pixels.
+            For Each setting As String In {"default_led_last_current=120", "ad_row_width=1", "ad_cycle=10", "ad_scans=1", "ad_cut_limit=800", "set_fpga=0x0C"}
+                _config(setting.Split("="c)(0)) = setting.Split("="c)(1)
+            Next
+            _config("calib_rows") = String.Join(",", Enumerable.Range(1, FlowCells))
+            _config("ad_count") = FlowCells.ToString(CultureInfo.InvariantCulture)
+            _config("detector_row_range") = "1," & FlowCells.ToString(CultureInfo.InvariantCulture)
+            _config("norm_limits") = "0," & DipPixels.ToString(CultureInfo.InvariantCulture)
             _analysis = New Thermostat(Number(_config("therm_o_default")))
             _rack = New Thermostat(Number(_config("therm_t_default")))
         End Sub
@@ -237,6 +248,8 @@ Namespace SimulatedInstrument
                     Return Configuration(job, args)
                 Case "rawdata"
                     Return RawData(job, args)
+                Case "led_set"
+                    Return LedSet(args)
                 Case "blulg"
                     If args.Count = 0 Then Return ExitBadArgument
                     _light = If(args(0).Trim("0"c) = "", "D"c, "L"c)
@@ -249,6 +262,8 @@ Namespace SimulatedInstrument
                     If _degasser = "E"c Then _degasser = "P"c
                     If _vacuum = "E"c Then _vacuum = "P"c
                     Return If(job.Sleep(1), 0, ExitKilled)
+                Case "wr"
+                    Return WriteRegister(job, args)
                 Case "degas", "vacuum"
                     If args.Count = 0 OrElse (args(0) <> "0" AndAlso args(0) <> "1") Then Return ExitBadArgument
                     If command = "degas" Then _degasser = If(args(0) = "1", "P"c, "O"c) Else _vacuum = If(args(0) = "1", "P"c, "O"c)
@@ -335,6 +350,27 @@ Namespace SimulatedInstrument
             Return 0
         End Function
 
+        ''' <summary>wr chipa|dock register [values]: the chip insertion band (0x0002 home, 0x0003 direction
+        ''' steps), the chip port (0x0008 open, 0x0009 close) and the optical unit (dock 0x0010 0x0200 up, 0x0100 down).</summary>
+        Private Function WriteRegister(ByVal job As Job, ByVal args As List(Of String)) As Integer
+            If args.Count < 2 Then Return ExitBadArgument
+            Dim values As List(Of Integer) = args.Skip(2).Select(Function(arg) CInt(Number(arg))).ToList()
+            Select Case (args(0).ToLowerInvariant() & " " & args(1).ToLowerInvariant())
+                Case "chipa 0x0002"
+                    _bandPosition = 0
+                Case "chipa 0x0003"
+                    If values.Count < 2 Then Return ExitBadArgument
+                    _bandPosition += If(values(0) = 1, values(1), -values(1))
+                Case "chipa 0x0008", "chipa 0x0009"
+                Case "dock 0x0010"
+                    If args.Count < 3 Then Return ExitBadArgument
+                    _docked = args(2).Equals("0x0100", StringComparison.OrdinalIgnoreCase)
+                Case Else
+                    Return ExitBadArgument
+            End Select
+            Return If(job.Sleep(0.5), 0, ExitKilled)
+        End Function
+
         ''' <summary>Reports the states named by letters, as ';'-separated items; with -dN it repeats every
         ''' N seconds with the items that changed, until ended.</summary>
         Private Function DevState(ByVal job As Job, ByVal args As List(Of String)) As Integer
@@ -351,7 +387,7 @@ Namespace SimulatedInstrument
                         reported(key) = item
                     Next
                 Next
-                If items.Count > 0 Then job.Output(String.Join(";", items))
+                If items.Count > 0 Then job.Output(String.Join(";", items) & ";")
                 If delay <= 0 Then Return 0
                 If Not job.Sleep(delay) Then Return ExitKilled
             Loop
@@ -371,6 +407,10 @@ Namespace SimulatedInstrument
                     Return {letter & "0"}
                 Case "d"c
                     Return {letter & If(_docked, "D", "U")}
+                Case "l"c
+                    Return {letter & If(CassetteInserted, "C", "O")}
+                Case "y"c
+                    Return {letter & If(CassetteInserted AndAlso _bandPosition > 0, "I", "O")}
                 Case "e"c
                     Return {letter & _light}
                 Case "f"c
@@ -489,6 +529,19 @@ Namespace SimulatedInstrument
                     job.Output(String.Join(";", values.Skip(first).Take(16)))
                 Next
             Next
+            Return 0
+        End Function
+
+        ''' <summary>led_set c sets the LED to its configured last current; led_set &lt;fraction&gt; [-d] sets the
+        ''' light intensity, kept in percent as the configuration's intensity.</summary>
+        Private Function LedSet(ByVal args As List(Of String)) As Integer
+            Dim fraction As Double
+            If args.Count = 0 Then Return ExitBadArgument
+            If args(0).Equals("c", StringComparison.OrdinalIgnoreCase) Then Return If(Setting("led_last_current") = "", ExitNotFound, 0)
+            If Not Double.TryParse(args(0), NumberStyles.Float, CultureInfo.InvariantCulture, fraction) OrElse fraction < 0 OrElse fraction > 1 Then Return ExitBadArgument
+            SyncLock _config
+                _config("intensity") = (fraction * 100).ToString(CultureInfo.InvariantCulture)
+            End SyncLock
             Return 0
         End Function
 
