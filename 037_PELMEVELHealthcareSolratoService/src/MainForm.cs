@@ -23,10 +23,11 @@ namespace PELMEVEL.Healthcare.Solrato.ServiceTools.ThermAirCalib
             _comPort = comPort;
             Text = "Air sensor calibration";
             ClientSize = new Size(480, 320);
-            _bComLnk.Visible = false;
+            ((System.ComponentModel.ISupportInitialize)_bComLnk).BeginInit();
             Controls.Add(_logListBox);
             Controls.Add(_calibrateButton);
             Controls.Add(_bComLnk);
+            ((System.ComponentModel.ISupportInitialize)_bComLnk).EndInit();
             _logListBox.DrawItem += LogListBox_DrawItem;
             _calibrateButton.Click += CalibrateButton_Click;
             _logManager.NewLogEntry += (sender, e) => _logListBox.TopIndex = _logListBox.Items.Add(e.LogItem);

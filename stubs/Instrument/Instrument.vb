@@ -554,6 +554,8 @@ Namespace SimulatedInstrument
                 Return 0
             End If
             Dim value As Double
+            ' "d" sets the thermostat's default temperature from the configuration.
+            If args.Contains("d") Then args.Add(Setting(If(thermostat Is _analysis, "therm_o_default", "therm_t_default")))
             If Not args.Any(Function(arg) Double.TryParse(arg, NumberStyles.Float, CultureInfo.InvariantCulture, value)) Then Return ExitBadArgument
             If value < 4 OrElse value > 45 Then Return ExitBadArgument
             thermostat.Target = value
