@@ -422,18 +422,18 @@ Public Class ChipInformation
 	Public Sub LoadFromXmlNode(ByVal xmlNode As XmlNode)
 		Me._origin = ChipOrigin.FromRecentList
 
-		Me._internalChipName = xmlNode.SelectSingleNode("InternalName").InnerText
-		Me._chipName = xmlNode.SelectSingleNode("ChipName").InnerText
-		Me._chipId = xmlNode.SelectSingleNode("ChipId").InnerText
-		Me._chipLotNumber = xmlNode.SelectSingleNode("ChipLotNumber").InnerText
+		Me._internalChipName = xmlNode.SelectSingleNode("@InternalName").InnerText
+		Me._chipName = xmlNode.SelectSingleNode("@ChipName").InnerText
+		Me._chipId = xmlNode.SelectSingleNode("@ChipId").InnerText
+		Me._chipLotNumber = xmlNode.SelectSingleNode("@ChipLotNumber").InnerText
 
 		' Every child node read here must exist, because SelectSingleNode returns Nothing and
 		' reading InnerText then throws. Dates are parsed with the invariant culture.
 		Me._firstDockDate = DateTime.Parse(xmlNode.SelectSingleNode("FirstDockDate").InnerText, DateTimeFormatInfo.InvariantInfo)
 		Me._lastModificationDate = DateTime.Parse(xmlNode.SelectSingleNode("LastModificationDate").InnerText, DateTimeFormatInfo.InvariantInfo)
 		Me._lastUseDate = DateTime.Parse(xmlNode.SelectSingleNode("LastUseDate").InnerText, DateTimeFormatInfo.InvariantInfo)
-		Me._immobilizedWithIfc = xmlNode.SelectSingleNode("ImmobilizedWithIfc").InnerText
-		Me._immobilizedWithIfcDescription = xmlNode.SelectSingleNode("ImmobilizedWithIfcDescription").InnerText
+		Me._immobilizedWithIfc = xmlNode.SelectSingleNode("@ImmobilizedWithIfc").InnerText
+		Me._immobilizedWithIfcDescription = xmlNode.SelectSingleNode("@ImmobilizedWithIfcDescription").InnerText
 
 		Me._numberOfFlowCells = CInt(xmlNode.SelectSingleNode("NumberOfFlowCells").InnerText)
 		Me._numberOfSpotsPerFlowCell = CInt(xmlNode.SelectSingleNode("NumberOfSpotsPerFlowCell").InnerText)

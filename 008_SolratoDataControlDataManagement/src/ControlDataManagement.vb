@@ -166,8 +166,8 @@ Public Class SpotInformationItem
 
 
     Public Sub LoadFromXml(ByVal node As XmlNode)
-        _spotName = node.SelectSingleNode("SpotName").InnerText
-        _ligandName = node.SelectSingleNode("LigandName").InnerText
+        _spotName = node.SelectSingleNode("@SpotName").InnerText
+        _ligandName = node.SelectSingleNode("@LigandName").InnerText
         ' Numbers and the date are parsed with invariant culture, so the result does not
         ' depend on regional settings.
         _ligandLevel = Double.Parse(node.SelectSingleNode("LigandLevel").InnerText, NumberFormatInfo.InvariantInfo)
@@ -182,8 +182,8 @@ Public Class SpotInformationItem
         ' end of workaround
 
         _immobilizationDate = DateTime.Parse(node.SelectSingleNode("ImmobilizationDate").InnerText, DateTimeFormatInfo.InvariantInfo)
-        _immobilizationComment = node.SelectSingleNode("ImmobilizationComment").InnerText
-        _immobilizationResultFile = node.SelectSingleNode("ImmobilizationResultFile").InnerText
+        _immobilizationComment = node.SelectSingleNode("@ImmobilizationComment").InnerText
+        _immobilizationResultFile = node.SelectSingleNode("@ImmobilizationResultFile").InnerText
         _flowCellNumber = CType(node.SelectSingleNode("FlowCellNumber").InnerText, Integer)
         _spotNumber = CType(node.SelectSingleNode("SpotNumber").InnerText, Integer)
     End Sub

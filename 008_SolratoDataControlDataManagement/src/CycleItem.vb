@@ -221,6 +221,15 @@ Public Class CycleEventItem
             Return _parameters
         End Get
     End Property
+
+    ''' <summary>The value of the parameter with the tag letter (any case) in a ';'-separated
+    ''' parameter text such as "iSample_1;t25"; "" when the text has none.</summary>
+    Public Shared Function GetParameter(ByVal parameters As String, ByVal tag As String) As String
+        For Each item As String In parameters.Split(";"c)
+            If item.Length > 0 AndAlso String.Compare(item.Substring(0, 1), tag, True) = 0 Then Return item.Substring(1)
+        Next
+        Return ""
+    End Function
 End Class
 
 ''' <summary>The events of a cycle in the order they happened.</summary>

@@ -69,10 +69,10 @@ Friend Class ChipControl
 
         'Wait until connection is up and running
         Do
-            ' No timeout: waits until the dock link reaches LOCKED.
+            ' No timeout: waits until the dock link is connected.
             System.Windows.Forms.Application.DoEvents()
             System.Threading.Thread.Sleep(100)
-        Loop While dockCommunicationLink.ConnectionState <> ConnectionState.LOCKED
+        Loop While dockCommunicationLink.ConnectionState <> BCommunicationLinkConnectionState.Connected
 
         ' Set before docking so DownloadChipInfo can send it. It is cleared again on abort or
         ' error.
@@ -154,7 +154,7 @@ Friend Class ChipControl
         Do
             System.Windows.Forms.Application.DoEvents()
             System.Threading.Thread.Sleep(100)
-        Loop While dockCommunicationLink.ConnectionState <> ConnectionState.LOCKED
+        Loop While dockCommunicationLink.ConnectionState <> BCommunicationLinkConnectionState.Connected
 
         'Start dock-primundock
         dockCommunicationLink.QueueSpawn = "sequence -q undock.seq"
@@ -265,9 +265,9 @@ Friend Class ChipControl
         'Wait for the state change event...it might come now or it might be on the way.
         tmoTime = Now.Add(New TimeSpan(0, 0, 30))
 
-        ' Waits up to 30 seconds for the chip state to leave NoChipState. The event may arrive
+        ' Waits up to 30 seconds for the chip state to leave UNDEF. The event may arrive
         ' before or after the upload finishes.
-        While InstrumentManager.Instance.State.ChipState = ChipState.NoChipState AndAlso Date.Now < tmoTime
+        While InstrumentManager.Instance.State.ChipState = ChipState.UNDEF AndAlso Date.Now < tmoTime
             System.Windows.Forms.Application.DoEvents()
             System.Threading.Thread.Sleep(100)
         End While

@@ -46,7 +46,7 @@ Public Class CommandConfigurationException
     ''' </summary>
     ''' <param name="type">The exception type.</param>
     ''' <param name="arguments">The exception arguments</param>
-    Public Sub New(ByVal type As CommandConfigurationExceptionType, ByVal arguments As String())
+    Public Sub New(ByVal type As CommandConfigurationExceptionType, ByVal ParamArray arguments As String())
         MyBase.New(type.ToString(), arguments)
     End Sub
 

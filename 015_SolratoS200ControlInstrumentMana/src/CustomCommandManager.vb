@@ -40,10 +40,10 @@ Friend Class CustomCommandManager
 
     Private Shared _instance As CustomCommandManager
 
-    Private WithEvents _customCommandTimer As New Windows.Forms.Timer()
+    Private WithEvents _customCommandTimer As New System.Windows.Forms.Timer()
     Private _newCustomCommand As CustomCommand
 
-    Private WithEvents _temperatureCommunicationLink As New BMETHLNKLib.BCommunicationLink()
+    Private WithEvents _temperatureCommunicationLink As New BCommunicationLink()
     Private WithEvents _wait4TempCommand As Wait4TempCommand
 
     ''' <summary>

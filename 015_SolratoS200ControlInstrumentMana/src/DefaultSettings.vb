@@ -38,7 +38,7 @@ Class DefaultSettings
     Private Shared _stateIni As IniFile
     Shared Sub New()
         'read the Start Up Directory State.ini
-        _stateIni = New IniFile(Application.StartupPath + "\System\State.ini", False)
+        _stateIni = New IniFile(Path.Combine(Application.StartupPath, "System", "State.ini"), False)
         _ifcType = _stateIni.GetString(_HARDWARE_SECTION, _IFCTYPE_KEY, _ifcType)
         _recovery = _stateIni.GetBoolean(_HARDWARE_SECTION, _RECOVERY_KEY, _recovery)
         _instrumentId = _stateIni.GetInteger(_HARDWARE_SECTION, _INSTRUMENTID_KEY, _instrumentId)
@@ -47,7 +47,7 @@ Class DefaultSettings
         _rackBaseSettings = _stateIni.GetString(_HARDWARE_SECTION, _RACKBASESETTINGS_KEY, _rackBaseSettings)
         _checkStartupErrors = _stateIni.GetBoolean(_HARDWARE_SECTION, _CHECKSTARTUPERRORS_KEY, _checkStartupErrors)
         'read the user state.ini
-        _stateIni = New IniFile(Application.StartupPath + "\AppData\State.ini", True)
+        _stateIni = New IniFile(Path.Combine(Application.StartupPath, "AppData", "State.ini"), True)
         _ifcType = _stateIni.GetString(_HARDWARE_SECTION, _IFCTYPE_KEY, _ifcType)
         _recovery = _stateIni.GetBoolean(_HARDWARE_SECTION, _RECOVERY_KEY, _recovery)
         _instrumentId = _stateIni.GetInteger(_HARDWARE_SECTION, _INSTRUMENTID_KEY, _instrumentId)

@@ -106,6 +106,7 @@ InvalidOrUnhandledCustomCommand
 InvalidInstrumentExitCodeLookupFileSyntax
 MissingErrorResetCmdIfcIniDefinition
 ErrorResetTimeout
+UserCancel
 End Enum
 
 Public Enum InstrumentExceptionType

@@ -78,7 +78,7 @@ Public Class IFC
 
     Friend ReadOnly Property PathToIFCOptions() As String
         Get
-            ' Builds PathToOptions, then Name, then "Rec" if recovery is set, then "\". No
+            ' Builds PathToOptions, then Name, then "Rec" if recovery is set, then the directory separator. No
             ' separator is added after PathToOptions. For example, "C:\Opt\" with TYPE104 and
             ' recovery gives "C:\Opt\IFC104Rec\".
             Dim path As StringBuilder = New StringBuilder(256)
@@ -87,7 +87,7 @@ Public Class IFC
             If _recovery Then
                 path.Append("Rec")
             End If
-            path.Append("\"c)
+            path.Append(System.IO.Path.DirectorySeparatorChar)
             Return path.ToString()
         End Get
     End Property

@@ -220,7 +220,7 @@ Public Class InstrumentConfiguration
         ' throws if the folder does not exist, and then construction fails.
         FindAndAddRacks(_rackList, pathToSystem, "*" & RACK_FILE_EXTENSION)
         ' Sort rack list by name before building hashtable, like in OS9 code
-        _rackList.Sort(New Rack.Compare(RackSortByOptions.Name, SortOrder.Ascending))
+        _rackList.Sort(New Rack.RackSorter(RackSortByOptions.ByName, SortOrder.Ascending))
         ' Create rack hashtable
         _rackHashtable = New Hashtable(StringComparer.InvariantCultureIgnoreCase)
         For Each rackItem As Rack In _rackList
@@ -321,7 +321,7 @@ Public Class InstrumentConfiguration
         _prototypeRack = False
         _instrumentId = DefaultSettings.InstrumentId
         _reagentStationName = DefaultSettings.ReagentStationName
-        _rackTrayType = RackTrayTypes.TwoXSixTray
+        _rackTrayType = RackTrayTypes.SolratoS51RackTray
 
         _configuration.Clear()
     End Sub

@@ -63,10 +63,10 @@ Public Class InstrumentExceptionHandler
         Dim text As String
         Dim template As ExceptionMessage
         ' The config file is the executing assembly's file name plus ".config", in the
-        ' assembly's folder. The path is split on "\" only.
+        ' assembly's folder.
         Dim configPath As String = [Assembly].GetExecutingAssembly().Location
-        Dim configFile As String = configPath.Substring(configPath.LastIndexOf("\") + 1) & ".config"
-        configPath = configPath.Substring(0, configPath.LastIndexOf("\"))
+        Dim configFile As String = System.IO.Path.GetFileName(configPath) & ".config"
+        configPath = System.IO.Path.GetDirectoryName(configPath)
         If TypeOf exception Is InstrumentException Then
             Dim instrExc As InstrumentException = CType(exception, InstrumentException)
             Select Case instrExc.Type

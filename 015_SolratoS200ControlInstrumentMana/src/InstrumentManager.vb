@@ -17,13 +17,13 @@ Public Class InstrumentManager
 
     ' Path
     Private _pathToRootDirectory As String = System.Windows.Forms.Application.StartupPath
-    Private _pathToSystem As String = System.Windows.Forms.Application.StartupPath & "\system\"
-    Private _pathToOptions As String = System.Windows.Forms.Application.StartupPath & "\options\"
-    Private _pathToWizard As String = System.Windows.Forms.Application.StartupPath & "\wizards\"
-    Private _pathToApplicationData As String = System.Windows.Forms.Application.StartupPath & "\AppData\"
+    Private _pathToSystem As String = System.IO.Path.Combine(System.Windows.Forms.Application.StartupPath, "System") & System.IO.Path.DirectorySeparatorChar
+    Private _pathToOptions As String = System.IO.Path.Combine(System.Windows.Forms.Application.StartupPath, "options") & System.IO.Path.DirectorySeparatorChar
+    Private _pathToWizard As String = System.IO.Path.Combine(System.Windows.Forms.Application.StartupPath, "wizards") & System.IO.Path.DirectorySeparatorChar
+    Private _pathToApplicationData As String = System.IO.Path.Combine(System.Windows.Forms.Application.StartupPath, "AppData") & System.IO.Path.DirectorySeparatorChar
 
     ' NeedlesConfiguration
-    Private _needlesConfiguration As New Windows.Forms.RackTray.NeedlesConfiguration(1, 0, Windows.Forms.RackTray.NeedleForkOrientation.Back)
+    Private _needlesConfiguration As New Windows.Forms.RackTray.NeedlesConfiguration(1, 0, Windows.Forms.RackTray.NeedleForkOrientation.Vertical)
 
     ''' <summary>
     ''' The instrumentConfiguration (from local machine.config).
@@ -434,15 +434,15 @@ Public Class InstrumentManager
     Public Sub StopRun()
         ' Relies on the MethodState ordering. A method still starting or idle is not stopped,
         ' and the call is silently ignored.
-        If Me.State.MethodState > MethodState.STARTING Then Me.MethodControlItem.StopMethod()
+        If Me.State.MethodState > MethodState.IDLE Then Me.MethodControlItem.StopMethod()
     End Sub
 
 
     '''<summary> Goto Match label line</summary>
     '''<param name="labelId"> LabelId to go to. </param>
     Public Sub GotoMDLMethodLabelId(ByVal labelId As Integer)
-        ' Same rule as StopRun: label jumps are ignored until the method is past STARTING.
-        If Me.State.MethodState > MethodState.STARTING Then Me.MethodControlItem.GotoLabelId(labelId)
+        ' Same rule as StopRun: label jumps are ignored until the method is past IDLE.
+        If Me.State.MethodState > MethodState.IDLE Then Me.MethodControlItem.GotoLabelId(labelId)
     End Sub
 
 #Region " Instrument initiation methods "
@@ -457,9 +457,9 @@ Public Class InstrumentManager
     ''' </remarks>
     Public Function ConnectToInstrument(ByVal communicationPort As Integer) As Boolean
 
-        ' Relies on the ConnectionState ordering: any state past CONNECTING counts as
+        ' Relies on the ConnectionState ordering: any state past OFFLINE counts as
         ' connected. Switching to another port then needs DisconnectFromInstrument first.
-        If Me.State.InstrumentState > ConnectionState.CONNECTING And Not (communicationPort = _communicationPort) Then
+        If Me.State.InstrumentState > ConnectionState.OFFLINE And Not (communicationPort = _communicationPort) Then
             Throw New InstrumentManagerException(InstrumentManagerExceptionType.InstrumentAlreadyConnected)
         End If
 
@@ -517,7 +517,7 @@ Public Class InstrumentManager
             Throw New InstrumentManagerException(InstrumentManagerExceptionType.InstrumentNotReady)
         ElseIf Me.State.ChipState <> ChipState.DOCKED AndAlso allowStartWithoutChip = False Then
             Throw New InstrumentManagerException(InstrumentManagerExceptionType.NoChipDocked)
-        ElseIf Me.State.MethodState = MethodState.NOMETHODSYSTEM Then
+        ElseIf Me.State.MethodState = MethodState.UNDEF Then
             Throw New InstrumentManagerException(InstrumentManagerExceptionType.InstrumentNotReady)
         ElseIf Me.State.MethodState <> MethodState.IDLE Then
             Throw New InstrumentManagerException(InstrumentManagerExceptionType.InstrumentBusy)

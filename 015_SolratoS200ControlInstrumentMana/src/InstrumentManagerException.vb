@@ -54,14 +54,14 @@ Public Class InstrumentManagerException
 	''' -----------------------------------------------------------------------------
 	''' <summary>Constructor with a type and arguments to populate the exception</summary>
 	''' -----------------------------------------------------------------------------
-	Public Sub New(ByVal type As InstrumentManagerExceptionType, ByVal arguments As String())
+	Public Sub New(ByVal type As InstrumentManagerExceptionType, ByVal ParamArray arguments As String())
 		MyBase.New(type.ToString(), arguments)
 	End Sub
 
 	''' -----------------------------------------------------------------------------
 	''' <summary>Constructor with a type, the cause of the exception and arguments</summary>
 	''' -----------------------------------------------------------------------------
-	Public Sub New(ByVal type As InstrumentManagerExceptionType, ByVal exception As Exception, ByVal arguments As String())
+	Public Sub New(ByVal type As InstrumentManagerExceptionType, ByVal exception As Exception, ByVal ParamArray arguments As String())
 		MyBase.new(type.ToString(), exception)
 		' Arguments are set after the base call, so this instance keeps both the cause and the
 		' arguments.

@@ -972,7 +972,7 @@ Public Class InstrumentState
                 Dim newRefRack As Integer = CInt(newRef)
                 If newRefRack <> _referenceRackTemperature Then
                     InstrumentManager.Instance.MethodControlItem.runData.AddEvent( _
-                        RunData.StateFlags.RackTempReferenceSet, "t" & _
+                        StateMachine.StateFlags.RackTempReferenceSet, "t" & _
                             newRefRack.ToString(NumberFormatInfo.InvariantInfo))
                 End If
                 _referenceRackTemperature = newRefRack
@@ -1008,7 +1008,7 @@ Public Class InstrumentState
                 ' "t25.5".
                 If newRefSingle <> _referenceTemperature Then
                     InstrumentManager.Instance.MethodControlItem.runData.AddEvent( _
-                        RunData.StateFlags.AnalysisTempControlReference, "t" & _
+                        StateMachine.StateFlags.AnalysisTempControlReference, "t" & _
                             newRefSingle.ToString(NumberFormatInfo.InvariantInfo))
                 End If
                 _referenceTemperature = newRefSingle

@@ -15,8 +15,8 @@ Public Class MethodControl
     ''' <summary>
     ''' The Methodserver interface class
     ''' </summary>
-    Friend WithEvents methodClient As New BMETHLNKLib.BMethodLink
-    Private WithEvents _runPreparationCommunicationLink As New BCOMLNKLib.BCommunicationLink
+    Friend WithEvents methodClient As New BMethodLink
+    Private WithEvents _runPreparationCommunicationLink As New BCommunicationLink
 
     ''' <summary>
     ''' Keyed by temp file path, holding the TempFile for as long as the server may use that
@@ -240,7 +240,7 @@ Public Class MethodControl
         ' This is a flag value that switches the server to dynamic mode, not a point count.
         ' The limits used are _maxCurvePoints and _maxCurveHours.
         Me.methodClient.DefaultNoCrvPts = MAXCURVEPOINTS_DYNAMIC_FLAG  ' Dynamic mode. 
-        Me.methodClient.InstrumentType = CInt(InstrumentManager.Instance.InstrumentConfiguration.InstrumentType)
+        Me.methodClient.InstrumentType = InstrumentManager.Instance.InstrumentConfiguration.InstrumentType
 
         Me.methodClient.SystemDirectory = InstrumentManager.Instance.PathToSystem
 
@@ -345,8 +345,8 @@ Public Class MethodControl
 
         ' The dump file name includes the com port, so each port writes its own result file
         ' under the application data folder.
-        Me._dumpFileName = InstrumentManager.Instance.PathToApplicationData & _
-                "\Dump" & InstrumentManager.Instance.comPort.ToString & ".dmp"
+        Me._dumpFileName = System.IO.Path.Combine(InstrumentManager.Instance.PathToApplicationData, _
+                "Dump" & InstrumentManager.Instance.comPort.ToString & ".dmp")
         ' A failed delete is swallowed and the run still starts. An existing file would then
         ' be read as the dump when the run ends.
         If (File.Exists(Me._dumpFileName)) Then

@@ -349,7 +349,7 @@ Public Class RackControl
 
             ' When the R1 rack type is unknown, the R1 rack's id is compared with the id read
             ' for rack 2, R2 is not checked, and the configuration is not downloaded.
-            If rackBase((RackBase.RackPositionId.R1)).RackType = RackType.kRackFormatUnknown Then
+            If rackBase((RackBase.RackPositionId.R1)).RackType = RackType.Unknown Then
                 ' Only the id read for rack 2 is checked
                 If Not rackBase(RackBase.RackPositionId.R1).IsEmpty() AndAlso _
                     rackBase(RackBase.RackPositionId.R1).IdNumber <> state.Rack2Id Then
@@ -441,7 +441,7 @@ Public Class RackControl
 
         ' This is the same rule as in InsertRack: an unknown R1 type means the R1 id must
         ' match the id read for rack 2.
-        If rackBase(RackBase.RackPositionId.R1).RackType = RackType.kRackFormatUnknown Then
+        If rackBase(RackBase.RackPositionId.R1).RackType = RackType.Unknown Then
             If rackBase(RackBase.RackPositionId.R1).IsEmpty OrElse _
                rackBase(RackBase.RackPositionId.R1).IdNumber = state.Rack2Id Then
                 ' ok.

@@ -153,11 +153,11 @@ Friend Class RunDataLink
       If idleTime > 0 Then dataModifier.SetEnvironmentVariable(ControlEnvironmentVariableKeys.DegasserIdleTime, idleTime.ToString())
 
       errorCount = degasserLogFinalSnapshot.ErrorCount
-      If _data.EnvironmentVariables.ContainsKey(ControlEnvironmentVariableKeys.DegasserErrorCount) Then
-        errorCount += CType(_data.EnvironmentVariables(ControlEnvironmentVariableKeys.DegasserErrorCount).Value, Integer)
+      If _data.EnvironmentVariables.ContainsKey(ControlEnvironmentVariableKeys.DegasserErrors) Then
+        errorCount += CType(_data.EnvironmentVariables(ControlEnvironmentVariableKeys.DegasserErrors).Value, Integer)
       End If
 
-      dataModifier.SetEnvironmentVariable(ControlEnvironmentVariableKeys.DegasserErrorCount, errorCount.ToString())
+      dataModifier.SetEnvironmentVariable(ControlEnvironmentVariableKeys.DegasserErrors, errorCount.ToString())
 
       vacuumunitLogFinalSnapshot = InstrumentManager.Instance.InstrumentState.GetVacuumUnitLogSnapshot().SubtractWith(_vacuumUnitSnapshot)
       workingTime = CInt(vacuumunitLogFinalSnapshot.WorkingTime.TotalSeconds())
@@ -175,11 +175,11 @@ Friend Class RunDataLink
       If idleTime > 0 Then dataModifier.SetEnvironmentVariable(ControlEnvironmentVariableKeys.VacuumUnitIdleTime, idleTime.ToString())
 
       errorCount = vacuumunitLogFinalSnapshot.ErrorCount
-      If _data.EnvironmentVariables.ContainsKey(ControlEnvironmentVariableKeys.VacuumUnitErrorCount) Then
-        errorCount += CType(_data.EnvironmentVariables(ControlEnvironmentVariableKeys.VacuumUnitErrorCount).Value, Integer)
+      If _data.EnvironmentVariables.ContainsKey(ControlEnvironmentVariableKeys.VacuumUnitErrors) Then
+        errorCount += CType(_data.EnvironmentVariables(ControlEnvironmentVariableKeys.VacuumUnitErrors).Value, Integer)
       End If
 
-      dataModifier.SetEnvironmentVariable(ControlEnvironmentVariableKeys.VacuumUnitErrorCount, errorCount.ToString())
+      dataModifier.SetEnvironmentVariable(ControlEnvironmentVariableKeys.VacuumUnitErrors, errorCount.ToString())
 
       dataModifier.AddAppDataStream("Bioconf", InstrumentManager.Instance.InstrumentConfiguration.Bioconf.GetAllValues())
 

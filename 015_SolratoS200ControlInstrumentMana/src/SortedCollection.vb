@@ -46,6 +46,7 @@ Public Class SortedCollection
 
     Private _sortedList As New ArrayList()
     Private _foreachList As New ArrayList()
+    Private _updating As Boolean
     Public ReadOnly Property Count() As Integer Implements ICollection.Count
         Get
             ' Count comes from the key table, which holds exactly one entry per added item.
@@ -133,9 +134,12 @@ Public Class SortedCollection
             _keyList.Add(key, item)
             _sortedList.Add(New SortWrapper(key, item))
             _foreachList.Add(item) 'add into foreach list to make it possible to only code one foreach function
-            ' Both lists are fully sorted after every add, so each Add costs a sort.
-            _sortedList.Sort()
-            _foreachList.Sort()
+            ' Both lists are fully sorted after every add, so each Add costs a sort; between
+            ' BeginUpdate and EndUpdate they are sorted once, by EndUpdate.
+            If Not _updating Then
+                _sortedList.Sort()
+                _foreachList.Sort()
+            End If
 
 
             If _log.IsDebugEnabled Then _log.Debug("Add: after add key=" & key & ControlChars.NewLine & _
@@ -195,6 +199,19 @@ Public Class SortedCollection
         Else
             Throw New InvalidArgumentException(InvalidArgumentExceptionType.ArgumentOutOfRange)
         End If
+    End Sub
+    ''' <summary>
+    ''' Adds without sorting until EndUpdate.
+    ''' </summary>
+    Public Sub BeginUpdate()
+        _updating = True
+    End Sub
+    ''' <summary>
+    ''' Ends BeginUpdate and sorts the items added since.
+    ''' </summary>
+    Public Sub EndUpdate()
+        _updating = False
+        Sort()
     End Sub
     ''' <summary>
     ''' do not sort much more often that _sortedList is cloned

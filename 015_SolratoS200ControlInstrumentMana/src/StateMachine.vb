@@ -11,6 +11,24 @@ Public Class StateMachine
 
 #Region " StateMachine - Declarations "
   ''' <summary>
+  ''' Ids of the run events that report state changes of the instrument, the ids that
+  ''' RunDataLink logs for the same states at the start of a cycle.
+  ''' </summary>
+  Public Enum StateFlags
+    AnalysisTempControlReference = 14
+    AnalysisTempControlOff = 15
+    AnalysisTempControlStable = 16
+    AnalysisTempControlUnstable = 17
+    RackTempReferenceSet = 85
+    DegasserState_Run = 87
+    DegasserState_Off = 88
+    DegasserState_Failure = 89
+    VacuumUnitState_PressureOK = 110
+    VacuumUnitState_Off = 111
+    VacuumUnitState_Failure = 112
+  End Enum
+
+  ''' <summary>
   ''' All states start UNDEF except the LED, degasser and vacuum unit, which start off. The
   ''' sensorgram has no initializer, so it starts at its enum's default value.
   ''' </summary>
@@ -255,9 +273,15 @@ Public Class StateMachine
   ''' <summary>
   ''' The execution state belongs to the calling thread. RestorePowerOptions must run on the
   ''' thread that called PreventPowerOptionTurnOffSystem to undo it. The return value is the
-  ''' previous state, or 0 if the call failed.
+  ''' previous state, or 0 if the call failed. It stands in for the Windows call of that name
+  ''' (kernel32), which other platforms lack: it keeps the flags and returns the previous ones.
   ''' </summary>
-  Private Declare Function SetThreadExecutionState Lib "kernel32" (ByVal ByValesFlags As Integer) As Integer
+  <ThreadStatic()> Private Shared _executionState As Integer
+  Private Shared Function SetThreadExecutionState(ByVal ByValesFlags As Integer) As Integer
+    Dim previous As Integer = _executionState Or EXECUTION_STATE.ES_CONTINUOUS
+    _executionState = ByValesFlags
+    Return previous
+  End Function
 
   ''' <summary>
   ''' Used to block the LAPTOP of entering suspend, sleeping, or screen blanking

@@ -484,7 +484,7 @@ Public Class SystemInitation
         Dim iTo As Integer
 
         iFrom = buffer.IndexOf(vbLf & itemId, 0)
-        If iFrom > 0 Then
+        If iFrom >= 0 Then
             iFrom = iFrom + 1
             iFrom2 = iFrom - 1
             Dim buf1 As String = buffer.Substring(0, iFrom2)

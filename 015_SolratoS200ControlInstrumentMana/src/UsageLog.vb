@@ -16,11 +16,23 @@ Public Class UsageLog
     ''' <summary>
     ''' ANSI profile read. The value is copied into the caller's preset string and the result is
     ''' the number of characters copied, not counting the terminator. Values longer than the
-    ''' preset string are cut, so the Space(n) sizes used below cap each value.
+    ''' preset string are cut, so the Space(n) sizes used below cap each value. These two stand in
+    ''' for the Windows profile calls of these names (kernel32), which other platforms lack.
     ''' </summary>
-    Private Declare Ansi Function GetPrivateProfileString Lib "kernel32" Alias "GetPrivateProfileStringA" (ByVal lpApplicationName As String, ByVal lpKeyName As String, ByVal lpDefault As String, ByVal lpReturnedString As String, ByVal nSize As Int32, ByVal lpFileName As String) As Int32
-    Private Declare Ansi Function WritePrivateProfileString Lib "kernel32" Alias "WritePrivateProfileStringA" (ByVal lpApplicationName As String, ByVal lpKeyName As String, ByVal lpString As String, _
+    Private Shared Function GetPrivateProfileString(ByVal lpApplicationName As String, ByVal lpKeyName As String, ByVal lpDefault As String, ByRef lpReturnedString As String, ByVal nSize As Int32, ByVal lpFileName As String) As Int32
+        Dim value As String = lpDefault
+        If lpApplicationName IsNot Nothing AndAlso lpKeyName IsNot Nothing Then value = New Solrato.IO.IniFile(lpFileName, False).GetString(lpApplicationName, lpKeyName, lpDefault)
+        If value.Length >= nSize Then value = value.Substring(0, System.Math.Max(nSize - 1, 0))
+        lpReturnedString = value & lpReturnedString.Substring(System.Math.Min(value.Length, lpReturnedString.Length))
+        Return value.Length
+    End Function
+    Private Shared Function WritePrivateProfileString(ByVal lpApplicationName As String, ByVal lpKeyName As String, ByVal lpString As String, _
                                                                                                          ByVal lpFileName As String) As Int32
+        If lpApplicationName Is Nothing OrElse lpKeyName Is Nothing Then Return 0
+        Dim profile As New Solrato.IO.IniFile(lpFileName, False)
+        profile.SetString(lpApplicationName, lpKeyName, lpString)
+        Return 1
+    End Function
 
     'Section names
     Private Const SECT_CONFIG As String = "Config"
@@ -60,7 +72,7 @@ Public Class UsageLog
     Shared Sub New()
         ' Fixed path under the executable's folder. LogUsage, LogOS9Exitcode and
         ' LogConfiguration return early when it is empty.
-        _logFile = System.Windows.Forms.Application.StartupPath & "\AppData\Usage.log"
+        _logFile = System.IO.Path.Combine(System.Windows.Forms.Application.StartupPath, "AppData", "Usage.log")
     End Sub
 
     ''' <summary>
@@ -392,10 +404,10 @@ Public Class UsageLog
                 returnString.Replace(":", "")
 
                 Try
-                    Dim oFile As New IO.FileInfo(_logFile)
+                    Dim oFile As New System.IO.FileInfo(_logFile)
                     ' After the move, the next profile write creates a fresh file at the
                     ' original path.
-                    IO.File.Move(_logFile, oFile.Directory.FullName & "\Usage " & returnString & ".log")
+                    System.IO.File.Move(_logFile, System.IO.Path.Combine(oFile.Directory.FullName, "Usage " & returnString & ".log"))
                 Catch ex As Exception
                     ExceptionManager.Instance.LogException(ex)
                 End Try
@@ -535,8 +547,8 @@ Public Class UsageLog
                     returnString = returnString.Substring(0, lenReturnString).Trim
                     oldswName = returnString 'Could be used for logging configuration
 
-                    Dim oFile As New IO.FileInfo(_logFile)
-                    IO.File.Move(_logFile, oFile.Directory.FullName & "\Usage " & oldswName & " " & oldSWversionName & " ID" & tmpInstrumentId.ToString & ".log")
+                    Dim oFile As New System.IO.FileInfo(_logFile)
+                    System.IO.File.Move(_logFile, System.IO.Path.Combine(oFile.Directory.FullName, "Usage " & oldswName & " " & oldSWversionName & " ID" & tmpInstrumentId.ToString & ".log"))
                 Catch ex As Exception
                     ExceptionManager.Instance.LogException(ex)
                 End Try

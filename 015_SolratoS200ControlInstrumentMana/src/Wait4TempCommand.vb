@@ -163,7 +163,7 @@ Public Class Wait4TempCommand
 					Exit Sub
 				End If
 				' Is the set temperature set and is stable?
-				If .InstrumentState.TemperatureStabile AndAlso Math.Abs(System.Convert.ToSingle(_temperature) - .InstrumentState.ReferenceTemperature) < 0.001 Then
+				If .InstrumentState.TemperatureStabile AndAlso System.Math.Abs(System.Convert.ToSingle(_temperature) - .InstrumentState.ReferenceTemperature) < 0.001 Then
 					' Convert.ToSingle in the condition above uses the current culture and
 					' throws on non-numeric text, which the Catch turns into
 					' Wait4TempException. Example: "25" against a stable reference of 25.0004

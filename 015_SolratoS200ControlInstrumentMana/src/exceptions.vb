@@ -370,7 +370,7 @@ Public Class InstrumentExitCodeLookup
     Private Const _EXITCODE_VARIABLE As String = "$(ExitCode)"
     Private Const _MESSAGE_VARIABLE As String = "$(Message)"
 
-    Private Shared _errorLookupFileName_st As String = Path.Combine(System.Windows.Forms.Application.StartupPath, "System\InstrumentExitCode.Lookup")
+    Private Shared _errorLookupFileName_st As String = Path.Combine(System.Windows.Forms.Application.StartupPath, "System", "InstrumentExitCode.Lookup")
 
     Private Function FindTheMatchingErrorMessage() As String
         ' The file is read as Windows-1252. A missing file throws before the Try and is caught

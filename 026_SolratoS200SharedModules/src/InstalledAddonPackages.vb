@@ -53,6 +53,15 @@ Public Module InstalledAddonPackages
 			End If
 		End Using
 
+		' The GxP package counts as installed when its key holds "GxP" = 9 and the accepted
+		' "Version" 2.0, read the same way as the Internal Tools package above.
+		Using gxpKey As RegistryKey = Registry.LocalMachine.OpenSubKey(REGISTRY_SOLRATO_PATH & REGISTRY_GXP_KEY, False)
+			If gxpKey IsNot Nothing Then
+				_GxPPackageVersion = CStr(gxpKey.GetValue("Version", ""))
+				_isGxpPackageInstalled = CInt(gxpKey.GetValue("GxP", 0)) = GxP_REGISTRY_VALUE AndAlso _GxPPackageVersion = ACCEPTED_GXP_VERSION
+			End If
+		End Using
+
 	End Sub
 
 End Module

@@ -189,6 +189,8 @@ Public Class NumberConverter
 
 End Class
 
+' NumberFormatter stands also in Solrato.Data.ControlDataManagement (008); that copy is built and used.
+#If False Then
 ''' <summary>
 ''' Display-only formatting. Every method takes an optional NumberFormatInfo that defaults to the
 ''' current culture. Infinity and NaN come back as "#" followed by the culture's text for them.
@@ -414,3 +416,4 @@ Public Class NumberFormatter
     End Function
 
 End Class
+#End If

@@ -43,6 +43,7 @@ Public Class RecentFileList
             _recentFileList.Remove(fileName)
         End If
         _recentFileList.Insert(0, fileName)
+        SaveKeys()
         UpdateMenuItems()
     End Sub
 
@@ -51,6 +52,7 @@ Public Class RecentFileList
             _recentFileList.Remove(fileName)
         End If
         _recentFileList.Insert(0, fileName)
+        SaveKeys()
         UpdateToolStripMenuItems()
     End Sub
 
@@ -234,6 +236,8 @@ Public Class RecentFileList
         Dim fileTitle As String
         Dim nullPos As Integer
 
+        ' comdlg32 exists on Windows only.
+        If Environment.OSVersion.Platform <> PlatformID.Win32NT Then Return Path.GetFileName(fileName)
         fileTitle = " "
         ' Win32 GetFileTitle returns the required buffer size when it is given too small a buffer
         ' and 0 on success. The first call sizes the buffer and the second fills it; on any other

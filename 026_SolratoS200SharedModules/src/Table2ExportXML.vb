@@ -146,7 +146,7 @@ Public Class Table2ExportXML
                 ' Numbering starts at 1. Columns "Time" and "Resp" give Column1 = Time and
                 ' Column2 = Resp.
                 columncount = columncount + 1
-                xmlSec.AddChildNode("Column" & columncount, columnname, XmlSectionValueNodeType.strValue)
+                xmlSec.AddChildNode("Column" & columncount, columnname, XmlSectionValueNodeType.String)
             Loop
         End If
 
@@ -156,12 +156,12 @@ Public Class Table2ExportXML
                 Dim rowname As String = ptr.Current
                 ' Rows are numbered from 1, independently of the column count.
                 rowcount = rowcount + 1
-                xmlSec.AddChildNode("Row" & rowcount, rowname, XmlSectionValueNodeType.strValue)
+                xmlSec.AddChildNode("Row" & rowcount, rowname, XmlSectionValueNodeType.String)
             Loop
         End If
         ' The data goes into a CDATA node, so tabs, line feeds and characters such as < and &
         ' are kept literally.
-        xmlSec.AddChildNode("Data", data, XmlSectionValueNodeType.cdataValue)
+        xmlSec.AddChildNode("Data", data, XmlSectionValueNodeType.CData)
         Return xmlSec.Root
     End Function
 

@@ -236,22 +236,14 @@ Public Class SaveFileDialogAPI
 
                 End With
 
-                ' False means either cancel or failure; CommDlgExtendedError returns 0 for a plain
-                ' cancel.
-                If Not GetSaveFileName(openFileStruct) Then
+                ' comdlg32 (GetSaveFileName) is absent under Mono: the .NET SaveFileDialog shows the
+                ' dialog with the same properties, owned by dialogToPass, and sets FileName itself.
+                If usePropertiesFrom.ShowDialog(dialogToPass) <> System.Windows.Forms.DialogResult.OK Then
 
-                    Dim errorNumber As Integer = CommDlgExtendedError()
-
-                    'Error number is specified MSDN for CommDlgExtendedError, it is set to 0
-                    'if the dialog box was cancelled. In this case we use the variable "Result" to check.
                     'Per design, Abort button sets this variable to 'System.Windows.Forms.DialogResult.Abort' and
                     'Cancel sets it to system.Windows.Forms.DialogResult.Cancel.
                     If dialogToPass.DialogResult = System.Windows.Forms.DialogResult.Abort Then
                         Return DialogResult.Abort
-                    ElseIf errorNumber <> 0 Then
-                        ' The extended error code is carried as the exception's only string
-                        ' argument.
-                        Throw New SharedModulesException(SharedModulesExceptionType.SaveFileDialogError, New String() {errorNumber.ToString()})
                     Else
                         Return System.Windows.Forms.DialogResult.Cancel
                     End If
@@ -260,14 +252,11 @@ Public Class SaveFileDialogAPI
 
                 'update original control usePropertiesFrom
                 With usePropertiesFrom
-                    'there is no Property on usePropertiesFrom to set FileName so use variable.
-                    'The same trick is being used to get the file
-                    .FileName = openFileStruct.lpstrFile
 
                     'since we don't use a filter (ignored) there is no need to
                     'check when the user chooses a filter to pass to ValidateDefaultExt
                     'version of AddExtension SFDBox
-                    If .AddExtension AndAlso Not IO.Path.HasExtension(.FileName) Then
+                    If .AddExtension AndAlso Not System.IO.Path.HasExtension(.FileName) Then
                         ' "run1" with DefaultExt "csv" or ".csv" both become "run1.csv". A name
                         ' that already has an extension is left unchanged.
                         If Not .DefaultExt.StartsWith(".") Then

@@ -49,13 +49,13 @@ Partial Class DetectorViewForm
                   New PixelChartManager( _
                         Me._pixelChart, _
                         Me._toolTip, _
-                        Global.YAxisMax, _
+                        [Global].YAxisMax, _
                         New ChartManager.GetXYCurveData(AddressOf GetPixelData))
         Me._currentRowCurves = _
                   New RowChartManager( _
                         Me._rowChart, _
                         Me._toolTip, _
-                        Global.YAxisMax, _
+                        [Global].YAxisMax, _
                         New ChartManager.GetXYCurveData(AddressOf GetRowData))
 
         SetEnableStateOnGUI()
@@ -486,11 +486,11 @@ Partial Class DetectorViewForm
     Private Sub DipLinkInit()
         Me._dipLink.CapturedStdout = ""
         Me._dipLink.CtlCapture = True
-        Me._dipLink.ComPort = Global.ComPort
+        Me._dipLink.ComPort = [Global].ComPort
 
         Me._dipLink2.CapturedStdout = ""
         Me._dipLink2.CtlCapture = True
-        Me._dipLink2.ComPort = Global.ComPort
+        Me._dipLink2.ComPort = [Global].ComPort
         'add exit code lockObject
         Me._dipLinkExitCodeLockObject = New Object
     End Sub
@@ -553,7 +553,7 @@ Partial Class DetectorViewForm
                     Solrato.MessageManagement.MessageManager.Instance.ShowDialog(Me, _
                                                         "DipCheckMessages", _
                                                         "InstrumentError", _
-                                                        New String() {Global.ConvertOS9Exitcode(e.exitcode)})
+                                                        New String() {[Global].ConvertOS9Exitcode(e.exitcode)})
                 End If
             Catch ex As Exception
                 Me._repeatReadingCheckBox.Checked = False
@@ -969,7 +969,7 @@ Partial Class DetectorViewForm
                     Me.InitDetector(Me._slot1.DipSettings)
                     For i As Integer = 0 To Me.detectorViewControl.NumberOfRows - 1
                         Me.detectorViewControl.SetRowData(CShort(i), _
-                        Global.CalculateAbsValueOnRow(CStr(Me._slot1.RowdataTable(i)), CStr(Me._slot2.RowdataTable(i))))
+                        [Global].CalculateAbsValueOnRow(CStr(Me._slot1.RowdataTable(i)), CStr(Me._slot2.RowdataTable(i))))
                     Next
                 End If
             End If

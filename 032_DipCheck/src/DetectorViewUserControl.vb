@@ -234,6 +234,22 @@ Public Class DetectorViewUserControl
     End Function
 
     ''' <summary>
+    ''' A triangle in the bottom bar pointing up at the middle of the pixel column starting at x.
+    ''' </summary>
+    Private Function CreateBottomBarGraphMarkPolygon(ByVal x As Short) As Point()
+        Dim middle As Integer = x + CType(_spotWidth / 2, Integer)
+        Return New Point() {New Point(middle, 0), New Point(middle - GRAPH_MARK_SIZE \ 2, GRAPH_MARK_SIZE), New Point(middle + GRAPH_MARK_SIZE \ 2, GRAPH_MARK_SIZE)}
+    End Function
+
+    ''' <summary>
+    ''' A triangle in the right bar pointing left at the middle of the row starting at y.
+    ''' </summary>
+    Private Function CreateRightBarGraphMarkPolygon(ByVal y As Short) As Point()
+        Dim middle As Integer = y + CType(_spotHeight / 2, Integer)
+        Return New Point() {New Point(0, middle), New Point(GRAPH_MARK_SIZE, middle - GRAPH_MARK_SIZE \ 2), New Point(GRAPH_MARK_SIZE, middle + GRAPH_MARK_SIZE \ 2)}
+    End Function
+
+    ''' <summary>
     ''' Errors are shown in a dialog instead of being thrown to the caller.
     ''' </summary>
     Private Sub UpdateGridBitmap()

@@ -85,8 +85,8 @@ Friend Class [Global]
                         Dim portFound As Boolean = False
                         For Each port As String In ports
                             ' The configured number is matched as a prefix of the port name,
-                            ' ignoring case.
-                            If port.ToUpper().StartsWith("COM" & _comPort) Then
+                            ' ignoring case. Mono lists COMn as /dev/ttyS(n-1).
+                            If port.ToUpper().StartsWith("COM" & _comPort) OrElse port = "/dev/ttyS" & (_comPort - 1) Then
                                 portFound = True
                                 Exit For
                             End If

@@ -46,7 +46,7 @@ Public Class LightIntensityDialog
             count -= 1
         End While
 
-        If _lightLink.ConnectionState = LnkConnection.bcomLnkConnected Then
+        If _lightLink.ConnectionState = AxBCOMLNKLib.lnkConnection.lnkOn Then
             Me.SendSetValue(_intensityTextBox.Text)
         Else
             MessageManager.Instance.ShowDialog(Me, "DipCheckMessages", "FailedToReset")
@@ -181,11 +181,11 @@ Public Class LightIntensityDialog
     ''' <param name="e"></param>
     Private Sub _lightLink_Connection(ByVal sender As Object, ByVal e As AxBCOMLNKLib._DBComLnkEvents_ConnectionEvent) Handles _lightLink.Connection
         Try
-            Select Case CType(e.connection, LnkConnection)
-                Case LnkConnection.bcomLnkDisconnected
-                Case LnkConnection.bcomLnkDisconnectedError
-                Case LnkConnection.bcomLnkSuspended
-                Case LnkConnection.bcomLnkConnected
+            Select Case CType(e.connection, AxBCOMLNKLib.lnkConnection)
+                Case AxBCOMLNKLib.lnkConnection.lnkOff
+                Case AxBCOMLNKLib.lnkConnection.lnkFailed
+                Case AxBCOMLNKLib.lnkConnection.lnkPending
+                Case AxBCOMLNKLib.lnkConnection.lnkOn
             End Select
         Catch ex As Exception
         End Try
@@ -239,7 +239,7 @@ Public Class LightIntensityDialog
     Private Sub _setButton_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles _setButton.Click
         Try
             'Check connection state
-            If Me._lightLink.ConnectionState <> LnkConnection.bcomLnkConnected Then
+            If Me._lightLink.ConnectionState <> AxBCOMLNKLib.lnkConnection.lnkOn Then
                 MessageManager.Instance.ShowDialog(Me, "DipCheckMessages", "NoConnectionWithInstrument")
                 Exit Sub
             End If
@@ -260,7 +260,7 @@ Public Class LightIntensityDialog
     Private Sub _restoreButton_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles _restoreButton.Click
         Try
             ' Check connection state
-            If Me._lightLink.ConnectionState <> LnkConnection.bcomLnkConnected Then
+            If Me._lightLink.ConnectionState <> AxBCOMLNKLib.lnkConnection.lnkOn Then
                 MessageManager.Instance.ShowDialog(Me, "DipCheckMessages", "NoConnectionWithInstrument")
                 Exit Sub
             End If

@@ -130,14 +130,14 @@ Public Class XYCurve
 
 		Dim e As Int32
 		' Only the shorter length is sent, so 5 X values with 3 Y values give 3 points. The
-		' addresses are passed as 32-bit integers.
+		' addresses are passed as pointers.
 		e = BChart5.cCrvXYSetArrays(
 										Me._chartId,
 		Me._curveId,
 		CInt(BChartDataType.DoubleDataType),
 		Math.Min(xArray.Length, yArray.Length),
-		xPtr.ToInt32(),
-		yPtr.ToInt32()
+		xPtr,
+		yPtr
 		)
 
 		' The buffers are freed right after the call, before its result is checked.
@@ -169,8 +169,8 @@ Public Class XYCurve
 		Me._curveId,
 		CInt(BChartDataType.SingleDataType),
 		Math.Min(xArray.Length, yArray.Length),
-		xPtr.ToInt32(),
-		yPtr.ToInt32()
+		xPtr,
+		yPtr
 		)
 
 		Marshal.FreeCoTaskMem(xPtr)

@@ -2,6 +2,8 @@ using System;
 using System.Text.RegularExpressions;
 using System.Windows.Forms;
 
+[assembly: System.Runtime.CompilerServices.InternalsVisibleTo("ServiceTools.Tests")]
+
 namespace PELMEVEL.Healthcare.Solrato.ServiceTools.ThermAirCalib
 {
     internal static class Program

@@ -1,50 +1,32 @@
 ''' <summary>
 ''' Application data streams of a result file. A stream is stored under the name of its member
-''' (ToString); members that are equal name the same stream under the names the parts use.
+''' (ToString).
 ''' </summary>
 Public Enum AppDataStreams
     AuditTrail
     Method
     Dump
-    DumpData = Dump
     ConfigurationDump
     Dip
-    ResultFileDips = Dip
     Wizard
-    WizardMdlMethod = Wizard
-    WizardRunXml
-    WizardTemplate = WizardRunXml
-    TemplatePropertyBags = WizardRunXml
-    wizsource = WizardRunXml
+    WizardTemplate
     WizardResults
-    WizardAppDataStream = WizardResults
-    ResultsPropertyBags = WizardResults
-    wizresult = WizardResults
     EvaluationTemplateForPublishedRun
 End Enum
 
 ''' <summary>
-''' Keys of the environment variables of a result file, stored under the member name. Members
-''' that are equal are the names the reading and the writing parts use for the same variable.
+''' Keys of the environment variables of a result file, stored under the member name.
 ''' </summary>
 Public Enum EnvironmentVariableKeys
     AddonPackage
     AddonPackageName
     SystemComponentName
-    ApplicationName = SystemComponentName
-    ControlSoftwareName = SystemComponentName
     SystemComponentVersion
-    ApplicationVersion = SystemComponentVersion
-    ControlSoftwareVersion = SystemComponentVersion
     StartTime
-    Start = StartTime
     StopTime
-    [End] = StopTime
     GxPSnapShot
     InstrumentIFCType
-    Host = InstrumentIFCType
     InstrumentId
-    INSTRUMENT_ID = InstrumentId
     InstrumentType
     InternalRunTypeId
     MachineName
@@ -54,7 +36,6 @@ Public Enum EnvironmentVariableKeys
     ModuleOwner
     ModulesCount
     OSPlatform
-    OS = OSPlatform
     OSVersion
     OWNER
     PublishedProcedureFile

@@ -20,6 +20,12 @@ Public NotInheritable Class LogManager
         Return log4net.LogManager.GetLogger(type)
     End Function
 
+    ''' <summary>A logger by name, such as the name of a separate log (e.g. "InstrumentSWLog").</summary>
+    Public Shared Function GetLogger(ByVal name As String) As log4net.ILog
+        Configure()
+        Return log4net.LogManager.GetLogger(Reflection.Assembly.GetCallingAssembly(), name)
+    End Function
+
     Private Shared Sub Configure()
         SyncLock _lock
             If _configured Then Return

@@ -674,25 +674,23 @@ Namespace Global
 
         ''' <summary>
         ''' Hands out the points as native memory: xHandle and yHandle each address a slot holding
-        ''' the 32-bit address of an array of doubles (CoTaskMem). Returns -10 where an address
-        ''' does not fit in 32 bits (a 64-bit process).
+        ''' the pointer-sized address of an array of doubles (CoTaskMem).
         ''' </summary>
-        Public Function dCrvGetArrays(ByVal curve As Integer, ByVal mode As Integer, ByVal start As Integer, ByVal xFrom As Double, ByVal xTo As Double, ByRef xHandle As Integer, ByRef yHandle As Integer, ByRef numberOfElements As Integer) As Integer
+        Public Function dCrvGetArrays(ByVal curve As Integer, ByVal mode As Integer, ByVal start As Integer, ByVal xFrom As Double, ByVal xTo As Double, ByRef xHandle As IntPtr, ByRef yHandle As IntPtr, ByRef numberOfElements As Integer) As Integer
             Dim c As Crv = GetCrv(curve)
             If c Is Nothing Then Return Fail(E_HANDLE)
-            If IntPtr.Size > 4 Then Return Fail(-10)
             xHandle = ToSlot(c.X.ToArray())
             yHandle = ToSlot(c.Y.ToArray())
             numberOfElements = c.X.Count
             Return 0
         End Function
 
-        Private Function ToSlot(ByVal values() As Double) As Integer
+        Private Function ToSlot(ByVal values() As Double) As IntPtr
             Dim data As IntPtr = Marshal.AllocCoTaskMem(Math.Max(1, values.Length) * 8)
             Marshal.Copy(values, 0, data, values.Length)
-            Dim slot As IntPtr = Marshal.AllocCoTaskMem(4)
-            Marshal.WriteInt32(slot, data.ToInt32())
-            Return slot.ToInt32()
+            Dim slot As IntPtr = Marshal.AllocCoTaskMem(IntPtr.Size)
+            Marshal.WriteIntPtr(slot, data)
+            Return slot
         End Function
 
 #End Region

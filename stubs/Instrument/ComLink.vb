@@ -11,6 +11,8 @@ Namespace SimulatedInstrument
 
         ''' <summary>The value of ConnectionState while the link is connected.</summary>
         Friend Const Connected As Short = 3
+        ''' <summary>The Connection event value while a new connection starts up.</summary>
+        Friend Const Initiating As Short = 2
 
         Private Shared _lastClientId As Integer
         Private ReadOnly _dispatcher As Dispatcher = Dispatcher.Current
@@ -261,6 +263,8 @@ Namespace SimulatedInstrument
                 _instrument.Register(Me)
             End If
             Dim state As Short = ConnectionState
+            ' A new connection is first reported as initiating (2), then as connected.
+            If state = Connected Then _dispatcher.Post(Sub() Raise(Sub(sink) sink.Connection(Initiating)))
             _dispatcher.Post(Sub() Raise(Sub(sink) sink.Connection(state)))
         End Sub
 
@@ -297,7 +301,8 @@ Namespace SimulatedInstrument
         ''' <summary>A line of output of a process for this link, from any thread.</summary>
         Friend Sub PostStdout(ByVal line As String)
             _dispatcher.Post(Sub()
-                                 If _capture Then _captured &= line & vbLf
+                                 ' Captured lines are separated by line feeds, with none after the last.
+                                 If _capture Then _captured &= If(_captured = "", "", vbLf) & line
                                  Raise(Sub(sink) sink.Stdout(line))
                              End Sub)
         End Sub

@@ -52,8 +52,8 @@ Namespace SimulatedInstrument
         Private Sub New(ByVal port As Integer)
             _port = port
             For Each setting As String In {"processing_unit=SolratoS200", "ifctype=TYPE104", "recovery=0",
-                                           "rack_1_file=.rack", "rack_2_file=.rack", "default_intensity=50",
-                                           "intensity=50", "door_lock=0", "therm_o_default=25",
+                                           "rack_1_file=.rack", "rack_2_file=.rack", "default_intensity=0.5",
+                                           "intensity=0.5", "door_lock=0", "therm_o_default=25",
                                            "therm_t_default=20", "prototype_rack=0", "degas=Sanwa",
                                            "use_vacuum=False", "led_last_current=120", "chipload_data=0,0",
                                            "chipload_offset=0", "therm_air_calib=8017,3003,1311"}
@@ -323,7 +323,7 @@ Namespace SimulatedInstrument
         Private Function RackId(ByVal rootDir As String, ByVal key As String) As Integer
             Dim name As String = Path.GetFileNameWithoutExtension(Setting(key))
             If name = "" Then Return 31
-            Dim rackFile As String = Path.Combine(rootDir, "system", name & ".rack")
+            Dim rackFile As String = Path.Combine(rootDir, "System", name & ".rack")
             If File.Exists(rackFile) Then
                 For Each line As String In File.ReadAllLines(rackFile)
                     Dim parts() As String = line.Split("="c)
@@ -515,7 +515,7 @@ Namespace SimulatedInstrument
             Dim row As Integer
             If args.Any(Function(arg) Integer.TryParse(arg, row)) Then rows = {row}
             If Not job.Sleep(1) Then Return ExitKilled
-            Dim intensity As Double = Number(Setting("intensity")) / 50
+            Dim intensity As Double = Number(Setting("intensity")) / 0.5
             For Each diodeRow As Integer In rows
                 Dim values As New List(Of String)
                 For pixel As Integer = 0 To DipPixels - 1
@@ -533,14 +533,14 @@ Namespace SimulatedInstrument
         End Function
 
         ''' <summary>led_set c sets the LED to its configured last current; led_set &lt;fraction&gt; [-d] sets the
-        ''' light intensity, kept in percent as the configuration's intensity.</summary>
+        ''' light intensity, the configuration's intensity (a fraction, as config intensity=0.5 sets it).</summary>
         Private Function LedSet(ByVal args As List(Of String)) As Integer
             Dim fraction As Double
             If args.Count = 0 Then Return ExitBadArgument
             If args(0).Equals("c", StringComparison.OrdinalIgnoreCase) Then Return If(Setting("led_last_current") = "", ExitNotFound, 0)
             If Not Double.TryParse(args(0), NumberStyles.Float, CultureInfo.InvariantCulture, fraction) OrElse fraction < 0 OrElse fraction > 1 Then Return ExitBadArgument
             SyncLock _config
-                _config("intensity") = (fraction * 100).ToString(CultureInfo.InvariantCulture)
+                _config("intensity") = fraction.ToString(CultureInfo.InvariantCulture)
             End SyncLock
             Return 0
         End Function

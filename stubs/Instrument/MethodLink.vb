@@ -341,14 +341,23 @@ Namespace SimulatedInstrument
             Try
                 _link.Post(Sub(sink) sink.RunStart())
                 AddDump("Method " & _link.MethodFile)
-                For Each statement As MdlLine In _method.Main
-                    If _stop OrElse _abort.WaitOne(0) Then Exit For
+                Dim statements As New List(Of MdlLine)(_method.Main)
+                Dim index As Integer = 0
+                While index < statements.Count
+                    Dim statement As MdlLine = statements(index)
+                    index += 1
+                    If _stop OrElse _abort.WaitOne(0) Then Exit While
                     If MdlMethod.IsCall(statement) Then
                         RunCycle(_method.ProgramOf(statement), statement.Words.Skip(2).ToList())
+                    ElseIf statement.Text.Equals("APPEND LINES", StringComparison.OrdinalIgnoreCase) Then
+                        ' The host hands over the next main statements, e.g. the next cycle and another APPEND LINES.
+                        Dim lines As String = ""
+                        If Not _link.Send(Sub(sink) sink.AppendLines(lines), _abort) Then Exit While
+                        statements.InsertRange(index, MdlMethod.Statements(If(lines, "")))
                     Else
                         Execute(New MdlStep(statement, Nothing))
                     End If
-                Next
+                End While
                 AddDump(If(_failed, "Aborted", "Completed") & " after " & _cycle.ToString(CultureInfo.InvariantCulture) & " cycles")
                 If Not String.IsNullOrEmpty(_link.ResultFile) Then File.WriteAllText(_link.ResultFile, _dump.ToString(), MethodLink.MethodEncoding)
             Catch ex As Exception

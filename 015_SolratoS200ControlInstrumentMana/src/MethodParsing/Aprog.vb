@@ -67,7 +67,7 @@ Namespace MethodParsing
                 AddParameters()
                 Calculate(buffer, time, s3, water)
             Catch e As Exception
-                Throw New MethodParserException(MethodParserExceptionType.FailedToCalculateAProgConsumption, "AProg: " & _name, e)
+                Throw New MethodParserException(MethodParserExceptionType.FailedToCalculateAProgConsumption, {"AProg: " & _name}, e)
             Finally
                 RemoveParameters()
             End Try
@@ -89,7 +89,7 @@ Namespace MethodParsing
                 token = _evaluator.Evaluate(_washPump)
                 _washPumpValue = token.GetNumber(Nothing)
             Catch e As Exception
-                Throw New MethodParserException(MethodParserExceptionType.FailedToCalculateRFlowWashPump, "RFlow: " & _rFlow & ", WashPump: " & _washPump, e)
+                Throw New MethodParserException(MethodParserExceptionType.FailedToCalculateRFlowWashPump, {"RFlow: " & _rFlow & ", WashPump: " & _washPump}, e)
             End Try
 
             Try
@@ -97,7 +97,7 @@ Namespace MethodParsing
                 ' whatever _name was read up to that point.
                 ParseAProg()
             Catch e As Exception
-                Throw New MethodParserException(MethodParserExceptionType.FailedToParseAProg, _name, e)
+                Throw New MethodParserException(MethodParserExceptionType.FailedToParseAProg, {_name}, e)
             End Try
         End Sub
 #End Region
@@ -107,7 +107,7 @@ Namespace MethodParsing
             For i As Integer = 0 To _parameters.Count - 1
                 ' Overwrites the "NotDefined" placeholder set during parsing with the caller's
                 ' value for the same position.
-                _parameters.SetItem(i, parameterValues(i))
+                _parameters(i) = parameterValues(i)
             Next
         End Sub
 
@@ -132,7 +132,7 @@ Namespace MethodParsing
                 Next i
             Catch e As Exception
                 ' i and value still identify the parameter that failed.
-                Throw New MethodParserException(MethodParserExceptionType.FailedToCalculateAProgConsumption, "parameter " & i.ToString & ": " & CStr(_parameters.Keys(i)) & "=" & value, e)
+                Throw New MethodParserException(MethodParserExceptionType.FailedToCalculateAProgConsumption, {"parameter " & i.ToString & ": " & CStr(_parameters.Keys(i)) & "=" & value}, e)
             End Try
         End Sub
 
@@ -140,8 +140,8 @@ Namespace MethodParsing
             Dim i As Integer
             For i = 0 To _parameters.Count - 1
                 Try
-                    If _evaluator.Variables.ContainsVariable(_parameters.Keys(i)) Then
-                        _evaluator.Variables.RemoveVariable(_parameters.Keys(i))
+                    If _evaluator.Variables.ContainsVariable("__" & CStr(_parameters.Keys(i))) Then
+                        _evaluator.Variables.RemoveVariable("__" & CStr(_parameters.Keys(i)))
                     End If
                 Catch ex As Exception
                     'Do nothing
@@ -177,7 +177,7 @@ Namespace MethodParsing
                 command = CType(_commands(i), MethodCommand)
                 ' Remember RPOFS value
                 If command.CommandName.Equals("RPOFS") Then
-                    strValue = command.GetParameterName(0, _evaluator)
+                    strValue = command.GetArgument(0, _evaluator)
                     If Not strValue Is Nothing Then
                         ' RPOFS offsets add up until the next reference point, e.g. RPOFS 5 then
                         ' RPOFS 10 gives 15.
@@ -289,7 +289,7 @@ Namespace MethodParsing
                 ' FLOW is applied after its own command has been calculated, so it only affects
                 ' later commands.
                 If command.CommandName.Equals("FLOW") Then
-                    strValue = command.GetParameterName(0, _evaluator)
+                    strValue = command.GetArgument(0, _evaluator)
                     If Not strValue Is Nothing Then
                         _lastFlowRate = NumberConverter.String2Integer(strValue)
                         _evaluator.Variables.SetVariableValue("FLOW", CDbl(_lastFlowRate))
@@ -468,7 +468,7 @@ Namespace MethodParsing
                     ' Double before rounding up.
                     result = CInt(System.Math.Ceiling(CType(customWindow.Substring(2), Integer) / 2))
                 Catch e As Exception
-                    Throw New MethodParserException(MethodParserExceptionType.InvalidStringContent, customWindow, e)
+                    Throw New MethodParserException(MethodParserExceptionType.InvalidStringContent, {customWindow}, e)
                 End Try
             Else
                 ' Without -W, "1:30" finishes at 93.

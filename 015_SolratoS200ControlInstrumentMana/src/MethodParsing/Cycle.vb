@@ -86,7 +86,7 @@ Namespace MethodParsing
                 _aProg.CalculateTimeBuffer(_parameterList, _buffer, _time, _s3, _water)
                 _lastFlowRate = _aProg.LastFlowRate
             Catch e As Exception
-                Throw New MethodParserException(MethodParserExceptionType.FailedToCreateCycle, "Cycle: " & _cycleId.ToString, "AProg: " & _aProg.Name, e)
+                Throw New MethodParserException(MethodParserExceptionType.FailedToCreateCycle, {"Cycle: " & _cycleId.ToString, "AProg: " & _aProg.Name}, e)
             End Try
 
             If _log.IsDebugEnabled Then

@@ -65,7 +65,7 @@ Namespace MethodParsing
         ''' </summary>
         ''' <param name="type">The exception type.</param>
         ''' <param name="arguments">The exception arguments.</param>
-        Public Sub New(ByVal type As MethodParserExceptionType, ByVal arguments As String())
+        Public Sub New(ByVal type As MethodParserExceptionType, ByVal ParamArray arguments As String())
 
             MyBase.New(type.ToString(), arguments)
 

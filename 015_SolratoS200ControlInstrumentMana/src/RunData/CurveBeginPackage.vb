@@ -196,9 +196,9 @@ Namespace RunData
         _maxCurveLength = methodControl.GetCurveDefaultLength(_deltaX)
       End If
       Select Case runCycle.SensorgramIdType
-        Case BMETHLNKLib.MethodSensIdTypes.bcPerDiodeRow
+        Case BMETHLNKLib.MethodSensIdTypes.mSensId_DiodeRow2FcSpot
           DiodeRow2FcAndSpot()
-        Case BMETHLNKLib.MethodSensIdTypes.bcPerFlowcell
+        Case BMETHLNKLib.MethodSensIdTypes.mSensId_FlowCell
           DiodeRow2Flowcell()
       End Select
       If _rgbColor = -1 Then

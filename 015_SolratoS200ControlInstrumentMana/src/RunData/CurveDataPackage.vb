@@ -160,7 +160,7 @@ Public Class CurveDataPackage
         Dim positiveSign As Boolean
         ' numberOfDecimals 0 gives a factor of 1, so the fraction is always 0 and the whole number
         ' is the delta.
-        Dim compressFactor As Integer = CInt(Math.Pow(10, numberOfDecimals))
+        Dim compressFactor As Integer = CInt(System.Math.Pow(10, numberOfDecimals))
 
         ' Lowercase letters decode the same as uppercase ones.
         data = data.ToUpper
@@ -206,7 +206,7 @@ Public Class CurveDataPackage
                         ' gives -5.25, not -4.75. Negative values are always rounded to 2
                         ' decimals.
                         If yBlock < 0 Then
-                            yValue = CSng(Math.Round(-1 * ((CDbl(Math.Abs(yBlock * compressFactor) + xBlock)) / compressFactor), 2, MidpointRounding.AwayFromZero))
+                            yValue = CSng(System.Math.Round(-1 * ((CDbl(System.Math.Abs(yBlock * compressFactor) + xBlock)) / compressFactor), 2, MidpointRounding.AwayFromZero))
                         Else
                             Dim precision As Integer = numberOfDecimals
                             ' Single keeps only about 7 significant digits. Values of 100000 and
@@ -214,7 +214,7 @@ Public Class CurveDataPackage
                             If yBlock >= 100000 Then
                                 precision = 2
                             End If
-                            yValue = CSng(Math.Round((CDbl((yBlock * compressFactor) + xBlock) / compressFactor), precision, MidpointRounding.AwayFromZero))
+                            yValue = CSng(System.Math.Round((CDbl((yBlock * compressFactor) + xBlock) / compressFactor), precision, MidpointRounding.AwayFromZero))
                         End If
                         yList.Add(yValue)
 
@@ -276,13 +276,13 @@ Public Class CurveDataPackage
                 'combine Value
                 Dim yValue As Single
                 If yBlock < 0 Then
-                    yValue = CSng(Math.Round(-1 * ((CDbl(Math.Abs(yBlock * compressFactor) + xBlock)) / compressFactor), 2, MidpointRounding.AwayFromZero))
+                    yValue = CSng(System.Math.Round(-1 * ((CDbl(System.Math.Abs(yBlock * compressFactor) + xBlock)) / compressFactor), 2, MidpointRounding.AwayFromZero))
                 Else
                     Dim precision As Integer = numberOfDecimals
                     If yBlock >= 100000 Then
                         precision = 2
                     End If
-                    yValue = CSng(Math.Round((CDbl((yBlock * compressFactor) + xBlock) / compressFactor), precision, MidpointRounding.AwayFromZero))
+                    yValue = CSng(System.Math.Round((CDbl((yBlock * compressFactor) + xBlock) / compressFactor), precision, MidpointRounding.AwayFromZero))
                 End If
                 yList.Add(yValue)
 

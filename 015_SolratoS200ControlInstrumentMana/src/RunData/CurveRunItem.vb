@@ -606,7 +606,7 @@ Namespace RunData
         ''' Appends each new correction and updates the cached latest time and delta. It is attached
         ''' only when FlowCell is non-empty, so the split yields at least one token.
         ''' </summary>
-        Private Sub _cycleRunItemEvents_UpdateTimeCorrection(ByVal timeCorrectionItem As Solrato.S200.Control.InstrumentManagement.RunData.DeadVolumeTimeCorrectionItem) Handles _cycleRunItemEvents.UpdateTimeCorrection
+        Private Sub _cycleRunItemEvents_UpdateTimeCorrection(ByVal timeCorrectionItem As Solrato.S200.Control.InstrumentManagement.DeadVolumeTimeCorrectionItem) Handles _cycleRunItemEvents.UpdateTimeCorrection
             Try
                 Dim strings As String() = _curve.FlowCell.Split(",-;".ToCharArray)
                 _lastTimeCorrectionTime = timeCorrectionItem.Time
@@ -654,7 +654,7 @@ Namespace RunData
 
         End Sub
 
-        Public Sub New(ByVal type As CycleDataExceptionType, ByVal arguments As String())
+        Public Sub New(ByVal type As CycleDataExceptionType, ByVal ParamArray arguments As String())
             MyBase.New(type.ToString, arguments)
         End Sub
 

@@ -187,9 +187,9 @@ Namespace RunData
                         ' the filter holds samples back, so the unfiltered time in
                         ' _lastXnotFiltered is used instead. CreateNewCurve seeds this key for
                         ' every filtered curve, and the indexer throws for a missing key.
-                        time = Math.Max(_lastXnotFiltered(curve.CurveId), time)
+                        time = System.Math.Max(_lastXnotFiltered(curve.CurveId), time)
                     Else
-                        time = Math.Max(curve.LastX, time)
+                        time = System.Math.Max(curve.LastX, time)
                     End If
                 End If
             Next
@@ -199,16 +199,16 @@ Namespace RunData
                 For Each curve In _runCurves.Values
                     If curve.XAxisTypeId = _TIME_XAXIS_ID Then
                         If curve.FilterRequested AndAlso Not _sensorgramFilteringFlushed Then
-                            time = Math.Max(_lastXnotFiltered(curve.CurveId), time)
+                            time = System.Math.Max(_lastXnotFiltered(curve.CurveId), time)
                         Else
-                            time = Math.Max(curve.LastX, time)
+                            time = System.Math.Max(curve.LastX, time)
                         End If
                     End If
                 Next
             End If
 
             ' With no curves at all the time becomes 0, not -1.
-            time = Math.Max(time, 0)
+            time = System.Math.Max(time, 0)
 
             ' If flushing has been made already, events may come from later if cycle is overlapped.
             ' Since the events is allready added they must be added later in time as well, not to
@@ -218,7 +218,7 @@ Namespace RunData
             ' The event is never placed earlier than any event already in the cycle, so event
             ' times within a cycle do not decrease.
             For Each cycleEvent In _cycle.CycleEvents
-                time = Math.Max(time, cycleEvent.Time)
+                time = System.Math.Max(time, cycleEvent.Time)
             Next
 
             ' False, so a time derived from curve data is not shifted by half a sample.
@@ -772,7 +772,7 @@ Namespace RunData
                 Try
                     runCurve = GetCurveFromId(data.CurveId)
                 Catch ex As Exception
-                    Throw New CycleDataException(CycleDataExceptionType.CurveNotBegun, New String() {data.CurveId.ToString})
+                    Throw New CycleDataException(CycleDataExceptionType.CurveDoesNotExist, New String() {data.CurveId.ToString})
                 End Try
                 If _log.IsDebugEnabled Then
                     _log.Debug("AddData2Curve: Curve " & runCurve.CurveId & " data=" & upperLine)
@@ -866,14 +866,14 @@ Namespace RunData
                     ' subtracts the curve on diode row 1 from the one on row 2. An entry without a
                     ' dash after its first character throws.
                     If setItem.IndexOf("-") > 0 Then ' indicating reference is an entire flow cell
-                        If (InstrumentManager.Instance.MethodControlItem.methodClient.SensorgramIdType = BMETHLNKLib.MethodSensIdTypes.NoSensorgramLayout) OrElse _
-                            (InstrumentManager.Instance.MethodControlItem.methodClient.SensorgramIdType = BMETHLNKLib.MethodSensIdTypes.FlowCelbaseXF300) Then
+                        If (InstrumentManager.Instance.MethodControlItem.methodClient.SensorgramIdType = BMETHLNKLib.MethodSensIdTypes.mSensId_DiodeRow2FcSpot) OrElse _
+                            (InstrumentManager.Instance.MethodControlItem.methodClient.SensorgramIdType = BMETHLNKLib.MethodSensIdTypes.mSensId_FlowCell) Then
                             Dim singleSetItems() As String
                             referenceSubtraction = New ReferenceSubtractionRunItem()
                             singleSetItems = setItem.Split("-".ToCharArray)
                             referenceSubtraction.rcRefCrv = GetCurveFromDiodeRow(CInt(singleSetItems(1)))
                             referenceSubtraction.rcSrcCrv = GetCurveFromDiodeRow(CInt(singleSetItems(0)))
-                            If InstrumentManager.Instance.MethodControlItem.methodClient.SensorgramIdType = BMETHLNKLib.MethodSensIdTypes.NoSensorgramLayout Then
+                            If InstrumentManager.Instance.MethodControlItem.methodClient.SensorgramIdType = BMETHLNKLib.MethodSensIdTypes.mSensId_DiodeRow2FcSpot Then
                                 If Not referenceSubtraction.rcRefCrv.Curve.FlowCell = referenceSubtraction.rcSrcCrv.Curve.FlowCell Then
                                     flowcellString = referenceSubtraction.rcSrcCrv.Curve.FlowCell & "-" & referenceSubtraction.rcRefCrv.Curve.FlowCell
                                     srcSpot = "Subtracted Fc=" & referenceSubtraction.rcSrcCrv.Curve.FlowCell & _
@@ -959,8 +959,8 @@ Namespace RunData
         ' Updates any destination items using this updatedCurve as source or reference curve
         Private Sub UpdateReferenceCurves(ByVal updatedCurve As CurveRunItem)
             For Each referenceSubtraction As ReferenceSubtractionRunItem In _referenceSubtractions
-                If InstrumentManager.Instance.MethodControlItem.methodClient.SensorgramIdType = BMETHLNKLib.MethodSensIdTypes.NoSensorgramLayout Then
-                    ' With NoSensorgramLayout the spot also decides whether an update affects a
+                If InstrumentManager.Instance.MethodControlItem.methodClient.SensorgramIdType = BMETHLNKLib.MethodSensIdTypes.mSensId_DiodeRow2FcSpot Then
+                    ' With mSensId_DiodeRow2FcSpot the spot also decides whether an update affects a
                     ' subtraction; otherwise the flow cell alone decides.
                     If referenceSubtraction.IsAffectedByUpdate(updatedCurve.Curve.FlowCell, updatedCurve.Curve.Spot) Then
                         ' With dead volume compensation, 3 holds back the newest 3 s of source

@@ -262,15 +262,14 @@ Public Class ExcelWorkSheet
                             ByVal bottomRightPosition As ExcelCell)
         Dim g As Graphics = Nothing
         Dim hDc As IntPtr
-        Dim emfHandle As Integer = 0
+        Dim emfHandle As IntPtr = IntPtr.Zero
         Try
             Dim f As New Form()
             g = f.CreateGraphics
             hDc = g.GetHdc()
-            emfHandle = BChart5.cChartCreateMemEMF(chart.lChart, hDc.ToInt32(), 2000, 2000)
-            Me.InsertImage(New Metafile(New IntPtr(emfHandle), True), topLeftPosition, bottomRightPosition)
+            emfHandle = BChart5.cChartCreateMemEMF(chart.lChart, hDc, 2000, 2000)
+            Me.InsertImage(New Metafile(emfHandle, True), topLeftPosition, bottomRightPosition)
         Finally
-            If emfHandle <> 0 Then DeleteEnhMetaFile(emfHandle)
             ' Each GetHdc needs a matching ReleaseHdc, and it has to happen before the Graphics
             ' object is disposed.
             If Not hDc.Equals(IntPtr.Zero) Then g.ReleaseHdc(hDc)
@@ -371,7 +370,7 @@ Public Class ExcelWorkSheet
     ''' </summary>
     Private Sub GetArrays(ByVal bDataCurveHandle As Integer, ByRef xValues As Double(), ByRef yValues As Double())
         Dim bDataErrorCode As Integer
-        Dim xHandle As Integer, yHandle As Integer
+        Dim xHandle As IntPtr, yHandle As IntPtr
         Dim nElements As Integer
         bDataErrorCode = dCrvGetArrays(bDataCurveHandle, 2, 0, 0.0, 0.0, xHandle, yHandle, nElements)
         If bDataErrorCode <> 0 Then
@@ -383,24 +382,24 @@ Public Class ExcelWorkSheet
 
             ' GetArrays just fetches pointers to internal BData memory
             ' Just getting rid of the pointers is enough
-            Marshal.FreeCoTaskMem(New IntPtr(xHandle))
-            Marshal.FreeCoTaskMem(New IntPtr(yHandle))
+            Marshal.FreeCoTaskMem(xHandle)
+            Marshal.FreeCoTaskMem(yHandle)
         End If
     End Sub
 
     ''' <summary>
     ''' The handle points at a slot that holds the address of the data, so two reads are needed:
-    ''' first the address, then numberOfElements doubles. Addresses are held in 32-bit Integers, so
-    ''' this relies on a 32-bit process.
+    ''' first the address, then numberOfElements doubles. Addresses are pointer-sized (IntPtr), so
+    ''' this works in 32-bit and 64-bit processes.
     ''' </summary>
-    Private Sub HandleToDoubleArray(ByVal handle As Integer, ByVal numberOfElements As Integer, ByRef doubleArray As Double())
-        Dim arrayPointer As IntPtr = New IntPtr(handle)
-        Dim realArrayPointerAsInteger(0) As Integer
+    Private Sub HandleToDoubleArray(ByVal handle As IntPtr, ByVal numberOfElements As Integer, ByRef doubleArray As Double())
+        Dim arrayPointer As IntPtr = handle
+        Dim realArrayPointerAsInteger(0) As IntPtr
         ' convert the array Pointer to an array of length one containing
         ' Pointer to real array data 
         Marshal.Copy(arrayPointer, realArrayPointerAsInteger, 0, 1)
         ' convert the real array data pointer to an intptr
-        Dim realArrayPtr As IntPtr = New IntPtr(realArrayPointerAsInteger(0))
+        Dim realArrayPtr As IntPtr = realArrayPointerAsInteger(0)
         ' Use copy to move data to doubleArray from unmanaged memory.
         ReDim doubleArray(numberOfElements - 1)
         ' With zero elements the array is empty and nothing is copied.

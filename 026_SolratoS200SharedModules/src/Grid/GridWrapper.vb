@@ -770,7 +770,7 @@ Namespace Grid
 			End If
 		End Sub
 
-		Public Sub CreateBaseStyle(baseStyleName As String)
+		Public Shared Sub CreateBaseStyle(baseStyleName As String)
 			Dim baseStyle As GridBaseStyle = New GridBaseStyle(baseStyleName, False)
 		End Sub
 
@@ -922,6 +922,18 @@ Namespace Grid
 				Else
 					_grid.ResizeColsBehavior = _grid.ResizeColsBehavior And Not resizeOption
 				End If
+			End If
+		End Sub
+
+		''' <summary>
+		''' Unlike SetResizeOption, this drops every resize flag on the chosen axis (called by 009).
+		''' </summary>
+		Public Sub SetResizeOptionNone(applyOnRow As Boolean, applyOnCol As Boolean)
+			If applyOnRow Then
+				_grid.ResizeRowsBehavior = GridResizeCellsBehavior.None
+			End If
+			If applyOnCol Then
+				_grid.ResizeColsBehavior = GridResizeCellsBehavior.None
 			End If
 		End Sub
 

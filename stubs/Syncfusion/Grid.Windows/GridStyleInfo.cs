@@ -432,16 +432,18 @@ namespace Syncfusion.Windows.Forms.Grid
             get
             {
                 foreach (var s in _styles) if (string.Equals(s.Name, name, StringComparison.OrdinalIgnoreCase)) return s;
-                return null;
+                // A name not yet in the map gets a new base style, as callers set styles they never added.
+                var created = new GridBaseStyle(name, false);
+                Add(created);
+                return created;
             }
         }
-        public bool Contains(string name) => this[name] != null;
+        public bool Contains(string name) => _styles.Exists(s => string.Equals(s.Name, name, StringComparison.OrdinalIgnoreCase));
         public int Count => _styles.Count;
 
         public void Add(GridBaseStyle style)
         {
-            var old = this[style.Name];
-            if (old != null) _styles.Remove(old);
+            _styles.RemoveAll(s => string.Equals(s.Name, style.Name, StringComparison.OrdinalIgnoreCase));
             style.StyleInfo.Model = _model;
             style.StyleInfo.Changed = _model.OnStylesChanged;
             style.StyleInfo.BaseStyleName = style.Name ?? "";

@@ -42,7 +42,7 @@ Namespace My.Resources
         End Property
         
         '''<summary>
-        '''  Looks up a localized string similar to Control Software.
+        '''  Looks up a localized string similar to Solrato S200 Control Software.
         '''</summary>
         Friend ReadOnly Property APP_NAME_CONTROL() As String
             Get
@@ -51,7 +51,7 @@ Namespace My.Resources
         End Property
         
         '''<summary>
-        '''  Looks up a localized string similar to Evaluation Software.
+        '''  Looks up a localized string similar to Solrato S200 Evaluation Software.
         '''</summary>
         Friend ReadOnly Property APP_NAME_EVALUATION() As String
             Get
@@ -60,7 +60,7 @@ Namespace My.Resources
         End Property
         
         '''<summary>
-        '''  Looks up a localized string similar to Kinetics Software.
+        '''  Looks up a localized string similar to Solrato S200 Kinetics Software.
         '''</summary>
         Friend ReadOnly Property APP_NAME_KINETICS() As String
             Get

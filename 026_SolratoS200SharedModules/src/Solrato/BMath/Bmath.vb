@@ -2,7 +2,7 @@ Option Explicit On
 Option Strict On
 Imports System.Runtime.InteropServices
 
-Namespace Solrato.BMath
+Namespace Global.Solrato.BMath
 
     ''' <summary>
     ''' Summary of Bmath.

@@ -1,0 +1,71 @@
+Imports System.Diagnostics
+Imports System.IO
+
+''' <summary>
+''' Runs InstrumentSession once as a program beside the instrument manager's data files, against
+''' the simulated instrument, and collects the lines it prints.
+''' </summary>
+Public Class InstrumentSessionFixture
+    Public ReadOnly Lines As New List(Of String)
+
+    Public Sub New()
+        Dim program As String = GetType(InstrumentSessionFixture).Assembly.Location
+        Dim start As New ProcessStartInfo("mono", """" & program & """") With {
+            .UseShellExecute = False, .RedirectStandardOutput = True, .WorkingDirectory = Path.GetDirectoryName(program)}
+        start.EnvironmentVariables("S200_INSTRUMENT_SPEED") = "20"
+        Using session As Process = Process.Start(start)
+            Dim output As Threading.Tasks.Task(Of String) = session.StandardOutput.ReadToEndAsync()
+            If Not session.WaitForExit(180000) Then session.Kill()
+            Lines.AddRange(output.Result.Split({vbCr, vbLf}, StringSplitOptions.RemoveEmptyEntries))
+        End Using
+    End Sub
+
+    Public Function Values(ByVal name As String) As List(Of String)
+        Return Lines.Where(Function(line) line.StartsWith(name & "=")).Select(Function(line) line.Substring(name.Length + 1)).ToList()
+    End Function
+End Class
+
+Public Class InstrumentManagerTests
+    Implements IClassFixture(Of InstrumentSessionFixture)
+
+    Private ReadOnly _session As InstrumentSessionFixture
+
+    Public Sub New(ByVal session As InstrumentSessionFixture)
+        _session = session
+    End Sub
+
+    <Fact>
+    Public Sub ConnectMakesTheInstrumentReadyWithoutIssues()
+        Assert.Equal({"READY"}, _session.Values("connection"))
+        Assert.Equal({"SolratoS200"}, _session.Values("instrumentType"))
+        Assert.Empty(_session.Values("initiationIssue"))
+        Assert.Empty(_session.Values("exception"))
+    End Sub
+
+    <Fact>
+    Public Sub DockChipDocksIt()
+        Assert.Equal({"DOCKED"}, _session.Values("chip"))
+    End Sub
+
+    <Fact>
+    Public Sub StartMethodEndsWithRunReadyAndCurvesInTheResultFile()
+        Assert.Equal({"completed"}, _session.Values("runReady"))
+        Assert.Equal({"1"}, _session.Values("cycles"))
+        Dim curves As List(Of String) = _session.Values("curve")
+        Assert.Equal({"1", "2", "3", "4"}, curves.Select(Function(curve) curve.Split(":"c)(0)))
+        Assert.All(curves, Sub(curve) Assert.True(CInt(curve.Split(":"c)(1)) > 10, curve))
+    End Sub
+
+    <Fact>
+    Public Sub StartMethodRefusesAMissingChipAndAMethodWithErrors()
+        Assert.Equal({"NoChipDocked"}, _session.Values("startWithoutChip"))
+        Assert.Equal({"SyntaxErrorInMethod"}, _session.Values("syntaxError"))
+    End Sub
+
+    <Fact>
+    Public Sub InstrumentErrorIsWordedFromTheErrorList()
+        Dim message As String = Assert.Single(_session.Values("instrumentError"))
+        Assert.Contains("[082:002]", message)
+        Assert.Contains("No chip is docked.", message)
+    End Sub
+End Class

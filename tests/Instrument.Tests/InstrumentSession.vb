@@ -1,0 +1,102 @@
+Imports System.IO
+Imports System.Threading
+Imports Solrato.Data.ControlDataManagement
+Imports Solrato.S200.Control.InstrumentManagement
+
+''' <summary>
+''' A session of the program with the simulated instrument on COM1, as the main program drives
+''' the instrument manager: connect, dock a chip, run a method into a result file. Runs on one
+''' STA thread that pumps messages and prints one line per finding ("name=value").
+''' </summary>
+Public Module InstrumentSession
+
+    Private Const Method As String =
+        "DEFINE APROG measure" & vbLf &
+        "  PARAM %flow" & vbLf &
+        "  KEYWORD Sample Buffer" & vbLf &
+        "  FLOW %flow" & vbLf &
+        "  * INJECT r1a1 10 %flow 5" & vbLf &
+        "  -0:05 RPOINT baseline -b" & vbLf &
+        "  0:25 RPOINT binding" & vbLf &
+        "END" & vbLf & vbLf &
+        "MAIN" & vbLf &
+        "  APROG measure 30" & vbLf &
+        "END" & vbLf
+
+    <STAThread>
+    Public Function Main(ByVal args() As String) As Integer
+        Dim manager As InstrumentManager = InstrumentManager.Instance
+        Dim runReady As RunReadyEventArgs = Nothing
+        AddHandler manager.Exception, Sub(sender, e) Console.WriteLine("exception=" & e.Exception.Message)
+        AddHandler manager.InitiationIssues, Sub(sender, e)
+                                                 For Each issue As Exception In e.GetArrayList
+                                                     Console.WriteLine("initiationIssue=" & issue.Message & If(issue.InnerException Is Nothing, "", ": " & issue.InnerException.ToString()))
+                                                 Next
+                                             End Sub
+        AddHandler manager.RunReady, Sub(sender, e) runReady = e
+
+        manager.ConnectToInstrument(1)
+        WaitUntil(Function() manager.InstrumentState.InstrumentConnectionState = ConnectionState.READY, 60)
+        Console.WriteLine("connection=" & manager.InstrumentState.InstrumentConnectionState.ToString())
+        Console.WriteLine("instrumentType=" & manager.InstrumentConfiguration.InstrumentType)
+        If manager.InstrumentState.InstrumentConnectionState <> ConnectionState.READY Then Return 1
+
+        Console.WriteLine("startWithoutChip=" & StartError(manager, Method))
+        Dim instrumentError As String = Solrato.ExceptionManagement.ExceptionManager.Instance.GetDetailedMessage(New InstrumentException(&H5202))
+        Console.WriteLine("instrumentError=" & instrumentError.Replace(vbCr, " ").Replace(vbLf, " "))
+
+        Dim folder As String = Path.Combine(Path.GetTempPath(), "InstrumentTests_" & Guid.NewGuid().ToString("N"))
+        Directory.CreateDirectory(folder)
+        Try
+            Dim chipType As String = Path.Combine(folder, "cm5.ini")
+            File.WriteAllText(chipType, "[Config]" & vbCrLf & "DisplayName=CM5" & vbCrLf)
+            manager.PrepareToDockChip()
+            manager.DockChip(New ChipInformation(chipType, "1001", "L-1", "IFC104", "IFC104", 4, 1))
+            Console.WriteLine("chip=" & manager.InstrumentState.ChipState.ToString())
+
+            Console.WriteLine("syntaxError=" & StartError(manager, "MAIN" & vbLf & "  APROG missing 30" & vbLf & "END" & vbLf))
+
+            Dim resultFile As String = Path.Combine(folder, "run.blr")
+            Dim data As New DataManager("Instrument.Tests", "1.0")
+            data.SaveResultFileAs(resultFile)
+            manager.StartMethod(Method, data, 0)
+            WaitUntil(Function() runReady IsNot Nothing, 120)
+            Console.WriteLine("runReady=" & If(runReady Is Nothing, "none", If(runReady.Aborted, "aborted", "completed")))
+            data.CloseFile()
+
+            Dim result As New DataManager("Instrument.Tests", "1.0")
+            result.OpenResultFile(resultFile)
+            Dim reader As DataReader = result.GetDataReader()
+            Console.WriteLine("cycles=" & reader.Cycles.Count)
+            Dim curves As CurveItemCollection = reader.Curves("1", "1")
+            For index As Integer = 0 To curves.Count - 1
+                Console.WriteLine("curve=" & curves(index).FlowCell & ":" & curves(index).BDataCurve.NumberOfPoints)
+            Next
+            result.CloseFile()
+        Finally
+            manager.DisconnectFromInstrument()
+            Directory.Delete(folder, True)
+        End Try
+        Return 0
+    End Function
+
+    ''' <summary>The type of the error that starting the method without a result file gives.</summary>
+    Private Function StartError(ByVal manager As InstrumentManager, ByVal text As String) As String
+        Try
+            manager.StartMethod(text, Nothing, 0)
+        Catch ex As InstrumentManagerException
+            Return ex.Type.ToString()
+        End Try
+        Return "none"
+    End Function
+
+    ''' <summary>Pumps messages until the condition holds or the seconds have passed.</summary>
+    Private Sub WaitUntil(ByVal condition As Func(Of Boolean), ByVal seconds As Integer)
+        Dim deadline As Date = Now.AddSeconds(seconds)
+        While Not condition() AndAlso Now < deadline
+            Windows.Forms.Application.DoEvents()
+            Thread.Sleep(20)
+        End While
+    End Sub
+
+End Module
