@@ -139,7 +139,7 @@ Friend Class NewPublishedProcedureDialogBox
             ' Cancel here returns before anything is changed or written.
             If approvedVersions > 0 Then
                 ' Warn the user that a new procedure version will cancel previously approved versions
-                If MessageDialogBox.ShowDialog(Me, "Publication will cancel previously approved versions with the same or later effective dates", MessageBoxButtons.OKCancel, MessageBoxIcon.Exclamation) = Windows.Forms.DialogResult.Cancel Then Return
+                If MessageDialogBox.ShowDialog(Me, "Publication will cancel previously approved versions with the same or later effective dates", MessageBoxButtons.OKCancel, MessageBoxIcon.Exclamation) = System.Windows.Forms.DialogResult.Cancel Then Return
             End If
 
             ' Set only for a new procedure, after all checks have passed.
@@ -168,7 +168,7 @@ Friend Class NewPublishedProcedureDialogBox
             _publishedProcedure.Save(fileName)
 
             'Set the results
-            Me.DialogResult = Windows.Forms.DialogResult.OK
+            Me.DialogResult = System.Windows.Forms.DialogResult.OK
         Catch ex As Exception
             Solrato.ExceptionManagement.ExceptionManager.Instance.ShowDialog(Me, ex)
         End Try
@@ -237,7 +237,7 @@ Friend Class NewPublishedProcedureDialogBox
             If Not CType(_runTemplateComboBox.SelectedItem, Template).EvaluationMethodIsOptional Then
                 ' Warn the user that no evaluation method is chosen
                 If MessageDialogBox.ShowDialog(Me, "No evaluation method has been specified although an evaluation method is recommended for this type of run template/method." & _
-                    Environment.NewLine + Environment.NewLine + "Continue anyway?", MessageBoxButtons.YesNo, MessageBoxIcon.Exclamation) = Windows.Forms.DialogResult.No Then
+                    Environment.NewLine + Environment.NewLine + "Continue anyway?", MessageBoxButtons.YesNo, MessageBoxIcon.Exclamation) = System.Windows.Forms.DialogResult.No Then
                     ' No keeps the dialog open on the evaluation selector. Yes accepts the
                     ' version without an evaluation template.
                     _evaluationTemplateComboBox.Focus()
@@ -261,7 +261,7 @@ Friend Class NewPublishedProcedureDialogBox
                 .Multiselect = False
                 .ValidateNames = True
                 .Title = "Browse for Template"
-                If CloseableCommonDialog.ShowCommonDialog(Me, ofd) <> Windows.Forms.DialogResult.OK Then Return
+                If CloseableCommonDialog.ShowCommonDialog(Me, ofd) <> System.Windows.Forms.DialogResult.OK Then Return
 
                 Try
                     Dim template As New Template
@@ -295,7 +295,7 @@ Friend Class NewPublishedProcedureDialogBox
                 .Multiselect = False
                 .ValidateNames = True
                 .Title = "Browse for Evaluation Method"
-                If CloseableCommonDialog.ShowCommonDialog(Me, ofd) <> Windows.Forms.DialogResult.OK Then Return
+                If CloseableCommonDialog.ShowCommonDialog(Me, ofd) <> System.Windows.Forms.DialogResult.OK Then Return
 
                 Try
                     Dim template As New Template

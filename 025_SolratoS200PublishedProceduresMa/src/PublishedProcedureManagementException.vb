@@ -87,13 +87,13 @@ End Class
            End Get
        End Property
        ''' <summary>
-       ''' Only NewVersion entries count. For example, versions 1 and 3 give 4. With no such
+       ''' Only Publish entries count. For example, versions 1 and 3 give 4. With no such
        ''' versions, the result is 1.
        ''' </summary>
        Friend Function GetNextProcedureVersionNumber() As Integer
            Dim maxVersion As Integer = 0
            For Each version As PublishedProcedureVersionItem In _publishedProcedureVersions
-               If version.Type = PublishedProcedureVersionType.NewVersion Then
+               If version.Type = PublishedProcedureVersionType.Publish Then
                    maxVersion = Math.Max(CInt(version.Version), maxVersion)
                End If
            Next
@@ -101,11 +101,11 @@ End Class
            Return maxVersion
        End Function
        ''' <summary>
-       ''' Returns the first approved NewVersion in collection order, or Nothing.
+       ''' Returns the first approved Publish entry in collection order, or Nothing.
        ''' </summary>
        Friend Function GetNextApprovedVersion() As PublishedProcedureVersionItem
            For Each version As PublishedProcedureVersionItem In _publishedProcedureVersions
-               If (version.Type = PublishedProcedureVersionType.NewVersion) AndAlso (version.Status = PublishedProcedureVersionStatus.Approved) Then
+               If (version.Type = PublishedProcedureVersionType.Publish) AndAlso (version.Status = PublishedProcedureVersionStatus.Approved) Then
                    Return version
                End If
            Next
@@ -124,17 +124,17 @@ End Class
            Return Nothing
        End Function
        ''' <summary>
-       ''' Scans from newest to oldest. Cancel entries and cancelled NewVersion entries are
+       ''' Scans from newest to oldest. Cancel entries and cancelled Publish entries are
        ''' skipped. Returns Nothing if every entry is skipped.
        ''' </summary>
        Friend Function GetLastNonCancelledVersion() As PublishedProcedureVersionItem
            For i As Integer = _publishedProcedureVersions.Count - 1 To 0 Step -1
                Dim version As PublishedProcedureVersionItem = _publishedProcedureVersions(i)
-               If version.Type = PublishedProcedureVersionType.NewVersion Then
+               If version.Type = PublishedProcedureVersionType.Publish Then
                    Select Case version.Status
                        ' Intentionally empty, so cancelled versions fall through to the next
                        ' iteration.
-                       Case PublishedProcedureVersionStatus.Cancelled
+                       Case PublishedProcedureVersionStatus.Canceled
                        Case Else
                            Return version
                    End Select
@@ -249,13 +249,13 @@ End Class
                dStgFileClose(fileGroup)
                fileGroup = 0
 
-               _transactionWriter.EndTransaction(TransactionEndTypes.Commit)
+               _transactionWriter.EndTransaction(TransactionEndTypes.CommitTransaction)
            Catch ex As Exception
                If fileGroup <> 0 Then
                    dStgFileClose(fileGroup)
                    fileGroup = 0
                End If
-               _transactionWriter.EndTransaction(TransactionEndTypes.Undo)
+               _transactionWriter.EndTransaction(TransactionEndTypes.AbortTransaction)
 
                Throw
            End Try
@@ -414,9 +414,9 @@ End Class
 
            If _transactionWriter Is Nothing Then
                If System.IO.File.Exists(fileName) Then
-                   _transactionWriter = New TransactedFileWriter(fileName, TransactedFileWriterModes.NoCreateNewWithNoBackup)
+                   _transactionWriter = New TransactedFileWriter(fileName, TransactedFileWriterModes.WriteAccess)
                Else
-                   _transactionWriter = New TransactedFileWriter(fileName, TransactedFileWriterModes.CreateNew)
+                   _transactionWriter = New TransactedFileWriter(fileName, TransactedFileWriterModes.Create)
                End If
            End If
            If Not _transactionReader Is Nothing Then
@@ -472,7 +472,7 @@ End Class
            _softwareName = softwareName
            _softwareVersion = softwareVersion
            ' Any result other than OK returns Nothing, even if the dialog set a selection.
-           If DoModal(formParent, PublishedProcedureDialogStyle.Run, publishedProceduresDirectory, templateDirectory, selectedProcedureToRun, isRestrictedUser) <> DialogResult.OK Then
+           If DoModal(formParent, PublishedProcedureDialogStyle.Run, publishedProceduresDirectory, templateDirectory, selectedProcedureToRun, isRestrictedUser) <> System.Windows.Forms.DialogResult.OK Then
                selectedProcedureToRun = Nothing
            End If
            Return selectedProcedureToRun

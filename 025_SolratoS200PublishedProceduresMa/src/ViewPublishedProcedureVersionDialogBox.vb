@@ -60,9 +60,9 @@ Friend Class  ViewPublishedProcedureVersionDialogBox
         Me._folderTextBox.Text = directory
         Me._versionTextBox.Text = procedureVersion.Version
         Me._commentTextBox.Text = procedureVersion.Comment
-         ' Only approved versions have an effective date. For any other type the label and picker
+         ' Only published versions have an effective date. For any other type the label and picker
          ' are hidden.
-         If (procedureVersion.Type = PublishedProcedureVersionType.Approved) Then
+         If (procedureVersion.Type = PublishedProcedureVersionType.Publish) Then
             Me._effectiveDatePicker.Value = procedureVersion.EffectiveDate
         Else
             Me._effectiveDateLabel.Visible = False

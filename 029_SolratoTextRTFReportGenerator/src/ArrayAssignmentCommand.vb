@@ -20,7 +20,7 @@ Friend Class ArrayAssignmentCommand
       ' A missing '(' throws. ParseCommandBlock turns this into a BadCommand.
       Dim index As Integer = commandDefinitionLine.IndexOf("("c)
       If (index = -1) Then
-         Throw New RTFReportException(RTFReportExceptionType.MissingBracketInArrayAssignment, commandDefinitionLine, "line=" & lineNumber)
+         Throw New RTFReportException(RTFReportExceptionType.MissingLeftParentesisCharacterInArrayAssignment, commandDefinitionLine, "line=" & lineNumber)
       End If
       _name = commandDefinitionLine.Substring(0, index)
       Dim openParameters As Integer = 0

@@ -284,6 +284,14 @@ Public Class BatchEvaluator
         _logStream.WriteLine(text)
     End Sub
 
+    ''' <summary>
+    ''' The script runs over this result file: its tags select the protocol, and SaveResultFile
+    ''' saves it.
+    ''' </summary>
+    Friend Sub AttachToResultFile(ByVal resultFile As ResultFile)
+        _resultFile = resultFile
+    End Sub
+
     Friend Sub SetFoundMatchingProtocol(ByVal match As Boolean)
         _foundMatchingProtocol = match
     End Sub

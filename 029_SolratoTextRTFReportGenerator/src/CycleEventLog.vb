@@ -55,7 +55,7 @@ Public Class CycleEventLog
             If line.Length > 0 Then
                ' Check that the line contains valid event data
                If Not badsyntax.IsMatch(line) Then
-                  Throw New SyntaxException("Invalid syntax at line " & nLine & " : '" & line & "'")
+                  Throw New Solrato.Math.ExpressionEvaluator.SyntaxException("Invalid syntax at line " & nLine & " : '" & line & "'")
                End If
                sbTemp.Append(line)
                sbTemp.Append(ControlChars.Lf)
@@ -200,7 +200,7 @@ Public Class CycleEventLog
             Return parameter.Substring(1)
          End If
       Next parameter
-      Throw New RTFReportException(RTFReportExceptionType.CycleEventParameterDoesNotExist, eventId.ToString(), parameterId)
+      Throw New RTFReportException(RTFReportExceptionType.CycleEventParameterNotFound, eventId.ToString(), parameterId)
    End Function
 
    Public Function GetEventParameters(ByVal eventId As Integer, ByVal eventIndex As Integer) As String()

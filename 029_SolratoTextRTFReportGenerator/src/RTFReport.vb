@@ -44,6 +44,12 @@ Public Class RTFReport
     ''' exact string, so changing it stops earlier saved reports from splitting.
     ''' </summary>
     Public ReadOnly PAGEBREAK_STRING As String = New String("."c, 100)
+
+    ''' <summary>
+    ''' The paragraph end as Find sees it: a carriage return in the Windows rich edit control,
+    ''' a line feed in Mono's RichTextBox.
+    ''' </summary>
+    Private Shared ReadOnly PARAGRAPH_MARK As String = If(Type.GetType("Mono.Runtime") Is Nothing, vbCr, vbLf)
 #End Region
 
 #Region "Public API"
@@ -230,7 +236,6 @@ Public Class RTFReport
         ' selection of _richTextBox.
         _printRichTextBox.Rtf = pageRtfText
         FormatRange(_printRichTextBox, True, e, 0, _printRichTextBox.TextLength)
-        FormatRangeDone(_printRichTextBox)
 
         PrintFooter(e, pageNumber)
     End Function
@@ -370,41 +375,34 @@ Public Class RTFReport
                                     ByVal page As System.Drawing.Rectangle) _
                                                         As Specialized.StringCollection
         ' Splits each logical page into printer pages by measuring how much text fits inside
-        ' the margin rectangle. The printer HDC is held for the whole loop and released in
-        ' Finally.
+        ' the margin rectangle.
         Dim rtfPage As String
         Dim idx As Integer, newIdx As Integer
         Dim printerPages As New Specialized.StringCollection
-        Dim hdc_Printer As IntPtr = g.GetHdc
 
-        Try
-            For Each rtfPage In _rtfPages
-                _printRichTextBox.Rtf = rtfPage
-                idx = 0
+        For Each rtfPage In _rtfPages
+            _printRichTextBox.Rtf = rtfPage
+            idx = 0
 
-                Do
-                    ' Passing False only measures. The result is the index of the first
-                    ' character that did not fit on one sheet.
-                    newIdx = FormatRange(_printRichTextBox, False, _
-                                    hdc_Printer, margin, page, idx, _printRichTextBox.TextLength)
+            Do
+                ' Passing False only measures. The result is the index of the first
+                ' character that did not fit on one sheet.
+                newIdx = FormatRange(_printRichTextBox, False, _
+                                g, margin, page, idx, _printRichTextBox.TextLength)
 
-                    ' Stop when nothing fits, so the loop cannot spin forever on a page that
-                    ' makes no progress.
-                    If newIdx < 1 Then Exit Do
+                ' Stop when nothing fits, so the loop cannot spin forever on a page that
+                ' makes no progress.
+                If newIdx <= idx Then Exit Do
 
-                    _printRichTextBox.Select(idx, newIdx)
-                    printerPages.Add(_printRichTextBox.SelectedRtf)
-                    idx = newIdx
+                ' Mono's RichTextBox selects nothing when a selection that runs to the end
+                ' starts where the one before it ended, so the selection is cleared first.
+                _printRichTextBox.Select(0, 0)
+                _printRichTextBox.Select(idx, newIdx - idx)
+                printerPages.Add(_printRichTextBox.SelectedRtf)
+                idx = newIdx
 
-                Loop While newIdx < _printRichTextBox.TextLength
-
-                ' Frees the layout data the control cached for the measuring calls on this
-                ' page.
-                FormatRangeDone(_printRichTextBox)
-            Next
-        Finally
-            g.ReleaseHdc(hdc_Printer)
-        End Try
+            Loop While newIdx < _printRichTextBox.TextLength
+        Next
 
         Return printerPages
     End Function
@@ -476,9 +474,9 @@ Public Class RTFReport
     ''' Shows this report in a RTFReportForm.
     ''' </summary>
     Public Sub Show()
-        Using reportForm As New RTFReportForm
-            reportForm.Show(Me)
-        End Using
+        ' The form is modeless and disposes itself when it closes.
+        Dim reportForm As New RTFReportForm
+        reportForm.Show(Me)
     End Sub
 
     ''' <summary>
@@ -486,9 +484,8 @@ Public Class RTFReport
     ''' </summary>
     ''' <param name="owner">The form that will own the report form.</param>
     Public Sub Show(ByVal owner As System.Windows.Forms.Form)
-        Using reportForm As New RTFReportForm
-            reportForm.Show(owner, Me)
-        End Using
+        Dim reportForm As New RTFReportForm
+        reportForm.Show(owner, Me)
     End Sub
 
     ''' <summary>
@@ -544,27 +541,16 @@ Public Class RTFReport
     Private Function FormatRange(ByVal richTextBox As RichTextBox, ByVal print As Boolean, _
                               ByVal e As System.Drawing.Printing.PrintPageEventArgs, _
                               ByVal charFrom As Integer, ByVal charTo As Integer) As Integer
-        Dim hdc As IntPtr = e.Graphics.GetHdc()
-
-        Try
-            Return FormatRange(richTextBox, print, hdc, _
-                                        e.MarginBounds, e.PageBounds, _
-                                        charFrom, charTo)
-        Finally
-            e.Graphics.ReleaseHdc(hdc)
-        End Try
-
+        Return FormatRange(richTextBox, print, e.Graphics, _
+                                    e.MarginBounds, e.PageBounds, _
+                                    charFrom, charTo)
     End Function
-
-    Private Declare Auto Function SendMessage Lib "user32.dll" _
-        (ByVal hWnd As IntPtr, ByVal msg As Int32, ByVal wParam As Int32, _
-        ByVal lParam As IntPtr) As Int32
 
     ''' <summary>
     ''' Formats a range of the contents of the RichTextBox to the graphics 
-    ''' device including the specified printer Hdc in it. 
+    ''' device of the printer. 
     ''' </summary>
-    ''' <param name="hdc"> Specifies the graphics object from the PrintDocument you are using. </param>
+    ''' <param name="g"> Specifies the graphics object from the PrintDocument you are using. </param>
     ''' <param name="margin">This rectangle represents the area of the page (bounded by the printer margins) 
     ''' where the text can be placed</param>
     ''' <param name="page">This rectangle represents the area of the page
@@ -578,77 +564,22 @@ Public Class RTFReport
     ''' <returns>Returns the specified index of the character after 
     ''' the last formatted character.</returns>
     Private Function FormatRange(ByVal richTextBox As RichTextBox, ByVal print As Boolean, _
-                                ByVal hdc As System.IntPtr, _
+                                ByVal g As System.Drawing.Graphics, _
                                 ByVal margin As System.Drawing.Rectangle, _
                                 ByVal page As System.Drawing.Rectangle, _
                                 ByVal charFrom As Integer, ByVal charTo As Integer) As Integer
-        Dim charRange As STRUCT_CHARRANGE
-        With charRange
-            .cpMin = charFrom
-            .cpMax = charTo
-        End With
-
-        Dim fmtRange As STRUCT_FORMATRANGE
-        Dim renderInfoPtr As System.IntPtr
-        Dim rectMargin As STRUCT_RECT
-        With rectMargin
-            .top = HundredthInchToTwips(margin.Top)
-            .bottom = HundredthInchToTwips(margin.Bottom)
-            .left = HundredthInchToTwips(margin.Left)
-            .right = HundredthInchToTwips(margin.Right)
-        End With
-
-        Dim rectPage As STRUCT_RECT
-        With rectPage
-            .top = HundredthInchToTwips(page.Top)
-            .bottom = HundredthInchToTwips(page.Bottom)
-            .left = HundredthInchToTwips(page.Left)
-            .right = HundredthInchToTwips(page.Right)
-        End With
-
-        With fmtRange
-            .chrg = charRange
-            .hdc = hdc
-            ' Measuring and drawing use the same DC, so line breaks match what is printed.
-            .hdcTarget = hdc
-            .rc = rectMargin
-            .rcPage = rectPage
-        End With
-
-        Dim result, printMode As Integer
-        If print Then
-            ' EM_FORMATRANGE draws when wParam is non-zero and only measures when it is 0.
-            printMode = 1
-        Else
-            printMode = 0
-        End If
-
-        'Copy the STRUCT_fmtRange structure to a pre-allocated block 
-        'of unmanaged memory
-        renderInfoPtr = System.Runtime.InteropServices.Marshal.AllocCoTaskMem(System.Runtime.InteropServices.Marshal.SizeOf(fmtRange))
-        ' The control reads the structure only during SendMessage, so the block can be freed
-        ' right after the call returns.
-        System.Runtime.InteropServices.Marshal.StructureToPtr(fmtRange, renderInfoPtr, False)
-
-        'Send the Windows message EM_FORMATRANGE to the RichTextBox
-        result = SendMessage(richTextBox.Handle, EM_FORMATRANGE, printMode, renderInfoPtr)
-
-        'Release the COM memory and eliminate the IntPtr reference, otherwise we're out of RAM!
-        System.Runtime.InteropServices.Marshal.FreeCoTaskMem(renderInfoPtr)
-
-        Return result
+        ' The text is laid out by GDI+ in the control's font, with word wrap, in the margin
+        ' rectangle (page units of the graphics, hundredths of an inch for a printer).
+        Dim text As String = richTextBox.Text.Substring(charFrom, charTo - charFrom)
+        Dim charsFitted, linesFilled As Integer
+        Using format As New StringFormat(StringFormat.GenericTypographic)
+            g.MeasureString(text, richTextBox.Font, New SizeF(margin.Width, margin.Height), format, charsFitted, linesFilled)
+            If print Then
+                g.DrawString(text.Substring(0, charsFitted), richTextBox.Font, Brushes.Black, margin, format)
+            End If
+        End Using
+        Return charFrom + charsFitted
     End Function
-
-    ''' <summary>
-    ''' Frees the cached data from a rich edit control after a EM_FORMATRANGE message is sent. 
-    ''' </summary>
-    Private Sub FormatRangeDone(ByVal richTextBox As RichTextBox)
-        Dim IParam As New IntPtr(0)
-
-        ' A null lParam tells the control to drop the layout data cached by earlier
-        ' EM_FORMATRANGE calls.
-        SendMessage(richTextBox.Handle, EM_FORMATRANGE, 0, IParam)
-    End Sub
 
     ''' <summary>
     ''' Substitutes all the variables (variables between $( ) ) in the report with
@@ -674,8 +605,9 @@ Public Class RTFReport
             firstIndex = _richTextBox.Find("$(")
             If firstIndex = -1 Then Exit Do
 
-            ' Find has just selected "$(", so this is the font at the start of the
-            ' placeholder.
+            ' "$(" is selected (Mono's Find does not select what it finds), so this is the
+            ' font at the start of the placeholder.
+            _richTextBox.Select(firstIndex, 2)
             variableBaseFont = _richTextBox.SelectionFont
 
             secondIndex = _richTextBox.Find(")", firstIndex, RichTextBoxFinds.None)
@@ -743,7 +675,7 @@ Public Class RTFReport
         Dim dashFont As New Font("Courier New", 8, FontStyle.Bold)
         'The dashes character used in the page breaks are gray. This colour will be used
         'for changing the font color of the dashes so they don't appear in the printing.
-        Dim pageBreakString As String = vbCr & PAGEBREAK_STRING & vbCr
+        Dim pageBreakString As String = PARAGRAPH_MARK & PAGEBREAK_STRING & PARAGRAPH_MARK
 
         ' first construct the _rtfPages Collection
         Dim orginalRtfText As New RichTextBox
@@ -751,10 +683,11 @@ Public Class RTFReport
         _rtfPages.Clear()
 
         With orginalRtfText
-            lastIndex = .Find(vbCr & "#New Page")
+            lastIndex = .Find(PARAGRAPH_MARK & "#New Page")
             While lastIndex >= 0
-                ' Find left the "\r#New Page" match selected, so this deletes it. What lies
-                ' before it is then taken as the page.
+                ' The "\r#New Page" match is selected and deleted. What lies before it is then
+                ' taken as the page.
+                .Select(lastIndex, PARAGRAPH_MARK.Length + 9)
                 .SelectedText = ""
                 .Select(0, lastIndex)
                 _rtfPages.Add(FixBuggyRtf(.SelectedRtf))
@@ -762,13 +695,13 @@ Public Class RTFReport
                 ' Skips the rest of the marker line up to and including its carriage return.
                 ' If no carriage return follows, only the page text before the marker is
                 ' removed.
-                pageStartIndex = .Find(vbCr, lastIndex, RichTextBoxFinds.None)
+                pageStartIndex = .Find(PARAGRAPH_MARK, lastIndex, RichTextBoxFinds.None)
                 If pageStartIndex <> -1 Then lastIndex = pageStartIndex + 1
 
                 .Select(0, lastIndex)
                 .SelectedText = ""
 
-                lastIndex = .Find(vbCr & "#New Page")
+                lastIndex = .Find(PARAGRAPH_MARK & "#New Page")
             End While
             'Adds the last page.
             _rtfPages.Add(FixBuggyRtf(.Rtf))
@@ -779,16 +712,18 @@ Public Class RTFReport
             'Replaces all the page break instructions ("\r#New Page") with a line 
             'of dots so the user can see them on the screen.
             'The _rtfPages have to be built before modifying the richTextBox
-            newLineIndex = .Find(vbCr & "#New Page")
+            newLineIndex = .Find(PARAGRAPH_MARK & "#New Page")
             While newLineIndex >= 0
-                .SelectionFont = dashFont
-                .SelectionColor = Color.Gray
+                .Select(newLineIndex, PARAGRAPH_MARK.Length + 9)
                 ' The dotted line is left in the shown and saved text. InitializeRTFPages
                 ' splits on carriage return plus PAGEBREAK_STRING, so a saved report can be
                 ' reloaded into the same pages.
                 .SelectedText = pageBreakString
+                .Select(newLineIndex, pageBreakString.Length)
+                .SelectionFont = dashFont
+                .SelectionColor = Color.Gray
                 'Find the next occurrence of the string
-                newLineIndex = .Find(vbCr & "#New Page")
+                newLineIndex = .Find(PARAGRAPH_MARK & "#New Page")
             End While
         End With
 
@@ -803,7 +738,7 @@ Public Class RTFReport
     ''' </summary>
     Private Sub InitializeRTFPages(ByVal rtfText As String)
         Dim lastIndex As Integer, pageStartIndex As Integer
-        Dim pageBreakString As String = vbCr & PAGEBREAK_STRING
+        Dim pageBreakString As String = PARAGRAPH_MARK & PAGEBREAK_STRING
         Dim tempRichTextBox As New RichTextBox
 
         tempRichTextBox.Rtf = rtfText
@@ -812,11 +747,12 @@ Public Class RTFReport
         With tempRichTextBox
             lastIndex = .Find(pageBreakString)
             While lastIndex >= 0
+                .Select(lastIndex, pageBreakString.Length)
                 .SelectedText = ""
                 .Select(0, lastIndex)
                 _rtfPages.Add(FixBuggyRtf(.SelectedRtf))
 
-                pageStartIndex = .Find(vbCr, lastIndex + 1, RichTextBoxFinds.None)
+                pageStartIndex = .Find(PARAGRAPH_MARK, lastIndex + 1, RichTextBoxFinds.None)
                 If pageStartIndex <> -1 Then lastIndex = pageStartIndex + 1
 
                 .Select(0, lastIndex)
@@ -830,38 +766,6 @@ Public Class RTFReport
     End Sub
 
     Private _hardMarginX As Integer, _hardMarginY As Integer
-
-    Private Const WM_USER As Int32 = &H400
-    ''' <summary>
-    ''' &amp;H400 + 57 = &amp;H439.
-    ''' </summary>
-    Private Const EM_FORMATRANGE As Int32 = WM_USER + 57
-    ''' <summary>
-    ''' Sequential layout and this field order must match the native structures that
-    ''' EM_FORMATRANGE reads.
-    ''' </summary>
-    <StructLayout(LayoutKind.Sequential)> _
-    Private Structure STRUCT_CHARRANGE
-        Public cpMin As Int32 'First character of range (0 for start of doc) 
-        Public cpMax As Int32 'Last character of range (-1 for end of doc) 
-    End Structure
-
-    <StructLayout(LayoutKind.Sequential)> _
-    Private Structure STRUCT_RECT
-        Public left As Int32
-        Public top As Int32
-        Public right As Int32
-        Public bottom As Int32
-    End Structure
-
-    <StructLayout(LayoutKind.Sequential)> _
-    Private Structure STRUCT_FORMATRANGE
-        Public hdc As IntPtr 'Actual DC to draw on 
-        Public hdcTarget As IntPtr 'Target DC used to determine text formatting 
-        Public rc As STRUCT_RECT 'Region of DC to draw to (in twips) 
-        Public rcPage As STRUCT_RECT 'Region of the whole DC (page size) (in twips)
-        Public chrg As STRUCT_CHARRANGE 'Range of text to draw (see earlier declaration) 
-    End Structure
 
     ''' <summary>
     ''' Prints the header for a given page of the report.
@@ -1024,7 +928,7 @@ Public Class RTFReportException
         MyBase.New(type.ToString(), exception)
     End Sub
 
-    Public Sub New(ByVal type As RTFReportExceptionType, ByVal arguments() As String)
+    Public Sub New(ByVal type As RTFReportExceptionType, ByVal ParamArray arguments() As String)
         MyBase.New(type.ToString(), arguments)
     End Sub
 

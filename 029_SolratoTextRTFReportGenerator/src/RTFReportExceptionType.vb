@@ -64,4 +64,5 @@ Public Enum RTFReportExceptionType
     ''' New members go after this one to keep existing numeric values unchanged.
     ''' </summary>
     ApplicationDataStreamNotFound
+    FailedToSaveDataStream
 End Enum

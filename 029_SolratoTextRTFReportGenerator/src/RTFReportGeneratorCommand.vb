@@ -270,7 +270,7 @@ Friend Class UseAllResultsCommand
         ' A missing argument throws here at construction, instead of setting _errorDescription
         ' as the other commands do.
         If separatorIndex = -1 Then
-            Throw New RTFReportException(RTFReportExceptionType.MissingArgument, commandDefinitionLine, "line=" & lineNumber)
+            Throw New RTFReportException(RTFReportExceptionType.MissingUseAllResultsParameter, commandDefinitionLine, "line=" & lineNumber)
         Else
             Me._expression = commandDefinitionLine.Substring(separatorIndex + 1).Trim
         End If
@@ -323,9 +323,9 @@ Friend Class VariableAssignmentCommand
         Dim separatorIndex As Integer = commandDefinitionLine.IndexOf("="c)
 
         If separatorIndex = -1 Then
-            Throw New RTFReportException(RTFReportExceptionType.VariableAssignmentSyntaxError, commandDefinitionLine, "line=" & lineNumber)
+            Throw New RTFReportException(RTFReportExceptionType.MissingEqualCharacterInVariableAssignment, commandDefinitionLine, "line=" & lineNumber)
         ElseIf separatorIndex = 0 Then
-            Throw New RTFReportException(RTFReportExceptionType.EmptyVariableName, commandDefinitionLine, "line=" & lineNumber)
+            Throw New RTFReportException(RTFReportExceptionType.MissingVariableNameInAssignment, commandDefinitionLine, "line=" & lineNumber)
         Else
             Me._name = commandDefinitionLine.Substring(0, separatorIndex).Trim
             Me._expression = commandDefinitionLine.Substring(separatorIndex + 1).Trim

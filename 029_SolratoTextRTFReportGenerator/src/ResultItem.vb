@@ -267,7 +267,7 @@ Public Class ResultItem
     Public Function GetResultItem(ByVal path As String) As ResultItem
         Dim rItem As ResultItem = MyGetOrCreate(path, False)
         If rItem Is Nothing Then
-            Throw New RTFReportException(RTFReportExceptionType.ResultItemDoesNotExist, path)
+            Throw New RTFReportException(RTFReportExceptionType.ResultItemPathNotFound, path)
         End If
         Return rItem
     End Function
@@ -407,7 +407,7 @@ Public Class ResultItem
                             Return _parent.MyGetOrCreate(path, create)
                         End If
                     Case Else
-                        Throw New RTFReportException(RTFReportExceptionType.IllegalResultItemName, c)
+                        Throw New RTFReportException(RTFReportExceptionType.InvalidRelativeResultItemPath, c)
                 End Select
             ElseIf c.Length = 0 OrElse String.Compare(c, _name, True) = 0 Then
                 If path.Length > 0 Then

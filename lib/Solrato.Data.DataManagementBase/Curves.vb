@@ -72,11 +72,33 @@ Public Class CurveItemBase
     End Sub
 
     ''' <summary>
-    ''' Links the curve into a sensorgram chart. The chart library that draws BData curves is not
-    ''' part of this build, so no chart curve is made and -1 is returned.
+    ''' Links the curve into a sensorgram chart (BChart5): a chart curve (on the right Y axis 3
+    ''' for overlay curves, colour -1 drawn black) that gets the curve's points, and while the
+    ''' program is idle those added since, until the chart curve or the data curve is gone.
+    ''' Returns the chart curve id, or the chart's negative error code.
     ''' </summary>
     Public Function CreateLinkedBChartCurve(ByVal chartId As Integer, ByVal curveName As String, ByVal displayOnRightXAxis As Boolean, ByVal color As Integer, ByVal lineWidth As Integer, ByVal showQualityData As Boolean, ByVal lineStyle As Integer) As Integer
-        Return -1
+        Dim id As Integer = cCrvCreate(chartId, curveName, -1, 0, lineStyle, lineWidth, If(color = -1, 0, color))
+        If id < 0 Then Return id
+        If displayOnRightXAxis Then cCrvMapToAxis(chartId, id, 0, 3)
+        Dim handle As Integer = _bDataCurve.BDataCurveHandle
+        Dim link As EventHandler = Nothing
+        link = Sub(sender As Object, e As EventArgs)
+                   Dim shown As Integer = cCrvGetNoPts(chartId, id)
+                   Dim count As Integer = dCrvGetNoPts(handle)
+                   If shown < 0 OrElse count < 0 Then
+                       RemoveHandler Application.Idle, link
+                       Return
+                   End If
+                   Dim x, y As Double
+                   For i As Integer = shown To count - 1
+                       dCrvGetPt(handle, i, x, y)
+                       cCrvXYAdd(chartId, id, x, y)
+                   Next
+               End Sub
+        link(Nothing, EventArgs.Empty)
+        AddHandler Application.Idle, link
+        Return id
     End Function
 
     ''' <summary>Shows the curve in a sensorgram chart; see CreateLinkedBChartCurve.</summary>
