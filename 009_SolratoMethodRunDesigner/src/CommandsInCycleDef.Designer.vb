@@ -30,7 +30,7 @@ Partial Class CommandsInCycleDef
     Private WithEvents Panel2 As System.Windows.Forms.Panel
     Friend WithEvents _instructionsTextBox As System.Windows.Forms.TextBox
     Friend WithEvents CommandPanel As System.Windows.Forms.Panel
-    Friend WithEvents SolratoSplitter1 As Solrato.MethodRun.Designer.SolratoSplitter
+    Friend WithEvents SolratoSplitter1 As SolratoSplitter
     'NOTE: The following procedure is required by the Windows Form Designer
     'It can be modified using the Windows Form Designer.  
     'Do not modify it using the code editor.
@@ -54,7 +54,7 @@ Partial Class CommandsInCycleDef
         Me.Panel2 = New System.Windows.Forms.Panel
         Me._instructionsTextBox = New System.Windows.Forms.TextBox
         Me.CommandPanel = New System.Windows.Forms.Panel
-        Me.SolratoSplitter1 = New Solrato.MethodRun.Designer.SolratoSplitter
+        Me.SolratoSplitter1 = New SolratoSplitter
         Me._buttonToolTip = New System.Windows.Forms.ToolTip(Me.components)
         Me.Panel1.SuspendLayout()
         Me.Panel2.SuspendLayout()
@@ -198,7 +198,7 @@ Partial Class CommandsInCycleDef
         '
         'SolratoSplitter1
         '
-        Me.SolratoSplitter1.BorderStyle = Solrato.MethodRun.Designer.SolratoSplitter.Border.Solid
+        Me.SolratoSplitter1.BorderStyle = SolratoSplitter.Border.Solid
         Me.SolratoSplitter1.Location = New System.Drawing.Point(188, 0)
         Me.SolratoSplitter1.Name = "SolratoSplitter1"
         Me.SolratoSplitter1.Size = New System.Drawing.Size(6, 352)

@@ -68,6 +68,7 @@ Public Class BlockViewException
     End Property
 End Class
 
+#If False Then ' these two are built once, in 026 (Solrato.S200.SharedModules.Grid)
 <Serializable()> _
 Public Class GridWrapperException
     Inherits Solrato.ExceptionManagement.SolratoException
@@ -117,6 +118,7 @@ Public Class GridWrapperCutPasteException
 
 #End Region 'Constructor
 End Class
+#End If
 
 #End Region 'Exceptions
 
@@ -125,6 +127,7 @@ End Class
 '	GridWrapper.vb is wrapper for GridControl in SyncFusion
 ' ************************************************************************************************
 #Region "Namespace, class specifications, imports"
+#If False Then ' GridWrapper is built once, in 026 (Solrato.S200.SharedModules.Grid)
 Public Class GridWrapper
 
 #Region "Declarations"
@@ -717,6 +720,7 @@ Public Class GridWrapper
 #End Region 'Event handler
 
 End Class
+#End If
 
 #End Region 'Namespace, class specifications, imports
 

@@ -27,8 +27,8 @@ Inherits System.Windows.Forms.UserControl
     Friend WithEvents _expandAllButton As System.Windows.Forms.Button
     Friend WithEvents Panel1 As System.Windows.Forms.Panel
     Friend WithEvents Panel2 As System.Windows.Forms.Panel
-    Friend WithEvents SolratoSplitter1 As Solrato.MethodRun.Designer.SolratoSplitter
-    Friend WithEvents SolratoSplitter2 As Solrato.MethodRun.Designer.SolratoSplitter
+    Friend WithEvents SolratoSplitter1 As SolratoSplitter
+    Friend WithEvents SolratoSplitter2 As SolratoSplitter
 
     'NOTE: The following procedure is required by the Windows Form Designer
     'It can be modified using the Windows Form Designer.  
@@ -47,7 +47,7 @@ Inherits System.Windows.Forms.UserControl
         Me.Panel2 = New System.Windows.Forms.Panel
         Me._generalSettingsLabel = New System.Windows.Forms.Label
         Me._generalSettingsTextBox = New System.Windows.Forms.TextBox
-        Me.SolratoSplitter2 = New Solrato.MethodRun.Designer.SolratoSplitter
+        Me.SolratoSplitter2 = New SolratoSplitter
         Me.Panel1.SuspendLayout()
         Me.Panel2.SuspendLayout()
         Me.SuspendLayout()
@@ -181,7 +181,7 @@ Inherits System.Windows.Forms.UserControl
         '
         'SolratoSplitter2
         '
-        Me.SolratoSplitter2.BorderStyle = Solrato.MethodRun.Designer.SolratoSplitter.Border.Solid
+        Me.SolratoSplitter2.BorderStyle = SolratoSplitter.Border.Solid
         Me.SolratoSplitter2.Location = New System.Drawing.Point(528, 0)
         Me.SolratoSplitter2.Name = "SolratoSplitter2"
         Me.SolratoSplitter2.Size = New System.Drawing.Size(6, 640)

@@ -340,7 +340,7 @@ Public Class VariableTable
 					If TypeOf field.Value Is StaticSetValue Then
 						gridWrapper.SetColumnCellType(columnNumber, GridCellType.ComboBoxCell)
 						grid.ColStyles(columnNumber).DropDownStyle = GridDropDownStyle.Exclusive
-             Dim collection As New Collections.Specialized.StringCollection
+             Dim collection As New System.Collections.Specialized.StringCollection
              grid.ColStyles(columnNumber).ChoiceList = collection
 						grid.ColStyles(columnNumber).ChoiceList.Clear()
 

@@ -317,11 +317,11 @@ Friend Class AutoPositioningDialogBox
         For i = 0 To 1
             Dim sortColumnValue As String
             ' An empty property name means no sort key and is shown as the none text.
-            If region.Item(i).PropertyName = "" Then
+            If region(i).PropertyName = "" Then
                 sortColumnValue = _none
             Else
-                sortColumnValue = region.Item(i).PropertyName & _
-                                  IIf(region.Item(i).SortOrder = SortOrder.Ascending, _
+                sortColumnValue = region(i).PropertyName & _
+                                  IIf(region(i).SortOrder = SortOrder.Ascending, _
                                       _ascendingSuffix, _descendingSuffix)
             End If
 
@@ -598,7 +598,7 @@ Friend Class AutoPositioningDialogBox
                         End If
 
                         ' The first sort column writes item 0 and the second writes item 1.
-                        region.Item(_grid.CurrentCell.ColIndex - _REGION_GRID_SORTBY1_COLUMN) = sortData
+                        region(_grid.CurrentCell.ColIndex - _REGION_GRID_SORTBY1_COLUMN) = sortData
 
                     Case _REGION_GRID_COLOR_COLUMN
                         Try

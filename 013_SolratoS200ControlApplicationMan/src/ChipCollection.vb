@@ -502,7 +502,7 @@ Public Class Chip
 		Dim line As String
 		Dim section As New System.Text.StringBuilder()
 
-		Dim rdr As IO.StreamReader
+		Dim rdr As System.IO.StreamReader
 
 		Try
 			' Files are read as Windows-1252. The reader is opened outside the main Try, so

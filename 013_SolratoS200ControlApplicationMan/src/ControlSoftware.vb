@@ -219,6 +219,12 @@ Public Class ControlSoftware
 #End Region
 
 #Region "Message Boxes"
+  ''' <summary>Zero-based index of the default button of CustomMessageBox.</summary>
+  Public Enum CustomMessageBoxDefaultButton
+    Button1 = 0
+    Button3 = 2
+  End Enum
+
   ''' <summary>
   ''' Defaults to an OK button and the Exclamation icon. The overload without a parent passes no
   ''' owner form to the service.
@@ -304,21 +310,21 @@ Public Class ControlSoftware
     Dim instrumentManager As InstrumentManagement.InstrumentManager = InstrumentManagement.InstrumentManager.Instance
 
     If stateToGet = StateToFetch.InstrumentState Then
-      Select Case instrumentManager.InstrumentState.InstrumentState
+      Select Case instrumentManager.InstrumentState.InstrumentConnectionState
 
-        Case InstrumentManagement.ConnectionState.Initializing
+        Case InstrumentManagement.ConnectionState.INIT
           Return Solrato.S200.Control.ApplicationManagement.State.Initialization
 
-        Case InstrumentManagement.ConnectionState.InitializationFailed
+        Case InstrumentManagement.ConnectionState.INIT_FAILED
           Return Solrato.S200.Control.ApplicationManagement.State.InitializationFailed
 
         Case InstrumentManagement.ConnectionState.Offline
           Return Solrato.S200.Control.ApplicationManagement.State.None
 
-        Case InstrumentManagement.ConnectionState.Online
+        Case InstrumentManagement.ConnectionState.READY
           Return Solrato.S200.Control.ApplicationManagement.State.Ready
 
-        Case InstrumentManagement.ConnectionState.Undefined
+        Case InstrumentManagement.ConnectionState.UNDEF
           Return Solrato.S200.Control.ApplicationManagement.State.Undefined
 
         Case Else
@@ -376,7 +382,7 @@ Public Class ControlSoftware
     Dim dataManager As Data.ControlDataManagement.DataManager = _controlSoftwareService_st.GetResultFile
 
     If wizardService.IsResultsAvailable AndAlso Not dataManager Is Nothing Then
-      dataManager.GetDataModifier.AddAppDataStream(Data.DataManagementBase.AppDataStreams.ResultsPropertyBags, wizardService.ResultsPropertyBags.GetXMLData)
+      dataManager.GetDataModifier.AddAppDataStream(Data.DataManagementBase.AppDataStreams.WizardResults, wizardService.ResultsPropertyBags.GetXMLData)
       wizardService.ResultsPropertyBags.Dirty = False
       dataManager.SaveResultFile()
     End If
@@ -389,7 +395,7 @@ Public Class ControlSoftware
   Public Shared Sub SaveWizardTemplate(ByVal wizardService As WizardService, ByVal commit As Boolean)
     Dim dataManager As Data.ControlDataManagement.DataManager = _controlSoftwareService_st.GetResultFile
     If wizardService.IsTemplateAvailabe AndAlso Not dataManager Is Nothing Then
-      dataManager.GetDataModifier.AddAppDataStream(Data.DataManagementBase.AppDataStreams.TemplatePropertyBags, wizardService.PropertyBags.GetXMLData)
+      dataManager.GetDataModifier.AddAppDataStream(Data.DataManagementBase.AppDataStreams.WizardTemplate, wizardService.PropertyBags.GetXMLData)
       wizardService.PropertyBags.Dirty = False
       If (commit) Then dataManager.SaveResultFile()
     End If

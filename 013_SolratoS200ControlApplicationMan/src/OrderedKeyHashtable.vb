@@ -96,7 +96,7 @@ Public Class OrderedKeyHashtable : Implements IEnumerable
 
   ''' <summary>Ordinary Constructor with input of key comparing</summary>
   ''' <remarks>Common use equalityProvider would be CaseInsensitiveComparer.Default.</remarks>
-  Public Sub New(ByVal equalityProvider As Collections.IEqualityComparer)
+  Public Sub New(ByVal equalityProvider As System.Collections.IEqualityComparer)
     _hashtable = New Hashtable(equalityProvider)
     _keyArrayList = New ArrayList
   End Sub

@@ -174,7 +174,7 @@ Friend Class PrepareRunWizardStep
             ' TotalHours, so a run longer than a day shows as, for example, 26 h instead of
             ' wrapping.
             Dim runTimeSpan As TimeSpan = New TimeSpan(0, 0, _wizardService.TimeandBufferParser.TimeConsumption + 59)
-            Dim estimatedHours As Integer = Math.Floor(runTimeSpan.TotalHours)
+            Dim estimatedHours As Integer = System.Math.Floor(runTimeSpan.TotalHours)
             If estimatedHours > 0 Then
                 _estimatedRunTime = estimatedHours & " h " & _
                                     " " & runTimeSpan.Minutes & " min"
@@ -292,7 +292,7 @@ Friend Class PrepareRunWizardStep
             hours = paramMaxCurveHours
             minutes = 0
         Else
-            hours = Math.Floor(timeNeeded)
+            hours = System.Math.Floor(timeNeeded)
             ' Assigning the Double to an Integer rounds to the nearest whole minute; it does
             ' not truncate.
             minutes = (timeNeeded - hours) * 60
@@ -340,7 +340,7 @@ Friend Class PrepareRunWizardStep
     Private Sub UpdateUserInterface()
         ' Menu items appear only for what the mode allows. Saving needs both a template and a
         ' mode other than published. Printing needs only a template.
-        Dim userCanModifyMethod = Not _wizardService.WizardDefinition.TemplateFileType = FileType.NoFile
+        Dim userCanModifyMethod = Not _wizardService.WizardDefinition.TemplateFileType = TemplateFileTypes.None
         Dim userCanSaveMethod = Not _wizardService.WizardMode = WizardMode.RunPublished
 
         _menuButton.Visible = userCanModifyMethod Or userCanSaveMethod
@@ -442,8 +442,8 @@ Friend Class PrepareRunWizardStep
             ' The stored size is clamped between MinimumSize and the screen working area. On a
             ' 1920-wide area, a saved width of 3000 becomes 1920 and a width of 300 becomes
             ' 500.
-            winWidth = Math.Max(MinimumSize.Width, Math.Min(winWidth, Screen.GetWorkingArea(Me).Width))
-            winHeight = Math.Max(MinimumSize.Height, Math.Min(winHeight, Screen.GetWorkingArea(Me).Height))
+            winWidth = System.Math.Max(MinimumSize.Width, System.Math.Min(winWidth, Screen.GetWorkingArea(Me).Width))
+            winHeight = System.Math.Max(MinimumSize.Height, System.Math.Min(winHeight, Screen.GetWorkingArea(Me).Height))
 
             ' The toolbar is hidden in published runs, so the window drops its height.
             If _wizardService.WizardMode = WizardMode.RunPublished Then
@@ -618,7 +618,7 @@ Friend Class PrepareRunWizardStep
                 If ControlSoftware.MessageBox(Me, StringTable.GetString(StringResourceId.DebugOfflineWizardRunWarning), MessageBoxButtons.OKCancel, MessageBoxIcon.Exclamation) <> DialogResult.OK Then Exit Sub
             Else
                 '---------------------------------------------------------------------------- Check chip
-                If state.ChipState <> ChipState.ChipDocked AndAlso Not _wizardService.WizardDefinition.AllowUndocked Then
+                If state.ChipState <> ChipState.Docked AndAlso Not _wizardService.WizardDefinition.AllowUndocked Then
                     ' An undocked chip blocks the run unless the wizard definition allows it.
                     ' A docked chip, or an allowed undocked one, is still checked by
                     ' VerifyChipBeforeRun.
@@ -639,7 +639,7 @@ Friend Class PrepareRunWizardStep
             ' Rack setup is skipped when debugging offline or when the run settings already
             ' mark the rack base as prepared.
             If Not debuggingOffline AndAlso Not _runSettings.RackBaseIsPreparedForRun Then
-                Dim actualRackBase As RackBase = New RackBase(_runSettings(RackPosition.R1), _runSettings(RackPosition.R2))
+                Dim actualRackBase As RackBase = New RackBase(_runSettings(RackPosition.R1) & ";" & _runSettings(RackPosition.R2))
                 If Not ControlSoftware.SetupRackBaseForRun(Me, actualRackBase) Then Exit Sub
             End If
 

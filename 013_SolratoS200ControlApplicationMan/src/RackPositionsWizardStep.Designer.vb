@@ -104,7 +104,7 @@ Partial Class RackPositionsWizardStep
         Me._rackTray.Highlight = False
         Me._rackTray.Location = New System.Drawing.Point(4, 4)
         Me._rackTray.Name = "_rackTray"
-        Me._rackTray.RackTrayType = Solrato.Windows.Forms.RackTray.RackTrayTypes.SampleAndReagentType
+        Me._rackTray.RackTrayType = Solrato.Windows.Forms.RackTray.RackTrayTypes.NoReagentStation
         Rack4.EnableVialVolumeOveruseProtection = True
         Rack4.IncludeRackIdInVialDisplayNames = True
         Rack4.Locked = False

@@ -145,7 +145,7 @@ Friend Class RackPositionsWizardStep
         _ejectRackButton.Top = _menuButton.Top
         _ejectRackButton.Left = _menuButton.Left + _menuButton.Width + 7
 
-        _rackTray.RackTrayType = RackTrayTypes.SampleAndReagentType
+        _rackTray.RackTrayType = RackTrayTypes.NoReagentStation
         _rackTray.ReservedReagentRackTitleHeight = _reagentRackComboBox.Height
         _rackTray.ReservedSampleRackTitleHeight = _sampleRackComboBox.Height
         _rackTray.Location = New Point(0, 0)
@@ -161,11 +161,11 @@ Friend Class RackPositionsWizardStep
         _saveAsButton.Location = _nextButton.Location
 
         Dim rackRectangle As Rectangle
-        rackRectangle = _rackTray.GetObjectRectangle(RackObjectIds.ReservedReagentRackTitle)
+        rackRectangle = _rackTray.GetObjectRectangle(RackObjectIds.ReagentRackTitle)
         _reagentRackComboBox.Location = rackRectangle.Location
         _reagentRackComboBox.Size = rackRectangle.Size
 
-        rackRectangle = _rackTray.GetObjectRectangle(RackObjectIds.ReservedSampleRackTitle)
+        rackRectangle = _rackTray.GetObjectRectangle(RackObjectIds.SampleRackTitle)
         _sampleRackComboBox.Location = rackRectangle.Location
         _sampleRackComboBox.Size = rackRectangle.Size
 
@@ -212,7 +212,7 @@ Friend Class RackPositionsWizardStep
             ' ColCount 6, with custom columns 5 and 6.
             .ColCount = _FIRST_CUSTOM_COLUMN - 1 + _customColumns.Count
             ' At least one row is kept even without positions; the grid is hidden in that case.
-            .RowCount = Math.Max(1, _mdlMethod.MethodPositions.Count)
+            .RowCount = System.Math.Max(1, _mdlMethod.MethodPositions.Count)
             _lastActiveMethodPosition = Nothing
 
             .VScrollBehavior = GridScrollbarMode.Automatic
@@ -346,7 +346,7 @@ Friend Class RackPositionsWizardStep
 
         _rackTray.EnableVialVolumeOveruseProtection = False
 
-        If _rackTray.RackTrayType <> RackTrayTypes.SampleAndReagentType Then
+        If _rackTray.RackTrayType <> RackTrayTypes.NoReagentStation Then
             _rackTray.ReagentStationRack = configuration.GetRack(configuration.ReagentStationName)
         End If
 
@@ -357,13 +357,13 @@ Friend Class RackPositionsWizardStep
 
         ' Each combo box starts with a selected "none" entry, so a name that matches no supported
         ' rack leaves that entry selected.
-        Dim nonRack As New Rack(RackType.None)
+        Dim nonRack As New Rack(RackType.Unknown)
         nonRack.ToStringValue = StringTable.GetString(StringResourceId.NoneRackName)
 
         _reagentRackComboBox.Items.Add(nonRack)
         _reagentRackComboBox.SelectedItem = nonRack
 
-        nonRack = New Rack(RackType.SampleOnly)
+        nonRack = New Rack(RackType.Sample)
         nonRack.ToStringValue = StringTable.GetString(StringResourceId.NoneRackName)
 
         _sampleRackComboBox.Items.Add(nonRack)
@@ -374,10 +374,10 @@ Friend Class RackPositionsWizardStep
         ' their type; a later match replaces an earlier one.
         For Each rack1 In configuration.SupportedRacks
             Select Case rack1.RackType
-                Case RackType.None, RackType.ReagentOnly, RackType.MixSyringe
+                Case RackType.Unknown, RackType.Reagent, RackType.SampleAndReagent
                     _reagentRackComboBox.Items.Add(rack1)
 
-                Case RackType.SampleOnly
+                Case RackType.Sample
                     _sampleRackComboBox.Items.Add(rack1)
 
             End Select
@@ -426,10 +426,10 @@ Friend Class RackPositionsWizardStep
     Public Sub SetRacks(ByVal rackR1 As Rack, ByVal rackR2 As Rack)
 
         If rackR1 Is Nothing Then
-            rackR1 = New Rack(RackType.None)
+            rackR1 = New Rack(RackType.Unknown)
         End If
         If rackR2 Is Nothing Then
-            rackR2 = New Rack(RackType.SampleOnly)
+            rackR2 = New Rack(RackType.Sample)
         End If
 
         _rackTray.SetRacks(rackR1, rackR2)
@@ -563,7 +563,7 @@ Friend Class RackPositionsWizardStep
                 ' Every row is rebuilt from _gridMDLPositions, and the edit handler ignores the
                 ' rewritten cells.
                 _updating = True
-                .RowCount = Math.Max(1, _gridMDLPositions.Count)
+                .RowCount = System.Math.Max(1, _gridMDLPositions.Count)
                 For Each methodPosition In _gridMDLPositions
                     TransferSinglePositionToGrid(methodPosition, row)
                     ' Increment the relevant variables
@@ -793,7 +793,7 @@ Friend Class RackPositionsWizardStep
                     ' Rack1 is looked up among sample and mix-syringe racks, and rack2 among
                     ' reagent racks. A name matches display text, Name or ShortName, ignoring
                     ' case; the first match wins.
-                    If candidateRack.RackType = RackType.SampleOnly OrElse candidateRack.RackType = RackType.MixSyringe Then
+                    If candidateRack.RackType = RackType.Sample OrElse candidateRack.RackType = RackType.SampleAndReagent Then
                         ' Comparing all vials would be a better solution, but it takes time...
                         If String.Compare(candidateRack.ToString, rack1Name, True) = 0 _
                         OrElse String.Compare(candidateRack.Name, rack1Name, True) = 0 _
@@ -814,7 +814,7 @@ Friend Class RackPositionsWizardStep
             If rack2Name <> "" Then
                 Dim candidateRack As Rack
                 For Each candidateRack In allAvailableRacks
-                    If candidateRack.RackType = RackType.ReagentOnly Then
+                    If candidateRack.RackType = RackType.Reagent Then
                         ' Comparing all vials would be a better solution, but it takes time...
                         If String.Compare(candidateRack.ToString, rack2Name, True) = 0 _
                         OrElse String.Compare(candidateRack.Name, rack2Name, True) = 0 _
@@ -880,7 +880,7 @@ Friend Class RackPositionsWizardStep
     Private Sub UpdateLockStateOfRacks()
         If _runSettings.IsRackLocked(RackPosition.R2) OrElse _rackTray.ReagentRack.ContainsLockedVials Then
             _reagentRackComboBox.Enabled = False
-        ElseIf _rackTray.ReagentRack.RackType = RackType.MixSyringe AndAlso _runSettings.IsRackLocked(RackPosition.R1) Then
+        ElseIf _rackTray.ReagentRack.RackType = RackType.SampleAndReagent AndAlso _runSettings.IsRackLocked(RackPosition.R1) Then
             _reagentRackComboBox.Enabled = False
         Else
             _reagentRackComboBox.Enabled = True
@@ -1243,8 +1243,8 @@ Friend Class RackPositionsWizardStep
         Dim bestFoundIndex As Integer = -1
         Dim smallesDistanceFromTheMiddle As Double = Double.MaxValue
         For index As Integer = 1 To text.Length - 2
-            If text(index) = " " AndAlso Math.Abs(index - text.Length / 2) < smallesDistanceFromTheMiddle Then
-                smallesDistanceFromTheMiddle = Math.Abs(index - text.Length / 2)
+            If text(index) = " " AndAlso System.Math.Abs(index - text.Length / 2) < smallesDistanceFromTheMiddle Then
+                smallesDistanceFromTheMiddle = System.Math.Abs(index - text.Length / 2)
                 bestFoundIndex = index
             End If
         Next
@@ -1337,9 +1337,9 @@ Friend Class RackPositionsWizardStep
             End If
 
             ' Automatic import runs only when it is enabled, positions are not locked, no sample
-            ' data was imported, and the saved positions were loaded or could not be used.
+            ' data was imported, and there were no saved positions or they could not be used.
             If ControlSoftware.AutomaticImportRackPositionsEnabled AndAlso Not _runSettings.LockPositions AndAlso _wizardService.ImportedSampleData Is Nothing Then
-                If _result = MDLMethod.ReadBagIOPositionsResult.Loaded OrElse _result = MDLMethod.ReadBagIOPositionsResult.NotPossibleToUseSavedPositions Then
+                If _result = MDLMethod.ReadBagIOPositionsResult.NoBagIOPositions OrElse _result = MDLMethod.ReadBagIOPositionsResult.NotPossibleToUseSavedPositions Then
                     RunAutomaticPositionImport()
                 End If
             End If
@@ -1720,7 +1720,7 @@ Friend Class RackPositionsWizardStep
                 nextMethodPosition = Nothing
 
                 ' Locate the next method position that has no vial attached
-                For i = Math.Max(0, rowIndex - _ROW_OFFSET + _ROW_OFFSET) To _gridMDLPositions.Count - 1
+                For i = System.Math.Max(0, rowIndex - _ROW_OFFSET + _ROW_OFFSET) To _gridMDLPositions.Count - 1
                     nextMethodPosition = CType(_gridMDLPositions.Item(i), MDLMethodPosition)
 
                     If nextMethodPosition.Vial Is Nothing Then
@@ -1797,40 +1797,40 @@ Friend Class RackPositionsWizardStep
     Private Sub _rackTray_VialDropRejected(ByVal sender As Object, ByVal e As VialDropRejectedEventArgs) Handles _rackTray.VialDropRejected
         Try
             Select Case e.Reason
-                Case DropRejectReason.DestinationVialLocked
+                Case DropRejectReason.LockedVial
                     ControlSoftware.MessageBox( _
                     Me, _
                     StringTable.GetString(StringResourceId.DropRejectLockedVial), _
                     MessageBoxButtons.OK, _
                     MessageBoxIcon.Exclamation)
 
-                Case DropRejectReason.DestinationVialInUse
+                Case DropRejectReason.VialAlreadyInUse
                     ControlSoftware.MessageBox( _
                     Me, _
                     StringTable.GetString(StringResourceId.DropRejectVialAlreadyInUse), _
                     MessageBoxButtons.OK, _
                     MessageBoxIcon.Exclamation)
 
-                Case DropRejectReason.DestinationVialCapacityTooSmall
+                Case DropRejectReason.VialCapacityToSmall
                     ControlSoftware.MessageBox( _
                     Me, _
                     StringTable.GetString(StringResourceId.DropRejectVialCapacityTooSmall), _
                     MessageBoxButtons.OK, _
                     MessageBoxIcon.Exclamation)
 
-                Case DropRejectReason.DestinationMixVialCapacityTooSmall
+                Case DropRejectReason.MixVialCapacityTooSmall
                     ControlSoftware.MessageBox( _
                    Me, _
                    StringTable.GetString(StringResourceId.DropRejectMixVialCapacityTooSmall), _
                    MessageBoxButtons.OK, _
                    MessageBoxIcon.Exclamation)
-                Case DropRejectReason.DestinationMixVialDeadVolumeTooBig
+                Case DropRejectReason.MixVialDeadVolumeTooBig
                     ControlSoftware.MessageBox( _
                     Me, _
                     StringTable.GetString(StringResourceId.DropRejectMixVialDeadVolumeTooBig), _
                     MessageBoxButtons.OK, _
                     MessageBoxIcon.Exclamation)
-                Case DropRejectReason.DestinationMixVialNoMatchingPosition
+                Case DropRejectReason.RackDoesNotSupportMixVials
                     ControlSoftware.MessageBox( _
                     Me, _
                     StringTable.GetString(StringResourceId.DropRejectMixNotSupportedInThisRack), _
@@ -2380,8 +2380,8 @@ Friend Class RackPositionsWizardStep
             ' The stored size is clamped between MinimumSize and the screen's working area.
             ' Example: a stored 2000 x 1200 on a 1920 x 1040 working area gives 1920 x 1040; the
             ' minimum is 640 x 480.
-            wizardStepSize.Width = Math.Max(MinimumSize.Width, Math.Min(wizardStepSize.Width, Screen.GetWorkingArea(Me).Width))
-            wizardStepSize.Height = Math.Max(MinimumSize.Height, Math.Min(wizardStepSize.Height, Screen.GetWorkingArea(Me).Height))
+            wizardStepSize.Width = System.Math.Max(MinimumSize.Width, System.Math.Min(wizardStepSize.Width, Screen.GetWorkingArea(Me).Width))
+            wizardStepSize.Height = System.Math.Max(MinimumSize.Height, System.Math.Min(wizardStepSize.Height, Screen.GetWorkingArea(Me).Height))
             Size = wizardStepSize
         End If
 
@@ -2428,7 +2428,7 @@ Friend Class RackPositionsWizardStep
 
         ' For these four results the positions are auto-mapped. Only PositionsAddedAfterSave
         ' passes True as the last argument.
-        If _result = MDLMethod.ReadBagIOPositionsResult.Loaded OrElse _result = MDLMethod.ReadBagIOPositionsResult.NotPossibleToUseSavedPositions OrElse _result = MDLMethod.ReadBagIOPositionsResult.NotPossibleToUseSavedPositionsRackDoesNotMeetRequirements OrElse _result = MDLMethod.ReadBagIOPositionsResult.PositionsAddedAfterSave Then
+        If _result = MDLMethod.ReadBagIOPositionsResult.NoBagIOPositions OrElse _result = MDLMethod.ReadBagIOPositionsResult.NotPossibleToUseSavedPositions OrElse _result = MDLMethod.ReadBagIOPositionsResult.NotPossibleToUseSavedPositionsRackDoesNotMeetRequirements OrElse _result = MDLMethod.ReadBagIOPositionsResult.PositionsAddedAfterSave Then
 
             If _result = MDLMethod.ReadBagIOPositionsResult.PositionsAddedAfterSave Then
                 _mdlMethod.AutoVialMapping(VialMappingFlags.None, _rackTray, _mdlMethod.VialMapper, _vialMappingIssues, False, True)
@@ -2606,8 +2606,8 @@ Friend Class RackPositionsWizardStep
         Dim variableHeight As Integer = e.GetVariableProperty(variableName, Solrato.Windows.Forms.ReportControl.VariableProperties.VariableHeight)
         ' Report variable sizes are in hundredths of a centimetre. Example: width 500 is 5 cm, and
         ' at 96 dpi 96 / 2.54 * 5 = 188.98, floored to 188 pixels.
-        Return New Size(CInt(Math.Floor(g.DpiX / 2.54 * (variableWidth / 100))), _
-                        CInt(Math.Floor(g.DpiY / 2.54 * (variableHeight / 100))))
+        Return New Size(CInt(System.Math.Floor(g.DpiX / 2.54 * (variableWidth / 100))), _
+                        CInt(System.Math.Floor(g.DpiY / 2.54 * (variableHeight / 100))))
     End Function
 
     Public Sub DefinePrintRackPositionsSectionData(ByVal e As Solrato.Windows.Forms.ReportControl.PrepareReportSectionEventArgs)
@@ -2628,7 +2628,7 @@ Friend Class RackPositionsWizardStep
             Dim metaFileSize As Size
             ' A mix-syringe rack in R1 prints as one combined picture of ReagentRack, named after
             ' R1. Otherwise the reagent and sample racks print separately.
-            If _rackTray.RackR1.RackType = RackType.MixSyringe Then
+            If _rackTray.RackR1.RackType = RackType.SampleAndReagent Then
                 printMetaFile = reagentRack.CreateMetaFile(g, GetPrintVariablePixelSize(e, "Rack.SampleAndReagent", g), metaFileSize)
                 e.Variables.SetVariable("Rack.SampleAndReagent", printMetaFile)
                 e.Variables.SetVariable("Name.SampleAndReagent", _rackTray.RackR1.ToString)

@@ -39,7 +39,7 @@ Public Class RunSettings
 	''' </summary>
 	Private _lockedRacks(0 To 1) As Boolean
 	''' <summary>
-	''' Indexed by CInt(RackPosition). BagIO mixes index 0 with RackPosition.Rack1 and index 1
+	''' Indexed by CInt(RackPosition). BagIO mixes index 0 with RackPosition.R1 and index 1
 	''' with Rack2, so those members must convert to 0 and 1. Any other value throws
 	''' IndexOutOfRangeException.
 	''' </summary>
@@ -503,7 +503,7 @@ Public Class RunSettings
            ' loading can still fall back to the unsupported default.
            If rack1 Is Nothing Then ' required rack is not supported, select random available rack with rackType2
                For Each rack1 In InstrumentManager.Instance.InstrumentConfiguration.SupportedRacks
-                   If rack1.RackType = RackType.RackType2 Then
+                   If rack1.RackType = RackType.Sample Then
                        _rackNames(0) = rack1.ShortName
                        Exit For
                    End If
@@ -518,7 +518,7 @@ Public Class RunSettings
            ' Same rule as above for position 1, but with RackType1.
            If rack2 Is Nothing Then ' required rack is not supported, select random available rack with rackType1
                For Each rack2 In InstrumentManager.Instance.InstrumentConfiguration.SupportedRacks
-                   If rack2.RackType = RackType.RackType1 Then
+                   If rack2.RackType = RackType.Reagent Then
                        _rackNames(1) = rack2.ShortName
                        Exit For
                    End If
@@ -662,23 +662,23 @@ Public Class RunSettings
 		If direction = BagIODirection.ToBag Then
 			' Only the names and LockPositions are written. The per-position lock flags are
 			' not stored in the template.
-			block.SetString("_Rack1", _rackNames(CInt(RackPosition.Rack1)))
-			block.SetString("_Rack2", _rackNames(CInt(RackPosition.Rack2)))
+			block.SetString("_Rack1", _rackNames(CInt(RackPosition.R1)))
+			block.SetString("_Rack2", _rackNames(CInt(RackPosition.R2)))
 			block.SetBoolean("_LockPositions", _lockPositions)
 		Else
 			' For a locked position, or when setDefaultOnly is set, the value read is not
 			' assigned to _rackNames. Only the Else branch replaces the name.
 			If _lockedRacks(0) OrElse setDefaultOnly Then
-				block.GetString("_Rack1", _rackNames(CInt(RackPosition.Rack1)))
+				block.GetString("_Rack1", _rackNames(CInt(RackPosition.R1)))
 			Else
 				' If the template has no _Rack1 entry, the default rack name is used, not the
 				' supported substitute chosen in Clear.
-				_rackNames(0) = block.GetString("_Rack1", _defaultRackNames(CInt(RackPosition.Rack1)))
+				_rackNames(0) = block.GetString("_Rack1", _defaultRackNames(CInt(RackPosition.R1)))
 			End If
 			If _lockedRacks(1) OrElse setDefaultOnly Then
-				block.GetString("_Rack2", _rackNames(CInt(RackPosition.Rack2)))
+				block.GetString("_Rack2", _rackNames(CInt(RackPosition.R2)))
 			Else
-				_rackNames(1) = block.GetString("_Rack2", _defaultRackNames(CInt(RackPosition.Rack2)))
+				_rackNames(1) = block.GetString("_Rack2", _defaultRackNames(CInt(RackPosition.R2)))
 			End If
 			' Read even when setDefaultOnly is set. A missing entry gives False.
 			_lockPositions = block.GetBoolean("_LockPositions", False)

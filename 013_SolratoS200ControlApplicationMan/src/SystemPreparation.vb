@@ -234,7 +234,7 @@ Public Class SystemPreparation
                 If currentInstrumentManager.InstrumentState.InstrumentOnline Then
                     ' The rounded reference temperature is stored as a whole degree, e.g. 24.6
                     ' becomes 25.
-                    _analysisTemperature = Math.Round(currentInstrumentManager.InstrumentState.ReferenceTemperature)
+                    _analysisTemperature = System.Math.Round(currentInstrumentManager.InstrumentState.ReferenceTemperature)
                 End If
                 ' An offline instrument or a non-positive reading falls back to 25 °C.
                 If _analysisTemperature <= 0 Then
@@ -282,7 +282,7 @@ Public Class SystemPreparation
             ' The parse uses a Double so that an oversized entry clamps instead of
             ' overflowing. For example, "99999999999" becomes 2147483647 and is then rejected
             ' by the range check.
-            analTemp = CInt(Math.Min(Integer.MaxValue, Math.Max(Integer.MinValue, parsedTemp)))
+            analTemp = CInt(System.Math.Min(Integer.MaxValue, System.Math.Max(Integer.MinValue, parsedTemp)))
         End If
 
         Dim minTempLimit As Integer
@@ -307,7 +307,7 @@ Public Class SystemPreparation
         If Not Double.TryParse(rackTemperatureText, Globalization.NumberStyles.Integer, Globalization.NumberFormatInfo.CurrentInfo, parsedTemp) Then
             rackTemp = Integer.MaxValue
         Else
-            rackTemp = CInt(Math.Min(Integer.MaxValue, Math.Max(Integer.MinValue, parsedTemp)))
+            rackTemp = CInt(System.Math.Min(Integer.MaxValue, System.Math.Max(Integer.MinValue, parsedTemp)))
         End If
 
         Dim minRackTempLimit As Integer
@@ -514,7 +514,7 @@ Public Class SystemPreparation
         Select Case SystemPreparationWizardStep.DoModal(wizardService, runSettings, mdlMethod, showCyclerunListDelegate)
             Case WizardReturnValue.Back
                 ShowWizardStep = WizardReturnValue.Back
-            Case WizardReturnValue.Cancel
+            Case WizardReturnValue.Close
                 ' Cancel closes the whole wizard. Any result other than Back or Cancel moves
                 ' forward.
                 ShowWizardStep = WizardReturnValue.Close

@@ -149,12 +149,12 @@ Friend Class SystemPreparationWizardStep
 					' cannot overflow. For example, "99999999999" becomes 2147483647. If
 					' parsing fails, such as for empty text or "21.5", the bag keeps its
 					' previous value.
-					tempInt32 = CInt(Math.Min(Integer.MaxValue, Math.Max(Integer.MinValue, tempDouble)))
+					tempInt32 = CInt(System.Math.Min(Integer.MaxValue, System.Math.Max(Integer.MinValue, tempDouble)))
 					runSettings.AnalysisTemperature = tempInt32
 				End If
 
 				If Double.TryParse(_rackTemperatureTextBox.Text, NumberStyles.Integer, NumberFormatInfo.CurrentInfo, tempDouble) Then
-					tempInt32 = CInt(Math.Min(Integer.MaxValue, Math.Max(Integer.MinValue, tempDouble)))
+					tempInt32 = CInt(System.Math.Min(Integer.MaxValue, System.Math.Max(Integer.MinValue, tempDouble)))
 					runSettings.RackTemperature = tempInt32
 				End If
 			End If

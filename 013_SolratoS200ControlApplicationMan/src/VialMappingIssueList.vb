@@ -1,8 +1,8 @@
 '---
 ' List of vial mapping issues
 '---
-Public Class VialMappingIssueList : Implements Collections.IEnumerable
-  Private _arrayList As Collections.ArrayList = New Collections.ArrayList
+Public Class VialMappingIssueList : Implements System.Collections.IEnumerable
+  Private _arrayList As System.Collections.ArrayList = New System.Collections.ArrayList
 
   Public ReadOnly Property Count() As Integer
     Get
@@ -22,7 +22,7 @@ Public Class VialMappingIssueList : Implements Collections.IEnumerable
 
   Public Sub Clear()
     ' A fresh list is created, so enumerators taken earlier keep running over the old items.
-    _arrayList = New Collections.ArrayList
+    _arrayList = New System.Collections.ArrayList
   End Sub
 
   Public Function IsEmpty() As Boolean

@@ -19,6 +19,7 @@ Imports Microsoft.Win32
 Public Class WizardDefinition
 	Inherits XmlBagCollection
    Implements IComparer
+   Implements IMethodBuilder
 
 #Region "Private Constants"
 	'  [Header]
@@ -115,7 +116,7 @@ Public Class WizardDefinition
 #End Region
 
 #Region "Public Properties"
-   Public ReadOnly Property Name() As String
+   Public ReadOnly Property Name() As String Implements IMethodBuilder.Name
      Get
        Return _name
      End Get
@@ -305,7 +306,7 @@ Public Class WizardDefinition
        Throw New ApplicationManagementException(ApplicationManagementExceptionType.FailedToLoadINIWizardDefinition, New String() {fileName}, ex)
      End Try
 
-     FileType = _WIZARDDEFINITION_FILETYPE
+     If treatAsIniFile Then FileType = _WIZARDDEFINITION_FILETYPE
      If String.Compare(FileType, _WIZARDDEFINITION_FILETYPE, True) <> 0 Then
        'This is not a Wizard Definition.
        Throw New ApplicationManagementException(ApplicationManagementExceptionType.NotAWizardDefinition, fileName)

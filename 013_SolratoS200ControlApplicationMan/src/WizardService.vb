@@ -387,8 +387,8 @@ Public Class WizardService
         ' A file that is not a wizard template fails with InvalidWizardTemplate. A template made
         ' for another wizard fails with InvalidWizardTemplateType; its SubType is checked against
         ' the definition Id.
-        If Me._propertyBags.FileType <> "WizardTemplate" Then Throw New WizardManagementException(WizardManagementExceptionType.InvalidWizardTemplate, templateFileName)
-        If Me._propertyBags.SubType <> wizardDefinition.Id Then Throw New WizardManagementException(WizardManagementExceptionType.InvalidWizardTemplateType, templateFileName)
+        If Me._propertyBags.FileType <> "WizardTemplate" Then Throw New WizardManagementException(WizardManagementExceptionType.InvalidWizardTemplate, New String() {templateFileName})
+        If Me._propertyBags.SubType <> wizardDefinition.Id Then Throw New WizardManagementException(WizardManagementExceptionType.InvalidWizardTemplateType, New String() {templateFileName})
         ' Inherited properties and the type name are applied again because the loaded collection
         ' replaced the one the base constructor prepared.
         _propertyBags.CopyPropertiesInheritedFromWizardDefinitionToThisTemplate(wizardDefinition)
@@ -423,12 +423,12 @@ Public Class WizardService
         Dim wizardType As String = ""
         Dim fallbackHandlerStream As String = ""
 
-        ' Rebuilds a service from a result file for replay. The template comes from the wizsource
-        ' stream and the results from the wizresult stream. If neither stream is present, the
+        ' Rebuilds a service from a result file for replay. The template comes from the WizardTemplate
+        ' stream and the results from the WizardResults stream. If neither stream is present, the
         ' wizard type stays empty, and the definition, wizard instance and RunSettings all stay
         ' Nothing.
-        If loadFrom.GetDataReader.AppDataStreams.ContainsKey(Solrato.Data.DataManagementBase.AppDataStreams.wizsource) Then
-            propertyBagTemp = XmlBagCollection.CreateFromXMLData(DirectCast(loadFrom.GetDataReader.AppDataStreams.Item(Solrato.Data.DataManagementBase.AppDataStreams.wizsource), AppDataStreamItemBase).StreamData)
+        If loadFrom.GetDataReader.AppDataStreams.ContainsKey(Solrato.Data.DataManagementBase.AppDataStreams.WizardTemplate) Then
+            propertyBagTemp = XmlBagCollection.CreateFromXMLData(DirectCast(loadFrom.GetDataReader.AppDataStreams.Item(Solrato.Data.DataManagementBase.AppDataStreams.WizardTemplate), AppDataStreamItemBase).StreamData)
             propertyBagTemp.MemberOfResultFileName = loadFrom.FileName
 
             Me._propertyBags = propertyBagTemp
@@ -437,8 +437,8 @@ Public Class WizardService
             Me._propertyBags = Nothing
         End If
 
-        If loadFrom.GetDataReader.AppDataStreams.ContainsKey(Solrato.Data.DataManagementBase.AppDataStreams.wizresult) Then
-            propertyBagTemp = XmlBagCollection.CreateFromXMLData(DirectCast(loadFrom.GetDataReader.AppDataStreams.Item(Solrato.Data.DataManagementBase.AppDataStreams.wizresult), AppDataStreamItemBase).StreamData)
+        If loadFrom.GetDataReader.AppDataStreams.ContainsKey(Solrato.Data.DataManagementBase.AppDataStreams.WizardResults) Then
+            propertyBagTemp = XmlBagCollection.CreateFromXMLData(DirectCast(loadFrom.GetDataReader.AppDataStreams.Item(Solrato.Data.DataManagementBase.AppDataStreams.WizardResults), AppDataStreamItemBase).StreamData)
             propertyBagTemp.MemberOfResultFileName = loadFrom.FileName
 
             Me._resultPropertyBags = propertyBagTemp
@@ -826,7 +826,7 @@ Public Class WizardService
                     item.Top = buttonTop
                     If extended Then
                         item.Height = buttonSize.Height
-                        item.Width = Math.Max(buttonSize.Width, item.Width)
+                        item.Width = System.Math.Max(buttonSize.Width, item.Width)
                     Else
                         item.Size = buttonSize
                     End If
@@ -1377,7 +1377,7 @@ stepPrepareRun:
                 messageResourceId = StringResourceId.SaveChangesInMethodPrompt
             End If
 
-            Dim buttonIndex As Integer = ControlSoftware.CustomMessageBox(parent, StringTable.GetString(messageResourceId), StringTable.GetString(StringResourceId.SaveChangesInTemplateOrMethodButtons), Global.HelpTopics.ApplicationManagement_QuerySave.ToString, MessageBoxIcon.Exclamation, ControlSoftware.CustomMessageBoxDefaultButton.Button3, 3, 2)
+            Dim buttonIndex As Integer = ControlSoftware.CustomMessageBox(parent, StringTable.GetString(messageResourceId), StringTable.GetString(StringResourceId.SaveChangesInTemplateOrMethodButtons), [Global].HelpTopics.ApplicationManagement_QuerySave.ToString, MessageBoxIcon.Exclamation, ControlSoftware.CustomMessageBoxDefaultButton.Button3, 3, 2)
             ' Button 0 saves in place, 1 saves under a new name, and 2 closes without saving. Any
             ' other result keeps the wizard open.
             Select Case buttonIndex
@@ -1699,7 +1699,7 @@ stepPrepareRun:
                     ' Hours are floored from TotalHours rather than read from the Hours part, so
                     ' long runs print every hour. For example, 90000 s plus 59 prints "25 h  0
                     ' min", not one day and one hour.
-                    estimateRuntimeHoursRounded = CInt(Math.Floor(estimateRuntime.TotalHours))
+                    estimateRuntimeHoursRounded = CInt(System.Math.Floor(estimateRuntime.TotalHours))
                     If estimateRuntimeHoursRounded > 0 Then
                         .SetVariable("EstimatedRunTime", CStr(estimateRuntimeHoursRounded) & " h  " & CStr(estimateRuntime.Minutes) & " min")
                     Else
@@ -1801,7 +1801,7 @@ stepPrepareRun:
                                        ) As String
         'Show the associated xlst template as Html in the wizard template area
         Dim transformXslt As XslCompiledTransform = New XslCompiledTransform()
-        Dim sOutput As New IO.StringWriter
+        Dim sOutput As New System.IO.StringWriter
         Dim ConvertEncoding As System.Text.Encoding = System.Text.Encoding.GetEncoding("iso-8859-1")
 
         Dim xmlTemplateNode As XmlNode = Me._wizardDefinition.GetCustomXmlData.SelectSingleNode(xslSectionInWizardDefinition)
@@ -1919,7 +1919,7 @@ stepPrepareRun:
             htmlTemplate = e.Document.CreateElement(TEMPLATEPREVIEWNODE)
             htmlTemplate.InnerText = Me._ownedByWizard.GetTemplateAsHTML(Me)
 
-            propertiesNode = e.RootNode.Item(PROPERTIESNODE)
+            propertiesNode = e.RootNode.Item(WizardService.PROPERTIESNODE)
             propertiesNode.AppendChild(htmlTemplate)
 
         Catch ex As System.Exception

@@ -123,7 +123,7 @@ Public Class EnterRunVariablesForm
 
             Exit Sub
         Catch xmlSchemaEx As System.Xml.Schema.XmlSchemaException
-            Dim innerEx As New Solrato.MethodRun.Model.ImportException(ImportExceptionType.DtdValidationError, "Import file did not pass data type definition validation.", xmlSchemaEx)
+            Dim innerEx As New Solrato.MethodRun.Model.ImportException(ImportExceptionType.importFileValidationFailed, "Import file did not pass data type definition validation.", xmlSchemaEx)
             Throw New Solrato.MethodRun.Model.ModelException("Import failed.", innerEx)
 
         Catch importEx As Solrato.MethodRun.Model.ImportException
@@ -132,7 +132,7 @@ Public Class EnterRunVariablesForm
             Throw New Solrato.MethodRun.Model.ModelException("Import failed.", importEx)
 
         Catch ex As Exception
-            Dim innerEx As New Solrato.MethodRun.Model.ImportException(ImportExceptionType.GenericImportError, "Import failed.", ex)
+            Dim innerEx As New Solrato.MethodRun.Model.ImportException(ImportExceptionType.importFailedForUnknownReason, "Import failed.", ex)
             Throw New Solrato.MethodRun.Model.ModelException("Import failed.", innerEx)
 
         Finally
@@ -155,7 +155,7 @@ Public Class EnterRunVariablesForm
         Try
 
             Dim message As New StringBuilder
-            If Not MethodManager.Instance.VerifyMethod(message, VerificationMode.MethodRun) Then
+            If Not MethodManager.Instance.VerifyMethod(message, VerificationMode.runMode) Then
                 MessageManager.Instance.ShowDialog(Me, message.ToString, "Verification failed", System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Information, System.Windows.Forms.MessageBoxDefaultButton.Button1, String.Empty)
             Else
                 'Show the next step, the settings for the forms
@@ -231,7 +231,7 @@ Public Class EnterRunVariablesForm
             MyBase.OnLoad(e)
 
             ' MainForm.Icon is copied so the wizard step shows the same icon as the main form.
-            Icon = MainForm.Icon
+            Icon = ControlSoftware.MainForm.Icon
 
             If SampleInformationImportEnabled Then
                 _importButton.Enabled = True
@@ -243,7 +243,7 @@ Public Class EnterRunVariablesForm
 
             ' Initialized here instead of the constructor. ImportSampleValues repeats this
             ' call to show imported values.
-            _methodVariablesControl.Initialize(EnterVariablesViewPurpose.MethodRun, True)
+            _methodVariablesControl.Initialize(EnterVariablesViewPurpose.RunSetup, True)
 
             WizardService.SetupWizardButtonPositions(_buttonsPanel)
             _wizardService.SetWizardPosition(Me)
@@ -285,7 +285,7 @@ Public Class EnterRunVariablesForm
             For Each blockKey As DictionaryEntry In .FetchAllBlocks
                 Dim cycleDataTable As CycleDataTableAdapter = .FetchBlockAdapter(CStr(blockKey.Key)).GetCycleDataTableAdapter
                 If Not cycleDataTable Is Nothing Then
-                    Dim tree As BTree = cycleDataTable.GetFieldsAsTree(CycleDataTableAdapter.FieldDataOrder.PhysicalOrder)
+                    Dim tree As BTree = cycleDataTable.GetFieldsAsTree(CycleDataTableAdapter.FieldDataOrder.Group)
                     If Not tree Is Nothing AndAlso Not tree.RootNode Is Nothing Then
                         If GetFieldsData(tree.RootNode, cycleDataTable) = 0 Then
                             returnValue = False
@@ -384,7 +384,7 @@ Public Class EnterRunVariablesForm
         ' GetTempFileName creates an empty file, which the stub then overwrites.
         Dim tempfileName As String = System.IO.Path.GetTempFileName
         ImportDataFromLIMSSystem(tempfileName)
-        _methodVariablesControl.Initialize(EnterVariablesViewPurpose.MethodRun, True)
+        _methodVariablesControl.Initialize(EnterVariablesViewPurpose.RunSetup, True)
         System.IO.File.Delete(tempfileName)
     End Sub
 End Class

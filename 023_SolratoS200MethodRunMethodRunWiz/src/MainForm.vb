@@ -199,14 +199,14 @@ Public Class MainForm
     Private Function VerifyMethodRunMode() As Boolean
 
         Dim verificationMessage As New System.Text.StringBuilder
-        Return Solrato.MethodRun.Model.MethodManager.Instance.VerifyMethod(verificationMessage, Solrato.MethodRun.Model.VerificationMode.MethodRun)
+        Return Solrato.MethodRun.Model.MethodManager.Instance.VerifyMethod(verificationMessage, Solrato.MethodRun.Model.VerificationMode.runMode)
 
     End Function
 
     Private Function VerifyMethodTemplatemode() As Boolean
 
         Dim verificationMessage As New System.Text.StringBuilder
-        Return Solrato.MethodRun.Model.MethodManager.Instance.VerifyMethod(verificationMessage, Solrato.MethodRun.Model.VerificationMode.MethodTemplate)
+        Return Solrato.MethodRun.Model.MethodManager.Instance.VerifyMethod(verificationMessage, Solrato.MethodRun.Model.VerificationMode.templateMode)
 
     End Function
 

@@ -63,14 +63,14 @@ Public Class WizMain
     Private Const _PRINT_METHOD_TEMPLATE As String = "Method Builder method"
     Private Const _PRINT_RUN_SETTINGS_TEMPLATE As String = "Method Builder run settings"
 
-    Public Sub Abort() Implements IControlSoftware.Abort
+    Public Sub Abort() Implements IWizard.Abort
         ' nothing to dispose in wizard
     End Sub
 
 
     ''' <summary>Appends lines from the Method to the code</summary>
     ''' <param name="lines"></param>
-    Public Sub OnAppendLines(ByRef lines As String) Implements IControlSoftware.OnAppendLines
+    Public Sub OnAppendLines(ByRef lines As String) Implements IWizard.OnAppendLines
         lines = MethodRunEngine.Instance.AppendLine(lines)
     End Sub
 
@@ -78,7 +78,7 @@ Public Class WizMain
     ''' Clearing the field stops sub-sequence and custom command events once the run ends, and
     ''' RunSubSeq can no longer reach the instrument. err is not inspected.
     ''' </summary>
-    Public Sub OnRunReady(ByVal err As Boolean) Implements IControlSoftware.OnRunReady
+    Public Sub OnRunReady(ByVal err As Boolean) Implements IWizard.OnRunReady
         _instrumentManager = Nothing
     End Sub
 
@@ -86,16 +86,16 @@ Public Class WizMain
     ''' Each instrument error code maps onto the engine code of the same name. Any other code is
     ''' not forwarded.
     ''' </summary>
-    Public Sub OnSubSeqReady(ByVal sequenceId As String, ByVal errorCode As SubSequenceErrorType) Implements IControlSoftware.OnSubSeqReady
+    Public Sub OnSubSeqReady(ByVal sequenceId As String, ByVal errorCode As SubSequenceErrorType)
         Select Case errorCode
-            Case SubSequenceErrorType.NoError
-                MethodRunEngine.Instance.OnSubSeqReady(sequenceId, MethodRunEngine.SubSeqError.NoError)
-            Case SubSequenceErrorType.StoppedByOperator
-                MethodRunEngine.Instance.OnSubSeqReady(sequenceId, MethodRunEngine.SubSeqError.StoppedByOperator)
-            Case SubSequenceErrorType.ControlError
-                MethodRunEngine.Instance.OnSubSeqReady(sequenceId, MethodRunEngine.SubSeqError.ControlError)
-            Case SubSequenceErrorType.InstrumentError
-                MethodRunEngine.Instance.OnSubSeqReady(sequenceId, MethodRunEngine.SubSeqError.InstrumentError)
+            Case SubSequenceErrorType.Ok
+                MethodRunEngine.Instance.OnSubSeqReady(sequenceId, MethodRunEngine.SubSeqError.subSeqOk)
+            Case SubSequenceErrorType.Compile
+                MethodRunEngine.Instance.OnSubSeqReady(sequenceId, MethodRunEngine.SubSeqError.subSeqCompile)
+            Case SubSequenceErrorType.RunTime
+                MethodRunEngine.Instance.OnSubSeqReady(sequenceId, MethodRunEngine.SubSeqError.subSeqRun)
+            Case SubSequenceErrorType.InitCommandSet
+                MethodRunEngine.Instance.OnSubSeqReady(sequenceId, MethodRunEngine.SubSeqError.subSeqInitCmdSet)
         End Select
 
     End Sub
@@ -117,7 +117,7 @@ Public Class WizMain
             Dim newMethod As Boolean
 
             ' Published mode skips the method editor and goes straight to run setup.
-            If wizardMode = WizardMode.Published Then
+            If wizardMode = WizardMode.RunPublished Then
                 publishedTemplateMode = True
             Else
                 publishedTemplateMode = False
@@ -346,7 +346,7 @@ Public Class WizMain
                 resultReportPoint.time = report.Time
                 resultReportPoint.window = report.Window
                 resultReportPoint.absoluteResponse = report.AbsoluteResponse
-                resultReportPoint.quality = report.SignalQuality
+                resultReportPoint.quality = report.IsValid
                 resultReportPoint.standardDeviation = report.SD
                 resultReportPoint.slope = report.Slope
                 resultReportPoint.linearRegressionStandardDeviation = report.LRSD
@@ -382,17 +382,15 @@ Public Class WizMain
         Dim cmd As CustomCommand = CType(_custcommandList(id), CustomCommand)
         If cmd.IsRunning Then
             Select Case exitAction
-                Case IControlSoftwareAdapter.ExitCode.given
-                    ' The exit code is narrowed to Byte, so values outside 0 to 255 make CType
-                    ' throw an OverflowException.
-                    cmd.TerminateWithErrorCode(CustomCommandExitStatus.ExitCodeGiven, CType(exitCode, Byte))
-                Case IControlSoftwareAdapter.ExitCode.exclamation
-                    cmd.Terminate(CustomCommandExitAction.ErrorPause)
-                Case IControlSoftwareAdapter.ExitCode.x
-                    cmd.Terminate(CustomCommandExitAction.ErrorAbort)
-                Case IControlSoftwareAdapter.ExitCode.check
-                    cmd.Terminate(CustomCommandExitAction.CommandFinished)
-                Case IControlSoftwareAdapter.ExitCode.none
+                Case IControlSoftwareAdapter.ExitCode.errorExit
+                    cmd.TerminateWithErrorCode(exitCode)
+                Case IControlSoftwareAdapter.ExitCode.exitAprog
+                    cmd.Terminate(CustomCommandExitAction.ExitAProg)
+                Case IControlSoftwareAdapter.ExitCode.exitMethod
+                    cmd.Terminate(CustomCommandExitAction.ExitMethod)
+                Case IControlSoftwareAdapter.ExitCode.exitCmd
+                    cmd.Terminate(CustomCommandExitAction.ExitCommand)
+                Case IControlSoftwareAdapter.ExitCode.keepRunning
                     cmd.KeepRunning = True
             End Select
         End If
@@ -420,7 +418,7 @@ Public Class WizMain
         Dim subSeqId As String = "subSequenceId" & _subSequenceCounter
         ' _instrumentManager is set only from the method start until OnRunReady. Outside that
         ' window it is Nothing.
-        _instrumentManager.RunSubSequence(subSeqId, subSeqCode, SubSequenceType.MdlCode)
+        _instrumentManager.RunSubSequence(subSeqId, subSeqCode, CType(subSeqProgramType, SubSequenceType))
         Return subSeqId
     End Function
 
@@ -458,25 +456,25 @@ Public Class WizMain
 
     End Function
 
-    Public Sub AddPos(ByVal varName As String, ByVal content As String, ByVal volume As Integer, ByVal defaultPosition As String, ByVal vialFlag As IControlSoftwareAdapter.VialTypes) Implements IControlSoftwareAdapter.AddPos
+    Public Sub AddPos(ByVal varName As String, ByVal content As String, ByVal volume As Integer, ByVal defaultPosition As String, ByVal vialFlag As IControlSoftwareAdapter.VialTypes)
 
     End Sub
 
     Public Function GeneratePositions(ByRef positionsList As Positions) As Boolean Implements IControlSoftwareAdapter.GeneratePositions
         Dim warningOutString As New Text.StringBuilder
 
-        Dim vialCarouselLargeVialses As New PositionInformation(RegionRackType.VialCarousel, UseVialSize.LargeVial, FillOrder.Z, AnchorPosition.BR)
-        Dim vialCarouselSmallVials As New PositionInformation(RegionRackType.VialCarousel, UseVialSize.LargeVial, FillOrder.Z, AnchorPosition.BR)
-        Dim vialCarouselHugeVials As New PositionInformation(RegionRackType.VialCarousel, UseVialSize.HugeVial, FillOrder.Z, AnchorPosition.BR)
-        Dim rack1Level2Vials As New PositionInformation(RegionRackType.VialCarousel, UseVialSize.LargeVial, FillOrder.Z, AnchorPosition.BR)
-        Dim regionR2Vials As New PositionInformation(RegionRackType.RackRegion, UseVialSize.PureHuge, FillOrder.Z, AnchorPosition.BR)
-        Dim vialCarouselPureHugeVials As New PositionInformation(RegionRackType.RackRegion, UseVialSize.PureHuge, FillOrder.Z, AnchorPosition.BR)
-        Dim rack2Level1Vials As New PositionInformation(RegionRackType.VialCarousel, UseVialSize.LargeVial, FillOrder.Z, AnchorPosition.BR)
+        Dim vialCarouselLargeVialses As New PositionInformation(RegionRackType.Reagent, UseVialSize.Medium, FillOrder.Row, AnchorPosition.BottomRight)
+        Dim vialCarouselSmallVials As New PositionInformation(RegionRackType.Reagent, UseVialSize.Medium, FillOrder.Row, AnchorPosition.BottomRight)
+        Dim vialCarouselHugeVials As New PositionInformation(RegionRackType.Reagent, UseVialSize.Big, FillOrder.Row, AnchorPosition.BottomRight)
+        Dim rack1Level2Vials As New PositionInformation(RegionRackType.Reagent, UseVialSize.Medium, FillOrder.Row, AnchorPosition.BottomRight)
+        Dim regionR2Vials As New PositionInformation(RegionRackType.Sample, UseVialSize.Big, FillOrder.Row, AnchorPosition.BottomRight)
+        Dim vialCarouselPureHugeVials As New PositionInformation(RegionRackType.Sample, UseVialSize.Big, FillOrder.Row, AnchorPosition.BottomRight)
+        Dim rack2Level1Vials As New PositionInformation(RegionRackType.Reagent, UseVialSize.Medium, FillOrder.Row, AnchorPosition.BottomRight)
 
-        Dim rack1Level1Vials As New PositionInformation(RegionRackType.RackRegion, UseVialSize.PureHuge, FillOrder.Z, AnchorPosition.BR)
-        Dim widerVials As New PositionInformation(RegionRackType.VialCarousel, UseVialSize.HugeVial, FillOrder.Z, AnchorPosition.BR)
-        Dim rack2Level2Vials As New PositionInformation(RegionRackType.VialCarousel, UseVialSize.LargeVial, FillOrder.Z, AnchorPosition.BR)
-        Dim regionR1Vials As New PositionInformation(RegionRackType.VialCarousel, UseVialSize.PureHuge, FillOrder.Z, AnchorPosition.BR)
+        Dim rack1Level1Vials As New PositionInformation(RegionRackType.Sample, UseVialSize.Big, FillOrder.Row, AnchorPosition.BottomRight)
+        Dim widerVials As New PositionInformation(RegionRackType.Reagent, UseVialSize.Big, FillOrder.Row, AnchorPosition.BottomRight)
+        Dim rack2Level2Vials As New PositionInformation(RegionRackType.Reagent, UseVialSize.Medium, FillOrder.Row, AnchorPosition.BottomRight)
+        Dim regionR1Vials As New PositionInformation(RegionRackType.Reagent, UseVialSize.Big, FillOrder.Row, AnchorPosition.BottomRight)
 
 
         ' The argument order is what PositionGenerator receives. Reordering arguments changes
@@ -484,7 +482,7 @@ Public Class WizMain
         Dim posGen As New PositionGenerator(positionsList, _wizardService, _dummyExperiment, vialCarouselLargeVialses, _
                                             vialCarouselSmallVials, vialCarouselHugeVials, vialCarouselPureHugeVials, _
                                             rack2Level1Vials, rack1Level1Vials, rack2Level2Vials, rack1Level2Vials, _
-                                            regionR2Vials, regionR1Vials, widerVials)
+                                            regionR2Vials, regionR1Vials, widerVials, vialCarouselLargeVialses)
 
         ' False is returned when position generation fails.
         If Not posGen.GeneratePositions() Then
@@ -659,7 +657,7 @@ RunMethod:
         ' Stored preparation settings are read first (FromReceptor) and the temperature and
         ' buffer values set below are written back (ToReceptor). Swapping the two calls would
         ' lose those values.
-        _wizardService.RunSettings.SystemPreparation.BagIO(_wizardService, BagIODirection.FromReceptor)
+        _wizardService.RunSettings.SystemPreparation.BagIO(_wizardService, BagIODirection.FromBag)
 
         _wizardService.RunSettings.SystemPreparation.TemperatureInputEnabled = False
         ' Analysis temperature always comes from the before-run temperature. Rack temperature
@@ -678,13 +676,13 @@ RunMethod:
         ' member, case ignored, or Enum.Parse throws and StartWizard shows the error.
         Dim bufferPos As String = MethodManager.Instance.FetchBlockAdapter(CType(blockEntry.Key, String)).BufferChangeVAlue
         _wizardService.RunSettings.SystemPreparation.InitialBufferPos = CType(System.Enum.Parse(GetType(BufferPosition), bufferPos, True), BufferPosition)
-        _wizardService.RunSettings.SystemPreparation.BagIO(_wizardService, BagIODirection.ToReceptor)
+        _wizardService.RunSettings.SystemPreparation.BagIO(_wizardService, BagIODirection.ToBag)
 
         ' The method's data collection rate is passed here. Published mode passes -1 instead.
         Select Case _wizardService.ShowPrepareRunWizardSteps(_dummyExperiment, Nothing, Nothing, MethodManager.Instance.MethodSettingDataCollectionRateAsInteger)
-            Case WizardReturnValue.Restart
+            Case WizardReturnValue.Back
                 GoTo CycleRangeTime
-            Case WizardReturnValue.Cancel
+            Case WizardReturnValue.Close
                 Exit Sub
         End Select
 
@@ -705,11 +703,11 @@ RunMethod:
         MethodRunEngine.Instance.ResetCurrentCycleInMethod()
 
         Select Case _wizardService.DebugStartOrViewMethodWizardStep(methodRunModuleDebugResult.ToString)
-            Case WizardReturnValue.Restart
+            Case WizardReturnValue.Back
                 GoTo RunMethod
-            Case WizardReturnValue.Cancel
+            Case WizardReturnValue.Close
                 Exit Sub
-            Case WizardReturnValue.NextStep
+            Case WizardReturnValue.Next
                 ' proceed
         End Select
         ' ok, fire it up by sending the whole method to instrument manager
@@ -797,7 +795,7 @@ RunMethod:
         ' Update BufferManager with used buffers in the method
         SetupUsedBuffers()
 
-        _wizardService.RunSettings.SystemPreparation.BagIO(_wizardService, BagIODirection.FromReceptor)
+        _wizardService.RunSettings.SystemPreparation.BagIO(_wizardService, BagIODirection.FromBag)
 
         _wizardService.RunSettings.SystemPreparation.TemperatureInputEnabled = False
         _wizardService.RunSettings.SystemPreparation.AnalysisTemperature = MethodManager.Instance.MethodSettingTemperatureBeforeRunValue
@@ -811,13 +809,13 @@ RunMethod:
         Dim blockEntry As DictionaryEntry = MethodManager.Instance.FetchAllBlocks.Item(0)
         Dim bufferPos As String = MethodManager.Instance.FetchBlockAdapter(CType(blockEntry.Key, String)).BufferChangeVAlue
         _wizardService.RunSettings.SystemPreparation.InitialBufferPos = CType(System.Enum.Parse(GetType(BufferPosition), bufferPos, True), BufferPosition)
-        _wizardService.RunSettings.SystemPreparation.BagIO(_wizardService, BagIODirection.ToReceptor)
+        _wizardService.RunSettings.SystemPreparation.BagIO(_wizardService, BagIODirection.ToBag)
 
         ' Published mode passes -1 as the data collection rate, unlike WizardSequence.
         Select Case _wizardService.ShowPrepareRunWizardSteps(_dummyExperiment, Nothing, Nothing, -1)
-            Case WizardReturnValue.Restart
+            Case WizardReturnValue.Back
                 GoTo CycleRangeTime
-            Case WizardReturnValue.Cancel
+            Case WizardReturnValue.Close
                 Exit Sub
         End Select
 
@@ -833,11 +831,11 @@ RunMethod:
         MethodRunEngine.Instance.ResetCurrentCycleInMethod()
 
         Select Case _wizardService.DebugStartOrViewMethodWizardStep(methodRunModuleDebugResult.ToString)
-            Case WizardReturnValue.Restart
+            Case WizardReturnValue.Back
                 GoTo RunMethod
-            Case WizardReturnValue.Cancel
+            Case WizardReturnValue.Close
                 Exit Sub
-            Case WizardReturnValue.NextStep
+            Case WizardReturnValue.Next
                 ' proceed
         End Select
         ' ok, fire it up by sending the whole method to instrument manager
@@ -893,7 +891,7 @@ RunMethod:
             If usingBufferA = True AndAlso bufferString = "" Then
                 bufferString = "Buffer A"
             End If
-            _wizardService.RunSettings.SpecifyBufferInUse(BufferPosition.BufferA, bufferString)
+            _wizardService.RunSettings.SpecifyBufferInUse(BufferPosition.A, bufferString)
             If (usingBufferB = True) Then
                 If (MethodManager.Instance.GenericMethodSettings.Contains("BufferPos2")) Then
                     bufferString = CType(MethodManager.Instance.GenericMethodSettings.ItemValue("BufferPos2"), GenericSetting).Value
@@ -901,9 +899,9 @@ RunMethod:
                 If bufferString = "" Then
                     bufferString = "Buffer B"
                 End If
-                _wizardService.RunSettings.SpecifyBufferInUse(BufferPosition.BufferB, bufferString)
+                _wizardService.RunSettings.SpecifyBufferInUse(BufferPosition.B, bufferString)
             Else
-                _wizardService.RunSettings.SpecifyBufferInUse(BufferPosition.BufferB, "")
+                _wizardService.RunSettings.SpecifyBufferInUse(BufferPosition.B, "")
             End If
             If (usingBufferC = True) Then
                 If (MethodManager.Instance.GenericMethodSettings.Contains("BufferPos3")) Then
@@ -912,9 +910,9 @@ RunMethod:
                 If bufferString = "" Then
                     bufferString = "Buffer C"
                 End If
-                _wizardService.RunSettings.SpecifyBufferInUse(BufferPosition.BufferC, bufferString)
+                _wizardService.RunSettings.SpecifyBufferInUse(BufferPosition.C, bufferString)
             Else
-                _wizardService.RunSettings.SpecifyBufferInUse(BufferPosition.BufferC, "")
+                _wizardService.RunSettings.SpecifyBufferInUse(BufferPosition.C, "")
             End If
             If (usingBufferD = True) Then
                 If (MethodManager.Instance.GenericMethodSettings.Contains("BufferPos4")) Then
@@ -923,9 +921,9 @@ RunMethod:
                 If bufferString = "" Then
                     bufferString = "Buffer D"
                 End If
-                _wizardService.RunSettings.SpecifyBufferInUse(BufferPosition.BufferD, bufferString)
+                _wizardService.RunSettings.SpecifyBufferInUse(BufferPosition.D, bufferString)
             Else
-                _wizardService.RunSettings.SpecifyBufferInUse(BufferPosition.BufferD, "")
+                _wizardService.RunSettings.SpecifyBufferInUse(BufferPosition.D, "")
             End If
         Catch ex As Exception
             ExceptionManager.Instance.ShowDialog(ControlSoftware.MainForm, ex)
@@ -1026,7 +1024,7 @@ RunMethod:
             ' At least one cycle must exist in the result file for this index to be valid.
             lastcycle = reader.Cycles(reader.Cycles.Count - 1)
             Dim curvelist As ArrayList = _
-                    reader.GetCurves(New DataSelection(lastcycle.Name, CS.CurveReferenceSubtractionType.Both))
+                    reader.GetCurves(New DataSelection(lastcycle.Name, CS.CurveReferenceSubtractionType.Active Or CS.CurveReferenceSubtractionType.ReferenceSubtracted))
 
             ' The event is placed at the last X value of the first curve of the last cycle.
             ' With no curves nothing is written.
@@ -1069,7 +1067,7 @@ RunMethod:
         ' dropped.
         _custcommandList = New Hashtable()
 
-        Dim ifcReader As New CmdIfcReader(_wizardService)
+        Dim ifcReader As New WizardsUtil.CmdIfcReader(_wizardService)
 
         ' initialize MethodManager
         MethodManager.Instance.Reset()

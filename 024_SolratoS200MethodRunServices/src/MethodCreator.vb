@@ -234,9 +234,9 @@ Public Class MethodCreator
                 ' Keyword values here are matched without regard to case, so Before, before and
                 ' BEFORE are all accepted.
                 If String.Compare(beforeAfterText.ToUpper, "BEFORE") = 0 Then
-                    beforeAfter = CycleAdapter.TypeBeforeAfter.Before
+                    beforeAfter = CycleAdapter.TypeBeforeAfter.beforeInject
                 ElseIf String.Compare(beforeAfterText.ToUpper, "AFTER") = 0 Then
-                    beforeAfter = CycleAdapter.TypeBeforeAfter.After
+                    beforeAfter = CycleAdapter.TypeBeforeAfter.afterInject
                 Else
                     Throw New Exception("Report point beforeAfter must be set as either 'Before' or either 'After'.")
                 End If
@@ -250,9 +250,9 @@ Public Class MethodCreator
                     Throw New Exception("Report point must have value set for startOf or endOf.")
                 End If
                 If String.Compare(startEndText.ToUpper, "STARTOF") = 0 Then
-                    startOfEndOf = CycleAdapter.TypeStartEnd.StartOf
+                    startOfEndOf = CycleAdapter.TypeStartEnd.injectStart
                 ElseIf String.Compare(startEndText.ToUpper, "ENDOF") = 0 Then
-                    startOfEndOf = CycleAdapter.TypeStartEnd.EndOf
+                    startOfEndOf = CycleAdapter.TypeStartEnd.injectEnd
                 Else
                     Throw New Exception("Report point startOfEndOf must be set as either 'StartOf' or either 'EndOf'.")
                 End If
@@ -441,11 +441,11 @@ Public Class MethodCreator
         End If
         repeatOrderText = node.Attributes(ATTRIBUTE_VALUE).Value
         If repeatOrderText.ToUpper.Equals("STEP") Then
-            runOrder = BlockAdapter.runOrderDefinition.[Step]
+            runOrder = BlockAdapter.runOrderDefinition.runOrderStep
         ElseIf repeatOrderText.ToUpper.Equals("ORDER") Then
-            runOrder = BlockAdapter.runOrderDefinition.Order
+            runOrder = BlockAdapter.runOrderDefinition.runOrderOrder
         ElseIf repeatOrderText.ToUpper.Equals("RANDOM") Then
-            runOrder = BlockAdapter.runOrderDefinition.Random
+            runOrder = BlockAdapter.runOrderDefinition.runOrderRandom
         Else
             Throw New Exception("The repeat order must be set to 'step' or 'order' or 'random'.")
         End If
@@ -502,22 +502,22 @@ Public Class MethodCreator
             End If
             intervalText = node.Attributes(ATTRIBUTE_VALUE).Value
             If intervalText.ToUpper.Equals("FREQUENCY") Then
-                intervalSettings = BlockAdapter.intervalStatus.Frequency
+                intervalSettings = BlockAdapter.intervalStatus.statusEvery
             ElseIf intervalText.ToUpper.Equals("DISTRIBUTION") Then
-                intervalSettings = BlockAdapter.intervalStatus.Distribution
+                intervalSettings = BlockAdapter.intervalStatus.statusDistribute
             ElseIf intervalText.ToUpper.Equals("NONE") Then
-                intervalSettings = BlockAdapter.intervalStatus.None
+                intervalSettings = BlockAdapter.intervalStatus.statusNone
             Else
                 Throw New Exception("Value for 'reoccurringFrequencyOrDistribution' section must be set to 'frequency' or 'distribution' or 'none'.")
             End If
 
-            If intervalSettings = BlockAdapter.intervalStatus.Distribution Then
+            If intervalSettings = BlockAdapter.intervalStatus.statusDistribute Then
                 node = reoccurringOptionsNode.SelectSingleNode("reoccuringDistribution")
                 distribution = CInt(node.Attributes(ATTRIBUTE_VALUE).Value)
                 If distribution < 1 Then
                     Throw New Exception("Number of times for distribution must be greater than 0.")
                 End If
-            ElseIf intervalSettings = BlockAdapter.intervalStatus.Frequency Then
+            ElseIf intervalSettings = BlockAdapter.intervalStatus.statusEvery Then
                 node = reoccurringOptionsNode.SelectSingleNode("reoccurringFrequency")
                 frequency = CInt(node.Attributes(ATTRIBUTE_VALUE).Value)
                 If frequency < 1 Then
@@ -527,7 +527,7 @@ Public Class MethodCreator
 
             ' reoccurringFirst and reoccurringLast are read only for frequency or distribution.
             ' With none they stay False, and False is still written to the block below.
-            If intervalSettings = BlockAdapter.intervalStatus.Distribution Or intervalSettings = BlockAdapter.intervalStatus.Frequency Then
+            If intervalSettings = BlockAdapter.intervalStatus.statusDistribute Or intervalSettings = BlockAdapter.intervalStatus.statusEvery Then
                 node = reoccurringOptionsNode.SelectSingleNode("reoccurringFirst")
                 If node Is Nothing Then
                     Throw New Exception("There must be a 'reoccurringFirst' section among the reoccurring options.")
@@ -615,9 +615,9 @@ Public Class MethodCreator
             blockItem.First = reoccurringFirst
             blockItem.Last = reoccurringLast
             blockItem.IntervalSettings = intervalSettings
-            If intervalSettings = BlockAdapter.intervalStatus.Frequency Then
+            If intervalSettings = BlockAdapter.intervalStatus.statusEvery Then
                 blockItem.Every = frequency
-            ElseIf intervalSettings = BlockAdapter.intervalStatus.Distribution Then
+            ElseIf intervalSettings = BlockAdapter.intervalStatus.statusDistribute Then
                 blockItem.Distribute = distribution
             End If
         End If
@@ -1027,34 +1027,34 @@ Public Class MethodCreator
                     ' further, so it ends at the very top of the editor's list.
                     Dim moveBlockssucceded As Boolean = True
                     While moveBlockssucceded
-                        moveBlockssucceded = MethodManager.Instance.MoveBlock(blockName, MoveDirection.up)
+                        moveBlockssucceded = MethodManager.Instance.MoveBlock(blockName, MoveDirection.RunBeforePreviousBlock)
                     End While
                 ElseIf index = realBlockOrder.Count - 1 Then
                     ' The last wanted block is pushed down until MoveBlock fails, so it ends at
                     ' the very bottom of the editor's list.
                     Dim moveBlockssucceded As Boolean = True
                     While moveBlockssucceded
-                        moveBlockssucceded = MethodManager.Instance.MoveBlock(blockName, MoveDirection.down)
+                        moveBlockssucceded = MethodManager.Instance.MoveBlock(blockName, MoveDirection.RunAfterNextBlock)
                     End While
                 ElseIf index > blockIndex Then 'Move blockName down.
                     ' Middle blocks move one step at a time. Each step stops when the block
                     ' reaches the wanted index or when a move fails.
-                    If MethodManager.Instance.MoveBlock(blockName, MoveDirection.down) Then
+                    If MethodManager.Instance.MoveBlock(blockName, MoveDirection.RunAfterNextBlock) Then
                         newBlockIndex = MethodManager.Instance.FetchAllBlocks.IndexOf(blockName)
                     End If
                     While Not newBlockIndex = index
-                        If MethodManager.Instance.MoveBlock(blockName, MoveDirection.down) Then
+                        If MethodManager.Instance.MoveBlock(blockName, MoveDirection.RunAfterNextBlock) Then
                             newBlockIndex = MethodManager.Instance.FetchAllBlocks.IndexOf(blockName)
                         Else
                             Exit While
                         End If
                     End While
                 Else 'Move block up.
-                    If MethodManager.Instance.MoveBlock(blockName, MoveDirection.up) Then
+                    If MethodManager.Instance.MoveBlock(blockName, MoveDirection.RunBeforePreviousBlock) Then
                         newBlockIndex = MethodManager.Instance.FetchAllBlocks.IndexOf(blockName)
                     End If
                     While Not newBlockIndex = index
-                        If MethodManager.Instance.MoveBlock(blockName, MoveDirection.up) Then
+                        If MethodManager.Instance.MoveBlock(blockName, MoveDirection.RunBeforePreviousBlock) Then
                             newBlockIndex = MethodManager.Instance.FetchAllBlocks.IndexOf(blockName)
                         Else
                             Exit While

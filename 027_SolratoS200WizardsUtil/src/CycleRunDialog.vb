@@ -97,7 +97,7 @@ Public Class CycleRunDialog
             _wizardService.DefineTemplateAssociatedPrintVariables(e)
             Dim printableGridWrapper As New GridWrapper(gridControl, Nothing)
             gridControl.Cols.FrozenCount = 0
-            Dim listMetafiles As ArrayList = CreateMetafiles(gridControl, e.GetVariableProperty("Table.MetaFile", VariableProperties.Metafile), e.GetVariableProperty("Table.MetaFile", VariableProperties.CellFunction))
+            Dim listMetafiles As ArrayList = CreateMetafiles(gridControl, e.GetVariableProperty("Table.MetaFile", VariableProperties.VariableWidth), e.GetVariableProperty("Table.MetaFile", VariableProperties.VariableHeight))
             Dim metaFile As Imaging.Metafile
             For Each metaFile In listMetafiles
                 e.TableRows.AddTableRow().SetColumnVariable("Table.MetaFile", metaFile)

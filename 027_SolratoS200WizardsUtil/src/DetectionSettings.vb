@@ -18,14 +18,14 @@ Public Class DetectionSettings
         Dim detectionAdapter As DetectionAdapter = MethodManager.Instance.GetDetectionAdapter()
 
         ' detection
-        Dim attributes As New DynamicDataDescriptor("", DynamicDataOwnerType.Detection, "Detection", _
-                                                    DynamicDataVaries.Constant, DynamicDataScope.Method, _
-                                                    DynamicDataType.Selection, False, "", 0, "", True, _
-                                                    Nothing, SolutionType.Method)
+        Dim attributes As New DynamicDataDescriptor("", DynamicDataOwnerType.Method, "Detection", _
+                                                    DynamicDataVaries.MayNotVary, DynamicDataScope.internal, _
+                                                    DynamicDataType.Generic, False, "", 0, "", True, _
+                                                    Nothing, SolutionType.NotASolution)
         Dim detection As New FieldData(attributes, Nothing, "", "Detection")
         detection.IsVariable = False
         detection.UiText = "Detection"
-        detection.Visibility = FieldDataVisibility.Method
+        detection.Visibility = FieldDataVisibility.MethodDefinition
         ' A fresh KeyValueList and FieldData are built for each entry, so no two entries share
         ' a list; the locals are cleared only so they can be reused.
         Dim availableValues As New KeyValueList
@@ -42,11 +42,11 @@ Public Class DetectionSettings
         detection = Nothing
 
         ' Add single detection
-        attributes = New DynamicDataDescriptor("", DynamicDataOwnerType.Detection, "DetectionSingle", DynamicDataVaries.Constant, DynamicDataScope.Method, DynamicDataType.Selection, False, "", 0, "", True, Nothing, SolutionType.Method)
+        attributes = New DynamicDataDescriptor("", DynamicDataOwnerType.Method, "DetectionSingle", DynamicDataVaries.MayNotVary, DynamicDataScope.internal, DynamicDataType.Generic, False, "", 0, "", True, Nothing, SolutionType.NotASolution)
         detection = New FieldData(attributes, Nothing, "", "DetectionSingle")
         detection.IsVariable = False
         detection.UiText = "Detection single"
-        detection.Visibility = FieldDataVisibility.Method
+        detection.Visibility = FieldDataVisibility.MethodDefinition
         availableValues = New KeyValueList
         availableValues.Add("1", "1")
         availableValues.Add("2", "2")
@@ -62,11 +62,11 @@ Public Class DetectionSettings
         detection = Nothing
 
         ' Add dual detection
-        attributes = New DynamicDataDescriptor("", DynamicDataOwnerType.Detection, "DetectionDual", DynamicDataVaries.Constant, DynamicDataScope.Method, DynamicDataType.Selection, False, "", 0, "", True, Nothing, SolutionType.Method)
+        attributes = New DynamicDataDescriptor("", DynamicDataOwnerType.Method, "DetectionDual", DynamicDataVaries.MayNotVary, DynamicDataScope.internal, DynamicDataType.Generic, False, "", 0, "", True, Nothing, SolutionType.NotASolution)
         detection = New FieldData(attributes, Nothing, "", "DetectionDual")
         detection.IsVariable = False
-        detection.UiText = "Detection single"
-        detection.Visibility = FieldDataVisibility.Method
+        detection.UiText = "Detection dual"
+        detection.Visibility = FieldDataVisibility.MethodDefinition
         availableValues = New KeyValueList
         ' Pairs without "-" count as non-reference-subtraction, so a Capture gets Both. "2-1"
         ' and "4-3" contain "-", so a Capture gets Second.
@@ -82,13 +82,13 @@ Public Class DetectionSettings
         detection = Nothing
 
         ' Add Multi detection
-        attributes = New DynamicDataDescriptor("", DynamicDataOwnerType.Detection, "DetectionMulti", _
-                                               DynamicDataVaries.Constant, DynamicDataScope.Method, _
-                                               DynamicDataType.Selection, False, "", 0, "", True, Nothing, SolutionType.Method)
+        attributes = New DynamicDataDescriptor("", DynamicDataOwnerType.Method, "DetectionMulti", _
+                                               DynamicDataVaries.MayNotVary, DynamicDataScope.internal, _
+                                               DynamicDataType.Generic, False, "", 0, "", True, Nothing, SolutionType.NotASolution)
         detection = New FieldData(attributes, Nothing, "", "DetectionMulti")
         detection.IsVariable = False
         detection.UiText = "Detection multi"
-        detection.Visibility = FieldDataVisibility.Method
+        detection.Visibility = FieldDataVisibility.MethodDefinition
         availableValues = New KeyValueList
         availableValues.Add(DetectionHandler.MULTI_DETECTION_ALL_COMMAND_FLOWPATH, DetectionHandler.MULTI_DETECTION_ALL_COMMAND_FLOWPATH)
         ' These contain "-" and so count as reference subtraction, but commands still get
@@ -103,13 +103,13 @@ Public Class DetectionSettings
         detection = Nothing
 
         ' Add FlowCell single
-        attributes = New DynamicDataDescriptor("", DynamicDataOwnerType.Detection, "FlowCellSingle", _
-                                               DynamicDataVaries.Constant, DynamicDataScope.Method, _
-                                               DynamicDataType.Selection, False, "", 0, "", True, Nothing, SolutionType.Method)
+        attributes = New DynamicDataDescriptor("", DynamicDataOwnerType.Method, "FlowCellSingle", _
+                                               DynamicDataVaries.MayNotVary, DynamicDataScope.internal, _
+                                               DynamicDataType.Generic, False, "", 0, "", True, Nothing, SolutionType.NotASolution)
         detection = New FieldData(attributes, Nothing, "", "FlowCellSingle")
         detection.IsVariable = False
         detection.UiText = "Flow cell single"
-        detection.Visibility = FieldDataVisibility.Method
+        detection.Visibility = FieldDataVisibility.MethodDefinition
         availableValues = New KeyValueList
         availableValues.Add("Active", "Active")
         detection.Value = New StaticSetValue("Active", availableValues)
@@ -119,13 +119,13 @@ Public Class DetectionSettings
         detection = Nothing
 
         ' Add FlowCell dual
-        attributes = New DynamicDataDescriptor("", DynamicDataOwnerType.Detection, "FlowCellDual", _
-                                               DynamicDataVaries.Constant, DynamicDataScope.Method, _
-                                               DynamicDataType.Selection, False, "", 0, "", True, Nothing, SolutionType.Method)
+        attributes = New DynamicDataDescriptor("", DynamicDataOwnerType.Method, "FlowCellDual", _
+                                               DynamicDataVaries.MayNotVary, DynamicDataScope.internal, _
+                                               DynamicDataType.Generic, False, "", 0, "", True, Nothing, SolutionType.NotASolution)
         detection = New FieldData(attributes, Nothing, "", "FlowCellDual")
         detection.IsVariable = False
         detection.UiText = "Flow cell dual"
-        detection.Visibility = FieldDataVisibility.Method
+        detection.Visibility = FieldDataVisibility.MethodDefinition
         availableValues = New KeyValueList
         ' Choices reuse the dual command flow path constants, and the default is First.
         availableValues.Add(DetectionHandler.DUAL_DETECTION_FIRST_COMMAND_FLOWPATH, DetectionHandler.DUAL_DETECTION_FIRST_COMMAND_FLOWPATH)
@@ -138,13 +138,13 @@ Public Class DetectionSettings
         detection = Nothing
 
         ' Add FlowCell multi
-        attributes = New DynamicDataDescriptor("", DynamicDataOwnerType.Detection, "FlowCellMulti", _
-                                               DynamicDataVaries.Constant, DynamicDataScope.Method, _
-                                               DynamicDataType.Selection, False, "", 0, "", True, Nothing, SolutionType.Method)
+        attributes = New DynamicDataDescriptor("", DynamicDataOwnerType.Method, "FlowCellMulti", _
+                                               DynamicDataVaries.MayNotVary, DynamicDataScope.internal, _
+                                               DynamicDataType.Generic, False, "", 0, "", True, Nothing, SolutionType.NotASolution)
         detection = New FieldData(attributes, Nothing, "", "FlowCellMulti")
         detection.IsVariable = False
         detection.UiText = "Flow cell multi"
-        detection.Visibility = FieldDataVisibility.Method
+        detection.Visibility = FieldDataVisibility.MethodDefinition
         availableValues = New KeyValueList
         availableValues.Add("1", "1")
         availableValues.Add("2", "2")

@@ -84,7 +84,7 @@ Public Class InjectionSequenceGraphics
         Me.InitializeComponent()
         Me.TabStop = False
         ' Registers the "ImageCell" cell type that DrawArrow assigns to arrow cells.
-        _dialogSequenceGrid.CellModels.Add("ImageCell", New ImageCellModel(_dialogSequenceGrid.Model))
+        _dialogSequenceGrid.CellModels.Add("ImageCell", New Solrato.MethodRun.Designer.ImageCellModel(_dialogSequenceGrid.Model))
 
         If _gridWrapper Is Nothing Then
             _gridWrapper = New GridWrapper(Me._dialogSequenceGrid, Nothing)

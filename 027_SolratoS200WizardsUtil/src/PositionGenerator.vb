@@ -59,7 +59,8 @@ Public Class PositionGenerator
                    ByVal mixWithSolutionPosition As PositionInformation, _
                    ByVal mixPosition As PositionInformation, _
                    ByVal solventCorrectionPosition As PositionInformation, _
-                   ByVal washPosition As PositionInformation _
+                   ByVal washPosition As PositionInformation, _
+                   ByVal carryOverPosition As PositionInformation _
                    )
 
         _wizardService = wizService
@@ -79,6 +80,7 @@ Public Class PositionGenerator
         _mix = mixPosition
         _solventCorrection = solventCorrectionPosition
         _wash = washPosition
+        _carryOver = carryOverPosition
 
     End Sub
 
@@ -162,22 +164,22 @@ Public Class PositionGenerator
                     _regionList.Add(regionType, region)
                 End If
 
-            Case SolutionType.StabilityNormalization
+            Case SolutionType.Normalize
                 regionType = "Normalize"
                 If Not _regionList.Contains(regionType) Then
-                    region = _experimentMethod.CreateRegion(regionType, RegionRackType.ReagentRack, UseVialSize.Max, FillOrder.Position, Color.Azure, AnchorPosition.Bottom)
+                    region = _experimentMethod.CreateRegion(regionType, RegionRackType.Reagent, UseVialSize.Big, FillOrder.Column, Color.Azure, AnchorPosition.BottomLeft)
                     _regionList.Add(regionType, region)
                 End If
             Case SolutionType.Predip
                 regionType = "Predip"
                 If Not _regionList.Contains(regionType) Then
-                    region = _experimentMethod.CreateRegion(regionType, RegionRackType.ReagentRack, UseVialSize.Max, FillOrder.Position, Color.BlueViolet, AnchorPosition.Bottom)
+                    region = _experimentMethod.CreateRegion(regionType, RegionRackType.Reagent, UseVialSize.Big, FillOrder.Column, Color.BlueViolet, AnchorPosition.BottomLeft)
                     _regionList.Add(regionType, region)
                 End If
-            Case SolutionType.Reagents
+            Case SolutionType.Reagent
                 regionType = "Reagents"
                 If Not _regionList.Contains(regionType) Then
-                    region = _experimentMethod.CreateRegion(regionType, RegionRackType.ReagentRack, UseVialSize.Flow, FillOrder.Position, Color.DarkGreen, AnchorPosition.Bottom)
+                    region = _experimentMethod.CreateRegion(regionType, RegionRackType.Reagent, UseVialSize.AnySize, FillOrder.Column, Color.DarkGreen, AnchorPosition.BottomLeft)
                     _regionList.Add(regionType, region)
                 End If
 
@@ -212,7 +214,7 @@ Public Class PositionGenerator
                 If Not _regionList.Contains(regionType) Then
                     ' The rack is always the reagent rack, but the vial size, fill order and
                     ' anchor come from the sample defaults.
-                    region = _experimentMethod.CreateRegion(regionType, RegionRackType.ReagentRack, _sample.DefaultUseVialSize, _sample.DefaultFillOrder, Color.FromKnownColor(CType(47 + _sampleRegions, KnownColor)), _sample.DefaultAnchorPosition)
+                    region = _experimentMethod.CreateRegion(regionType, RegionRackType.Reagent, _sample.DefaultUseVialSize, _sample.DefaultFillOrder, Color.FromKnownColor(CType(47 + _sampleRegions, KnownColor)), _sample.DefaultAnchorPosition)
                     _sampleRegions = _sampleRegions + 1
                     _regionList.Add(regionType, region)
                 End If
@@ -254,7 +256,7 @@ Public Class PositionGenerator
                     _regionList.Add(regionType, region)
                 End If
 
-            Case SolutionType.MixSolution
+            Case SolutionType.Mix
                 regionType = MethodManager.Instance.FetchBlockAdapter(posItem.BlockId).BlockType
                 regionType = regionType & " Mix"
                 Dim useVialSize As UseVialSize = _mix.DefaultUseVialSize
@@ -329,15 +331,15 @@ Public Class PositionGenerator
         Dim keyString As String
         Dim blockAdapter As BlockAdapter
 
-        rack = RackPosition.Rack1
+        rack = RackPosition.R1
         ' A locked rack is unlocked before positions are generated, and its current name is
         ' kept.
-        If _wizardService.RunSettings.IsRackLocked(RackPosition.Rack1) Then
-            _wizardService.RunSettings.LockRack(RackPosition.Rack1, False, _wizardService.RunSettings.RackName(RackPosition.Rack1))
+        If _wizardService.RunSettings.IsRackLocked(RackPosition.R1) Then
+            _wizardService.RunSettings.LockRack(RackPosition.R1, False, _wizardService.RunSettings.RackName(RackPosition.R1))
         End If
-        rack = RackPosition.Rack2
-        If _wizardService.RunSettings.IsRackLocked(RackPosition.Rack2) Then
-            _wizardService.RunSettings.LockRack(RackPosition.Rack2, False, _wizardService.RunSettings.RackName(RackPosition.Rack2))
+        rack = RackPosition.R2
+        If _wizardService.RunSettings.IsRackLocked(RackPosition.R2) Then
+            _wizardService.RunSettings.LockRack(RackPosition.R2, False, _wizardService.RunSettings.RackName(RackPosition.R2))
         End If
 
         ' The colour counter restarts on every call, so a second run reuses the same colours
@@ -444,7 +446,7 @@ Public Class PositionGenerator
                         tmpPositionArray(0) = tmpPositionArray(0).Remove(0, 1) 'remove # from parameter string
                         newPositionVariable.Properties.Add(tmpPositionArray(0), tmpPositionArray(1))
                     Next
-                Case SolutionType.MixSolution
+                Case SolutionType.Mix
                     ' A mix position passes the mixed vial volume plus its overfill as well as
                     ' the volume plus overfill it delivers.
                     newPositionVariable = subMethod.AddPositionVariable(posItem.positionField, region, posItem.solution, posItem.MixedVialVolume + posItem.MixVialOverfill, posItem.volume + posItem.overfill, True, False, formatedVialName, useForSortingPositioning)

@@ -125,7 +125,7 @@ Public NotInheritable Class RunInformation
             .Append("RunOrder             = " & blockProcedure.RunOrder.ToString & Environment.NewLine)
             ' Verification runs in run mode only. Hints from failing checks collect in
             ' verifyHint, which is printed only when verification fails.
-            verify = blockProcedure.VerifyAllInBlock(verifyHint, VerificationMode.Run)
+            verify = blockProcedure.VerifyAllInBlock(verifyHint, VerificationMode.runMode)
             .Append("Verified in run mode = " & verify.ToString & Environment.NewLine)
             If Not verify Then
                 .Append("Verification fail reason = " & verifyHint.ToString & Environment.NewLine)
@@ -133,7 +133,7 @@ Public NotInheritable Class RunInformation
 
             tableAdapter = blockProcedure.GetCycleDataTableAdapter
             ' Fields come back in run order, so the listing below follows that order.
-            fieldInfo = tableAdapter.GetFieldsAsTree(CycleDataTableAdapter.FieldDataOrder.RunOrder)
+            fieldInfo = tableAdapter.GetFieldsAsTree(CycleDataTableAdapter.FieldDataOrder.Group)
             .AppendLine(String.Empty)
             .AppendLine("Variable mode = " & GetVariableMode(tableAdapter))
             .AppendLine(String.Empty)

@@ -9,7 +9,7 @@ Imports Solrato.S200.Control.ApplicationManagement.Mdl
 Imports Solrato.S200.Control.ApplicationManagement.ToolResult.Result
 Imports CollectSet = Solrato.S200.Control.ApplicationManagement.ToolResult.CollectionSet
 Imports Solrato.Text.RTFReportGenerator
-Imports Bwtranslator.BWTranslator
+Imports BWToolDriver.Resources
 Imports MicrosoftVB = Microsoft.VisualBasic
 
 
@@ -134,7 +134,7 @@ Friend Class DlgCls
                             ' the wizard definition file. A rooted path is kept as it is by
                             ' Path.Combine.
                             Dim szWizDefFileDir As String = IO.Path.GetDirectoryName(wizardDefinition_gb.FileName)
-                            szReportDefFile = IO.Path.Combine(szWizDefFileDir, szReportDefFile)
+                            szReportDefFile = IO.Path.Combine(szWizDefFileDir, szReportDefFile.Replace("\"c, IO.Path.DirectorySeparatorChar))
                         End If
 
                         bDownloadVars = .GetBoolean(szSectName_lc, "Download", False)

@@ -63,7 +63,7 @@ Friend Class OptListCls : Implements IEnumerable
          ' The bag name includes the section, so each option list keeps its own selection.
          Dim bag As XmlBag = wizardService_gb.PropertyBags.GetOrCreateXmlBag("Option list Class Bag: " & szSectName_lc)
 
-         If direction = BagIODirection.ReadFromBags Then
+         If direction = BagIODirection.FromBag Then
             ' A new bag has no "Selected" entry, so this gives 0, which means no selection.
             lSelected = bag.GetInteger("Selected", 0)
          Else

@@ -2,7 +2,6 @@ Option Strict On
 Option Explicit On
 
 Imports System.ComponentModel
-Imports Microsoft.VisualBasic.Compatibility
 Imports Solrato.S200.Control.ApplicationManagement
 
 Partial Friend Class OptionDlg
@@ -62,7 +61,7 @@ Partial Friend Class OptionDlg
          DoModal = CType(0, WizardReturnValue)
          eRet_lc = CType(0, WizardReturnValue)
          InitializeControls()
-         BagIO(BagIODirection.ReadFromBags)
+         BagIO(BagIODirection.FromBag)
          ' Layout sizes the list from OptLst.Items.Count, so the list must be filled before this
          ' call.
          AlignButtons()
@@ -102,7 +101,7 @@ Partial Friend Class OptionDlg
 
    Private Sub BackBtn_Click(ByVal eventSender As Object, ByVal eventArgs As EventArgs) Handles BackBtn.Click
       Try
-         BagIO(BagIODirection.WriteToBags)
+         BagIO(BagIODirection.ToBag)
          ' Back also reports DialogResult.OK, so callers must tell Back from Forward by this
          ' return value.
          eRet_lc = CType(-1, WizardReturnValue)
@@ -128,7 +127,7 @@ Partial Friend Class OptionDlg
    Private Sub CloseBtn_Click(ByVal eventSender As Object, ByVal eventArgs As EventArgs) Handles CloseBtn.Click
       Try
          ' Close still stores the current selection before cancelling.
-         BagIO(BagIODirection.WriteToBags)
+         BagIO(BagIODirection.ToBag)
          eRet_lc = CType(0, WizardReturnValue)
          Me.DialogResult = System.Windows.Forms.DialogResult.Cancel
       Catch ex As Exception
@@ -140,7 +139,7 @@ Partial Friend Class OptionDlg
         Try
             ' This runs for every way the form closes, including the title bar. Clearing the
             ' shared field makes DefInstance build a fresh form next time.
-            Me.BagIO(BagIODirection.WriteToBags)
+            Me.BagIO(BagIODirection.ToBag)
             wizardService_gb.SaveWizardPosition(Me) 'asked by control software
             m_vb6FormDefInstance = Nothing
         Catch ex As Exception
@@ -176,8 +175,8 @@ Partial Friend Class OptionDlg
 
          End If
 
-         BagIO(BagIODirection.WriteToBags)
-         eRet_lc = WizardReturnValue.Forward
+         BagIO(BagIODirection.ToBag)
+         eRet_lc = WizardReturnValue.Next
          Me.DialogResult = System.Windows.Forms.DialogResult.OK
 
       Catch ex As Exception
@@ -190,7 +189,7 @@ Partial Friend Class OptionDlg
       Dim iMinHeightNecessary As Integer
       Try
          ' The width is held in twips and converted to pixels.
-         Me.Width = CInt(VB6.TwipsToPixelsX(DlgData.lWidth))
+         Me.Width = CInt(DlgData.lWidth * CreateGraphics().DpiX / 1440)
          ' This leaves an 8-pixel margin on each side, so a 312-pixel client gives 296.
          WidthOfClientArea = Me.ClientRectangle.Width - 16 'distance of left edge and widht of right edge of client area
 

@@ -3,10 +3,9 @@ Option Explicit On
 
 Imports Solrato.S200.Control.ApplicationManagement
 Imports Solrato.ExceptionManagement
-Imports Microsoft.VisualBasic.Compatibility
 
 Friend Class PowerDlg
-    Inherits Solrato.S200.Control.ApplicationManagement.TooldriverBaseForm
+    Inherits TooldriverBaseForm
     ''' <summary>
     ''' This is an OA date (days as a Double), so it can be compared with Now.ToOADate and with
     ''' offsets from TimeValue.
@@ -91,7 +90,7 @@ Friend Class PowerDlg
             eRet_lc = 0
             bAbort_lc = False
 
-            BagIO(BagIODirection.DataElementFromBag)
+            BagIO(BagIODirection.FromBag)
             InitializeControls()
             AlignButtons()
             [Global].wizardService_gb.SetWizardPosition(Me)
@@ -214,7 +213,7 @@ Friend Class PowerDlg
                 MonitorHL.ComPort = ControlSoftware.ComPort
                 [Global].wizardService_gb.DoEventsAndSleep()
             End If
-            If MonitorHL.ConnectionState > eConnectionState.eConnectionStateOffline Then
+            If MonitorHL.ConnectionState > AxBCOMLNKLib.lnkConnection.lnkOff Then
                 ' Losing the connection is the expected outcome here, so the usual connection-lost
                 ' message is suppressed until the wait ends.
                 ControlSoftware.DisableConnectionLostMessage = True
@@ -231,7 +230,7 @@ Friend Class PowerDlg
                 ' again each time the instrument produces output. In OA date units 4 seconds is
                 ' 4/86400 of a day, about 0.0000463. The loop also ends when the link drops to
                 ' offline or the operator presses Back or Close.
-                While (Now < Date.FromOADate(rLastLifeSign_Time_lc + TimeValue("00:00:04").ToOADate)) And (MonitorHL.ConnectionState > eConnectionState.eConnectionStateOffline) And Not bAbort_lc
+                While (Now < Date.FromOADate(rLastLifeSign_Time_lc + TimeValue("00:00:04").ToOADate)) And (MonitorHL.ConnectionState > AxBCOMLNKLib.lnkConnection.lnkOff) And Not bAbort_lc
                     [Global].wizardService_gb.DoEventsAndSleep()
                 End While
                 If Not bAbort_lc Then
@@ -242,7 +241,7 @@ Friend Class PowerDlg
                     'Check if instrument is shutting down
                     BackBtn.Enabled = False
                     DlgData.bBack = False
-                    While (MonitorHL.ConnectionState > eConnectionState.eConnectionStateOffline) And Not bAbort_lc
+                    While (MonitorHL.ConnectionState > AxBCOMLNKLib.lnkConnection.lnkOff) And Not bAbort_lc
                         ' This is the remaining time as a fraction of a day. Once the deadline
                         ' passes the value turns negative and the timeout text is shown, but the
                         ' loop keeps waiting until the link is offline or the dialog is aborted.
@@ -254,7 +253,7 @@ Friend Class PowerDlg
                             ' base date, so Minute and Second read out the remaining time. For
                             ' example, 15/86400 shows "0:15".
                             Dim TimeShowValue As Date = Date.FromOADate(rNow)
-                            StatusLbl.Text = Resources.GetString(OneParameterStringResourceId.ShuttingDownCountdownTime, VB6.Format(Minute(TimeShowValue), "0") & ":" & VB6.Format(Second(TimeShowValue), "00"))
+                            StatusLbl.Text = Resources.GetString(OneParameterStringResourceId.ShuttingDownCountdownTime, Minute(TimeShowValue).ToString("0") & ":" & Second(TimeShowValue).ToString("00"))
                         End If
                         StatusLbl.Refresh()
                         [Global].wizardService_gb.DoEventsAndSleep()
@@ -285,7 +284,7 @@ Friend Class PowerDlg
             StatusLbl.Refresh()
             ' This wait has no timeout. Only a connection state at or above InstrumentFirstUse, or
             ' an abort from Back or Close, ends it.
-            While (MonitorHL.ConnectionState < eConnectionState.eConnectionStateInstrumentFirstUse) And Not bAbort_lc
+            While (MonitorHL.ConnectionState < AxBCOMLNKLib.lnkConnection.lnkOn) And Not bAbort_lc
                 [Global].wizardService_gb.DoEventsAndSleep()
             End While
             If Not bAbort_lc Then
@@ -295,7 +294,7 @@ Friend Class PowerDlg
                 ' This test depends on the order of the eConnectionState values. A state at or
                 ' beyond Starting is reported as a restart failure, and the standby wait below is
                 ' skipped.
-                If MonitorHL.ConnectionState >= eConnectionState.eConnectionStateStarting Then
+                If MonitorHL.ConnectionState >= AxBCOMLNKLib.lnkConnection.lnkFailed Then
                     Resources.MessageBox(MessageResourceId.InstrumentRestartFailure, MessageBoxButtons.OK, MessageBoxIcon.Warning)
                 Else
                     Dim eCurrentState As State
@@ -303,11 +302,11 @@ Friend Class PowerDlg
                     ' ShuttingDown (startup failure), or until the dialog is aborted. There is no
                     ' time limit.
                     While True
-                        eCurrentState = ControlSoftware.GetCurrentState(StateToFetch.CurrentState)
-                        If eCurrentState = State.eStateShuttingDown Then
+                        eCurrentState = ControlSoftware.GetCurrentState(StateToFetch.InstrumentState)
+                        If eCurrentState = State.InitializationFailed Then
                             Resources.MessageBox(MessageResourceId.InstrumentStartupFailure, MessageBoxButtons.OK, MessageBoxIcon.Warning)
                             Exit While
-                        ElseIf eCurrentState = State.eStateStandby Then
+                        ElseIf eCurrentState = State.Ready Then
                             Wait4Connection = True
                             Exit While
                         End If
@@ -347,7 +346,7 @@ Friend Class PowerDlg
 
         Try
             ' Save data to data object
-            BagIO(BagIODirection.DataElementToBag)
+            BagIO(BagIODirection.ToBag)
 
             ' Set the return value and method termination
             eRet_lc = WizardReturnValue.Back
@@ -420,7 +419,7 @@ Friend Class PowerDlg
             End If
 
             ' Save data to data object
-            BagIO(BagIODirection.DataElementToBag)
+            BagIO(BagIODirection.ToBag)
 
             ' Set the return value and method termination
             eRet_lc = WizardReturnValue.Next
@@ -451,10 +450,10 @@ Friend Class PowerDlg
     Private Sub CloseBtn_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles CloseBtn.Click
         Try
             ' Save data to data object
-            BagIO(BagIODirection.DataElementToBag)
+            BagIO(BagIODirection.ToBag)
 
             ' Set the return value and method termination
-            eRet_lc = WizardReturnValue.Cancel
+            eRet_lc = WizardReturnValue.Close
             ' This lets any running wait loop see the abort and return.
             bAbort_lc = True
             Me.DialogResult = System.Windows.Forms.DialogResult.Abort
@@ -528,7 +527,7 @@ Friend Class PowerDlg
         Try
             ' lWidth is in twips. At 96 DPI there are 15 twips per pixel, so 7500 twips becomes a
             ' 500-pixel form.
-            Me.Width = VB6.TwipsToPixelsX(DlgData.lWidth)
+            Me.Width = CInt(DlgData.lWidth * CreateGraphics().DpiX / 1440)
             ' This leaves an 8-pixel margin on each side of the client area.
             Dim iClientWidth As Integer = ClientRectangle.Width - 16
             Dim nRequiredFormHeight As Integer

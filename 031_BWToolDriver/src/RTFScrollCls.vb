@@ -83,6 +83,9 @@ Friend Class RTFScrollCls
                 Return True
             End If
             Return False
+        Catch ex As TypeLoadException
+            ' No user32 scroll calls (Mono): taken as a failed call, as above.
+            Return True
         Catch ex As Exception
             ControlSoftware.ShowExceptionMessage(ex)
         End Try
@@ -109,6 +112,9 @@ Friend Class RTFScrollCls
             End If
             Return False
 
+        Catch ex As TypeLoadException
+            ' No user32 scroll calls (Mono): taken as a failed call, as above.
+            Return True
         Catch ex As Exception
             ControlSoftware.ShowExceptionMessage(ex)
         End Try

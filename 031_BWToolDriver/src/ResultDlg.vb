@@ -11,7 +11,6 @@ Imports Solrato.Text.RTFReportGenerator
 Imports Solrato.ExceptionManagement
 Imports Solrato.Framework.Exceptions
 Imports Solrato.Data.DataManagementBase
-Imports VB6 = Microsoft.VisualBasic.Compatibility.VB6
 
 Friend Class ResultDlg
 
@@ -171,7 +170,7 @@ Friend Class ResultDlg
 					Return False
 				End If
 			End If
-			BagIO(BagIODirection.save)
+			BagIO(BagIODirection.ToBag)
 			
 			eRet_lc = WizardReturnValue.Close
 			
@@ -187,9 +186,9 @@ Friend Class ResultDlg
 		
 		Try
 			
-			Width = VB6.TwipsToPixelsX(DlgData.lWidth)
+			Width = CInt(DlgData.lWidth * CreateGraphics().DpiX / 1440)
 			' The height is kept at a minimum of 160 pixels whatever the stored twips value.
-			Height = Math.Max(160, CInt(VB6.TwipsToPixelsY(DlgData.lHeight)))
+			Height = Math.Max(160, CInt(DlgData.lHeight * CreateGraphics().DpiY / 1440))
 			
 			If colData_lc.Count > 1 Then
 				_resultsTabControl.Visible = True
@@ -476,8 +475,8 @@ Friend Class ResultDlg
                     DlgData.bDownloadVars = False
                 End If
             End If
-            BagIO(BagIODirection.save)
-            eRet_lc = WizardReturnValue.Normal
+            BagIO(BagIODirection.ToBag)
+            eRet_lc = WizardReturnValue.Next
 			Me.DialogResult = System.Windows.Forms.DialogResult.OK
 		Catch ex As System.Exception
             ControlSoftware.ShowExceptionMessage(Me, ex)
@@ -496,7 +495,7 @@ Friend Class ResultDlg
 
     End Sub
 
-    Private Sub _resultsTabControl_TabIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles _resultsTabControl.TabIndexChanged
+    Private Sub _resultsTabControl_TabIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles _resultsTabControl.SelectedIndexChanged
         Try
             If _resultsTabControl.SelectedIndex >= 0 AndAlso Not colData_lc Is Nothing Then
                 ' Looks up the report through the tab's Tag, not SelectedIndex, so tabs and data

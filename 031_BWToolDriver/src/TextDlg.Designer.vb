@@ -1,5 +1,5 @@
 Partial Class TextDlg
-    Inherits Solrato.S200.Control.ApplicationManagement.TooldriverBaseForm
+    Inherits TooldriverBaseForm
 
     Private components As System.ComponentModel.IContainer
     Public ToolTip1 As System.Windows.Forms.ToolTip

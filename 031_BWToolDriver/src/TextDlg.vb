@@ -1,6 +1,5 @@
 Imports System.Runtime.InteropServices
 Imports Solrato.S200.Control.ApplicationManagement
-Imports Microsoft.VisualBasic.Compatibility.VB6
 
 Friend Class TextDlg
 
@@ -72,7 +71,7 @@ Friend Class TextDlg
             ' Reset so a dialog closed without a button returns 0, not the previous run's choice.
             eRet_lc = 0
             InitializeControls()
-            BagIO(BagIODirection.BAGTOSCREEN)            'move the current data to the screen
+            BagIO(BagIODirection.FromBag)            'move the current data to the screen
             AlignButtons()
 
             ' Set the window position
@@ -110,8 +109,8 @@ Friend Class TextDlg
 
     Private Sub BackBtn_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles BackBtn.Click
         Try
-            BagIO(BagIODirection.SCREENTOBAG)
-            eRet_lc = WizardReturnValue.WZRET_BACK
+            BagIO(BagIODirection.ToBag)
+            eRet_lc = WizardReturnValue.Back
 
             ' Back reports OK too; the wizard tells Back from Next only by eRet_lc. Setting
             ' DialogResult is what closes the modal dialog.
@@ -125,8 +124,8 @@ Friend Class TextDlg
 
     Private Sub CloseBtn_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles CloseBtn.Click
         Try
-            BagIO(BagIODirection.SCREENTOBAG)
-            eRet_lc = WizardReturnValue.WZRET_CLOSE
+            BagIO(BagIODirection.ToBag)
+            eRet_lc = WizardReturnValue.Close
 
             'cancel button is always understood as NOK
             DialogResult = Windows.Forms.DialogResult.Abort
@@ -144,7 +143,7 @@ Friend Class TextDlg
             ' way. Only then is screen data saved, and eRet_lc stays 0.
             If DialogResult = System.Windows.Forms.DialogResult.Cancel Then
                 'if we reach this point, the user has cancelled the dialog (or some function has called this).
-                BagIO(BagIODirection.SCREENTOBAG)
+                BagIO(BagIODirection.ToBag)
             End If
 
             ' The position is saved on every close, whichever way the dialog ends.
@@ -182,8 +181,8 @@ Friend Class TextDlg
             End If
 
             ' Screen data is copied only after verification passes.
-            BagIO(BagIODirection.SCREENTOBAG)
-            eRet_lc = WizardReturnValue.WZRET_FORWARD
+            BagIO(BagIODirection.ToBag)
+            eRet_lc = WizardReturnValue.Next
             DialogResult = Windows.Forms.DialogResult.OK
 
         Catch e As Exception
@@ -197,7 +196,7 @@ Friend Class TextDlg
         ' total window placement
         Try
             ' lWidth is in twips. At 96 DPI, 6000 twips gives 400 pixels.
-            Width = TwipsToPixelsX(DlgData.lWidth)
+            Width = CInt(DlgData.lWidth * CreateGraphics().DpiX / 1440)
 
             ' Start movin' ==============================================================
             Const iMargin As Integer = 8

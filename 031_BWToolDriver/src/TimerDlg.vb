@@ -2,7 +2,6 @@ Option Explicit On
 
 Imports Solrato.S200.Control.ApplicationManagement
 Imports System.IO
-Imports Microsoft.VisualBasic.Compatibility
 Partial Friend Class TimerDlg
 	Inherits TooldriverBaseForm
 
@@ -182,7 +181,7 @@ Partial Friend Class TimerDlg
 		
 		Try
             'It is really unclear as to why this window is using a local twips dimension constant.
-            Me.Width = CInt(VB6.Support.TwipsToPixelsX(DlgData.lWidth))
+            Me.Width = CInt(DlgData.lWidth * CreateGraphics().DpiX / 1440)
 
 			lPanelWidth = Me.ClientRectangle.Width - 16
 

@@ -9,8 +9,8 @@ Imports System.IO
 Imports Solrato.IO
 Imports Solrato.Data.DataManagementBase
 Imports Solrato.Data.ControlDataManagement
-Imports Solrato.Data.ControlDataManagement.ControlDataReader
-Imports Solrato.Data.ControlDataManagement.ControlDataModifier
+Imports Solrato.Data.ControlDataManagement.DataReader
+Imports Solrato.Data.ControlDataManagement.DataModifier
 Imports Solrato.Text.RTFReportGenerator
 
 Imports Solrato.S200.Control.ApplicationManagement
@@ -49,7 +49,7 @@ Public Class WizMain
     Public Sub New()
         MyBase.New()
         Try
-            _log = Solrato.LogManagement.LogManager.GetLogger(MethodBase.GetCurrentMethod.DeclaringType)
+            _log = Solrato.LogManagement.LogManager.GetLogger(Reflection.MethodBase.GetCurrentMethod.DeclaringType)
         Catch
         End Try
     End Sub
@@ -58,7 +58,7 @@ Public Class WizMain
 
     Private _log As ILog
 
-    Public Sub Abort()
+    Public Sub Abort() Implements IWizard.Abort
 
         If (_log Is Nothing = False) AndAlso _log.IsDebugEnabled Then _log.Debug("Tooldriver.WizMain.Abort") ' - Debug entry and exit points
         Try
@@ -74,7 +74,7 @@ Public Class WizMain
 
     End Sub
 
-    Public Sub OnAppendLines(ByRef lines As String)
+    Public Sub OnAppendLines(ByRef lines As String) Implements IWizard.OnAppendLines
 
     End Sub
 
@@ -86,7 +86,7 @@ Public Class WizMain
 
             Dim bIsPublishedTemplateInEditing As Boolean
 
-            If wizardMode = WizardMode.OpenPublishedTemplate Then
+            If wizardMode = WizardMode.RunPublished Then
                 bIsPublishedTemplateInEditing = True
             Else
                 bIsPublishedTemplateInEditing = False
@@ -118,7 +118,7 @@ Public Class WizMain
             wizardService.SetupInitialWizardPosition(lMaxDlgWidth_lc, lMaxDlgHeight_lc)
 
             ' Need to bagio before running anything to make sure we run the correct file if they change the template 
-            MyTool_gb.BagIO(BagIODirection.ToVariable)
+            MyTool_gb.BagIO(BagIODirection.FromBag)
             Run()
 
         Catch ex As Exception
@@ -495,7 +495,7 @@ Public Class WizMain
                         ' After Terminate the method exits at once, so the Terminate call at the
                         ' end is not reached a second time. _exitMethod makes OnRunReady show the
                         ' ExitMethod message instead of the run error.
-                        customCommand.Terminate(CustomCommandExitAction.TerminateReportException)
+                        customCommand.Terminate(CustomCommandExitAction.ExitMethod)
                         _exitMethod = True
                         Exit Sub
                     End If
@@ -506,7 +506,7 @@ Public Class WizMain
                     Dim dGen As DlgCls = MyTool_gb.GetDlg
 
                     If Not ControlSoftware.InsertChip(dGen.GetFrm, dGen.sRequiredChipId, True) Then
-                        customCommand.Terminate(CustomCommandExitAction.TerminateReportException)
+                        customCommand.Terminate(CustomCommandExitAction.ExitMethod)
                         _exitMethod = True
                         Exit Sub
                     End If
@@ -518,12 +518,12 @@ Public Class WizMain
 
             ' Every command that succeeds is terminated here. Failing ones are terminated in their
             ' own branch or in the catch below.
-            customCommand.Terminate()
+            customCommand.Terminate(CustomCommandExitAction.ExitCommand)
 
 
         Catch ex As Exception
             ControlSoftware.ShowExceptionMessage(ex)
-            customCommand.Terminate(CustomCommandExitAction.TerminateReportException)
+            customCommand.Terminate(CustomCommandExitAction.ExitMethod)
         End Try
 
     End Sub
@@ -629,12 +629,12 @@ Again:
                 ' run step.
                 bWasDownload = CurrentDlg.bDownloadVars
             Else
-                dlgResult = wizardService_gb.EditOrBuild(WizardMode.NotDefined, MyTool_gb.GetFrm())
+                dlgResult = wizardService_gb.EditOrBuild(WizardMode.Run, MyTool_gb.GetFrm())
             End If
 
             Select Case dlgResult
 
-                Case WizardReturnValue.Finish
+                Case WizardReturnValue.Next
                     GoTo NextDlg
                 Case WizardReturnValue.Back
                     GoTo GoBackDlg
@@ -660,10 +660,10 @@ DoRunDlg:
                 CurrentDlg.VerifyAndBuild()
 
                 If CurrentDlg.szRackReag <> "" Then
-                    wizardService_gb.RunSettings.LockRack(RackPosition.Reaag, True, CurrentDlg.szRackReag)
+                    wizardService_gb.RunSettings.LockRack(RackPosition.R2, True, CurrentDlg.szRackReag)
                 End If
                 If CurrentDlg.szRackMicro <> "" Then
-                    wizardService_gb.RunSettings.LockRack(RackPosition.Micro, True, CurrentDlg.szRackMicro)
+                    wizardService_gb.RunSettings.LockRack(RackPosition.R1, True, CurrentDlg.szRackMicro)
                 End If
                 wizardService_gb.RunSettings.SystemPreparation.Enabled = CurrentDlg.bSysPrepUsed
                 If MyTool_gb.CloseFilesOnStart Then
@@ -680,7 +680,7 @@ DoRunDlg:
                 If CurrentDlg.bRackUsed OrElse wizardService_gb.RunSettings.SystemPreparation.Enabled = True Then
                     Select Case wizardService_gb.ShowPrepareRunWizardSteps(mdlMethod_gb, Nothing, Nothing, -1)
 
-                        Case WizardReturnValue.Finish
+                        Case WizardReturnValue.Next
                             'Carry on with run options
                         Case WizardReturnValue.Back
                             ' BackDlg moves the sequence back. When there is no earlier dialog,
@@ -708,7 +708,7 @@ DoRunDlg:
             szMethFile = mdlMethod_gb.GenerateMethod()
 
             Select Case wizardService_gb.DebugStartOrViewMethodWizardStep(szMethFile)
-                Case WizardReturnValue.Finish
+                Case WizardReturnValue.Next
                     'Carry on this is what we want to do
                 Case WizardReturnValue.Back
                     ' With a rack, Back returns to the prepare-run step instead of the previous
@@ -746,8 +746,8 @@ DoRunDlg:
 
 
             If MyTool_gb.CloseFilesOnStart Then
-                If wizardService_gb.WizardState = WizardService.WizardStates.EditorOpen Then
-                    ' While the editor is open, the run is appended to the existing result file.
+                If wizardService_gb.WizardState = WizardService.WizardStates.InOnRunReady Then
+                    ' A further run of the tool (started from OnRunReady) is appended to the existing result file.
                     wizardService_gb.RunSettings.AppendRunToExistingResultFile = True
                 End If
                 ' If the start fails, the run form is closed and handlers are detached. With a
@@ -894,7 +894,7 @@ EndOfWizard:
 
             'This part stores information so that the results can be retrieved in the Manager wizard
             wizardService_gb.ResultsPropertyBags.FallbackHandler = Me.GetType.Assembly.GetName.Name & ".dll" & _
-                                                                ";" & MethodBase.GetCurrentMethod.DeclaringType.ToString
+                                                                ";" & Reflection.MethodBase.GetCurrentMethod.DeclaringType.ToString
             'The fallbackhandler argument is necessary as it is a backward compatible hack for Runviewer to find the tool driver code
             'to then run the correct ShowWizardResults() method.  This can be removed in version 3 release.
 
@@ -1000,7 +1000,7 @@ EndOfWizard:
 
             'This part stores information so that the results can be retrieved in the Manager wizard
             wizardService_gb.ResultsPropertyBags.FallbackHandler = Me.GetType.Assembly.GetName.Name & ".dll" & _
-                                                                ";" & MethodBase.GetCurrentMethod.DeclaringType.ToString
+                                                                ";" & Reflection.MethodBase.GetCurrentMethod.DeclaringType.ToString
             'The fallbackhandler argument is necessary as it is a backward compatible hack for Runviewer to find the tool driver code
             'to then run the correct ShowWizardResults() method.  This can be removed in version 3 release.
 

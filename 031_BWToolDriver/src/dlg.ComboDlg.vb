@@ -29,12 +29,12 @@ Friend Class ComboDlg
     Public Overrides Function DoModal() As WizardReturnValue
         Try
             DialogResult = System.Windows.Forms.DialogResult.Cancel
-            DoModal = WizardReturnValue.Cancel
-            eRet_lc = WizardReturnValue.Cancel
-            BagIO(BagIODirection.BagToControl)
+            DoModal = WizardReturnValue.Close
+            eRet_lc = WizardReturnValue.Close
+            BagIO(BagIODirection.FromBag)
             Call InitializeControls()
             AlignButtons()
-            Global.wizardService_gb.SetWizardPosition(Me)
+            [Global].wizardService_gb.SetWizardPosition(Me)
             ' Blocks until a button handler sets DialogResult. The Closing handler then stores the
             ' controls and the window position.
             Me.ShowDialog(ControlSoftware.MainForm)
@@ -78,7 +78,7 @@ Friend Class ComboDlg
 
     Private Sub BackBtn_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles BackBtn.Click
         Try
-            BagIO(BagIODirection.ControlToBag)
+            BagIO(BagIODirection.ToBag)
             eRet_lc = WizardReturnValue.Back
             DialogResult = System.Windows.Forms.DialogResult.OK
         Catch exc As Exception
@@ -108,8 +108,8 @@ Friend Class ComboDlg
     Private Sub CloseBtn_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles CloseBtn.Click
 
         On Error Resume Next
-        BagIO(BagIODirection.ControlToBag)
-        eRet_lc = WizardReturnValue.Cancel
+        BagIO(BagIODirection.ToBag)
+        eRet_lc = WizardReturnValue.Close
         DialogResult = System.Windows.Forms.DialogResult.Cancel
 
     End Sub
@@ -117,8 +117,8 @@ Friend Class ComboDlg
     Private Sub ComboDlg_Closing(ByVal eventSender As Object, ByVal eventArgs As CancelEventArgs) Handles MyBase.Closing
 
         Try
-            BagIO(BagIODirection.ControlToBag)
-            Call Global.wizardService_gb.SaveWizardPosition(Me)
+            BagIO(BagIODirection.ToBag)
+            Call [Global].wizardService_gb.SaveWizardPosition(Me)
             'Free the DefInstance reference if it was used.
             m_vb6FormDefInstance = Nothing
         Catch exc As Exception
@@ -154,8 +154,8 @@ Friend Class ComboDlg
             End If
 
 
-            BagIO(BagIODirection.ControlToBag)
-            eRet_lc = WizardReturnValue.Continue
+            BagIO(BagIODirection.ToBag)
+            eRet_lc = WizardReturnValue.Next
             DialogResult = System.Windows.Forms.DialogResult.OK
         Catch exc As Exception
             ControlSoftware.ShowExceptionMessage(Me, exc)
@@ -168,13 +168,13 @@ Friend Class ComboDlg
         Try
             ' lWidth is in twips. The border width is added so the client area gets the whole
             ' converted width.
-            Width = Compatibility.VB6.TwipsToPixelsX(DlgData.lWidth) + (Width - ClientSize.Width)
+            Width = CInt(DlgData.lWidth * CreateGraphics().DpiX / 1440) + (Width - ClientSize.Width)
             maxwidth = ClientRectangle.Width - 16
             ' top row
             TextLbl.Left = 8
             TextLbl.Top = 16
             TextLbl.Width = maxwidth
-            Global.AdjustLabelSize(TextLbl, maxwidth)
+            [Global].AdjustLabelSize(TextLbl, maxwidth)
 
             ' list
             CBLst.Left = TextLbl.Left

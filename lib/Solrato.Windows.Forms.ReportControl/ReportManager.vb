@@ -26,7 +26,7 @@ Public Class ReportManager
     ''' Reads the layouts from the program's system folder.
     ''' </summary>
     Public Sub New(ByVal designMode As Boolean)
-        Me.New(Path.Combine(Application.StartupPath, "system"), designMode)
+        Me.New(Path.Combine(Application.StartupPath, "System"), designMode)
     End Sub
 
     Public Sub PrintReport(ByVal parent As Form, ByVal printerName As String, ByVal report As ReportConfiguration)

@@ -464,6 +464,10 @@ Namespace SimulatedInstrument
                 Case "FILETAG"
                     Dim tag As String = String.Join(" ", command.Args)
                     _link.Post(Sub(sink) sink.FileTag(tag))
+                Case "FILETAGCMD"
+                    ' A command tag: "FILETAGCMD Start Desorb" reaches the program as the file tag "CMD=Start_Desorb".
+                    Dim tag As String = "CMD=" & String.Join("_", command.Args)
+                    _link.Post(Sub(sink) sink.FileTag(tag))
                 Case "RPOFS"
                     _reportPointOffset += command.Numbers().FirstOrDefault()
                 Case "RPOINT"

@@ -10,7 +10,7 @@ Public Class ReportManagerTests
         report.AddReportSection("Versions", "Published procedures", key, True)
         report.AddReportSection("AuditTrail", "Audit trail", Nothing, True)
         Dim raised As New List(Of String)
-        Dim manager As New ReportManager(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "system"), False)
+        Dim manager As New ReportManager(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "System"), False)
         AddHandler manager.PrepareReportSection,
             Sub(sender, e)
                 raised.Add(e.ReportSection.ReportSectionName)

@@ -216,8 +216,8 @@ Namespace Mdl
 				If region.FillOrder = FillOrder.Row Then
 					' Row fill order: top anchors sort Y ascending and bottom anchors descending.
 					' Left anchors sort X ascending and right anchors descending.
-					vials.Sort(SortOrder.Ascending, VialSortByOptions.IndexY, IIf(region.AnchorPosition = AnchorPosition.TopLeft OrElse region.AnchorPosition = AnchorPosition.TopRight, SortOrder.Ascending, SortOrder.Descending))
-					vials.Sort(SortOrder.Ascending, VialSortByOptions.IndexX, IIf(region.AnchorPosition = AnchorPosition.TopLeft OrElse region.AnchorPosition = AnchorPosition.BottomLeft, SortOrder.Ascending, SortOrder.Descending))
+					vials.Sort(SortOrder.Ascending, VialSortByOptions.ByRows, IIf(region.AnchorPosition = AnchorPosition.TopLeft OrElse region.AnchorPosition = AnchorPosition.TopRight, SortOrder.Ascending, SortOrder.Descending))
+					vials.Sort(SortOrder.Ascending, VialSortByOptions.ByColumns, IIf(region.AnchorPosition = AnchorPosition.TopLeft OrElse region.AnchorPosition = AnchorPosition.BottomLeft, SortOrder.Ascending, SortOrder.Descending))
 
 					' Find the first vial
 					firstVial = vials(0)
@@ -235,10 +235,10 @@ Namespace Mdl
 					Next
 
 					' Restore vial order
-					vials.Sort(SortOrder.Ascending, VialSortByOptions.IndexY, IIf(region.AnchorPosition = AnchorPosition.TopLeft OrElse region.AnchorPosition = AnchorPosition.TopRight, SortOrder.Ascending, SortOrder.Descending))
+					vials.Sort(SortOrder.Ascending, VialSortByOptions.ByRows, IIf(region.AnchorPosition = AnchorPosition.TopLeft OrElse region.AnchorPosition = AnchorPosition.TopRight, SortOrder.Ascending, SortOrder.Descending))
 				Else
-					vials.Sort(SortOrder.Ascending, VialSortByOptions.IndexX, IIf(region.AnchorPosition = AnchorPosition.TopLeft OrElse region.AnchorPosition = AnchorPosition.BottomLeft, SortOrder.Ascending, SortOrder.Descending))
-					vials.Sort(SortOrder.Ascending, VialSortByOptions.IndexY, IIf(region.AnchorPosition = AnchorPosition.TopLeft OrElse region.AnchorPosition = AnchorPosition.TopRight, SortOrder.Ascending, SortOrder.Descending))
+					vials.Sort(SortOrder.Ascending, VialSortByOptions.ByColumns, IIf(region.AnchorPosition = AnchorPosition.TopLeft OrElse region.AnchorPosition = AnchorPosition.BottomLeft, SortOrder.Ascending, SortOrder.Descending))
+					vials.Sort(SortOrder.Ascending, VialSortByOptions.ByRows, IIf(region.AnchorPosition = AnchorPosition.TopLeft OrElse region.AnchorPosition = AnchorPosition.TopRight, SortOrder.Ascending, SortOrder.Descending))
 
 					' Find the first vial
 					firstVial = vials(0)
@@ -253,14 +253,14 @@ Namespace Mdl
 					Next
 
 					' Restore vial order
-					vials.Sort(SortOrder.Ascending, VialSortByOptions.IndexX, IIf(region.AnchorPosition = AnchorPosition.TopLeft OrElse region.AnchorPosition = AnchorPosition.BottomLeft, SortOrder.Ascending, SortOrder.Descending))
+					vials.Sort(SortOrder.Ascending, VialSortByOptions.ByColumns, IIf(region.AnchorPosition = AnchorPosition.TopLeft OrElse region.AnchorPosition = AnchorPosition.BottomLeft, SortOrder.Ascending, SortOrder.Descending))
 				End If
 
 				' If any vial size requirement has been set check if the vial with correct size is avaiable otherwise change the start vial to fit the size requirement.		
 				If region.UseVialSize <> UseVialSize.AnySize Then
 					' Small sorts by ascending usable volume, the other sizes by descending, so
 					' vials(0) has the target size for Small and Large.
-					vials.Sort(VialSortByOptions.UsableVolume, IIf(region.UseVialSize = UseVialSize.Small, SortOrder.Ascending, SortOrder.Descending))
+					vials.Sort(VialSortByOptions.ByUsableVolume, IIf(region.UseVialSize = UseVialSize.Small, SortOrder.Ascending, SortOrder.Descending))
 					smallestVialUsableVolume = vials(0).UsableVolume
 
 					' For Medium the target is the first size below the largest, and the count

@@ -49,6 +49,12 @@ Namespace Mdl
 		Public Sub New(ByVal type As MDLExceptionType, ByVal arguments As String())
 			MyBase.New(type.ToString, arguments)
 		End Sub
+		Public Sub New(ByVal type As MDLExceptionType, ByVal argument As String)
+			MyBase.New(type.ToString, New String() {argument})
+		End Sub
+		Public Sub New(ByVal type As MDLExceptionType, ByVal argument1 As String, ByVal argument2 As String)
+			MyBase.New(type.ToString, New String() {argument1, argument2})
+		End Sub
 		''' <summary>
 		''' creates a Solrato exception
 		''' </summary>

@@ -343,11 +343,11 @@ Public Class MDLMethodPositionVariable
     ''' </summary>
     Public Class MDLMethodPositionVariableComparer
         Implements System.Collections.IComparer
-        Private _propertyComparers(1) As MDLMethodPositionProperty.MDLMethodPositionPropertyComparer
+        Private _propertyComparers(1) As MDLMethodPositionProperty.PropertyComparer
 
         Public Sub New(ByVal column1Order As System.Windows.Forms.SortOrder, ByVal column2Order As System.Windows.Forms.SortOrder)
-            Me._propertyComparers(0) = New MDLMethodPositionProperty.MDLMethodPositionPropertyComparer(MDLMethodPositionProperty.PropertySortBy.Value, column1Order)
-            Me._propertyComparers(1) = New MDLMethodPositionProperty.MDLMethodPositionPropertyComparer(MDLMethodPositionProperty.PropertySortBy.Value, column2Order)
+            Me._propertyComparers(0) = New MDLMethodPositionProperty.PropertyComparer(MDLMethodPositionProperty.PropertySortBy.Value, column1Order)
+            Me._propertyComparers(1) = New MDLMethodPositionProperty.PropertyComparer(MDLMethodPositionProperty.PropertySortBy.Value, column2Order)
         End Sub
 
         Public Function Compare(ByVal x As Object, ByVal y As Object) As Integer Implements System.Collections.IComparer.Compare

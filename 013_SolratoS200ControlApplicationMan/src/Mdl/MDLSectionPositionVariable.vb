@@ -504,7 +504,7 @@ Namespace Mdl
                             ' setting holds the formula.
                             Me._calculatedVolumeExpression = cmdConfiguration.GetSetting(commandName, volumeValue.Trim, False)
                             If (Me._calculatedVolumeExpression Is Nothing) Then
-                                Throw New Control.InstrumentManagement.CommandConfigurationException(Control.InstrumentManagement.CommandConfigurationExceptionType.CommandSettingNotFound, New String() {"[" & commandName & "]", volumeValue})
+                                Throw New Control.InstrumentManagement.CommandConfigurationException(Control.InstrumentManagement.CommandConfigurationExceptionType.InvalidCalcKeySpecifiedInVolumeDefinition, New String() {"[" & commandName & "]", volumeValue})
                             End If
                             Me._calculatedVolumeExpression = Me._calculatedVolumeExpression.Trim
                             ' The formula setting must be a leading word, then a space or tab,
@@ -512,7 +512,7 @@ Namespace Mdl
                             ' e.g. "X %n%*10" becomes "n*10".
                             Dim cmds() As String = Me._calculatedVolumeExpression.Split(New Char() {ChrW(32), ChrW(9)}, 2)
                             If cmds.Length <> 2 Then
-                                Throw New Control.InstrumentManagement.CommandConfigurationException(Control.InstrumentManagement.CommandConfigurationExceptionType.InvalidCommandSetting, New String() {"[" & commandName & "]", volumeValue, Me._calculatedVolumeExpression})
+                                Throw New Control.InstrumentManagement.CommandConfigurationException(Control.InstrumentManagement.CommandConfigurationExceptionType.InvalidCalcKeyValue, New String() {"[" & commandName & "]", volumeValue, Me._calculatedVolumeExpression})
                             End If
                             Me._calculatedVolumeExpression = cmds(1).Replace("%", "")
                             'stop here, as value is calculated upon input...

@@ -1,0 +1,246 @@
+Imports System.IO
+Imports System.Runtime.Remoting.Messaging
+Imports System.Runtime.Remoting.Proxies
+Imports Solrato.MethodRun.Model
+Imports Solrato.S200.Control.ApplicationManagement
+
+''' <summary>
+''' The jobs the facts run in a program of their own. A job starts the Method Builder as the main
+''' program does (definition from the system folder, WizardService, IWizard.StartWizard) and plays
+''' the user in its dialogs from a timer; it prints its findings as "name=value" lines.
+''' </summary>
+Public Module Jobs
+
+    ''' <summary>What the user does in a dialog; True when the step is done.</summary>
+    Private Delegate Function UserStep(ByVal form As Form) As Boolean
+
+    Private _steps As Queue(Of KeyValuePair(Of String, UserStep))
+
+    <STAThread>
+    Public Function Main(ByVal args() As String) As Integer
+        ApplicationManager.Initialize(ControlSoftwareProxy.Create(New Form))
+        Console.WriteLine("initialized")
+        Select Case args(0)
+            Case "builder" : Builder()
+        End Select
+        Return 0
+    End Function
+
+    ''' <summary>
+    ''' A new method with a sample cycle and a regeneration cycle is saved as a template, opened
+    ''' again, and taken through run setup and the cycle run list to the prepare-run steps.
+    ''' </summary>
+    Private Sub Builder()
+        Dim definition As WizardDefinition = ApplicationManager.Wizards.GetWizard("methodRunWizard")
+        Dim folder As String = Path.Combine(Path.GetTempPath(), "MethodRunWizardTests_" & Guid.NewGuid().ToString("N"))
+        Directory.CreateDirectory(folder)
+        Try
+            Dim templateFile As String = Path.Combine(folder, "Binding." & definition.TemplateExtension)
+            Dim service As New WizardService(definition)
+            ' The file name the Save As dialog would give, so that Save writes in place.
+            service.PropertyBags.Save(templateFile)
+            RunWizard(service, New KeyValuePair(Of String, UserStep)("MainForm", AddressOf BuildMethod))
+            Console.WriteLine("saved=" & File.ReadAllText(templateFile).Contains("MethodRunFile"))
+
+            Dim reopened As New WizardService(definition, templateFile)
+            RunWizard(reopened, _
+                      New KeyValuePair(Of String, UserStep)("MainForm", AddressOf RunOpenedMethod), _
+                      New KeyValuePair(Of String, UserStep)("RunSetUp", AddressOf ChooseFlowPath), _
+                      New KeyValuePair(Of String, UserStep)("EnterRunVariablesForm", AddressOf PressNext), _
+                      New KeyValuePair(Of String, UserStep)("CycleRunList", AddressOf ShowRunList), _
+                      New KeyValuePair(Of String, UserStep)("SystemPreparationWizardStep", AddressOf StopBeforeRun))
+        Finally
+            Directory.Delete(folder, True)
+        End Try
+    End Sub
+
+    ''' <summary>The new method's editor: two cycle types, each in an assay step of its own, then Save and Close.</summary>
+    Private Function BuildMethod(ByVal form As Form) As Boolean
+        Dim manager As MethodManager = MethodManager.Instance
+        Dim classes As New Dictionary(Of String, String)
+        For Each command As AvailableCommandInformation In MethodManager.GetAvailableCommands()
+            classes(command.CommandName) = command.CommandClassName
+        Next
+        ' The wizard made one assay step and one cycle type for the new method.
+        Dim sampleCycle As CycleAdapter = manager.FetchCycleAdapter(CStr(manager.FetchAllCycles().Item(0).Key))
+        sampleCycle.Name = "Binding"
+        sampleCycle.InsertCommand(classes("Sample"))
+        Dim message As New System.Text.StringBuilder
+        Dim sampleStep As String = CStr(manager.FetchAllBlocks().Item(0).Key)
+        manager.FetchBlockAdapter(sampleStep).BlockType = "Sample"
+        manager.ConnectBlockToCycle(sampleStep, sampleCycle.CycleId, message)
+
+        Dim regenerationCycle As CycleAdapter = manager.FetchCycleAdapter(manager.InsertCycle())
+        regenerationCycle.Name = "Regenerate"
+        regenerationCycle.InsertCommand(classes("Regeneration"))
+        Dim regenerationStep As String = manager.InsertBlock()
+        manager.FetchBlockAdapter(regenerationStep).BlockType = "Startup"
+        manager.ConnectBlockToCycle(regenerationStep, regenerationCycle.CycleId, message)
+        Console.WriteLine("connected=" & message.ToString())
+        ' The sample solution is entered per cycle in the assay step's table: two cycles.
+        Dim table As CycleDataTableAdapter = manager.FetchBlockAdapter(sampleStep).GetCycleDataTableAdapter()
+        For row As Integer = 0 To 1
+            table.AddRow()
+            For Each field As DictionaryEntry In table.CreateFields()
+                If table.IsUserDefined(CStr(field.Key)) Then table.UpdateVariableValue(row, CStr(field.Key), "Sample " & (row + 1))
+            Next
+        Next
+
+        ' The views show what was built.
+        For Each view As String In New String() {"_overviewButton", "_methodSettingsButton", "_defineCyclesButton", "_defineBlocksButton", "_verificationButton"}
+            Click(form, view)
+        Next
+        Click(form, "_saveButton")
+        Click(form, "_closeButton")
+        Return True
+    End Function
+
+    ''' <summary>The opened method's editor: what it holds, then Run.</summary>
+    Private Function RunOpenedMethod(ByVal form As Form) As Boolean
+        Dim manager As MethodManager = MethodManager.Instance
+        For Each cycle As DictionaryEntry In manager.FetchAllCycles()
+            For Each command As CommandInformation In manager.FetchCycleAdapter(CStr(cycle.Key)).GetListOfCommandInformation()
+                Console.WriteLine("cycle=" & CStr(cycle.Value) & ":" & command.CommandName)
+            Next
+        Next
+        Console.WriteLine("steps=" & manager.FetchAllBlocks().Count)
+        Click(form, "_runButton")
+        Return True
+    End Function
+
+    ''' <summary>Run setup: the flow path of all four flow cells, then Next.</summary>
+    Private Function ChooseFlowPath(ByVal form As Form) As Boolean
+        Dim flowPath As ComboBox = CType(form.Controls.Find("_flowPathComboBox", True)(0), ComboBox)
+        For Each item As DictionaryEntry In flowPath.Items
+            If CStr(item.Value) = "1,2,3,4" Then flowPath.SelectedItem = item
+        Next
+        Console.WriteLine("flowPath=" & flowPath.Text)
+        Return PressNext(form)
+    End Function
+
+    Private Function PressNext(ByVal form As Form) As Boolean
+        Click(form, "_nextButton")
+        Return True
+    End Function
+
+    ''' <summary>The cycle run list of the generated method and the MDL text the run sends; then Next.</summary>
+    Private Function ShowRunList(ByVal form As Form) As Boolean
+        Dim grid As Syncfusion.Windows.Forms.Grid.GridControl = FindControl(Of Syncfusion.Windows.Forms.Grid.GridControl)(form)
+        For row As Integer = 1 To grid.RowCount
+            Dim cells As New List(Of String)
+            For col As Integer = 1 To grid.ColCount
+                cells.Add(grid(row, col).Text)
+            Next
+            Console.WriteLine("runList=" & String.Join("|", cells))
+        Next
+        Dim mdl As String = MethodRunEngine.Instance.RunMethod().ToString()
+        Console.WriteLine("mdl=" & mdl.Replace(vbCr, "").Replace(vbLf, "\n"))
+        Click(form, "_nextButton")
+        Return True
+    End Function
+
+    ''' <summary>The prepare-run steps of the control software: starting the run needs the main program.</summary>
+    Private Function StopBeforeRun(ByVal form As Form) As Boolean
+        Click(form, "_closeButton")
+        Return True
+    End Function
+
+    ''' <summary>
+    ''' Starts the wizard; a timer plays the steps in the dialogs it opens, in order. Any other
+    ''' dialog is reported and closed, so that nothing waits for a user.
+    ''' </summary>
+    Private Sub RunWizard(ByVal service As WizardService, ByVal ParamArray steps() As KeyValuePair(Of String, UserStep))
+        _steps = New Queue(Of KeyValuePair(Of String, UserStep))(steps)
+        Dim seen As New HashSet(Of Form)
+        Using timer As New Timer
+            timer.Interval = 300
+            AddHandler timer.Tick, Sub()
+                                       If Application.OpenForms.Count = 0 Then Return
+                                       Dim form As Form = Application.OpenForms(Application.OpenForms.Count - 1)
+                                       If Not form.Visible OrElse Not seen.Add(form) Then Return
+                                       Try
+                                           If _steps.Count > 0 AndAlso form.GetType().Name = _steps.Peek().Key Then
+                                               Console.WriteLine("dialog=" & form.GetType().Name)
+                                               ' Played from the message loop, not from the timer, which
+                                               ' does not tick again while its handler runs.
+                                               Dim userStep As UserStep = _steps.Dequeue().Value
+                                               form.BeginInvoke(New MethodInvoker(Sub() Play(userStep, form)))
+                                           Else
+                                               Console.WriteLine("unexpected=" & form.GetType().Name & ":" & form.Text & ":" & String.Join("|", From c As Control In AllControls(form) Where TypeOf c Is Label OrElse TypeOf c Is TextBox Select c.Text))
+                                               form.DialogResult = DialogResult.Cancel
+                                           End If
+                                       Catch ex As Exception
+                                           Console.WriteLine("exception=" & ex.ToString())
+                                       End Try
+                                   End Sub
+            timer.Start()
+            service.Wizard.StartWizard(WizardMode.Edit, service.WizardDefinition, service)
+        End Using
+        Console.WriteLine("stepsLeft=" & _steps.Count)
+    End Sub
+
+    Private Sub Play(ByVal userStep As UserStep, ByVal form As Form)
+        Try
+            userStep.Invoke(form)
+        Catch ex As Exception
+            Console.WriteLine("exception=" & ex.ToString())
+        End Try
+    End Sub
+
+    Private Sub Click(ByVal form As Form, ByVal buttonName As String)
+        CType(form.Controls.Find(buttonName, True)(0), Button).PerformClick()
+        Application.DoEvents()
+    End Sub
+
+    Private Function AllControls(ByVal parent As Control) As IEnumerable(Of Control)
+        Dim result As New List(Of Control)
+        For Each child As Control In parent.Controls
+            result.Add(child)
+            result.AddRange(AllControls(child))
+        Next
+        Return result
+    End Function
+
+    Private Function FindControl(Of T As Control)(ByVal parent As Control) As T
+        Return AllControls(parent).OfType(Of T)().FirstOrDefault()
+    End Function
+
+End Module
+
+''' <summary>
+''' Answers the control software's services for the jobs: the main form, valid method locations,
+''' Save in the save-changes prompt, reported exceptions; every other member returns its type's
+''' default.
+''' </summary>
+Public Class ControlSoftwareProxy
+    Inherits RealProxy
+
+    Private ReadOnly _mainForm As Form
+
+    Private Sub New(ByVal mainForm As Form)
+        MyBase.New(GetType(IControlSoftware))
+        _mainForm = mainForm
+    End Sub
+
+    Public Shared Function Create(ByVal mainForm As Form) As IControlSoftware
+        Return CType(New ControlSoftwareProxy(mainForm).GetTransparentProxy(), IControlSoftware)
+    End Function
+
+    Public Overrides Function Invoke(ByVal message As IMessage) As IMessage
+        Dim callMessage As IMethodCallMessage = CType(message, IMethodCallMessage)
+        Dim method As Reflection.MethodInfo = CType(callMessage.MethodBase, Reflection.MethodInfo)
+        Dim result As Object = Nothing
+        Select Case method.Name
+            Case "get_MainForm" : result = _mainForm
+            Case "IsMethodLocationValid", "IsWizardTemplateLocationValid" : result = True
+            Case "ShowExceptionMessage", "LogException"
+                ' Logged only: e.g. the definitions of wizards whose plug-ins are not built.
+                Dim ex As Exception = CType(callMessage.Args(callMessage.ArgCount - 1), Exception)
+                Console.WriteLine(If(method.Name = "LogException", "logged=", "exception=") & ex.ToString())
+            Case Else
+                If method.ReturnType.IsValueType AndAlso method.ReturnType IsNot GetType(Void) Then result = Activator.CreateInstance(method.ReturnType)
+        End Select
+        Return New ReturnMessage(result, Nothing, 0, callMessage.LogicalCallContext, callMessage)
+    End Function
+
+End Class

@@ -1,0 +1,63 @@
+Imports System.IO
+
+''' <summary>
+''' Runs the jobs of <see cref="Jobs"/> as a program from bin/ and checks the lines it prints.
+''' </summary>
+Public Class MethodBuilderTests
+
+    Private Shared ReadOnly _bin As String = AppDomain.CurrentDomain.BaseDirectory
+
+    ''' <summary>The lines the job prints; it is stopped after three minutes.</summary>
+    Private Shared Function RunJob(ByVal job As String) As List(Of String)
+        Dim start As New ProcessStartInfo("mono", """" & Path.Combine(_bin, "MethodRunWizard.Tests.dll") & """ " & job)
+        start.UseShellExecute = False
+        start.RedirectStandardOutput = True
+        start.WorkingDirectory = _bin
+        start.EnvironmentVariables("MONO_IOMAP") = "all"
+        Dim output As New List(Of String)
+        Using process As New Process
+            process.StartInfo = start
+            AddHandler process.OutputDataReceived, Sub(sender, e)
+                                                       SyncLock output
+                                                           If e.Data IsNot Nothing Then output.Add(e.Data)
+                                                       End SyncLock
+                                                   End Sub
+            process.Start()
+            process.BeginOutputReadLine()
+            If Not process.WaitForExit(180000) Then
+                process.Kill()
+                Assert.True(False, "job " & job & " did not end: " & String.Join(vbLf, output))
+            End If
+            process.WaitForExit()
+            Assert.True(process.ExitCode = 0, "job " & job & " failed: " & String.Join(vbLf, output))
+        End Using
+        Return output
+    End Function
+
+    <Fact>
+    Public Sub MethodBuilderMakesSavesReopensAndSetsUpAMethodRun()
+        Dim lines As List(Of String) = RunJob("builder")
+        Dim all As String = String.Join(vbLf, lines)
+
+        Assert.True(lines.Contains("saved=True"), all)
+        ' The opened template holds both cycle types with their commands, in two assay steps.
+        Assert.True(lines.Contains("cycle=Binding:Sample"), all)
+        Assert.True(lines.Contains("cycle=Regenerate:Regeneration"), all)
+        Assert.True(lines.Contains("steps=2"), all)
+        ' Run: run setup, the run variables, the cycle run list with the entered samples, and the
+        ' control software's prepare-run steps; every step of both sessions was played.
+        Assert.True(lines.Contains("flowPath=1,2,3,4"), all)
+        Assert.True(lines.Contains("runList=Assay step1|Sample 2"), all)
+        Assert.True(lines.Contains("dialog=SystemPreparationWizardStep"), all)
+        Assert.Equal(2, lines.FindAll(Function(line) line = "stepsLeft=0").Count)
+        ' The MDL text holds both cycles, the chosen detection and the report points.
+        Dim mdl As String = lines.Find(Function(line) line.StartsWith("mdl="))
+        Assert.True(mdl IsNot Nothing, all)
+        For Each part As String In New String() {"INJECTID ""Sample_1""", "* Regen ", "DETECTION 1,2,3,4", "RPOINT ""Binding""", "RPOINT ""Regeneration"""}
+            Assert.Contains(part, mdl)
+        Next
+        Dim session As List(Of String) = lines.GetRange(lines.IndexOf("initialized"), lines.Count - lines.IndexOf("initialized"))
+        Assert.DoesNotContain(session, Function(line) line.StartsWith("exception=") OrElse line.StartsWith("unexpected="))
+    End Sub
+
+End Class

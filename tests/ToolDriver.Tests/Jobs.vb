@@ -1,0 +1,185 @@
+Imports System.IO
+Imports System.Runtime.Remoting.Messaging
+Imports System.Runtime.Remoting.Proxies
+Imports Solrato.Data.ControlDataManagement
+Imports Solrato.S200.Control.ApplicationManagement
+Imports Solrato.S200.Control.InstrumentManagement
+
+''' <summary>
+''' Runs one tool of the start panel as the main program does: the registry loads its definition,
+''' StartTool loads the plug-in it names, the method runs on the simulated instrument on COM1 and
+''' the run's end goes back to the wizard. A timer answers the dialogs: it prints what each shows
+''' ("name=value" lines) and presses Next, or Close where Next is off.
+''' </summary>
+Public Module Jobs
+
+    Private _answered As Form
+
+    <STAThread>
+    Public Function Main(ByVal args() As String) As Integer
+        Dim mainForm As New Form
+        mainForm.Show()
+        Dim controlSoftware As ControlSoftwareProxy = ControlSoftwareProxy.Create(mainForm)
+        ApplicationManager.Initialize(CType(controlSoftware.GetTransparentProxy(), IControlSoftware))
+        Dim manager As InstrumentManager = InstrumentManager.Instance
+        manager.ConnectToInstrument(1)
+        WaitUntil(Function() manager.InstrumentState.InstrumentConnectionState = ConnectionState.READY, 60)
+        Console.WriteLine("connection=" & manager.InstrumentState.InstrumentConnectionState.ToString())
+        ' The maintenance tools run with the maintenance chip docked.
+        manager.PrepareToDockChip()
+        manager.DockChip(New ChipInformation(Path.Combine(manager.PathToSystem, "Maintenance.ChipType"), "1", "M-1", "IFC104", "IFC104", 4, 1))
+
+        Dim driver As New Timer With {.Interval = 200}
+        AddHandler driver.Tick, AddressOf AnswerDialogs
+        driver.Start()
+        ' A tool of the start panel by its id, or a definition file.
+        Dim definition As WizardDefinition = If(File.Exists(args(0)), New WizardDefinition(args(0)), ApplicationManager.Tools.GetWizard(args(0)))
+        Dim service As WizardService = definition.StartTool()
+        Console.WriteLine("plugin=" & service.Wizard.GetType().FullName)
+        WaitUntil(Function() service.WizardState = WizardService.WizardStates.Closed, 120)
+        Console.WriteLine("closed=" & service.WizardCloseReason.ToString())
+        If service.IsResultsAvailable() Then
+            ' The results are shown again from the saved result file, as its sensorgram window does.
+            Dim results As New WizardService(controlSoftware.ReopenResultFile())
+            results.Wizard.ShowWizardResults(results.WizardDefinition, results)
+        End If
+        driver.Stop()
+        manager.DisconnectFromInstrument()
+        controlSoftware.DeleteResultFile()
+        Return 0
+    End Function
+
+    Private Sub AnswerDialogs(ByVal sender As Object, ByVal e As EventArgs)
+        If _answered IsNot Nothing AndAlso Not _answered.Visible Then _answered = Nothing
+        For Each form As Form In Application.OpenForms.Cast(Of Form).ToList()
+            If Not form.Visible OrElse form Is _answered Then Continue For
+            Select Case form.Name
+                Case "TimerDlg"
+                    Console.WriteLine("running=" & form.Text & ":" & Find(form, "TextLbl").Text & ":" & Find(form, "TimeLbl").Text)
+                    _answered = form
+                Case "TextDlg"
+                    Dim nextButton As Control = Find(form, "NextBtn")
+                    Console.WriteLine("dialog=" & form.Text & ":" & Find(form, "TextLbl").Text.Replace(vbLf, " ") & ":" & If(nextButton.Enabled, nextButton.Text, "-"))
+                    _answered = form
+                    CType(Find(form, If(nextButton.Enabled, "NextBtn", "CloseBtn")), Button).PerformClick()
+                Case "OptionDlg"
+                    ' The user picks the last option.
+                    Dim list As ListBox = CType(Find(form, "OptLst"), ListBox)
+                    list.SelectedIndex = list.Items.Count - 1
+                    Console.WriteLine("options=" & String.Join(",", list.Items.Cast(Of String)) & ":" & CStr(list.SelectedItem))
+                    _answered = form
+                    CType(Find(form, "NextBtn"), Button).PerformClick()
+                Case "ComboDlg"
+                    Dim list As CheckedListBox = CType(Find(form, "CBLst"), CheckedListBox)
+                    Console.WriteLine("checklist=" & String.Join(",", Enumerable.Range(0, list.Items.Count).Select(Function(i) CStr(list.Items(i)) & If(list.GetItemChecked(i), "+", "-"))))
+                    _answered = form
+                    CType(Find(form, "NextBtn"), Button).PerformClick()
+                Case "ResultDlg"
+                    Console.WriteLine("result=" & form.Text & ":" & CType(Find(form, "_resultsRichTextBox"), RichTextBox).Text.Replace(vbLf, " "))
+                    _answered = form
+                    CType(Find(form, "CloseBtn"), Button).PerformClick()
+            End Select
+        Next
+    End Sub
+
+    Private Function Find(ByVal form As Form, ByVal name As String) As Control
+        Return form.Controls.Find(name, True)(0)
+    End Function
+
+    ''' <summary>Pumps messages until the condition holds or the seconds have passed.</summary>
+    Private Sub WaitUntil(ByVal condition As Func(Of Boolean), ByVal seconds As Integer)
+        Dim deadline As Date = Now.AddSeconds(seconds)
+        While Not condition() AndAlso Now < deadline
+            Application.DoEvents()
+            Threading.Thread.Sleep(20)
+        End While
+    End Sub
+
+End Module
+
+''' <summary>
+''' The control software's services as the main program gives them to a tool: the main form, the
+''' start of the method on the instrument into a new result file, the run's end passed to the
+''' wizard; messages and exceptions are printed, every other member returns its type's default.
+''' </summary>
+Public Class ControlSoftwareProxy
+    Inherits RealProxy
+
+    Private ReadOnly _mainForm As Form
+    Private _resultFile As DataManager
+    Private _runSettings As RunSettings
+    Private _wizardService As WizardService
+
+    Private Sub New(ByVal mainForm As Form)
+        MyBase.New(GetType(IControlSoftware))
+        _mainForm = mainForm
+    End Sub
+
+    Public Shared Function Create(ByVal mainForm As Form) As ControlSoftwareProxy
+        Return New ControlSoftwareProxy(mainForm)
+    End Function
+
+    Public Overrides Function Invoke(ByVal message As IMessage) As IMessage
+        Dim callMessage As IMethodCallMessage = CType(message, IMethodCallMessage)
+        Dim method As Reflection.MethodInfo = CType(callMessage.MethodBase, Reflection.MethodInfo)
+        Dim args() As Object = callMessage.Args
+        Dim result As Object = Nothing
+        Select Case method.Name
+            Case "get_MainForm" : result = _mainForm
+            Case "IsMethodLocationValid", "IsWizardTemplateLocationValid" : result = True
+            Case "DebugStartOrViewMethodWizardStep" : result = WizardReturnValue.Next
+            Case "GetResultFile" : result = _resultFile
+            Case "StartMDLMethod" : result = StartMDLMethod(CStr(args(0)), CType(args(3), RunSettings), CType(args(4), WizardService), CBool(args(5)))
+            Case "MessageBox"
+                Console.WriteLine("message=" & CStr(args.First(Function(arg) TypeOf arg Is String)))
+                result = DialogResult.OK
+            Case "ShowExceptionMessage"
+                Dim ex As Exception = CType(args(args.Length - 1), Exception)
+                Console.WriteLine("exception=" & ex.ToString().Replace(vbLf, " "))
+            Case Else
+                If method.ReturnType.IsValueType AndAlso method.ReturnType IsNot GetType(Void) Then result = Activator.CreateInstance(method.ReturnType)
+        End Select
+        Return New ReturnMessage(result, Nothing, 0, callMessage.LogicalCallContext, callMessage)
+    End Function
+
+    Private Function StartMDLMethod(ByVal text As String, ByVal runSettings As RunSettings, ByVal wizardService As WizardService, ByVal allowStartWithoutChip As Boolean) As Boolean
+        Console.WriteLine("mdl=" & text.Replace(vbCr, "").Replace(vbLf, "|"))
+        _resultFile = New DataManager("ToolDriver.Tests", "1.0")
+        _resultFile.SaveResultFileAs(Path.Combine(Path.GetTempPath(), "ToolDriverTests_" & Guid.NewGuid().ToString("N") & ".blr"))
+        _runSettings = runSettings
+        _wizardService = wizardService
+        AddHandler InstrumentManager.Instance.RunReady, AddressOf RunReady
+        InstrumentManager.Instance.StartMethod(text, _resultFile, 0, allowStartWithoutChip)
+        wizardService.WizardState = WizardService.WizardStates.RunningMethod
+        Return True
+    End Function
+
+    Private Sub RunReady(ByVal sender As Object, ByVal e As RunReadyEventArgs)
+        RemoveHandler InstrumentManager.Instance.RunReady, AddressOf RunReady
+        Console.WriteLine("runReady=" & If(e.Aborted, "aborted", "completed"))
+        _resultFile.SaveResultFile()
+        _wizardService.WizardState = WizardService.WizardStates.InOnRunReady
+        _runSettings.OwnedByWizard.OnRunReady(e.Aborted)
+        If _wizardService.WizardState = WizardService.WizardStates.InOnRunReady Then
+            _wizardService.WizardCloseReason = If(e.Aborted, WizardCloseReason.TerminatedWithError, WizardCloseReason.Completed)
+            _wizardService.WizardState = WizardService.WizardStates.Closed
+        End If
+    End Sub
+
+    ''' <summary>Closes the run's result file and opens it again as the open result file.</summary>
+    Public Function ReopenResultFile() As DataManager
+        Dim fileName As String = _resultFile.FileName
+        _resultFile.CloseFile()
+        _resultFile = New DataManager("ToolDriver.Tests", "1.0")
+        _resultFile.OpenResultFile(fileName)
+        Return _resultFile
+    End Function
+
+    Public Sub DeleteResultFile()
+        If _resultFile Is Nothing Then Return
+        Dim fileName As String = _resultFile.FileName
+        _resultFile.CloseFile()
+        File.Delete(fileName)
+    End Sub
+
+End Class

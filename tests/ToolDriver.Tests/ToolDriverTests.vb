@@ -1,0 +1,111 @@
+Imports System.IO
+
+''' <summary>
+''' Runs tools through the tool driver as <see cref="Jobs"/> does, in a program of their own from
+''' bin/, and checks the lines it prints.
+''' </summary>
+Public Class ToolDriverTests
+
+    Private Shared ReadOnly _bin As String = AppDomain.CurrentDomain.BaseDirectory
+
+    ''' <summary>The lines the job prints from the instrument's connection on; it is stopped after
+    ''' three minutes.</summary>
+    Private Shared Function RunJob(ByVal tool As String) As List(Of String)
+        Dim start As New ProcessStartInfo("mono", """" & Path.Combine(_bin, "ToolDriver.Tests.dll") & """ """ & tool & """")
+        start.UseShellExecute = False
+        start.RedirectStandardOutput = True
+        start.WorkingDirectory = _bin
+        start.EnvironmentVariables("MONO_IOMAP") = "all"
+        start.EnvironmentVariables("S200_INSTRUMENT_SPEED") = "50"
+        Dim output As New List(Of String)
+        Using process As New Process
+            process.StartInfo = start
+            AddHandler process.OutputDataReceived, Sub(sender, e)
+                                                       SyncLock output
+                                                           If e.Data IsNot Nothing Then output.Add(e.Data)
+                                                       End SyncLock
+                                                   End Sub
+            process.Start()
+            process.BeginOutputReadLine()
+            If Not process.WaitForExit(180000) Then
+                process.Kill()
+                Assert.True(False, "tool " & tool & " did not end: " & String.Join(vbLf, output))
+            End If
+            process.WaitForExit()
+            Assert.True(process.ExitCode = 0, "tool " & tool & " failed: " & String.Join(vbLf, output))
+        End Using
+        ' Definitions of other plug-ins that are not built are reported while the registry loads.
+        Dim lines As List(Of String) = output.SkipWhile(Function(line) Not line.StartsWith("connection=")).ToList()
+        Assert.Contains("connection=READY", lines)
+        Assert.DoesNotContain(lines, Function(line) line.StartsWith("exception=") OrElse line.StartsWith("message="))
+        Return lines
+    End Function
+
+    <Fact>
+    Public Sub DesorbRunsItsDialogsAndItsMethodOnTheInstrument()
+        Dim lines As List(Of String) = RunJob("Desorb")
+
+        Assert.Contains("plugin=BWToolDriver.WizMain", lines)
+        ' The dialog before the run starts it; the run dialog shows while the method runs.
+        Assert.Contains("dialog=Desorb:Cleans the flow system with desorb solutions. Press Start to begin.:&Start", lines)
+        Assert.Contains(lines, Function(line) line.StartsWith("mdl=") AndAlso line.Contains("|MAIN||FILETAGCMD Start Desorb|APROG Desorb|FILETAGCMD Stop Desorb|"))
+        Assert.Contains("running=Desorb:The desorb is running.:Preparing...", lines)
+        Assert.Contains("runReady=completed", lines)
+        ' The run's end leads to the last dialog, which has no Next.
+        Assert.True(lines.IndexOf("runReady=completed") < lines.IndexOf("dialog=Desorb:The desorb has finished.:-"))
+        Assert.Contains("closed=Completed", lines)
+    End Sub
+
+    <Fact>
+    Public Sub SystemCheckShowsItsResultAndShowsItAgainFromTheResultFile()
+        Dim lines As List(Of String) = RunJob("SysChk")
+
+        ' The report definition is evaluated on the run's result file; its protocol follows the file tags.
+        Dim results As List(Of String) = lines.FindAll(Function(line) line.StartsWith("result="))
+        Assert.Equal(2, results.Count)
+        Assert.StartsWith("result=System Check:Run summary: Single run", results(0))
+        Assert.Contains("Result: No replicates to check", results(0))
+        Assert.True(lines.IndexOf(results(0)) < lines.IndexOf("closed=Completed"))
+        Assert.Equal(results(0).Replace("result=System Check:", "result=Results - System Check:"), results(1))
+    End Sub
+
+    <Fact>
+    Public Sub OptionAndCheckboxListsChooseTheSequenceAndTheMethodParts()
+        Dim folder As String = Path.Combine(Path.GetTempPath(), "ToolDriverTests_" & Guid.NewGuid().ToString("N"))
+        Directory.CreateDirectory(folder)
+        Try
+            Dim definition As String = Path.Combine(folder, "Cleaning.ut")
+            File.WriteAllText(definition, String.Join(vbCrLf,
+                "[Header]", "Name=Cleaning", "Id=Cleaning", "ToolType=WIZARD", "ObjectId=BWToolDriver.dll;BWToolDriver.WizMain",
+                "[Config]", "DlgSeqCount=3",
+                "[DlgSeq1]", "1=Choose",
+                "[Choose]", "Type=OPTIONLIST", "TextCount=1", "Text1=Choose the cleaning.", "OptionCount=2",
+                "[Choose:Option1]", "Title=Quick", "NextSeq=2",
+                "[Choose:Option2]", "Title=Full", "NextSeq=3",
+                "[DlgSeq2]", "1=Done",
+                "[DlgSeq3]", "1=Parts", "2=Run", "3=Done",
+                "[Parts]", "Type=CHECKBOXLIST", "TextCount=1", "Text1=Choose the solutions.", "CheckBoxCount=2", "FirstExpName=Prime",
+                "[Parts:CheckBox1]", "Title=Desorb", "ExpName=Desorb", "Default=1",
+                "[Parts:CheckBox2]", "Title=Sanitize", "ExpName=Sanitize",
+                "[Run]", "Type=RUN", "TextCount=1", "Text1=Cleaning.", "AllowStartWithoutChip=1",
+                "[Done]", "Type=TEXT", "TextCount=1", "Text1=Done.",
+                "[Prime:Def]", "DEFINE APROG Prime", "  FLOW 100", "  WAIT 10", "END", "[Prime:Main]", "APROG Prime",
+                "[Desorb:Def]", "DEFINE APROG Desorb", "  FLOW 100", "  WAIT 20", "END", "[Desorb:Main]", "APROG Desorb", ""))
+            Dim lines As List(Of String) = RunJob(definition)
+
+            ' The chosen option leads to its sequence: the checkbox list, not the quick sequence's end.
+            Assert.Contains("options=Quick,Full:Full", lines)
+            Assert.Contains("checklist=Desorb+,Sanitize-", lines)
+            ' FirstExpName comes first, then the checked parts; the unchecked part is left out.
+            Dim mdl As String = lines.Find(Function(line) line.StartsWith("mdl="))
+            Assert.Contains("|MAIN||FILETAGCMD Start Prime|APROG Prime|FILETAGCMD Stop Prime|||FILETAGCMD Start Desorb|APROG Desorb|", mdl)
+            Assert.DoesNotContain("Sanitize", mdl)
+            Assert.Contains("runReady=completed", lines)
+            Assert.Contains("dialog=Cleaning:Done.:-", lines)
+            Assert.Contains("closed=Completed", lines)
+        Finally
+            Directory.Delete(folder, True)
+        End Try
+    End Sub
+
+End Class
