@@ -164,6 +164,8 @@ Public Class AboutDialogBox
         Try
             MyBase.OnLostFocus(e)
             If _closeIfLosingFocus Then
+                ' Cleared first: Mono raises LostFocus again while the closing window is destroyed.
+                _closeIfLosingFocus = False
                 Me.Close()
             End If
         Catch exp As Exception

@@ -153,7 +153,7 @@ Public Class ChipPropertiesDialog
                     .Grid(row, GRIDCOLUMN_IMMOBRESFILE + gridOffset).Text = spotInfo.ImmobilizationResultFile
                     ' Each row is resized as it is filled so wrapped ligand names and file paths
                     ' fit.
-                    .ResizeRowsToFitContents(row, 1, row, GRIDCOLUMN_IMMOBRESFILE + gridOffset)
+                    .ResizeRowsToFitContents(row, 1, row, GRIDCOLUMN_IMMOBRESFILE + gridOffset, False, False)
                     row += 1
                 Next
                 .EndUpdate(True)

@@ -66,10 +66,9 @@ Public Class ChipReuse
 
     ' IDisposable
     Protected Overridable Sub Dispose(ByVal disposing As Boolean)
-        ' The record owns its chip and disposes it once. After that Chip returns Nothing.
+        ' The record owns its chip and releases it once. After that Chip returns Nothing.
         If Not Me.disposedValue Then
             If _chip IsNot Nothing Then
-                _chip.Dispose()
                 _chip = Nothing
             End If
         End If

@@ -272,11 +272,11 @@ Public Class ControlSoftwareServices
 		' attached, and only when the view setting is on. Otherwise the wizard continues straight
 		' away.
 		If StateManager.Instance.ServiceModeLevel < 4 AndAlso Not Debugger.IsAttached Then
-			Return WizardReturnValue.Continue
+			Return WizardReturnValue.[Next]
 		End If
 
 		If Not S200Settings.DebugViewWizardMethods Then
-			Return WizardReturnValue.Continue
+			Return WizardReturnValue.[Next]
 		End If
 
 		Try
@@ -300,7 +300,7 @@ Public Class ControlSoftwareServices
 				Select Case buttonpressed
 					Case 0 ' Start
 
-						Return WizardReturnValue.Continue
+						Return WizardReturnValue.[Next]
 
 					Case 1 ' View & Start
 						' The method is written as Windows-1252. Characters outside that code page
@@ -317,23 +317,23 @@ Public Class ControlSoftwareServices
 						End Try
 
 						Process.Start("Notepad.exe", methodFile.TempFileName)
-						Return WizardReturnValue.Continue
+						Return WizardReturnValue.[Next]
 
 					Case 2 ' View as method
 						Dim method As MethodForm = New MethodForm()
 						method.Show(MainForm_gb, methodText)
 						' Aborted stops the wizard, so the method is only shown and never run.
-						Return WizardReturnValue.Aborted ' Abort the wizard
+						Return WizardReturnValue.Close ' Abort the wizard
 
 					Case Else
-						Return WizardReturnValue.Cancel
+						Return WizardReturnValue.Close
 				End Select
 			End With
 		Catch ex As Exception
 			ExceptionDialogBox.ShowDialog(ex)
 		End Try
 
-		Return WizardReturnValue.Cancel
+		Return WizardReturnValue.Close
 	End Function
 
 
@@ -348,7 +348,7 @@ Public Class ControlSoftwareServices
     If runSettings.RunGeneratesResultFile Then
       Dim dataManager As RunDataManager = Nothing
       If runSettings.DataManager Is Nothing Then
-        dataManager = New RunDataManager(RunType.UserDefinedRun)
+        dataManager = New RunDataManager(RunType.Wizard)
         If Not dataManager.PrepareForRun(MainForm_gb) Then
           Return False
         End If
@@ -373,7 +373,7 @@ Public Class ControlSoftwareServices
       ' The wizard's property bags are stored in the result file only when a template is
       ' available. FinalSaveAfterRun later looks for this stream.
       If wizardService.IsTemplateAvailabe() Then
-        dataManager.GetDataModifier().AddAppDataStream(AppDataStreams.WizardRunXml, _
+        dataManager.GetDataModifier().AddAppDataStream(AppDataStreams.WizardTemplate, _
                                       wizardService.PropertyBags.GetXMLData())
       End If
 
@@ -413,10 +413,10 @@ Public Class ControlSoftwareServices
         End If
 
         Select Case wizardService.WizardDefinition.TemplateFileType
-          Case TemplateFileTypes.SeparateTemplate
+          Case TemplateFileTypes.WizardTemplate
             dataManager.GetDataModifier().SetEnvironmentVariable(EnvironmentVariableKeys.TemplateFileName, _
                                                 fileName)
-          Case TemplateFileTypes.CommonRunFile
+          Case TemplateFileTypes.Method
             dataManager.GetDataModifier().SetEnvironmentVariable(EnvironmentVariableKeys.ResultFileName, _
                                                 fileName)
         End Select
@@ -454,8 +454,8 @@ Public Class ControlSoftwareServices
       InstrumentManager.Instance.StartMethod(mdlMethodText, runSettings.DataManager, 0, allowStartWithoutChip)
       ' The wizard becomes Running only after StartMethod returns. A throwing start leaves its
       ' state unchanged.
-      wizardService.WizardState = WizardService.WizardStates.Running
-      UsageLog.LogUsage(runTypeNameThatWillBeDisplayed, LogClass.Method, LogType.Run)
+      wizardService.WizardState = WizardService.WizardStates.RunningMethod
+      UsageLog.LogUsage(runTypeNameThatWillBeDisplayed, LogClass.WIZARD, LogType.COUNT)
     Catch
       MainForm_gb.StatusBar.HideStatus(StatusItem.Run)
       _instrumentManager = Nothing
@@ -564,7 +564,7 @@ Public Class ControlSoftwareServices
 			Implements IControlSoftware.PrepareNewRunDataManager
 
 		' Returns Nothing when preparation of the new run file does not succeed.
-		Dim dataManager As New RunDataManager(RunType.UserDefinedRun)
+		Dim dataManager As New RunDataManager(RunType.Wizard)
 		If Not dataManager.PrepareForRun(parentForm) Then
 			Return Nothing
 		End If
@@ -574,15 +574,14 @@ Public Class ControlSoftwareServices
 	Public Function PrepareNewRunDataManager(ByVal fileName As String) As DataManager _
 			Implements IControlSoftware.PrepareNewRunDataManager
 
-		Dim dataManager As New RunDataManager(RunType.UserDefinedRun)
+		Dim dataManager As New RunDataManager(RunType.Wizard)
 		If Not dataManager.PrepareForRun(fileName) Then
 			Return Nothing
 		End If
 		Return dataManager
 	End Function
 
-	Public Sub AbortWizard() _
-			Implements IControlSoftware.AbortWizard
+	Public Sub AbortWizard()
 
 		' Does nothing when no run is being tracked, that is, before StartMDLMethod or after
 		' RunReady.
@@ -684,13 +683,13 @@ Public Class ControlSoftwareServices
 						Exit Do
 					Catch fileIOException As FileIOException
 						Select Case fileIOException.Type
-							Case FileIOExceptionType.FileIsReadOnly
+							Case FileIOExceptionType.FileLocked
 								MyMessageBox.Show(MessageResourceId.FileLocked_OnSave, MessageBoxButtons.OK, _
 										MessageBoxIcon.Exclamation)
-							Case FileIOExceptionType.NoAccessRights
+							Case FileIOExceptionType.UnauthorizedAccess
 								MyMessageBox.Show(MessageResourceId.UnauthorizedFileAccess, MessageBoxButtons.OK, _
 										MessageBoxIcon.Exclamation)
-							Case FileIOExceptionType.DiskFull
+							Case FileIOExceptionType.StorageMediaFullOrDamaged
 								MyMessageBox.Show(MessageResourceId.DiskFull_OnSave, MessageBoxButtons.OK, _
 										MessageBoxIcon.Exclamation)
 							Case Else
@@ -753,7 +752,7 @@ Public Class ControlSoftwareServices
 						' For non-published runs the wizard definition is rebuilt from the saved
 						' wizard XML. That is how the code learns whether this wizard wants
 						' evaluation started after the run.
-						If resultFile.AppDataStreams.ContainsKey(AppDataStreams.WizardRunXml) Then
+						If resultFile.AppDataStreams.ContainsKey(AppDataStreams.WizardTemplate) Then
 							Dim dummy As New WizardService(resultFile)
 							If dummy.WizardDefinition.StartEvaluationSoftwareAfterRun Then
 								EvaluationSoftwareLoader.StartEvaluationSoftware(resultFile.FileName)
@@ -792,7 +791,7 @@ Public Class ControlSoftwareServices
 					.WindowStyle = ProcessWindowStyle.Normal
 					importProcess.Start()
 
-					If Not WaitingForImportDialogBox.DoModal(parentForm, importProcess, WaitingForImportDialogBox.ImportType.SampleInformation) Then
+					If Not WaitingForImportDialogBox.DoModal(parentForm, importProcess, WaitingForImportDialogBox.ImportType.sampleData) Then
 						Return False
 					End If
 
@@ -836,13 +835,13 @@ Public Class ControlSoftwareServices
 		' ControlSoftwareException.
 		Dim statusItemId As StatusItem
 		Select Case itemId
-			Case StatusBarItemId.IControlSoftware_LowerLeftPanelStatus
+			Case StatusBarItemId.LowerLeftPanel
 
 				statusItemId = StatusItem.LowerLeftPanelStatus
 
 			Case Else
 				Throw New ControlSoftwareException( _
-						ControlSoftwareExceptionType.InvalidIControlSoftwareStatusItemId, itemId.ToString())
+						ControlSoftwareExceptionType.InvalidIControlSoftwareStatusItemId, New String() {itemId.ToString()})
 		End Select
 
 		MainForm_gb.StatusBar.ShowStatus(statusItemId, message)
@@ -855,13 +854,13 @@ Public Class ControlSoftwareServices
 		Dim statusItemId As StatusItem
 
 		Select Case itemId
-			Case StatusBarItemId.IControlSoftware_LowerLeftPanelStatus
+			Case StatusBarItemId.LowerLeftPanel
 
 				statusItemId = StatusItem.LowerLeftPanelStatus
 
 			Case Else
 				Throw New ControlSoftwareException( _
-						ControlSoftwareExceptionType.InvalidIControlSoftwareStatusItemId, itemId.ToString())
+						ControlSoftwareExceptionType.InvalidIControlSoftwareStatusItemId, New String() {itemId.ToString()})
 
 		End Select
 
@@ -906,7 +905,7 @@ Public Class ControlSoftwareServices
 			ByVal primeAfterDock As Boolean) As Boolean Implements IControlSoftware.InsertChip
 
 		Try
-			If InstrumentManager.Instance.InstrumentState.ChipState = ChipState.NoChip Then
+			If InstrumentManager.Instance.InstrumentState.ChipState = ChipState.UNDOCKED Then
 				If InsertChipDialogBox.DoModal(parentForm, requiredChipid) = DialogResult.OK Then
 					Return True
 				End If
@@ -918,8 +917,7 @@ Public Class ControlSoftwareServices
 		End Try
 	End Function
 
-	Public Function DisplayTemporaryWizardResult() As Boolean _
-			Implements IControlSoftware.DisplayTemporaryWizardResult
+	Public Function DisplayTemporaryWizardResult() As Boolean
 
 		' Returns False when there is no tracked run or no wizard to show the result in.
 		If _wizardService IsNot Nothing AndAlso _
@@ -1034,7 +1032,7 @@ Public Class ControlSoftwareServices
 			_instrumentManager = Nothing
 			_wizardService = Nothing
 			_runSettings = Nothing
-			wizardService1.WizardState = WizardService.WizardStates.PostRun
+			wizardService1.WizardState = WizardService.WizardStates.InOnRunReady
 
 			runSettings1.OwnedByWizard.OnRunReady(e.Aborted)
 
@@ -1047,7 +1045,7 @@ Public Class ControlSoftwareServices
 			' _instrumentManager was cleared above, so it is only set here if OnRunReady or
 			' FinalSaveAfterRun started a new run through StartMDLMethod. The data manager is
 			' closed only when no method is running and it is not the open result file.
-			If _instrumentManager Is Nothing OrElse _instrumentManager.InstrumentState.MethodState <= MethodState.MethodNotRunning Then
+			If _instrumentManager Is Nothing OrElse _instrumentManager.InstrumentState.MethodState <= MethodState.IDLE Then
 				If GetResultFile() Is Nothing AndAlso runSettings1.DataManager IsNot Nothing Then
 					runSettings1.DataManager.CloseFile()
 				End If
@@ -1060,13 +1058,13 @@ Public Class ControlSoftwareServices
 			' The close reason is set only if nothing in the Try moved the wizard on from PostRun.
 			' An error reported by InstrumentException during the run closes the wizard as Abort,
 			' the same as a user abort.
-			If wizardService1.WizardState = WizardService.WizardStates.PostRun Then
+			If wizardService1.WizardState = WizardService.WizardStates.InOnRunReady Then
 				If e.Aborted OrElse wizardService1.ErrorsDuringMDLMethodRun Then
-					wizardService1.WizardCloseReason = WizardCloseReason.Abort
+					wizardService1.WizardCloseReason = WizardCloseReason.TerminatedWithError
 				Else
-					wizardService1.WizardCloseReason = WizardCloseReason.Normal
+					wizardService1.WizardCloseReason = WizardCloseReason.Completed
 				End If
-				wizardService1.WizardState = WizardService.WizardStates.Closing
+				wizardService1.WizardState = WizardService.WizardStates.Closed
 			End If
 		End Try
 	End Sub
@@ -1094,7 +1092,7 @@ Public Class ControlSoftwareServices
 		Try
 			' Cycle usage is logged only for runs of a published procedure.
 			If _wizardService IsNot Nothing AndAlso _wizardService.PublishedProcedure IsNot Nothing Then
-				UsageLog.LogUsage("Published-Cycle", LogClass.Cycle, LogType.PublishedRunCycleStart)
+				UsageLog.LogUsage("Published-Cycle", LogClass.WIZARD, LogType.TIMINGSTART)
 			End If
 
 			For Each sgpForm As SensorgramForm In MainForm_gb.GetSensorgramForms()
@@ -1110,7 +1108,7 @@ Public Class ControlSoftwareServices
 
 		Try
 			If _wizardService IsNot Nothing AndAlso _wizardService.PublishedProcedure IsNot Nothing Then
-				UsageLog.LogUsage("Published-Cycle", LogClass.Cycle, LogType.PublishedRunCycleEnd)
+				UsageLog.LogUsage("Published-Cycle", LogClass.WIZARD, LogType.TIMINGEND)
 			End If
 
 		Catch ex As Exception

@@ -51,7 +51,7 @@ Friend Class CountdownDialogBox
         Dim clientSize As System.Drawing.Size = New System.Drawing.Size( _
                 _countdownLabel.Width + _countdownLabel.Left * 2, _
                 MyBase.ClientSize.Height)
-        clientSize.Width = Math.Max(clientSize.Width, MyBase.ClientSize.Width)
+        clientSize.Width = System.Math.Max(clientSize.Width, MyBase.ClientSize.Width)
         MyBase.ClientSize = clientSize
         _countdownTimer.Start()
         _countdownLabel.Text = _countdownTimerData.GetCountdownTimerText()

@@ -259,7 +259,7 @@ Public Class CreateMethodStartOptionsControl
 
     Private Sub _flowSystemWashButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles _flowSystemWashButton.Click
         Dim button As Button = CType(sender, Button)
-        MainForm.Tools_SystemCheck_Click(button.Tag.ToString())
+        MainForm.Tools_FlowSystemWashButton_Click(button.Tag.ToString())
     End Sub
 
     Private Sub _multiPrimeButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles _multiPrimeButton.Click

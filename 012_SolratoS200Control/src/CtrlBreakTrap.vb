@@ -4,6 +4,7 @@ Option Strict On
 Imports System.Runtime.InteropServices
 
 Public Class CtrlBreakTrap
+    Implements IMessageFilter
 
     ' Keyboard hook constants -- do not change
     Const HC_ACTION As Integer = 0
@@ -57,7 +58,15 @@ Public Class CtrlBreakTrap
         ' Start hooking the ctrl+break key so we can trap it
         _keyboardHookCallback = AddressOf KeyboardHookCallback
         ' Thread hook on the calling thread only; it sees keys for that thread's message queue.
-        _keyboardHookHandle = SetWindowsHookEx(WH_KEYBOARD, _keyboardHookCallback, Nothing, GetCurrentThreadId())
+        Try
+            _keyboardHookHandle = SetWindowsHookEx(WH_KEYBOARD, _keyboardHookCallback, Nothing, GetCurrentThreadId())
+        Catch ex As DllNotFoundException
+            ' Without Windows hooks (Mono) the same keys are taken from the application's
+            ' message queue; -1 marks the trap as installed that way.
+            Application.AddMessageFilter(Me)
+            _keyboardHookHandle = -1
+            Return
+        End Try
         If (_keyboardHookHandle = 0) Then
             Throw New Exception("Failed to install Ctrl+Break keyboard hook")
         End If
@@ -65,7 +74,10 @@ Public Class CtrlBreakTrap
 
     Public Sub RemoveTrap()
         ' Stop hooking the ctrl+break key set in InstallTrap
-        If _keyboardHookHandle <> Nothing Then
+        If _keyboardHookHandle = -1 Then
+            Application.RemoveMessageFilter(Me)
+            _keyboardHookHandle = Nothing
+        ElseIf _keyboardHookHandle <> Nothing Then
             UnhookWindowsHookEx(_keyboardHookHandle)
             _keyboardHookHandle = Nothing
             _keyboardHookCallback = Nothing
@@ -108,6 +120,20 @@ Public Class CtrlBreakTrap
         End If
 
         Return CallNextHookEx(_keyboardHookHandle, Code, wParam, lParam)
+    End Function
+
+    ''' <summary>
+    ''' The message queue counterpart of KeyboardHookCallback: a key press of Ctrl+A under a
+    ''' debugger, otherwise of Ctrl+Break, raises CtrlBreakPressed and is swallowed.
+    ''' </summary>
+    Private Function PreFilterMessage(ByRef m As Message) As Boolean Implements IMessageFilter.PreFilterMessage
+        Const WM_KEYDOWN As Integer = &H100
+        Dim key As Integer = m.WParam.ToInt32()
+        If m.Msg = WM_KEYDOWN AndAlso If(_debugMode, key = VK_A AndAlso Form.ModifierKeys = Keys.Control, key = VK_CANCEL) Then
+            RaiseEvent CtrlBreakPressed(Me, New EventArgs())
+            Return True
+        End If
+        Return False
     End Function
 
 End Class

@@ -71,7 +71,7 @@ Partial Public Class DegasserFailureForm
         ' Only a state at or beyond InKineticCycle with a result file counts as an active
         ' measurement. Both labels sit at the same spot and exactly one stays visible. With 3
         ' cycles the text reads "Degasser failure in cycle: 3".
-        If InstrumentManager.Instance.InstrumentState.MethodState >= MethodStateType.InKineticCycle AndAlso Not resFile Is Nothing Then
+        If InstrumentManager.Instance.InstrumentState.MethodState >= MethodState.RUN AndAlso Not resFile Is Nothing Then
             _failureLabel.Visible = False
             _failureInCycleLabel.Text = _failureInCycleLabel.Text.Replace("#", resFile.Cycles.Count.ToString())
         Else

@@ -18,8 +18,8 @@ Public Class EjectRackTrayDialogBox
 		Try
 
 			' remember if we need to revert to standby after eject-insert
-			startStandby = (instrumentManager.InstrumentState.StandbyState > InstrumentManagement.StandbyState.Initialization) _
-			 AndAlso instrumentManager.InstrumentState.StandbyState <> S200.Control.InstrumentManagement.StandbyState.Error
+			startStandby = (instrumentManager.InstrumentState.StandbyState > InstrumentManagement.StandbyState.IDLE) _
+			 AndAlso instrumentManager.InstrumentState.StandbyState <> S200.Control.InstrumentManagement.StandbyState.UNDEF
 
 			' first eject the rack ...
 			If Not CountdownDialogBox.DoModal(parent, TimeLogIds.EjectingRack, AddressOf instrumentManager.EjectRack) Then
@@ -82,7 +82,7 @@ Public Class EjectRackTrayDialogBox
 
 						Select Case I.Type
 
-							Case S200.Control.InstrumentManagement.InstrumentManagerExceptionType.RackTrayIsIncorrectlyMounted
+							Case S200.Control.InstrumentManagement.InstrumentManagerExceptionType.RackNotInPosition
 
 								MyMessageBox.Show(MessageResourceId.RackTrayIsIncorrectlyMounted, MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
 

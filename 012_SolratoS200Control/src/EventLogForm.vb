@@ -16,12 +16,12 @@ Public Class EventLogForm
          _instance_st.DoUpdateEventLog(data, cycle)
          Dim sizeFromData As Size = _instance_st.GetPreferredFormSize
 
-         sizeFromData.Height = Math.Min(sizeFromData.Height, _
+         sizeFromData.Height = System.Math.Min(sizeFromData.Height, _
            SystemInformation.WorkingArea.Height - location.Y)
          ' Applied after the Min, so a caption, border and five text lines always fit, even near
          ' the screen bottom.
          sizeFromData.Height = _
-             Math.Max(sizeFromData.Height, _
+             System.Math.Max(sizeFromData.Height, _
                  CInt(SystemInformation.ToolWindowCaptionHeight + _
                  SystemInformation.FixedFrameBorderSize.Height + _
                      _instance_st.Font.GetHeight * 5.0F))

@@ -250,7 +250,7 @@ Public Class ExceptionDialogBox
             'This layout might be exciding the screen size. II.e. the dialog window is
             'reduced to occupy 4/5 of 2 "_buttonPanels" and maximum 4/5 of the 
             'screen. If this is not enough scroll bars are introduced.
-            Dim maxSize_loc As New SizeF(Math.Min(_buttonsPanel.Width * 2, SystemInformation.WorkingArea.Width) * 4 / 5, _
+            Dim maxSize_loc As New SizeF(System.Math.Min(_buttonsPanel.Width * 2, SystemInformation.WorkingArea.Width) * 4 / 5, _
                 SystemInformation.WorkingArea.Height * 4 / 5)
 
             Dim size_loc As SizeF = _
@@ -278,24 +278,24 @@ Public Class ExceptionDialogBox
                 ' The measured size is capped at the limit. One scroll bar width is added, two
                 ' when the other bar is shown, plus six 3D border widths.
                 _exceptionTextBox.Width = _
-                    Math.Min(size_loc.Width, maxSize_loc.Width) _
+                    System.Math.Min(size_loc.Width, maxSize_loc.Width) _
                     + SystemInformation.VerticalScrollBarWidth * 2 _
                     + SystemInformation.Border3DSize.Width * 6
             Else
                 _exceptionTextBox.Width = _
-                    Math.Min(size_loc.Width, maxSize_loc.Width) _
+                    System.Math.Min(size_loc.Width, maxSize_loc.Width) _
                     + SystemInformation.VerticalScrollBarWidth _
                     + SystemInformation.Border3DSize.Width * 6
             End If
 
             If verticalScrollBarShown Then
                 _exceptionTextBox.Height = _
-                Math.Min(size_loc.Height, maxSize_loc.Height) _
+                System.Math.Min(size_loc.Height, maxSize_loc.Height) _
                 + SystemInformation.HorizontalScrollBarHeight * 2 _
                 + SystemInformation.Border3DSize.Height * 6
             Else
                 _exceptionTextBox.Height = _
-                Math.Min(size_loc.Height, maxSize_loc.Height) _
+                System.Math.Min(size_loc.Height, maxSize_loc.Height) _
                 + SystemInformation.VerticalScrollBarWidth _
                 + SystemInformation.Border3DSize.Height * 6
             End If
@@ -310,7 +310,7 @@ Public Class ExceptionDialogBox
             ' The right margin repeats the icon's left margin, and the width is never below the
             ' button panel's.
             clientSize_arg. _
-                Width = Math.Max(_exceptionTextBox.Left + _exceptionTextBox.Width + _iconPictureBox.Left, _buttonsPanel.Width)
+                Width = System.Math.Max(_exceptionTextBox.Left + _exceptionTextBox.Width + _iconPictureBox.Left, _buttonsPanel.Width)
 
             clientSize_arg. _
                 Height = _exceptionTextBox.Top + _exceptionTextBox.Height + _buttonsPanel.Height

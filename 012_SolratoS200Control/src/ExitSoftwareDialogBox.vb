@@ -188,7 +188,7 @@ Public Class ExitSoftwareDialogBox
 
             ' Next and Exit are usable only while the control software is connected.
             Dim buttonEnableStatus As Boolean = _
-                e.Connection = InstrumentConnectionState.ControlSoftwareConnected
+                e.Connection = InstrumentConnectionState.Ready
             _nextButton.Enabled = buttonEnableStatus
             _exitButton.Enabled = buttonEnableStatus
 

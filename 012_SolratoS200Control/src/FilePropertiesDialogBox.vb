@@ -65,7 +65,7 @@ Friend Class FilePropertiesDialogBox
             For Each line As RichTextLine In lines
                 If Not (line.IsHeader) Then
                     With graphics.MeasureString(line.Key, standardFont)
-                        maxWidth = CInt(Math.Max(.Width, maxWidth))
+                        maxWidth = CInt(System.Math.Max(.Width, maxWidth))
                     End With
                 End If
             Next
@@ -162,14 +162,14 @@ Friend Class FilePropertiesDialogBox
         End If
 
         lines.Add(RichTextLine.NewLine("Cycles", data.Cycles.Count.ToString))
-        If data.EnvironmentVariables.ContainsKey(EnvironmentVariableKeys.Start) Then
+        If data.EnvironmentVariables.ContainsKey(EnvironmentVariableKeys.StartTime) Then
             ' The stored value is parsed with the invariant culture, so it must use "." as the
             ' decimal separator on any machine. It is an OLE Automation date: the whole part
             ' counts days, and the fraction is the time of day, so 0.5 is noon.
-            lines.Add(RichTextLine.NewLine("Start", DateTime.FromOADate(Double.Parse(data.EnvironmentVariables.Value(EnvironmentVariableKeys.Start), NumberFormatInfo.InvariantInfo)).ToString(formatProvider)))
+            lines.Add(RichTextLine.NewLine("Start", DateTime.FromOADate(Double.Parse(data.EnvironmentVariables.Value(EnvironmentVariableKeys.StartTime), NumberFormatInfo.InvariantInfo)).ToString(formatProvider)))
         End If
-        If data.EnvironmentVariables.ContainsKey(EnvironmentVariableKeys.End) Then
-            lines.Add(RichTextLine.NewLine("End", DateTime.FromOADate(Double.Parse(data.EnvironmentVariables.Value(EnvironmentVariableKeys.End), NumberFormatInfo.InvariantInfo)).ToString(formatProvider)))
+        If data.EnvironmentVariables.ContainsKey(EnvironmentVariableKeys.StopTime) Then
+            lines.Add(RichTextLine.NewLine("End", DateTime.FromOADate(Double.Parse(data.EnvironmentVariables.Value(EnvironmentVariableKeys.StopTime), NumberFormatInfo.InvariantInfo)).ToString(formatProvider)))
         Else
             ' End always gets a line; when the key is absent it shows the NA string.
             lines.Add(RichTextLine.NewLine("End", StringTable.GetString(StringTable.StringResourceId.NA)))
@@ -184,7 +184,7 @@ Friend Class FilePropertiesDialogBox
         ' it. Both exports pass False, so these values never leave the dialog.
         If StateManager.Instance.ServiceModeLevel = ServiceModeLevels.Internal AndAlso allowServiceLevelInformation = True Then
             lines.Add(RichTextLine.NewLine("Service Mode Level", data.EnvironmentVariables.Value(EnvironmentVariableKeys.ServiceModeLevel)))
-            lines.Add(RichTextLine.NewLine("OS", data.EnvironmentVariables.Value(EnvironmentVariableKeys.OS)))
+            lines.Add(RichTextLine.NewLine("OS", data.EnvironmentVariables.Value(EnvironmentVariableKeys.OSPlatform)))
             lines.Add(RichTextLine.NewLine("OS Version", data.EnvironmentVariables.Value(EnvironmentVariableKeys.OSVersion)))
         End If
 
@@ -196,8 +196,8 @@ Friend Class FilePropertiesDialogBox
         If data.EnvironmentVariables.ContainsKey(EnvironmentVariableKeys.InstrumentId) Then
             lines.Add(RichTextLine.NewLine("Instrument Id", data.EnvironmentVariables.Value(EnvironmentVariableKeys.InstrumentId)))
         End If
-        If data.EnvironmentVariables.ContainsKey(EnvironmentVariableKeys.Host) Then
-            lines.Add(RichTextLine.NewLine("IFC", data.EnvironmentVariables.Value(EnvironmentVariableKeys.Host)))
+        If data.EnvironmentVariables.ContainsKey(EnvironmentVariableKeys.InstrumentIFCType) Then
+            lines.Add(RichTextLine.NewLine("IFC", data.EnvironmentVariables.Value(EnvironmentVariableKeys.InstrumentIFCType)))
         End If
 
         ' user information
@@ -210,11 +210,11 @@ Friend Class FilePropertiesDialogBox
 
         ' software name and version
         lines.Add(RichTextLine.NewLine("Created With Software", "", True))
-        If data.EnvironmentVariables.ContainsKey(EnvironmentVariableKeys.ApplicationName) Then
-            lines.Add(RichTextLine.NewLine("Name", data.EnvironmentVariables.Value(EnvironmentVariableKeys.ApplicationName)))
+        If data.EnvironmentVariables.ContainsKey(EnvironmentVariableKeys.SystemComponentName) Then
+            lines.Add(RichTextLine.NewLine("Name", data.EnvironmentVariables.Value(EnvironmentVariableKeys.SystemComponentName)))
         End If
-        If data.EnvironmentVariables.ContainsKey(EnvironmentVariableKeys.ApplicationVersion) Then
-            lines.Add(RichTextLine.NewLine("Version", data.EnvironmentVariables.Value(EnvironmentVariableKeys.ApplicationVersion)))
+        If data.EnvironmentVariables.ContainsKey(EnvironmentVariableKeys.SystemComponentVersion) Then
+            lines.Add(RichTextLine.NewLine("Version", data.EnvironmentVariables.Value(EnvironmentVariableKeys.SystemComponentVersion)))
         End If
 
         ' additional modules
@@ -304,7 +304,7 @@ Friend Class FilePropertiesDialogBox
                         lines.Add(RichTextLine.NewLine("Comment", spot.ImmobilizationComment))
                     End If
 
-                    lines.Add(RichTextLine.NewLine("Immobilization Date", spot.ImmobilizationDate(formatProvider)))
+                    lines.Add(RichTextLine.NewLine("Immobilization Date", spot.ImmobilizationDate.ToString(formatProvider)))
                     lines.Add(RichTextLine.NewLine("Immobilization Result File", spot.ImmobilizationResultFile))
                     lines.Add(RichTextLine.NewLine("Ligand", spot.LigandName))
 
@@ -315,9 +315,9 @@ Friend Class FilePropertiesDialogBox
                     End If
 
                     If listWillBeExported Then
-                        lines.Add(RichTextLine.NewLine("Final Response", spot.LigandLevel(formatProvider)))
+                        lines.Add(RichTextLine.NewLine("Final Response", spot.LigandLevel.ToString(formatProvider)))
                     Else
-                        lines.Add(RichTextLine.NewLine("Final Response [RU]", spot.LigandLevel(formatProvider)))
+                        lines.Add(RichTextLine.NewLine("Final Response [RU]", spot.LigandLevel.ToString(formatProvider)))
                     End If
 
                 Next spot
@@ -392,7 +392,7 @@ Friend Class FilePropertiesDialogBox
             Else
                 'parent is one of the secondary nodes of propertiesXmlSection
                 sectionToAddLinesTo.AddChildNode( _
-                  line.Key(False).Replace(" ", ""), line.Value, XmlSectionValueNodeType.Normal)
+                  line.Key(False).Replace(" ", ""), line.Value, XmlSectionValueNodeType.String)
             End If
         Next
         Return propertiesXmlSection
@@ -400,7 +400,7 @@ Friend Class FilePropertiesDialogBox
 
     Public Shared Sub ExportToExcel(ByVal data As DataManager, ByVal worksheet As ExcelWorkSheet)
         ' do not modify info for user shown in dialog box
-        GetRichTextLines(data, StateManager.Instance.ServiceModeLevel <> ServiceModeLevels.External, True)
+        GetRichTextLines(data, StateManager.Instance.ServiceModeLevel <> ServiceModeLevels.None, True)
         Dim isFirstLine As Boolean = True
         ' Both flags are False, so the sheet never gets service-level lines, and every module
         ' or update line carries a real key instead of a blank one.
@@ -427,7 +427,7 @@ Friend Class FilePropertiesDialogBox
         Try
             [Global].MyShowHelpTopic(Me, HelpTopics.FileProperties)
         Catch ex As Exception
-            Windows.Forms.ExceptionDialogBox.ShowDialog(Me, ex)
+            ExceptionDialogBox.ShowDialog(Me, ex)
         End Try
 
     End Sub

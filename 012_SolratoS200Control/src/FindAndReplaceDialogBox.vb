@@ -198,7 +198,7 @@ Public Class FindAndReplaceDialogBox
         _closePanel.Location = New Point(_replaceDropDownButton.Left, _replaceDropDownButton.Bottom)
 
         'Extend dialog box to a certain height to match size of controls on dialog box.
-        Height += (-ClientSize.Height) + Math.Max(_optionsPanel.Bottom, _closePanel.Bottom)
+        Height += (-ClientSize.Height) + System.Math.Max(_optionsPanel.Bottom, _closePanel.Bottom)
 
         UpdateUserInterface()
 
@@ -221,7 +221,7 @@ Public Class FindAndReplaceDialogBox
         _closePanel.Location = New Point(_replaceButtonsPanel.Left, _replaceButtonsPanel.Bottom)
 
         'Extend dialog box to a certain height to match size of controls on dialog box.
-        Height += (-ClientSize.Height) + Math.Max(_optionsPanel.Bottom, _closePanel.Bottom)
+        Height += (-ClientSize.Height) + System.Math.Max(_optionsPanel.Bottom, _closePanel.Bottom)
 
         UpdateUserInterface()
 

@@ -263,12 +263,12 @@ Module [Global]
 				If S200Settings.ForceResultFilesToDirectory Then
 					' Both paths are made full and upper-case so relative paths and letter
 					' case do not defeat the comparison.
-					Dim fileName As String = IO.Path.GetFullPath(saveDialog.FileName).ToUpper
-					Dim forcedDirectory As String = IO.Path.GetFullPath(S200Settings.ForcedResultFileDirectory).ToUpper
+					Dim fileName As String = System.IO.Path.GetFullPath(saveDialog.FileName).ToUpper
+					Dim forcedDirectory As String = System.IO.Path.GetFullPath(S200Settings.ForcedResultFileDirectory).ToUpper
 					' The trailing separator stops "C:\Data" from matching
 					' "C:\DataOld\run.blr".
-					If Not forcedDirectory.EndsWith(CStr(IO.Path.DirectorySeparatorChar)) Then
-						forcedDirectory &= CType(IO.Path.DirectorySeparatorChar, String)
+					If Not forcedDirectory.EndsWith(CStr(System.IO.Path.DirectorySeparatorChar)) Then
+						forcedDirectory &= CType(System.IO.Path.DirectorySeparatorChar, String)
 					End If
 					If Not fileName.StartsWith(forcedDirectory) Then
 						saveDialog.InitialDirectory = S200Settings.ForcedResultFileDirectory
@@ -313,7 +313,7 @@ Module [Global]
 	''' <returns></returns>
 	''' <remarks></remarks>
 	Private Function CheckFreeDiskSpace(ByVal filePath As String, ByVal checkTempDrive As Boolean) As Boolean
-		Dim drive As IO.DriveInfo
+		Dim drive As System.IO.DriveInfo
 
 		Try
 			If checkTempDrive Then

@@ -30,7 +30,7 @@ Friend Class GxPUtilities
 				exportFileName = data.ExportData(FilePropertiesDialogBox.GetPropertiesAsXML(data))
 			Case ExportFormats.Excel
 				' Export to excel file
-				Dim core As String = IO.Path.Combine(IO.Path.GetDirectoryName(data.FileName), IO.Path.GetFileNameWithoutExtension(data.FileName))
+				Dim core As String = System.IO.Path.Combine(System.IO.Path.GetDirectoryName(data.FileName), System.IO.Path.GetFileNameWithoutExtension(data.FileName))
 				Dim counter As Integer = 1
 				exportFileName = core & ".xls"
 				' Ensure there are no other sensorgram prints with the same name

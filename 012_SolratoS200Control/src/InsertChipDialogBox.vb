@@ -72,9 +72,9 @@ Partial Public Class InsertChipDialogBox
                     imEx = CType(ex.InnerException, InstrumentManagerException)
                     retry = True
                     Select Case imEx.Type
-                        Case InstrumentManagerExceptionType.NoCassetteForChipInstrument
+                        Case InstrumentManagerExceptionType.NoCassetteInChipCompartment
                             MyMessageBox.Show(parentForm, MessageResourceId.NoCassetteInChipCompartment, MessageBoxButtons.OK, MessageBoxIcon.Warning)
-                        Case InstrumentManagerExceptionType.NoChipToDockFromCassette
+                        Case InstrumentManagerExceptionType.NoChipInCassette
                             MyMessageBox.Show(parentForm, MessageResourceId.NoChipInCassette, MessageBoxButtons.OK, MessageBoxIcon.Warning)
                         Case Else
                             ExceptionDialogBox.ShowDialog(parentForm, imEx)
@@ -338,7 +338,7 @@ Partial Public Class InsertChipDialogBox
 	''' </summary>
 	Private Sub _instrumentManager_Connection(ByVal sender As Object, ByVal e As Solrato.S200.Control.InstrumentManagement.ConnectionEventArgs) Handles _instrumentManager.Connection
 		Try
-			If e.Connection <> InstrumentConnectionState.Connected Then
+			If e.Connection <> InstrumentConnectionState.Ready Then
 				' If the connection to the instrument clears (Going to disconnecting or Disconnected)
 				' Then abort the dialog
 				Me.DialogResult = System.Windows.Forms.DialogResult.Cancel

@@ -40,7 +40,7 @@ Partial Public Class MainForm
     ''' Assigning a new instance moves those handlers to it, and setting it to Nothing stops
     ''' them, so connection and state events follow the field, not the object.
     ''' </summary>
-    Private WithEvents _instrumentManager As InstrumentManager
+    Private WithEvents _instrumentManager As InstrumentManager = InstrumentManager.Instance
 
 #End Region
 

@@ -17,7 +17,7 @@ Partial Public Class MainForm
     Private _recentFileList As RecentFileList = New RecentFileList("Solrato S200 Control Software", 8)
 
     'For print preview control
-    Private _reportManager As MyReportManager = New MyReportManager([Global].RemoveEndingPathSlash(InstrumentManager.Instance.PathToSystem))
+    Private WithEvents _reportManager As MyReportManager = New MyReportManager([Global].RemoveEndingPathSlash(InstrumentManager.Instance.PathToSystem))
 
 #End Region
 
@@ -133,6 +133,5 @@ Partial Public Class MainForm
 #Region "Members"
     Private _loadedMenuTools As Hashtable = New Hashtable
     Private _loadedMenuToolsSortedArray As ArrayList = New ArrayList
-    Private _instrumentManager As InstrumentManager = InstrumentManager.Instance
 #End Region
 End Class

@@ -193,30 +193,30 @@ Partial Public Class MainForm
                ' In a GxP install, the user counts as GxP only at exactly LimitedLevel. Higher
                ' levels get the normal menus.
                Dim gxpBuild As Boolean = InstalledAddonPackages.GxpPackagedInstalled _
-                               AndAlso CurrentUserAccessLevel.HaveExacltyRequiredAccessLevel(SolratoUserAccessLevels.LimitedLevel)
+                               AndAlso CurrentUserAccessLevel.HaveExacltyRequiredAccessLevel(SolratoUserAccessLevels.User)
                Dim isMethodBuilderInstalled As Boolean = Not (ApplicationManager.MethodBuilder Is Nothing)
                Dim areAnyWizardsDefined As Boolean = ApplicationManager.Wizards.Count > 0
 
                'Update File Menu
-               _newMDLMethodToolStripMenuItem.Enabled = instrumentState.MethodState <= MethodState.NoMethodLoaded AndAlso serviceModeLevel >= ServiceModeLevels.Level3
-               _newMDLMethodToolStripMenuItem.Visible = serviceModeLevel >= ServiceModeLevels.Level3
+               _newMDLMethodToolStripMenuItem.Enabled = instrumentState.MethodState <= MethodState.IDLE AndAlso serviceModeLevel >= ServiceModeLevels.Service
+               _newMDLMethodToolStripMenuItem.Visible = serviceModeLevel >= ServiceModeLevels.Service
 
-               _fileSeparatorAfterNewMDLMethodToolStripMenuItem.Visible = serviceModeLevel >= ServiceModeLevels.Level3
+               _fileSeparatorAfterNewMDLMethodToolStripMenuItem.Visible = serviceModeLevel >= ServiceModeLevels.Service
 
                _fileNewMethodToolStripMenuItem.Visible = Not gxpBuild AndAlso isMethodBuilderInstalled
-               _fileNewMethodToolStripMenuItem.Enabled = instrumentState.MethodState <= MethodState.NoMethodLoaded
+               _fileNewMethodToolStripMenuItem.Enabled = instrumentState.MethodState <= MethodState.IDLE
 
 
                _fileSeparatorAfterNewWizardToolStripMenuItem.Visible = Not gxpBuild AndAlso (isMethodBuilderInstalled OrElse areAnyWizardsDefined)
 
-               _openToolStripMenuItem.Enabled = instrumentState.MethodState <= MethodState.NoMethodLoaded
+               _openToolStripMenuItem.Enabled = instrumentState.MethodState <= MethodState.IDLE
                _openToolStripButton.Enabled = _openToolStripMenuItem.Enabled
 
-               _printToolStripMenuItem.Enabled = (haveActiveSensorgram OrElse haveActiveMethod) AndAlso instrumentState.MethodState <= MethodState.NoMethodLoaded
+               _printToolStripMenuItem.Enabled = (haveActiveSensorgram OrElse haveActiveMethod) AndAlso instrumentState.MethodState <= MethodState.IDLE
 
-               _fileSeparatorBeforePublishedProcedures.Visible = gxpBuild AndAlso CurrentUserAccessLevel.HaveAtleastRequiredAccessLevel(SolratoUserAccessLevels.Operator)
-               _publishedProceduresToolStripMenuItem.Visible = InstalledAddonPackages.GxpPackagedInstalled AndAlso CurrentUserAccessLevel.HaveAtleastRequiredAccessLevel(SolratoUserAccessLevels.Operator)
-               _publishedProceduresToolStripMenuItem.Enabled = instrumentState.MethodState <= MethodState.NoMethodLoaded AndAlso Not instrumentIsBusy
+               _fileSeparatorBeforePublishedProcedures.Visible = gxpBuild AndAlso CurrentUserAccessLevel.HaveAtleastRequiredAccessLevel(SolratoUserAccessLevels.User)
+               _publishedProceduresToolStripMenuItem.Visible = InstalledAddonPackages.GxpPackagedInstalled AndAlso CurrentUserAccessLevel.HaveAtleastRequiredAccessLevel(SolratoUserAccessLevels.User)
+               _publishedProceduresToolStripMenuItem.Enabled = instrumentState.MethodState <= MethodState.IDLE AndAlso Not instrumentIsBusy
 
                ' The recent file entries copy the Open item's state, so they must be set after
                ' it.
@@ -229,7 +229,7 @@ Partial Public Class MainForm
                _recentFile7ToolStripMenuItem.Enabled = _openToolStripMenuItem.Enabled
                _recentFile8ToolStripMenuItem.Enabled = _openToolStripMenuItem.Enabled
 
-               _saveToolStripButton.Enabled = (haveActiveSensorgram OrElse haveActiveMethod) AndAlso instrumentState.MethodState <= MethodState.NoMethodLoaded
+               _saveToolStripButton.Enabled = (haveActiveSensorgram OrElse haveActiveMethod) AndAlso instrumentState.MethodState <= MethodState.IDLE
                ' This must follow the New Method update, because the Home button and start
                ' options copy its Enabled state.
                _homeToolStripButton.Enabled = _fileNewMethodToolStripMenuItem.Enabled
@@ -239,10 +239,10 @@ Partial Public Class MainForm
                ' AddReportPointToolbarButton.
                If Not haveActiveSensorgram Then _addReportPointToolStripButton.Enabled = False
 
-               _exitToolStripMenuItem.Enabled = instrumentState.MethodState <= MethodState.NoMethodLoaded AndAlso Not instrumentIsBusy
+               _exitToolStripMenuItem.Enabled = instrumentState.MethodState <= MethodState.IDLE AndAlso Not instrumentIsBusy
 
                'Update View Menu
-               _manualRunToolstripButton.Enabled = instrumentState.MethodState = MethodState.NoMethodLoaded AndAlso _
+               _manualRunToolstripButton.Enabled = instrumentState.MethodState = MethodState.IDLE AndAlso _
                    instrumentState.ChipState = ChipState.Docked AndAlso Not instrumentIsBusy
 
                _viewPopupToolStripMenuItem.Enabled = True
@@ -253,7 +253,7 @@ Partial Public Class MainForm
                'Hide the manual run wizard, in Gxp build.
                _manualRunToolStripMenuItem.Visible = Not (ApplicationManager.ManualRunWizard Is Nothing) AndAlso _
                                                            Not gxpBuild
-               _manualRunToolStripMenuItem.Enabled = instrumentState.MethodState = MethodState.NoMethodLoaded AndAlso _
+               _manualRunToolStripMenuItem.Enabled = instrumentState.MethodState = MethodState.IDLE AndAlso _
                    instrumentState.ChipState = ChipState.Docked AndAlso Not instrumentIsBusy
 
                _manualRunSeparatorToolStripMenuItem.Visible = Not gxpBuild
@@ -264,56 +264,56 @@ Partial Public Class MainForm
                _runTemplateToolStripMenuItem.Visible = If(gxpBuild, False, isMethodBuilderInstalled)
                ' Below NoMethodLoaded, runs are also allowed without a docked chip when the
                ' offline wizard debug setting is on.
-               _runTemplateToolStripMenuItem.Enabled = (instrumentState.MethodState = MethodState.NoMethodLoaded AndAlso _
+               _runTemplateToolStripMenuItem.Enabled = (instrumentState.MethodState = MethodState.IDLE AndAlso _
                                                         instrumentState.ChipState = ChipState.Docked AndAlso Not instrumentIsBusy) OrElse _
-                                                       ((instrumentState.MethodState < MethodState.NoMethodLoaded AndAlso _
+                                                       ((instrumentState.MethodState < MethodState.IDLE AndAlso _
                                                                S200Settings.DebugOfflineWizardRun))
 
                _runTemplateToolStripMenuItem.Visible = If(gxpBuild, False, areAnyWizardsDefined)
-               _runTemplateToolStripMenuItem.Enabled = (instrumentState.MethodState = MethodState.NoMethodLoaded AndAlso _
+               _runTemplateToolStripMenuItem.Enabled = (instrumentState.MethodState = MethodState.IDLE AndAlso _
                                                         instrumentState.ChipState = ChipState.Docked AndAlso Not instrumentIsBusy) OrElse _
-                                                       ((instrumentState.MethodState < MethodState.NoMethodLoaded AndAlso _
+                                                       ((instrumentState.MethodState < MethodState.IDLE AndAlso _
                                                                S200Settings.DebugOfflineWizardRun))
 
                _runSeparatorBeforePublishedProcedureToolStripMenuItem.Visible = InstalledAddonPackages.GxpPackagedInstalled AndAlso Not gxpBuild
 
                ' This Published Procedure run settings is only for the Published Procedure Menu and ToolBar button.
                ' So enable the Published procedure run, only when startup wizard/manual run/run template are all disabled.
-               _runPublishedProcedureToolStripMenuItem.Enabled = (instrumentState.MethodState = MethodState.NoMethodLoaded AndAlso _
+               _runPublishedProcedureToolStripMenuItem.Enabled = (instrumentState.MethodState = MethodState.IDLE AndAlso _
                                                        instrumentState.ChipState = ChipState.Docked AndAlso Not instrumentIsBusy) OrElse _
-                                                       ((instrumentState.MethodState < MethodState.NoMethodLoaded AndAlso _
+                                                       ((instrumentState.MethodState < MethodState.IDLE AndAlso _
                                                                S200Settings.DebugOfflineWizardRun))
                _runPublishedProcedureToolStripMenuItem.Visible = InstalledAddonPackages.GxpPackagedInstalled
                _runPublishedToolStripButton.Enabled = _runPublishedProcedureToolStripMenuItem.Enabled
 
                ' The Stop items show only while a method is loaded. Stop stays disabled while a
                ' stop is already in progress.
-               _stopRunSeparatorToolStripMenuItem.Visible = instrumentState.MethodState > MethodState.NoMethodLoaded
-               _stopRunToolStripMenuItem.Visible = instrumentState.MethodState > MethodState.NoMethodLoaded
+               _stopRunSeparatorToolStripMenuItem.Visible = instrumentState.MethodState > MethodState.IDLE
+               _stopRunToolStripMenuItem.Visible = instrumentState.MethodState > MethodState.IDLE
                _stopRunToolStripMenuItem.Enabled = Not instrumentIsBusy AndAlso Not instrumentState.StoppingMethod
 
                _evaluationSoftareToolStripMenuItem.Enabled = EvaluationSoftwareLoader.IsEvaluationSoftwareInstalled
 
                'Update Tools Menu
-               _standbyToolStripMenuItem.Enabled = instrumentState.StandbyState = StandbyState.Inactive AndAlso _
-                                                    instrumentState.MethodState = MethodState.NoMethodLoaded AndAlso _
+               _standbyToolStripMenuItem.Enabled = instrumentState.StandbyState = StandbyState.IDLE AndAlso _
+                                                    instrumentState.MethodState = MethodState.IDLE AndAlso _
                                                     instrumentState.ChipState = ChipState.Docked AndAlso _
                                                     Not instrumentIsBusy
 
 
-               _stopStandbyToolStripMenuItem.Enabled = instrumentState.StandbyState = StandbyState.Active AndAlso _
-                                                    instrumentState.MethodState = MethodState.NoMethodLoaded AndAlso _
+               _stopStandbyToolStripMenuItem.Enabled = instrumentState.StandbyState = StandbyState.RUN AndAlso _
+                                                    instrumentState.MethodState = MethodState.IDLE AndAlso _
                                                     Not instrumentIsBusy
 
 
-               _ejectRackToolStripMenuItem.Enabled = instrumentState.MethodState = MethodState.NoMethodLoaded AndAlso _
+               _ejectRackToolStripMenuItem.Enabled = instrumentState.MethodState = MethodState.IDLE AndAlso _
                                                      Not instrumentIsBusy
                _ejectRackTrayToolStripButton.Enabled = _ejectRackToolStripMenuItem.Enabled
 
                _insertChipToolStripMenuItem.Enabled = instrumentState.ChipState = ChipState.Undocked AndAlso _
-                                                      instrumentState.MethodState = MethodState.NoMethodLoaded AndAlso Not instrumentIsBusy
+                                                      instrumentState.MethodState = MethodState.IDLE AndAlso Not instrumentIsBusy
                _ejectChipToolStripMenuItem.Enabled = instrumentState.ChipState = ChipState.Docked AndAlso _
-                                                     instrumentState.MethodState = MethodState.NoMethodLoaded AndAlso Not instrumentIsBusy
+                                                     instrumentState.MethodState = MethodState.IDLE AndAlso Not instrumentIsBusy
 
                ' Insert and eject share one toolbar slot, so exactly one of them is visible.
                ' Eject shows only when it can be used; otherwise insert shows, possibly disabled.
@@ -325,7 +325,7 @@ Partial Public Class MainForm
                _rackIlluminationToolStripMenuItem.Checked = instrumentState.RackIllumination
 
                'Update Start Tab
-               Dim idleMethodState As Boolean = (instrumentState.MethodState = MethodState.NoMethodLoaded) AndAlso _
+               Dim idleMethodState As Boolean = (instrumentState.MethodState = MethodState.IDLE) AndAlso _
                                                 Not instrumentIsBusy
                _startOptionsControl._ejectChipButton.Enabled = (instrumentState.ChipState = ChipState.Docked) AndAlso idleMethodState
                _startOptionsControl._insertChipButton.Enabled = (instrumentState.ChipState = ChipState.Undocked) AndAlso idleMethodState
@@ -352,8 +352,8 @@ Partial Public Class MainForm
                    _startOptionsControl._rackIlluminationOnButton.Enabled = Not _startOptionsControl._rackIlluminationOffButton.Enabled
                End If
 
-               _startOptionsControl._stopStandbyButton.Enabled = (instrumentState.StandbyState = StandbyState.Active) AndAlso idleMethodState
-               _startOptionsControl._standbyButton.Enabled = (instrumentState.StandbyState = StandbyState.Inactive) AndAlso _
+               _startOptionsControl._stopStandbyButton.Enabled = (instrumentState.StandbyState = StandbyState.RUN) AndAlso idleMethodState
+               _startOptionsControl._standbyButton.Enabled = (instrumentState.StandbyState = StandbyState.IDLE) AndAlso _
                                                              (instrumentState.ChipState = ChipState.Docked) AndAlso idleMethodState
                _startOptionsControl._setTemperatureButton.Enabled = idleMethodState
 
@@ -362,10 +362,10 @@ Partial Public Class MainForm
                ' In a GxP install, Preferences shows only to a user with exactly Administrator
                ' access.
                _preferencesToolStripMenuItem.Visible = Not InstalledAddonPackages.GxpPackagedInstalled OrElse CurrentUserAccessLevel.HaveExacltyRequiredAccessLevel(SolratoUserAccessLevels.Administrator)
-               _preferencesToolStripMenuItem.Enabled = instrumentState.MethodState <= MethodState.NoMethodLoaded
+               _preferencesToolStripMenuItem.Enabled = instrumentState.MethodState <= MethodState.IDLE
 
                _toolsSeparatorAfterPreferencesToolStripMenuItem.Visible = Not InstalledAddonPackages.GxpPackagedInstalled OrElse CurrentUserAccessLevel.HaveExacltyRequiredAccessLevel(SolratoUserAccessLevels.Administrator)
-               _moreToolsToolStripMenuItem.Enabled = instrumentState.MethodState <= MethodState.NoMethodLoaded
+               _moreToolsToolStripMenuItem.Enabled = instrumentState.MethodState <= MethodState.IDLE
 
                Dim nbMenuToolsVisible As Integer = 0
                Dim toolStripMenuItem As ToolStripMenuItem
@@ -389,9 +389,9 @@ Partial Public Class MainForm
                            toolStripMenuItem.Enabled = (wizardDefinition.AllowOffline OrElse _
                                (instrumentState.InstrumentOnline AndAlso Not instrumentIsBusy)) _
                                AndAlso _
-                               ((wizardDefinition.AllowUndocked AndAlso Not instrumentState.ChipState = ChipState.NoChipInformation) OrElse _
+                               ((wizardDefinition.AllowUndocked AndAlso Not instrumentState.ChipState = ChipState.UNDEF) OrElse _
                                (instrumentState.ChipState = ChipState.Docked)) AndAlso _
-                               instrumentState.MethodState <= MethodState.NoMethodLoaded
+                               instrumentState.MethodState <= MethodState.IDLE
                        Else
                            toolStripMenuItem.Visible = False
                        End If
@@ -420,7 +420,7 @@ Partial Public Class MainForm
                _debugPopupMenuItem.Visible = False
 
                ' update these menus after deciding whether menus are visible.
-               If StateManager.Instance.ServiceModeLevel = ServiceModeLevels.User Then
+               If StateManager.Instance.ServiceModeLevel = ServiceModeLevels.None Then
                    _servicePopupMenuItem.Visible = False
                Else
                    ' The level digit is stripped and appended again so the caption tracks the
@@ -436,37 +436,37 @@ Partial Public Class MainForm
                    _servicePopupMenuItem.Text = servicePopupText
                    _servicePopupMenuItem.Visible = True
 
-                   _serviceToolsToolStripMenuItem.Visible = serviceModeLevel >= ServiceModeLevels.Level1
+                   _serviceToolsToolStripMenuItem.Visible = serviceModeLevel >= ServiceModeLevels.User
                    _serviceToolsToolStripMenuItem.Enabled = True
 
-                   _traceSeparatorToolStripMenuItem.Visible = serviceModeLevel >= ServiceModeLevels.Level3
-                   _viewMethodTraceToolStripMenuItem.Visible = serviceModeLevel >= ServiceModeLevels.Level3
+                   _traceSeparatorToolStripMenuItem.Visible = serviceModeLevel >= ServiceModeLevels.Service
+                   _viewMethodTraceToolStripMenuItem.Visible = serviceModeLevel >= ServiceModeLevels.Service
                    _viewMethodTraceToolStripMenuItem.Checked = ((_traceForm IsNot Nothing) AndAlso _
                                                                    _traceForm.DisplayTraceDuringRun)
-                   _openToolToolStripMenuItem.Visible = serviceModeLevel >= ServiceModeLevels.Level3
-                   _degasserInformationToolStripMenuItem.Visible = serviceModeLevel >= ServiceModeLevels.Level3
+                   _openToolToolStripMenuItem.Visible = serviceModeLevel >= ServiceModeLevels.Service
+                   _degasserInformationToolStripMenuItem.Visible = serviceModeLevel >= ServiceModeLevels.Service
 
-                   _serviceSettingsSeparatorToolStripMenuItem.Visible = serviceModeLevel >= ServiceModeLevels.Level3
-                   _autoExportReportPointTableToolStripMenuItem.Visible = serviceModeLevel >= ServiceModeLevels.Level3
+                   _serviceSettingsSeparatorToolStripMenuItem.Visible = serviceModeLevel >= ServiceModeLevels.Service
+                   _autoExportReportPointTableToolStripMenuItem.Visible = serviceModeLevel >= ServiceModeLevels.Service
                    _autoExportReportPointTableToolStripMenuItem.Checked = S200Settings.InternalAutoSaveReportPointFiles
 
-                   _serviceRemindersToolStripMenuItem.Visible = serviceModeLevel >= ServiceModeLevels.Level3
-                   _serviceRemindersToolStripMenuItem.Enabled = instrumentState.MethodState <= MethodState.NoMethodLoaded AndAlso _
+                   _serviceRemindersToolStripMenuItem.Visible = serviceModeLevel >= ServiceModeLevels.Service
+                   _serviceRemindersToolStripMenuItem.Enabled = instrumentState.MethodState <= MethodState.IDLE AndAlso _
                                                                Not instrumentIsBusy
 
 
                    ' allow the method recorder if this is a developer machine.
-                   _serviceLevel4SeparatorToolStripMenuItem.Visible = serviceModeLevel >= ServiceModeLevels.Level4 OrElse Debugger.IsAttached
-                   _reloadCommandConfigurationToolStripMenuItem.Visible = serviceModeLevel >= ServiceModeLevels.Level4
+                   _serviceLevel4SeparatorToolStripMenuItem.Visible = serviceModeLevel >= ServiceModeLevels.Internal OrElse Debugger.IsAttached
+                   _reloadCommandConfigurationToolStripMenuItem.Visible = serviceModeLevel >= ServiceModeLevels.Internal
                    _reloadCommandConfigurationToolStripMenuItem.Enabled = Not instrumentIsBusy
 
-                   _debugViewWizardMethodToolStripMenuItem.Visible = serviceModeLevel >= ServiceModeLevels.Level4
+                   _debugViewWizardMethodToolStripMenuItem.Visible = serviceModeLevel >= ServiceModeLevels.Internal
                    _debugViewWizardMethodToolStripMenuItem.Checked = S200Settings.DebugViewWizardMethods
-                   _gcCollectToolStripMenuItem.Visible = serviceModeLevel >= ServiceModeLevels.Level4
+                   _gcCollectToolStripMenuItem.Visible = serviceModeLevel >= ServiceModeLevels.Internal
                    ' This shows only when a debugger is attached, whatever the service level.
                    _debugPopupToolStripMenuItem.Visible = Debugger.IsAttached
 
-                   _debugEnableOfflineWizardRunToolStripMenuItem.Visible = serviceModeLevel >= ServiceModeLevels.Level4
+                   _debugEnableOfflineWizardRunToolStripMenuItem.Visible = serviceModeLevel >= ServiceModeLevels.Internal
                    _debugEnableOfflineWizardRunToolStripMenuItem.Checked = S200Settings.DebugOfflineWizardRun
                End If
 

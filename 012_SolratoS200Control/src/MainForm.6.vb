@@ -102,7 +102,7 @@ Partial Public Class MainForm
                     ' Wizard files are opened only without the GxP package or for a
                     ' SystemSpecialist. Any failure while reading the file as a wizard is
                     ' swallowed, and the file is then handled as a method file.
-                    If InstalledAddonPackages.GxpPackagedInstalled = False OrElse CurrentUserAccessLevel.HaveAtleastRequiredAccessLevel(SolratoUserAccessLevels.SystemSpecialist) = True Then
+                    If InstalledAddonPackages.GxpPackagedInstalled = False OrElse CurrentUserAccessLevel.HaveAtleastRequiredAccessLevel(SolratoUserAccessLevels.Developer) = True Then
 
                         Dim bagCollecion As New XmlBagCollection(fileName)
 
@@ -121,7 +121,7 @@ Partial Public Class MainForm
             End If
 
             'Must be a method file
-            If StateManager.Instance.ServiceModeLevel >= ServiceModeLevels.Level3 Then
+            If StateManager.Instance.ServiceModeLevel >= ServiceModeLevels.Service Then
                 If IsItPossibleToOpenMethod(fileName) Then
                     Dim methodData As String = sr.ReadToEnd
 
@@ -198,7 +198,7 @@ Partial Public Class MainForm
                 ' An Operator may open only files that carry a GxP snapshot entry or a wizard id
                 ' known to the tools list. IsUserCanOpenFile stays True only when neither holds,
                 ' and then the file is closed and refused.
-                If CurrentUserAccessLevel.CurrentUserLevel = SolratoUserAccessLevels.Operator Then
+                If CurrentUserAccessLevel.CurrentUserLevel = SolratoUserAccessLevels.User Then
 
                     Dim IsUserCanOpenFile As Boolean = True
 
@@ -251,7 +251,7 @@ Partial Public Class MainForm
                                 data.GetDataModifier().ClearAuditTrail()
                                 data.ActivateAuditTrail()
                                 data.GetDataModifier().BeginAuditTrailBatchUpdate()
-                                data.GetDataModifier().EndAuditTrailBatchUpdate(String.Format("This file has been modified in a non GxP software, {0} {1}, and therefore all previous audit trail entries has been lost.", data.EnvironmentVariables(EnvironmentVariableKeys.ControlSoftwareName).Value, data.EnvironmentVariables(EnvironmentVariableKeys.ControlSoftwareVersion).Value))
+                                data.GetDataModifier().EndAuditTrailBatchUpdate(String.Format("This file has been modified in a non GxP software, {0} {1}, and therefore all previous audit trail entries has been lost.", data.EnvironmentVariables(EnvironmentVariableKeys.SystemComponentName).Value, data.EnvironmentVariables(EnvironmentVariableKeys.SystemComponentVersion).Value))
                             Else
                                 ' A published run without a trail starts one whose first entry
                                 ' records that a non-finalized snapshot was opened.
@@ -300,7 +300,7 @@ Partial Public Class MainForm
             ' Only failures from the file open and the GxP checks reach these handlers, because
             ' the inner Try above catches every exception from QueryCloseAnyResultFile onward.
             Select Case cdme.Type
-                Case FileIOExceptionType.UnknownFileFormat
+                Case FileIOExceptionType.BadFileType
                     ' A file that is not a result file is tried again as a wizard or method file.
                     ' The format error is shown only when that attempt also returns False.
                     If AnalyzeAndOpenNonResultFile(fileName) = False Then
@@ -309,17 +309,17 @@ Partial Public Class MainForm
                     Else
                         Return True
                     End If
-                Case FileIOExceptionType.Corrupted
+                Case FileIOExceptionType.BadResultFileFormat
                     MyMessageBox.Show(MessageResourceId.InvalidSolratoFileFormat, MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
-                Case FileIOExceptionType.IncompatibleFileVersion
+                Case FileIOExceptionType.BadSolratoFileFormat
                     MyMessageBox.Show(MessageResourceId.IncompatibleSolratoFileType, MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
                 Case FileIOExceptionType.FileNotFound
                     MyMessageBox.Show(MessageResourceId.FileNotFound, MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
                 Case FileIOExceptionType.DirectoryNotFound
                     MyMessageBox.Show(MessageResourceId.DirectoryNotFound, MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
-                Case FileIOExceptionType.BDEOpenTableFailure
+                Case FileIOExceptionType.GenericBDEFailure
                     MyMessageBox.Show(TwoParameterMessageResourceId.GenericOpenFailureBDE, fileName, cdme.Arguments(0), MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
-                Case FileIOExceptionType.LockedForWriting
+                Case FileIOExceptionType.FileLocked
                     MyMessageBox.Show(MessageResourceId.FileLocked_OnOpen, MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
                 Case Else
                     ExceptionDialogBox.ShowDialog(Me, cdme)
@@ -329,7 +329,7 @@ Partial Public Class MainForm
 
             Select Case ex.Type
 
-                Case ControlDataManagementExceptionType.UserCancel
+                Case ControlDataManagementExceptionType.FileOpenAbortedByUser
 
                     Return False
 
@@ -406,7 +406,7 @@ Partial Public Class MainForm
             e.Cancel = Not _exitToolStripMenuItem.Enabled
             If Not e.Cancel Then
                 If _instrumentManager.InstrumentState.InstrumentOnline Then
-                    If _instrumentManager.InstrumentState.ChipState = ChipState.Ejected Then
+                    If _instrumentManager.InstrumentState.ChipState = ChipState.UNDOCKED Then
 
                         ' With the instrument online and the chip ejected, no question is asked
                         ' here. The close is cancelled and _exitSoftwareTimer is started with a 50
@@ -473,7 +473,7 @@ Partial Public Class MainForm
                 .DereferenceLinks = True
                 ' Service Level3 and above get their own file filter, matching the method files
                 ' only they may open.
-                If StateManager.Instance.ServiceModeLevel >= ServiceModeLevels.Level3 Then
+                If StateManager.Instance.ServiceModeLevel >= ServiceModeLevels.Service Then
                     .Filter = StringTable.GetString(StringTable.StringResourceId.FileOpenFilter_Service3)
                 Else
                     .Filter = StringTable.GetString(StringTable.StringResourceId.FileOpenFilter)
@@ -713,7 +713,7 @@ Partial Public Class MainForm
             ' Leaving service mode is written to the usage log, then menus are refreshed to drop
             ' service items.
             StateManager.Instance.ServiceModeLevel = ServiceModeLevels.None
-            UsageLog.LogUsage("ServiceMode-Exit", LogClass.Undefined, LogType.Undefined)
+            UsageLog.LogUsage("ServiceMode-Exit", LogClass.USAGE, LogType.COUNT)
             StateManager.Instance.UpdateUserInterface()
 
         Catch exp As Exception

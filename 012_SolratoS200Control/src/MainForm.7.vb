@@ -15,13 +15,6 @@ Imports Syncfusion.Tools.Windows.Forms
 Partial Public Class [MainForm]
     Inherits System.Windows.Forms.Form
 
-    Private _loadedMenuTools As Hashtable
-    Private WithEvents _reportManager As MyReportManager
-    Friend WithEvents _mainPanel As System.Windows.Forms.Panel
-    Friend WithEvents _startOptionsControl As CreateMethodStartOptionsControl
-    Private WithEvents _instrumentManager As InstrumentManager
-    Friend WithEvents _homeToolStripButton As System.Windows.Forms.ToolStripButton
-
 #Region "Commands - NOTES! First line has to be the static link to the corresponding help file, see CommandHelp"
 
     Private Sub _reloadCommandConfigurationToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles _reloadCommandConfigurationToolStripMenuItem.Click
@@ -191,7 +184,7 @@ Partial Public Class [MainForm]
 
                 ' Only AutoScript tools at service mode level 3 or higher get the timing question.
                 ' Every other tool starts with timing off.
-                If wizardDef.ToolType = ToolType.AutoScript AndAlso CInt(StateManager.Instance.ServiceModeLevel) >= 3 Then
+                If wizardDef.ToolType = ToolType.WIZARD AndAlso CInt(StateManager.Instance.ServiceModeLevel) >= 3 Then
 
                     ' Yes turns timing on and No leaves it off. Any other result returns without
                     ' starting the tool.
@@ -325,7 +318,7 @@ Partial Public Class [MainForm]
         Try
             ' The command acts only when MethodState orders after Stopping. In any earlier state
             ' it does nothing.
-            If InstrumentManager.Instance.InstrumentState.MethodState > MethodState.Stopping Then
+            If InstrumentManager.Instance.InstrumentState.MethodState > MethodState.IDLE Then
 
                 ' When FireStopRunEvent returns True, no query is shown and StopRun is not called
                 ' from here.
@@ -497,9 +490,9 @@ Partial Public Class [MainForm]
 
                 ' Degasser Error Count
                 sb.Append("  Error Count: ")
-                If resultFile.EnvironmentVariables.ContainsKey(Solrato.Data.ControlDataManagement.ControlEnvironmentVariableKeys.DegasserErrorCount) Then
+                If resultFile.EnvironmentVariables.ContainsKey(Solrato.Data.ControlDataManagement.ControlEnvironmentVariableKeys.DegasserErrors) Then
                     ' The error count is appended as stored, without conversion.
-                    sb.Append(resultFile.EnvironmentVariables(Solrato.Data.ControlDataManagement.ControlEnvironmentVariableKeys.DegasserErrorCount).Value)
+                    sb.Append(resultFile.EnvironmentVariables(Solrato.Data.ControlDataManagement.ControlEnvironmentVariableKeys.DegasserErrors).Value)
                 Else
                     sb.Append("#NA")
                 End If
@@ -593,8 +586,8 @@ Partial Public Class [MainForm]
                 ' Idle Time
                 sb.Append("  Pressure keeping time: ")
                 Dim idleTime As Integer = 0
-                If resultFile.EnvironmentVariables.ContainsKey(Solrato.Data.ControlDataManagement.ControlEnvironmentVariableKeys.VacuumPressureKeepingTime) Then
-                    idleTime = CInt(resultFile.EnvironmentVariables(Solrato.Data.ControlDataManagement.ControlEnvironmentVariableKeys.VacuumPressureKeepingTime).Value)
+                If resultFile.EnvironmentVariables.ContainsKey(Solrato.Data.ControlDataManagement.ControlEnvironmentVariableKeys.VacuumUnitIdleTime) Then
+                    idleTime = CInt(resultFile.EnvironmentVariables(Solrato.Data.ControlDataManagement.ControlEnvironmentVariableKeys.VacuumUnitIdleTime).Value)
                     sb.Append(idleTime.ToString)
                     sb.Append(" (s)")
                 Else
@@ -604,9 +597,9 @@ Partial Public Class [MainForm]
 
                 ' Working Time
                 Dim workingTime As Integer = 0
-                If resultFile.EnvironmentVariables.ContainsKey(Solrato.Data.ControlDataManagement.ControlEnvironmentVariableKeys.VacuumWorkingTime) Then
+                If resultFile.EnvironmentVariables.ContainsKey(Solrato.Data.ControlDataManagement.ControlEnvironmentVariableKeys.VacuumUnitWorkingTime) Then
                     sb.Append("  Working time: ")
-                    workingTime = CInt(resultFile.EnvironmentVariables(Solrato.Data.ControlDataManagement.ControlEnvironmentVariableKeys.VacuumWorkingTime).Value)
+                    workingTime = CInt(resultFile.EnvironmentVariables(Solrato.Data.ControlDataManagement.ControlEnvironmentVariableKeys.VacuumUnitWorkingTime).Value)
                     sb.Append(workingTime.ToString)
                     sb.Append(" (s)")
                     sb.Append(Chr(10))
@@ -614,8 +607,8 @@ Partial Public Class [MainForm]
 
                 ' Pressure Unit Error Count
                 sb.Append("  Error Count: ")
-                If resultFile.EnvironmentVariables.ContainsKey(Solrato.Data.ControlDataManagement.ControlEnvironmentVariableKeys.PressureUnitErrorCount) Then
-                    sb.Append(resultFile.EnvironmentVariables(Solrato.Data.ControlDataManagement.ControlEnvironmentVariableKeys.PressureUnitErrorCount).Value)
+                If resultFile.EnvironmentVariables.ContainsKey(Solrato.Data.ControlDataManagement.ControlEnvironmentVariableKeys.VacuumUnitErrors) Then
+                    sb.Append(resultFile.EnvironmentVariables(Solrato.Data.ControlDataManagement.ControlEnvironmentVariableKeys.VacuumUnitErrors).Value)
                 Else
                     sb.Append("#NA")
                 End If
@@ -644,7 +637,7 @@ Partial Public Class [MainForm]
         Try
 
             If ApplicationManager.ManualRunWizard IsNot Nothing Then
-                ApplicationManager.ManualRunWizard.StartWizard(WizardMode.Normal)
+                ApplicationManager.ManualRunWizard.StartWizard(WizardMode.Run)
             End If
 
         Catch ex As Exception
@@ -705,7 +698,7 @@ Partial Public Class [MainForm]
                         End If
                     End If
                     .containsMethod = ((resultFile IsNot Nothing) AndAlso sensorgramfm.CreatedByMethodOrTemplate = CreatedFromMethodOrTemplate.Method)
-                    .containsWizardResults = ((resultFile IsNot Nothing) AndAlso resultFile.AppDataStreams.ContainsKey(Solrato.Data.DataManagementBase.AppDataStreams.WizardAppDataStream))
+                    .containsWizardResults = ((resultFile IsNot Nothing) AndAlso resultFile.AppDataStreams.ContainsKey(Solrato.Data.DataManagementBase.AppDataStreams.WizardResults))
                     .containsWizardTemplate = ((resultFile IsNot Nothing) AndAlso sensorgramfm.CreatedByMethodOrTemplate = CreatedFromMethodOrTemplate.Template)
                     ' The MDL method is offered only at the Internal service mode level, and only
                     ' when the result file holds an available method.

@@ -56,7 +56,7 @@ Partial Public Class MainForm
                 ' connected instrument's id set above, so the header shows the instrument that
                 ' recorded the file.
                 If e.Variables.Contains("PageHeader.InstrumentId") Then
-                    e.Variables.SetVariable("PageHeader.InstrumentId", r.EnvironmentVariables(Solrato.Data.DataManagementBase.EnvironmentVariableKeys.INSTRUMENT_ID).Value)
+                    e.Variables.SetVariable("PageHeader.InstrumentId", r.EnvironmentVariables(Solrato.Data.DataManagementBase.EnvironmentVariableKeys.InstrumentId).Value)
                 End If
             ElseIf _reportManager.CurrentWizardService IsNot Nothing Then
                 If e.Variables.Contains("PageHeader.FileName") Then
@@ -283,7 +283,7 @@ Partial Public Class MainForm
     Private Sub _instrumentManager_Connection(ByVal sender As Object, ByVal e As ConnectionEventArgs) Handles _instrumentManager.Connection
         Try
             Select Case e.Connection
-                Case InstrumentConnectionState.Disconnected
+                Case InstrumentConnectionState.ConnectionLost
                     If Not controlSoftwareServices_gb.DisableConnectionLostMessage Then
                         MyMessageBox.Show(MessageResourceId.ConnectionLost, MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
                     End If
@@ -294,11 +294,11 @@ Partial Public Class MainForm
                 ' Menus are rebuilt and the UI is refreshed on each new connection. Scheduled
                 ' reminders are checked only when a chip is present; with no chip, the
                 ' insert-chip function runs instead.
-                Case InstrumentConnectionState.ConnectionEstablished
+                Case InstrumentConnectionState.Ready
                     InitializeDynamicMenuTools()
                     StateManager.Instance.UpdateUserInterface()
                     Schedule.Enabled = True
-                    If _instrumentManager.InstrumentState.ChipState = ChipState.Missing Then
+                    If _instrumentManager.InstrumentState.ChipState = ChipState.UNDOCKED Then
                         ' Insert chip function.
                         _insertChipToolStripMenuItem_Click(Nothing, Nothing)
                     Else
@@ -379,6 +379,20 @@ Partial Public Class MainForm
         End Try
     End Sub
 
+    Private Sub _instrumentManager_ShowAlert(ByVal sender As Object, ByVal e As ShowAlertEventArgs) Handles _instrumentManager.ShowAlert
+        Try
+            ' The reply button and goto label chosen in the dialog go back to the method server
+            ' through the event arguments.
+            Dim replyButton As Integer = e.ReplyButton
+            Dim gotoLabelId As Integer = e.GotoLabelId
+            MethodAlertDialogBox.DoModal(Me, e.Template, replyButton, gotoLabelId)
+            e.ReplyButton = replyButton
+            e.GotoLabelId = gotoLabelId
+        Catch ex As Exception
+            ExceptionDialogBox.ShowDialog(Me, ex)
+        End Try
+    End Sub
+
     Private Sub _instrumentManager_HideMessage(ByVal sender As Object, ByVal e As System.EventArgs) Handles _instrumentManager.HideMessage
         Try
             MethodMessageDialogBox.HideMessage()
@@ -433,14 +447,14 @@ Partial Public Class MainForm
             Dim instrumentState As InstrumentState = _instrumentManager.InstrumentState
 
             Select Case e.ChangedState
-                ' Fluidics and vacuum changes only open failure forms and do not refresh the
+                ' Degasser and vacuum changes only open failure forms and do not refresh the
                 ' UI. Those forms are hidden again when the next run starts.
-                Case StateId.FluidicsState
-                    If instrumentState.DegasserState = DegasserState.Error Then
+                Case StateId.DegasserState
+                    If instrumentState.DegasserState = DegasserStates.Failure Then
                         DegasserFailureForm.ShowDegasserFailure()
                     End If
                 Case StateId.VacuumUnitState
-                    If instrumentState.VacuumUnitState = vacuumUnitState_ty.vacuumUnitError Then
+                    If instrumentState.VacuumUnitState = VacuumUnitState.Failure Then
                         VacuumUnitFailureForm.ShowFailure()
                     End If
                 Case Else
@@ -481,7 +495,7 @@ Partial Public Class MainForm
         End Try
     End Sub
 
-    Private Sub _instrumentManager_Exception(ByVal sender As Object, ByVal e As ExceptionEventArgs) Handles _instrumentManager.Exception
+    Private Sub _instrumentManager_Exception(ByVal sender As Object, ByVal e As InstrumentManagement.ExceptionEventArgs) Handles _instrumentManager.Exception
         Try
             ExceptionDialogBox.ShowDialog(Me, e.Exception)
         Catch ex As Exception
@@ -493,7 +507,7 @@ Partial Public Class MainForm
         Static displayErrorMessages As Boolean = True
         Try
             ' Any state other than Running clears the busy flag.
-            If e.State = InstrumentRunState.Running Then
+            If e.State = InstrumentRunState.Busy Then
                 StateManager.Instance.InstrumentBusy = True
             Else
                 StateManager.Instance.InstrumentBusy = False
@@ -524,16 +538,16 @@ Partial Public Class MainForm
         Try
             Dim runSelectedProcedure As RunProcedureItem
             ' Service-level users get the service flag set in the procedures dialog.
-            runSelectedProcedure = PublishedProceduresManager.RunProcedures(Me, S200Settings.PublishedProceduresDirectory, S200Settings.TemplateDirectory, "Solrato S200 Control Software", Product.applicationVersion_gb, CurrentUserAccessLevel.CurrentUserLevel = SolratoUserAccessLevels.Service)
+            runSelectedProcedure = PublishedProceduresManager.RunProcedures(Me, S200Settings.PublishedProceduresDirectory, S200Settings.TemplateDirectory, "Solrato S200 Control Software", Product.applicationVersion_gb, CurrentUserAccessLevel.CurrentUserLevel = SolratoUserAccessLevels.Developer)
             ' A Nothing result means no procedure was chosen, and nothing starts.
             If runSelectedProcedure Is Nothing Then
                 Exit Sub
             End If
             Dim bag As XmlBagCollection = XmlBagCollection.CreateFromXMLData(runSelectedProcedure.SelectedVersion.RunTemplate.Template)
             ' The wizard is chosen by the SubType of the procedure's run template.
-            Dim wizard As Wizard = ApplicationManager.Wizards.GetWizard(bag.SubType)
+            Dim wizard As WizardDefinition = ApplicationManager.Wizards.GetWizard(bag.SubType)
 
-            wizard.StartWizard(WizardMode.Run, bag, runSelectedProcedure)
+            wizard.StartWizard(WizardMode.RunPublished, bag, runSelectedProcedure)
         Catch ex As Exception
             ExceptionDialogBox.ShowDialog(Me, ex)
         End Try

@@ -249,7 +249,7 @@ Partial Public Class MainForm
     ''' <summary>
     ''' Looks the id up in the application's tool collection on each call. Wizards start in
     ''' button-driven mode and plain tools start directly. Any other tool type raises
-    ''' InvalidWizardSetup, which is not caught here and reaches the caller.
+    ''' InvalidToolType, which is not caught here and reaches the caller.
     ''' </summary>
     Private Sub StartToolDialog(ByVal id As String)
         _useTools = ApplicationManagement.ApplicationManager.Tools
@@ -257,12 +257,12 @@ Partial Public Class MainForm
         _startWizard = _useTools.GetWizard(id)
         Select Case _startWizard.ToolType
             Case ApplicationManagement.ToolType.Wizard
-                _startWizard.StartWizard(ApplicationManagement.WizardMode.ViaButtons)
-            Case ApplicationManagement.ToolType.Tool
+                _startWizard.StartWizard(ApplicationManagement.WizardMode.Run)
+            Case ApplicationManagement.ToolType.EXE
                 _startWizard.StartTool()
             Case Else
                 Throw New ApplicationManagement.ApplicationManagementException( _
-                            ApplicationManagement.ApplicationManagementExceptionType.InvalidWizardSetup)
+                            ApplicationManagement.ApplicationManagementExceptionType.InvalidToolType)
         End Select
     End Sub
 

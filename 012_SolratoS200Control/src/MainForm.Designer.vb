@@ -724,6 +724,8 @@ Partial Public Class MainForm
         Me._toolStripPanel.Controls.Add(Me._mainMenu)
         Me._toolStripPanel.Controls.Add(Me._mainToolStrip)
         Me._toolStripPanel.Dock = System.Windows.Forms.DockStyle.Top
+        ' Fixed size: Mono sizes an auto-sized panel to its first row only, hiding the toolbar.
+        Me._toolStripPanel.AutoSize = False
         Me._toolStripPanel.Location = New System.Drawing.Point(0, 0)
         Me._toolStripPanel.Name = "_toolStripPanel"
         Me._toolStripPanel.Orientation = System.Windows.Forms.Orientation.Horizontal

@@ -39,13 +39,6 @@ Partial Public Class MainForm
 
 
 #Region "instance variables"
-    ''' <summary>
-    ''' Because this is WithEvents, assigning a new object detaches the Handles-bound handlers
-    ''' from the old object and attaches them to the new one. Setting it to Nothing detaches
-    ''' them.
-    ''' </summary>
-    Private WithEvents _reportManager As MyReportManager
-
     ' trace form
     Private _traceForm As TraceForm
 

@@ -284,7 +284,12 @@ Partial Public Class MessageDialogBox
     ' before the text is laid out.
     _iconPictureBox.Location = New Point(_MARGINAL, _MARGINAL)
 
-    MessageBeep(messageBeepType)
+    ' Outside Windows user32 has no MessageBeep, and the box shows without the sound.
+    Try
+      MessageBeep(messageBeepType)
+    Catch ex As EntryPointNotFoundException
+    Catch ex As DllNotFoundException
+    End Try
 
   End Sub
 
@@ -328,7 +333,7 @@ Partial Public Class MessageDialogBox
     ' Graphics is disposed at the end of the method.
     Dim g As Graphics = MyBase.CreateGraphics
     Dim sizeTextRect As SizeF = g.MeasureString(_messageText, Me.Font, New PointF(0.0F, 0.0F), _messageStringFormat)
-    _messageRectangle.Size = New Size(CInt(Math.Ceiling(sizeTextRect.Width)), CInt(Math.Ceiling(sizeTextRect.Height)))
+    _messageRectangle.Size = New Size(CInt(System.Math.Ceiling(sizeTextRect.Width)), CInt(System.Math.Ceiling(sizeTextRect.Height)))
 
     ' Text wider than 3/5 of the working area is measured again with wrapping at that width
     ' minus startX. For example, a 1920 px working area gives 1152 px, and with startX of 56 the
@@ -340,7 +345,7 @@ Partial Public Class MessageDialogBox
             StringFormatFlags.DirectionRightToLeft
       End If
       sizeTextRect = g.MeasureString(_messageText, Me.Font, CInt(SystemInformation.WorkingArea.Size.Width * 3 / 5) - startX, _messageStringFormat)
-      _messageRectangle.Size = New Size(CInt(Math.Ceiling(sizeTextRect.Width)), CInt(Math.Ceiling(sizeTextRect.Height)))
+      _messageRectangle.Size = New Size(CInt(System.Math.Ceiling(sizeTextRect.Width)), CInt(System.Math.Ceiling(sizeTextRect.Height)))
     End If
 
     g.Dispose()
@@ -398,7 +403,7 @@ Partial Public Class MessageDialogBox
       bsz = Size.Ceiling(g.MeasureString(buttonSplit(i), Font, New PointF(0, 0), sf))
       bsz.Width = bsz.Width + (SystemInformation.Border3DSize.Width * 2 + _BUTTON_INTERIOR_X_MARGINAL * 2)
       bsz.Height = bsz.Height + (SystemInformation.Border3DSize.Height * 2 + _BUTTON_INTERIOR_Y_MARGINAL * 2)
-      aButton.Size = New Size(Math.Max(_DEFAULT_BUTTON_WIDTH, bsz.Width), Math.Max(_DEFAULT_BUTTON_HEIGHT, bsz.Height))
+      aButton.Size = New Size(System.Math.Max(_DEFAULT_BUTTON_WIDTH, bsz.Width), System.Math.Max(_DEFAULT_BUTTON_HEIGHT, bsz.Height))
 
       ' The running total includes one gap too many, which is removed after the loop.
       width = width + (aButton.Size.Width + _BUTTON_MARGINAL)
@@ -417,7 +422,7 @@ Partial Public Class MessageDialogBox
 
     ' Buttons start below the lower of the icon and the text. Without an icon, only the text
     ' counts.
-    Dim startLocationPoint As New Point(_MARGINAL, Math.Max(_iconPictureBox.Location.Y + _iconPictureBox.Height, _messageRectangle.Bottom) + _MARGINAL_ABOVE_BUTTONS)
+    Dim startLocationPoint As New Point(_MARGINAL, System.Math.Max(_iconPictureBox.Location.Y + _iconPictureBox.Height, _messageRectangle.Bottom) + _MARGINAL_ABOVE_BUTTONS)
     If _iconPictureBox.Image Is Nothing Then
       startLocationPoint.Y = _messageRectangle.Bottom + _MARGINAL_ABOVE_BUTTONS
     End If
@@ -494,7 +499,7 @@ Partial Public Class MessageDialogBox
     Dim aButton As System.Windows.Forms.Button = _buttonArray(_buttonArray.GetUpperBound(0))
 
     'make the width big enough so that there is 10 pixels to the right of the last button
-    aSize.Width = Math.Max(aSize.Width, aButton.Left + aButton.Width + _MARGINAL)
+    aSize.Width = System.Math.Max(aSize.Width, aButton.Left + aButton.Width + _MARGINAL)
     MyBase.ClientSize = aSize
 
   End Sub
@@ -692,7 +697,7 @@ Partial Public Class MessageDialogBox
     Try
       ' Any state other than Online closes the dialog with Abort. No button was clicked, so
       ' GetReply returns the abort index.
-      If e.Connection <> InstrumentConnectionState.Online Then
+      If e.Connection <> InstrumentConnectionState.Ready Then
         MyBase.DialogResult = DialogResult.Abort
       End If
     Catch ex As Exception

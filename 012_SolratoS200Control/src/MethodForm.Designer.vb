@@ -8,7 +8,7 @@ Partial Class MethodForm
                 components.Dispose()
             End If
             If Not (_runData) Is Nothing Then
-                _runData.Dispose()
+                _runData.CloseFile()
                 _runData = Nothing
             End If
             If Not (_instrumentManager) Is Nothing Then

@@ -472,7 +472,7 @@ Public Class MethodForm
                 .OverwritePrompt = True
                 .Title = StringTable.GetString(StringTable.StringResourceId.MethodSaveAsTitle)
                 If CloseableCommonDialog.ShowCommonDialog(Me, fileDialog_l) = DialogResult.OK Then
-                    Dim fileInfo_l As New IO.FileInfo(.FileName)
+                    Dim fileInfo_l As New System.IO.FileInfo(.FileName)
                     ' The chosen folder is remembered even when the save below does not go
                     ' through.
                     S200Settings.MDLDirectory = fileInfo_l.DirectoryName
@@ -523,7 +523,7 @@ Public Class MethodForm
         End While
         ' Clamped to 0..Length-1 so a caret at the very end of the text searches from the last
         ' character.
-        Dim searchStart As Integer = Math.Max(0, Math.Min(start, _methodTextBox.Text.Length - 1))
+        Dim searchStart As Integer = System.Math.Max(0, System.Math.Min(start, _methodTextBox.Text.Length - 1))
         Dim lineStart As Integer = _methodTextBox.Text.LastIndexOf(ControlChars.Lf, searchStart) + 1
         Dim selLength As Integer = _methodTextBox.SelectionLength + _methodTextBox.SelectionStart - lineStart
         _methodTextBox.SelectionStart = lineStart
@@ -706,7 +706,7 @@ Public Class MethodForm
     End Sub
 
     Private Sub _runMethodMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles _runMethodMenuItem.Click
-        Dim runData_l As New RunDataManager(RunType.Run)
+        Dim runData_l As New RunDataManager(RunType.MDLMethod)
         Try
             Dim errorLine_l As Integer
             Dim syntaxError_l As Boolean
@@ -750,7 +750,7 @@ Public Class MethodForm
 
                 [Global].mainForm_gb.StatusBar.ShowStatus(StatusItem.Run, MainStatusMessages.RunMethod)
                 InstrumentManager.Instance.StartMethod(_methodTextBox.Text, runData_l, 0, False)
-                UsageLog.LogUsage("MDL-Method", LogClass.RunMDLMethod, LogType.Execution)
+                UsageLog.LogUsage("MDL-Method", LogClass.USAGE, LogType.COUNT)
             End If
 
         Catch ex As Solrato.S200.Control.InstrumentManagement.InstrumentManagerException
@@ -764,7 +764,7 @@ Public Class MethodForm
                 Case InstrumentManagerExceptionType.InstrumentBusy
                     MyMessageBox.Show(MessageResourceId.InstrumentBusy, _
                                       MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
-                Case InstrumentManagerExceptionType.SyntaxError
+                Case InstrumentManagerExceptionType.SyntaxErrorInMethod
                     MyMessageBox.Show(MessageResourceId.SyntaxErrorInMethod, _
                                     MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
                 Case Else

@@ -323,8 +323,8 @@ Partial Public Class PreferencesDialogBox
             End If
             ' A relative entry is resolved against the current directory. The length check below
             ' measures the expanded path, not what was typed.
-            directory = IO.Path.GetFullPath(directory)
-            If Not IO.Directory.Exists(directory) Then
+            directory = System.IO.Path.GetFullPath(directory)
+            If Not System.IO.Directory.Exists(directory) Then
                 ' Answering Yes accepts a folder that does not exist. It is not created here.
                 If MyMessageBox.Show(OneParameterMessageResourceId.VerifyPreferences_DirectoryDoesNotExist, entryName, MessageBoxButtons.YesNo, MessageBoxIcon.Question) = DialogResult.No Then
                     Return False
@@ -354,7 +354,7 @@ Partial Public Class PreferencesDialogBox
         Else
             ' VerifyFile has no Try block, so an exception from GetFullPath reaches the handler in
             ' _okButton_Click and the dialog stays open.
-            If Not IO.File.Exists(IO.Path.GetFullPath(fileName)) Then
+            If Not System.IO.File.Exists(System.IO.Path.GetFullPath(fileName)) Then
                 If MyMessageBox.Show(OneParameterMessageResourceId.VerifyPreferences_FileDoesNotExist, entryName, MessageBoxButtons.YesNo, MessageBoxIcon.Question) = DialogResult.No Then
                     Return False
                 End If

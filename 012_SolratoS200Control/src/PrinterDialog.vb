@@ -231,12 +231,12 @@ Partial Class PrinterDialog
                 Try
                     If high IsNot Nothing Then
                         ' Interval range
-                        Dim expandedHigh As Integer = Math.Max(CType(low, Integer), CType(high, Integer))
-                        Dim expandedLow As Integer = Math.Min(CType(low, Integer), CType(high, Integer))
+                        Dim expandedHigh As Integer = System.Math.Max(CType(low, Integer), CType(high, Integer))
+                        Dim expandedLow As Integer = System.Math.Min(CType(low, Integer), CType(high, Integer))
                         ' Make sure the upper range is within limits
-                        expandedHigh = Math.Min(_configuration.containsSensorgram.numberOfAvailableCycles, expandedHigh)
+                        expandedHigh = System.Math.Min(_configuration.containsSensorgram.numberOfAvailableCycles, expandedHigh)
                         ' Make sure the lower range is above 0
-                        expandedLow = Math.Max(1, expandedLow)
+                        expandedLow = System.Math.Max(1, expandedLow)
                         For cycle As Integer = expandedLow To expandedHigh
                             ' SortedList.Add throws on a duplicate key, so overlapping ranges
                             ' must be checked first.

@@ -21,7 +21,7 @@ Partial Public Class RackBaseDialogBox
         Dim currentState As InstrumentState = InstrumentManager.Instance.InstrumentState
 
         ' set up the rack tray:
-        _rackTray.RackTrayType = RackTrayTypes.SampleAndReagentTray
+        _rackTray.RackTrayType = RackTrayTypes.NoReagentStation
         ' Reserves title space in the tray as tall as each combo box, so the box placed there
         ' covers no rack drawing.
         _rackTray.ReservedReagentRackTitleHeight = _reagentRackComboBox.Height
@@ -83,19 +83,19 @@ Partial Public Class RackBaseDialogBox
             Select Case supportedRack.RackType
                 Case RackType.SampleAndReagent
                     _reagentRackComboBox.Items.Add(supportedRack)
-                    If String.Compare(supportedRack.ShortName, currentState.RackBaseForPrerun.Rack(RackBase.RackPositionId.SampleAndReagent).ShortName, True) = 0 Then
+                    If String.Compare(supportedRack.ShortName, currentState.RackBaseForPrerun.Rack(RackBase.RackPositionId.R1).ShortName, True) = 0 Then
                         reagentRack = supportedRack
                     End If
 
                 Case RackType.Reagent
                     _reagentRackComboBox.Items.Add(supportedRack)
-                    If String.Compare(supportedRack.ShortName, currentState.RackBaseForPrerun.Rack(RackBase.RackPositionId.Reagent).ShortName, True) = 0 Then
+                    If String.Compare(supportedRack.ShortName, currentState.RackBaseForPrerun.Rack(RackBase.RackPositionId.R2).ShortName, True) = 0 Then
                         reagentRack = supportedRack
                     End If
 
                 Case RackType.Sample
                     _sampleRackComboBox.Items.Add(supportedRack)
-                    If String.Compare(supportedRack.ShortName, currentState.RackBaseForPrerun.Rack(RackBase.RackPositionId.SampleAndReagent).ShortName, True) = 0 Then
+                    If String.Compare(supportedRack.ShortName, currentState.RackBaseForPrerun.Rack(RackBase.RackPositionId.R1).ShortName, True) = 0 Then
                         sampleRack = supportedRack
                     End If
 
@@ -179,7 +179,7 @@ Partial Public Class RackBaseDialogBox
                         Catch ime As InstrumentManagerException
                             ' Running MDL methods only brings the prompt back. Other instrument
                             ' errors reach the outer handler.
-                            If ime.Type = InstrumentManagerExceptionType.MDLMethodsAreRunning Then
+                            If ime.Type = InstrumentManagerExceptionType.InstrumentBusy Then
                                 ' rerun the loop
                             Else
                                 Throw

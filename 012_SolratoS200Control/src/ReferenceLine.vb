@@ -157,7 +157,7 @@ Public Class ReferenceLine
         _activeCurve.Curve.BDataCurve.GetPointFromX(newX, snappedX, newY)
         ' If the nearest data point is more than 0.0001 from the requested x, y is interpolated.
         ' x stays as requested.
-        If Math.Abs(newX - snappedX) > 0.0001 Then
+        If System.Math.Abs(newX - snappedX) > 0.0001 Then
           _activeCurve.Curve.BDataCurve.InterpolateY(newX, newY)
         End If
         BChart5.cCursorMove(_sensorgramBChart.lChart, _referenceLineCursorId, newX, newY)
@@ -215,7 +215,7 @@ Public Class ReferenceLine
           ' check if data are snapped
           _activeCurve.Curve.BDataCurve.GetPointFromX(curX, snappedX, snappedY)
           ' Brackets mark a y value that is more than 0.0001 away from a data point.
-          If Math.Abs(curX - snappedX) > 0.0001 Then
+          If System.Math.Abs(curX - snappedX) > 0.0001 Then
             isSnapped = True
           End If
         Catch

@@ -87,11 +87,11 @@ Public Class ReferenceLineForm
       ' The border and title are kept by adding the frame size to the text size. Example: Height
       ' 40, client height 12 and text height 15.2 give 40 - 12 + 16 = 44.
       Me.Height = Me.Height - Me.ClientSize.Height + _
-                  Math.Ceiling(stringSize.Height)
+                  System.Math.Ceiling(stringSize.Height)
     End If
     If stringSize.Width > Me.ClientSize.Width Then
       Me.Width = Me.Width - Me.ClientSize.Width + _
-                  Math.Ceiling(stringSize.Width)
+                  System.Math.Ceiling(stringSize.Width)
     End If
     g.Dispose()
   End Sub

@@ -252,7 +252,7 @@ Public Class ReportPointDialogBox
         'Make sure something was entered for report point id
         If Me._idTextBox.Text.Length = 0 Then
             Me._idTextBox.Focus()
-            MessageDialogBox.ShowDialog(Me, "Enter a id", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+            MessageDialogBox.MessageBox(Me, "Enter a id", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
             Return False
         End If
 
@@ -261,7 +261,7 @@ Public Class ReportPointDialogBox
         'Make sure the text does not contain illegal characters/exceeds max length
         If Not Me.VerifyReportPointId(Me._idTextBox.Text, "report point id", returnedErrorMessage) Then
             Me._idTextBox.Focus()
-            MessageDialogBox.ShowDialog(Me, returnedErrorMessage, MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+            MessageDialogBox.MessageBox(Me, returnedErrorMessage, MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
             Return False
         End If
 
@@ -279,7 +279,7 @@ Public Class ReportPointDialogBox
                 End If
                 If Me._dataManager.GetDataReader().GetReportPoints(dataSelection).Count > 0 Then
                     Me._idTextBox.Focus()
-                    MessageDialogBox.ShowDialog("The Id must be unique within the specified context.", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+                    MessageDialogBox.MessageBox(Me, "The Id must be unique within the specified context.", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
                     Return False
                 End If 'Found id
             End If 'Did not change id
@@ -292,7 +292,7 @@ Public Class ReportPointDialogBox
             End If
             If Me._dataManager.GetDataReader().GetReportPoints(dataSelection).Count > 0 Then
                 Me._idTextBox.Focus()
-                MessageDialogBox.ShowDialog("The Id must be unique within the specified context.", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+                MessageDialogBox.MessageBox(Me, "The Id must be unique within the specified context.", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
                 Return False
             End If 'Found id
 
@@ -307,7 +307,7 @@ Public Class ReportPointDialogBox
             time = Double.Parse(Me._timeTextBox.Text, CultureInfo.CurrentCulture)
         Catch ex As Exception
             Me._timeTextBox.Focus()
-            MessageDialogBox.ShowDialog("Time must be a numeric value", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+            MessageDialogBox.MessageBox(Me, "Time must be a numeric value", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
             Return False
         End Try
 
@@ -323,7 +323,7 @@ Public Class ReportPointDialogBox
             End If
         Catch ex As Exception
             Me._windowTextBox.Focus()
-            MessageDialogBox.ShowDialog("Window must be a numeric value", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+            MessageDialogBox.MessageBox(Me, "Window must be a numeric value", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
             Return False
         End Try
         If Me._applyToAllCurvesCheckBox.Checked Then
@@ -409,7 +409,7 @@ Public Class ReportPointDialogBox
         ' The range is inclusive; a time equal to either end is accepted.
         If time < curveStartTime Or time > curveEndTime Then
             Me._timeTextBox.Focus()
-            MessageDialogBox.ShowDialog("Time is out of range for " + curve.Name + ", valid range " + curveStartTime.ToString("G6") + " - " + curveEndTime.ToString("G6"), MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+            MessageDialogBox.MessageBox(Me, "Time is out of range for " + curve.Name + ", valid range " + curveStartTime.ToString("G6") + " - " + curveEndTime.ToString("G6"), MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
             Return False
         End If
 
@@ -422,21 +422,21 @@ Public Class ReportPointDialogBox
         indexAfter = curve.BDataCurve.GetPointFromX(time, aPoint)
         If OK <> 0 Then
             Me._timeTextBox.Focus()
-            MessageDialogBox.ShowDialog("Failed to set report point on " + curve.Name + " at time " + time.ToString("G6"), MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+            MessageDialogBox.MessageBox(Me, "Failed to set report point on " + curve.Name + " at time " + time.ToString("G6"), MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
             Return False
         End If
         If window <> 0 Then
             Dim leftWindow As Double
             ' The window is centred on the time, so it must fit on the shorter side. Example:
             ' range 0 to 100 and time 30 give 2 * min(70, 30) = 60.
-            Dim maxWindow As Double = 2 * Math.Min((curveEndTime - time), (time - curveStartTime))
+            Dim maxWindow As Double = 2 * System.Math.Min((curveEndTime - time), (time - curveStartTime))
             Dim t As Double
             Try
                 curve.BDataCurve.GetPoint(indexAfter - 1, curveStartTime, t)
             Catch ex As Exception
                 If OK <> 0 Then
                     Me._timeTextBox.Focus()
-                    MessageDialogBox.ShowDialog("Cannot set report point, not enough data points in " + curve.Name + " before t=" + time.ToString(), MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+                    MessageDialogBox.MessageBox(Me, "Cannot set report point, not enough data points in " + curve.Name + " before t=" + time.ToString(), MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
                     Return False
                 End If
             End Try
@@ -446,17 +446,17 @@ Public Class ReportPointDialogBox
                 curve.BDataCurve.GetPoint(indexAfter + 1, curveEndTime, t)
             Catch ex As Exception
                 Me._timeTextBox.Focus()
-                MessageDialogBox.ShowDialog("Cannot set report point, not enough data points in " + curve.Name + " after t=" + time.ToString(), MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+                MessageDialogBox.MessageBox(Me, "Cannot set report point, not enough data points in " + curve.Name + " after t=" + time.ToString(), MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
                 Return False
             End Try
-            leftWindow = 2 * Math.Max((curveEndTime - time), (time - curveStartTime))
+            leftWindow = 2 * System.Math.Max((curveEndTime - time), (time - curveStartTime))
             ' Both limits allow a tolerance of 0.001.
             If (window - leftWindow < -0.001) Or (window - maxWindow > 0.001) Then
                 Me._windowTextBox.Focus()
                 If leftWindow > maxWindow Then
-                    MessageDialogBox.ShowDialog("Cannot set report point, no valid window at requested time", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+                    MessageDialogBox.MessageBox(Me, "Cannot set report point, no valid window at requested time", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
                 Else
-                    MessageDialogBox.ShowDialog("Not enough data points for requested window in " + curve.Name + ", allowed range " + leftWindow.ToString() + " - " + maxWindow.ToString, MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+                    MessageDialogBox.MessageBox(Me, "Not enough data points for requested window in " + curve.Name + ", allowed range " + leftWindow.ToString() + " - " + maxWindow.ToString, MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
                 End If
                 Return False
             End If

@@ -161,14 +161,14 @@ Public Class RunDataManager
             ' Only these four I/O failures are shown to the user and give False; any other type is
             ' rethrown.
             Select Case e.Type
-                Case Data.ControlDataManagement.FileIOExceptionType.AccessDenied
+                Case Data.ControlDataManagement.FileIOExceptionType.FileLocked
                     ' check that is permission denied, was introduced after error XR107_E_0059 was created
                     MyMessageBox.Show(MessageResourceId.FileLocked_OnSave, MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
-                Case Data.ControlDataManagement.FileIOExceptionType.PermissionDenied
+                Case Data.ControlDataManagement.FileIOExceptionType.UnauthorizedAccess
                     MyMessageBox.Show(MessageResourceId.UnauthorizedFileAccess, MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
-                Case Data.ControlDataManagement.FileIOExceptionType.DiskFull
+                Case Data.ControlDataManagement.FileIOExceptionType.StorageMediaFullOrDamaged
                     MyMessageBox.Show(MessageResourceId.DiskFull_OnSave, MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
-                Case Data.ControlDataManagement.FileIOExceptionType.NotReadOnly
+                Case Data.ControlDataManagement.FileIOExceptionType.StorageMediaWriteProtected
                     MyMessageBox.Show(MessageResourceId.IOExceptionTheDiskIsReadOnly, MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
                 Case Else
                     Throw

@@ -570,7 +570,7 @@ Public Module S200Settings
         Dim defaultConfigurationFile As String
 
         Try
-            persistentSettingsFile = Path.Combine(Application.StartupPath, "AppData\State.ini")
+            persistentSettingsFile = Path.Combine(Application.StartupPath, "AppData", "State.ini")
             _persistantSettings = New MyIniFile(persistentSettingsFile, True)
         Catch ex As Exception
         End Try
@@ -580,9 +580,9 @@ Public Module S200Settings
             ' they share AppData\State.ini with the persistent settings, so both objects read and
             ' write one file.
             If InstalledAddonPackages.GxpPackagedInstalled Then
-                softwarePreferencesFile = Path.Combine(Application.StartupPath, "System\GxPPreferences.ini")
+                softwarePreferencesFile = Path.Combine(Application.StartupPath, "System", "GxPPreferences.ini")
             Else
-                softwarePreferencesFile = Path.Combine(Application.StartupPath, "AppData\State.ini")
+                softwarePreferencesFile = Path.Combine(Application.StartupPath, "AppData", "State.ini")
             End If
             _softwarePreferences = New MyIniFile(softwarePreferencesFile, True)
         Catch ex As Exception
@@ -590,7 +590,7 @@ Public Module S200Settings
 
         _debugViewWizardMethods = System.Diagnostics.Debugger.IsAttached
 
-        defaultConfigurationFile = Path.Combine(Application.StartupPath, "SYSTEM\State.ini")
+        defaultConfigurationFile = Path.Combine(Application.StartupPath, "System", "State.ini")
         ' This file is opened outside any Try, so a failure here escapes the module's first use.
         ' The two objects above stay Nothing if their own opening fails.
         _defaultConfiguration = New MyIniFile(defaultConfigurationFile, False)
@@ -781,7 +781,7 @@ Public Module S200Settings
 
             ' Evaluated before the check, so the access level is queried even when no GxP package
             ' is installed.
-            Dim user_have_required_access_level As Boolean = CurrentUserAccessLevel.HaveExacltyRequiredAccessLevel(SolratoUserAccessLevels.SystemAdministrator)
+            Dim user_have_required_access_level As Boolean = CurrentUserAccessLevel.HaveExacltyRequiredAccessLevel(SolratoUserAccessLevels.Administrator)
             ' When we are running GxP only store these settings if the user has system administrator access level. If running in Research we always store the data (because the unlikely user account switching). 
             If Not InstalledAddonPackages.GxpPackagedInstalled OrElse user_have_required_access_level Then
                 _softwarePreferences.SetBoolean(ConfigSections.Preferences, _FORCERESULTFILETODIRECTORY, _forceResultFilesToDirectory)

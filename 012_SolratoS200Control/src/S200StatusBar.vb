@@ -116,7 +116,7 @@ Public Class S200StatusBar
 
         Dim runTimeText As String = ""
 
-        Dim hours As Integer = CInt(Math.Floor(calcTime.TotalHours))
+        Dim hours As Integer = CInt(System.Math.Floor(calcTime.TotalHours))
         Dim minutes As Integer = calcTime.Minutes
         If calcTime.Seconds > 0 Then minutes += 1
         If minutes > 59 Then
@@ -273,7 +273,7 @@ Public Class S200StatusBar
 
     Public Sub UpdateTemperatureStatus()
 
-        Dim instrumentOnLine As Boolean = (InstrumentManager.Instance.InstrumentState.InstrumentState >= InstrumentManagement.InstrumentState.ConnectionStatus.Online)
+        Dim instrumentOnLine As Boolean = InstrumentManager.Instance.InstrumentState.InstrumentOnline
 
         If _temperatureTimer.Enabled Then
             If _stabileTemperature OrElse Not instrumentOnLine OrElse Not _temperatureControlActive Then
@@ -471,7 +471,7 @@ Public Class S200StatusBar
     Private Sub UpdateSensorChipStatus()
         Dim state As InstrumentState = InstrumentManager.Instance.InstrumentState
 
-        If state.ChipState = ChipState.PresentAndDocked AndAlso state.InstrumentOnline Then
+        If state.ChipState = ChipState.DOCKED AndAlso state.InstrumentOnline Then
             If state.Chip Is Nothing Then
                 ShowStatus(StatusItem.Chip, MainStatusMessages.CurrentChipIsUnknown)
             Else
@@ -619,7 +619,7 @@ Public Class S200StatusBar
         Try
             Dim state As InstrumentState = _instrumentManager.InstrumentState
             Select Case e.ChangedState
-                Case InstrumentManagement.StateId.Chip
+                Case InstrumentManagement.StateId.ChipState
                     If state.ChipState = InstrumentManagement.ChipState.Undocked Then
                         ShowStatus(StatusItem.Dock, MainStatusMessages.Undocked)
                     Else
@@ -645,7 +645,7 @@ Public Class S200StatusBar
                 Case StandbyState.Starting
                     ShowStatus(StatusItem.Standby, MainStatusMessages.StartingStandby)
 
-                Case StandbyState.Active
+                Case StandbyState.RUN
                     Dim remaining As Double
                     If e.TimeInSeconds > (60 * 60 * 24) Then
                         'Days
@@ -736,7 +736,7 @@ Public Class S200StatusBar
                     ConnectedToInstrument = False
                     AbandonCountdown()
 
-                Case InstrumentConnectionState.CheckingOnline
+                Case InstrumentConnectionState.Offline
                     ShowConnectionStatus(ConnectionStatusMessages.Offline)
                     AbandonCountdown()
 
@@ -753,19 +753,19 @@ Public Class S200StatusBar
                     End If
                     ShowProgress(e.Progress)
 
-                Case InstrumentConnectionState.WaitingForCommandControl
+                Case InstrumentConnectionState.Initiating
                     ShowConnectionStatus(ConnectionStatusMessages.Initiating)
                     StartCountdown(TimeLogIds.InitiatingConnection)
 
-                Case InstrumentConnectionState.InitializationFailed
+                Case InstrumentConnectionState.InitiationFailure
                     AbandonCountdown()
                     ShowConnectionStatus(ConnectionStatusMessages.InitializationFailed)
 
-                Case InstrumentConnectionState.NotOnline
+                Case InstrumentConnectionState.ConnectionLost
                     AbandonCountdown()
                     ShowConnectionStatus(ConnectionStatusMessages.Offline)
 
-                Case InstrumentConnectionState.Online
+                Case InstrumentConnectionState.Ready
                     StopCountdown()
                     ShowConnectionStatus(ConnectionStatusMessages.Online)
 
@@ -773,7 +773,7 @@ Public Class S200StatusBar
 
             End Select
 
-            If e.Connection < InstrumentConnectionState.WaitingForCommandControl Then
+            If e.Connection < InstrumentConnectionState.Initiating Then
                 HideStatus(StatusItem.RackTemperature)
                 HideStatus(StatusItem.LowerLeftPanelStatus)
                 UpdateTemperatureStatus()
@@ -818,7 +818,7 @@ Public Class S200StatusBar
             Dim runTimeText As String = ""
 
             Dim runTime As TimeSpan = DateTime.Now.Subtract(_durationStartTime)
-            Dim hours As Integer = CInt(Math.Floor(runTime.TotalHours))
+            Dim hours As Integer = CInt(System.Math.Floor(runTime.TotalHours))
             If hours > 0 Then
                 runTimeText = CStr(hours) + " h "
             End If

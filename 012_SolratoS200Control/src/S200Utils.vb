@@ -7,7 +7,7 @@ Friend Module S200Utils
 	Public Function GetFileTitle(ByVal fileName As String) As String
 		' The buffer is at least 255 characters and always longer than the path, so a title as
 		' long as the path still fits with its terminator.
-		Dim title As String = New String(ControlChars.NullChar, Math.Max(255, fileName.Length + 1))
+		Dim title As String = New String(ControlChars.NullChar, System.Math.Max(255, fileName.Length + 1))
 		' The API returns zero only on success; any other result falls back to the name that
 		' FileInfo gives.
 		If APIGetFileTitle(fileName, title, title.Length) = 0 Then

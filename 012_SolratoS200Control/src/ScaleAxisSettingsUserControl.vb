@@ -265,8 +265,8 @@ Public Class ScaleAxisSettingsUserControl
 				If (_axisItem.IsMethodScaleDefined()) Then
 					' Min and Max guard against a method that stores the limits in reverse
 					' order.
-					_bChart.AxisMin = CSng(Math.Min(_axisItem.ScaleMin, _axisItem.ScaleMax))
-					_bChart.AxisMax = CSng(Math.Max(_axisItem.ScaleMin, _axisItem.ScaleMax))
+					_bChart.AxisMin = CSng(System.Math.Min(_axisItem.Min, _axisItem.Max))
+					_bChart.AxisMax = CSng(System.Math.Max(_axisItem.Min, _axisItem.Max))
 					_bChart.AxisMinor = -1
 					_bChart.AxisMajor = -1
 

@@ -186,7 +186,7 @@ Public NotInheritable Class Schedule
                 Return
             End If
 
-            If currentState.ChipState <> ChipState.Deployed Then
+            If currentState.ChipState <> ChipState.DOCKED Then
                 Return
             End If
 

@@ -166,7 +166,7 @@ Public Class ScheduleItem
         If Not IsValid() Then
             ' Thrown when the loaded item has a non-positive RunInterval or an empty name or
             ' prompt.
-            Throw New ControlSoftwareException(ControlSoftwareExceptionType.InvalidScheduleItemInFile, fromFile, name, "Predefined=" & predefined.ToString)
+            Throw New ControlSoftwareException(ControlSoftwareExceptionType.InvalidScheduleItemInFile, New String() {fromFile, name, "Predefined=" & predefined.ToString})
         End If
 
     End Sub 'new
@@ -306,7 +306,7 @@ Public Class ScheduleItem
     Public Sub ResetReminder()
         ' Logs a run under ReminderEventName, the same name IsItTimeForReminder reads the last run
         ' date from.
-        UsageLog.LogUsage(ReminderEventName, InstrumentManagement.LogClass.Run, InstrumentManagement.LogType.Success)
+        UsageLog.LogUsage(ReminderEventName, InstrumentManagement.LogClass.TOOL, InstrumentManagement.LogType.TIME)
     End Sub
 
     Public Function IsValid() As Boolean

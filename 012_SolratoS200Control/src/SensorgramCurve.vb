@@ -41,7 +41,7 @@ Public Class SensorgramCurve : Implements IDisposable
             ' Area points appear only while the curve is visible and the service level is at least
             ' Level4. The constructor applies the same level rule, so change both together.
             cCrvShow(_sensorgramBChart.lChart, _areaPointCurveId, _visible AndAlso _
-                                                            StateManager.Instance.ServiceModeLevel >= ServiceModeLevels.Level4)
+                                                            StateManager.Instance.ServiceModeLevel >= ServiceModeLevels.Internal)
             ' Every report point label shares this one style object, so this single assignment
             ' hides or shows all of the labels at once.
             _reportPointLabelStyle.Visible = _visible
@@ -89,7 +89,7 @@ Public Class SensorgramCurve : Implements IDisposable
             If _curve.BDataCurve.DisplayOverlay Then
                 cCrvMapToAxis(_sensorgramBChart.lChart, _areaPointCurveId, 0, 3)
             End If
-            cCrvShow(_sensorgramBChart.lChart, _areaPointCurveId, StateManager.Instance.ServiceModeLevel >= ServiceModeLevels.Level4)
+            cCrvShow(_sensorgramBChart.lChart, _areaPointCurveId, StateManager.Instance.ServiceModeLevel >= ServiceModeLevels.Internal)
         End If
 
         _reportPointLabelStyle.MarkerStyle = CType(0, BchartLib.psMarkerStyle)

@@ -363,7 +363,7 @@ Partial Public Class SensorgramForm
 
     Private Sub _runDataManager_NewKeyword(ByVal sender As Object, ByVal e As NewKeywordEventArgs) Handles _runDataManager.NewKeyword
         Try
-            If e.Keyword.Curve.Window Is _activeCycleWindow Then
+            If CType(e.Keyword.Curve, CurveItem).Window Is _activeCycleWindow Then
                 _delayedKeywordUpdateTimer.Stop()
                 _delayedKeywordUpdateTimer.Interval = 500
                 _delayedKeywordUpdateTimer.Start()

@@ -67,7 +67,7 @@ Partial Public Class SensorgramForm
                                 _createdByMethodOrTemplate = CreatedFromMethodOrTemplate.Method
                             Case TemplateFileTypes.None
                                 _createdByMethodOrTemplate = CreatedFromMethodOrTemplate.None
-                            Case TemplateFileTypes.Template
+                            Case TemplateFileTypes.WizardTemplate
                                 _createdByMethodOrTemplate = CreatedFromMethodOrTemplate.Template
                         End Select
                     End If
@@ -242,7 +242,7 @@ Partial Public Class SensorgramForm
         _runDataManager_NewWindow(Me, e)
     End Sub
 
-    Public Sub OnLocationChanged()
+    Public Overloads Sub OnLocationChanged()
         ReferenceLineForm.UpdatePosition(_referenceLine)
     End Sub
 
@@ -258,7 +258,7 @@ Partial Public Class SensorgramForm
             Dim currentInstrumentState As InstrumentState = InstrumentManager.Instance.InstrumentState
             ' True only when the GxP package is installed and the user's level is exactly
             ' Operator. Such users do not see the method and template menu items below.
-            Dim gxpRestrictedUser As Boolean = InstalledAddonPackages.GxpPackagedInstalled AndAlso CurrentUserAccessLevel.HaveExacltyRequiredAccessLevel(SolratoUserAccessLevels.Operator)
+            Dim gxpRestrictedUser As Boolean = InstalledAddonPackages.GxpPackagedInstalled AndAlso CurrentUserAccessLevel.HaveExacltyRequiredAccessLevel(SolratoUserAccessLevels.User)
 
             CycleEventFormatter.Settings.ServiceModeLevel = CInt(StateManager.Instance.ServiceModeLevel)
 
@@ -323,7 +323,7 @@ Partial Public Class SensorgramForm
             _mdlMethodMenuItem.Visible = _data.Method.IsAvailable AndAlso Not (StateManager.Instance.ServiceModeLevel < ServiceModeLevels.Advanced)
             _mdlMethodMenuItem.Enabled = currentInstrumentState.MethodState <= 1
             _wizardMDLMethodMenuItem.Visible = StateManager.Instance.ServiceModeLevel >= ServiceModeLevels.Internal
-            _wizardMDLMethodMenuItem.Enabled = _data.GetDataReader().AppDataStreams.ContainsKey(AppDataStreams.WizardMdlMethod) AndAlso Not (currentInstrumentState.MethodState > 1)
+            _wizardMDLMethodMenuItem.Enabled = _data.GetDataReader().AppDataStreams.ContainsKey(AppDataStreams.Wizard) AndAlso Not (currentInstrumentState.MethodState > 1)
             _notebookMenuItem.Enabled = True
             ' CreatedByMethodOrTemplate is read here and repeats the wizard lookup on each
             ' call while it is still Unknown.
@@ -352,9 +352,9 @@ Partial Public Class SensorgramForm
                 End If
                 _servicePopupMenuItem.Text = menuText
 
-                _viewResultFileDipsMenuItem.Visible = _data.AppDataStreams.ContainsKey(AppDataStreams.ResultFileDips) AndAlso Not (serviceLevel < ServiceModeLevels.Advanced)
+                _viewResultFileDipsMenuItem.Visible = _data.AppDataStreams.ContainsKey(AppDataStreams.Dip) AndAlso Not (serviceLevel < ServiceModeLevels.Advanced)
                 _viewResultFileDipsMenuItem.Enabled = currentInstrumentState.MethodState <= 1
-                _dumpDataMenuItem.Visible = _data.AppDataStreams.ContainsKey(AppDataStreams.DumpData) AndAlso Not (serviceLevel < ServiceModeLevels.Advanced)
+                _dumpDataMenuItem.Visible = _data.AppDataStreams.ContainsKey(AppDataStreams.Dump) AndAlso Not (serviceLevel < ServiceModeLevels.Advanced)
                 _dumpDataMenuItem.Enabled = currentInstrumentState.MethodState <= 1
                 _resultFileEnvironmentMenuItem.Visible = serviceLevel >= ServiceModeLevels.Internal
                 _resultFileBioconfMenuItem.Visible = serviceLevel >= ServiceModeLevels.Advanced

@@ -42,13 +42,13 @@ Partial Public Class SensorgramForm
 
             'poor performance so get it only when needed
             Dim g As Graphics = Me.CreateGraphics()
-            Dim ChartW As Integer = e.GetVariableProperty("Chart", VariableProperties.width)
-            Dim ChartH As Integer = e.GetVariableProperty("Chart", VariableProperties.height)
+            Dim ChartW As Integer = e.GetVariableProperty("Chart", VariableProperties.VariableWidth)
+            Dim ChartH As Integer = e.GetVariableProperty("Chart", VariableProperties.VariableHeight)
             ' ChartW is in hundredths of a centimetre, so the size is DPI / 2.54 px per cm
             ' times cm. Example: 96 DPI and width 1500 give 96 / 2.54 * 15 = 566.9, floored to
             ' 566 px.
-            _printingBchart.Width = CInt(Math.Floor(g.DpiX / 2.54 * (ChartW / 100)))
-            _printingBchart.Height = CInt(Math.Floor(g.DpiY / 2.54 * (ChartH / 100)))
+            _printingBchart.Width = CInt(System.Math.Floor(g.DpiX / 2.54 * (ChartW / 100)))
+            _printingBchart.Height = CInt(System.Math.Floor(g.DpiY / 2.54 * (ChartH / 100)))
         Else
             'saving is pointing to the visualized chart
             chartId = _sensorgramBChart.lChart
@@ -210,15 +210,15 @@ Partial Public Class SensorgramForm
         ' rendered.
         _printingBchart.AxisId = 0
 
-        Dim MetafileHandle As Integer
+        Dim MetafileHandle As IntPtr
         Dim pageReferenceDC As ReferenceDC = e.GetReferenceDC()
 
-        MetafileHandle = BChart5.cChartCreateMemEMF(chartId, pageReferenceDC.DC, e.GetVariableProperty("Chart", VariableProperties.width), e.GetVariableProperty("Chart", VariableProperties.height))
+        MetafileHandle = BChart5.cChartCreateMemEMF(chartId, pageReferenceDC.DC, e.GetVariableProperty("Chart", VariableProperties.VariableWidth), e.GetVariableProperty("Chart", VariableProperties.VariableHeight))
         pageReferenceDC = Nothing
         Dim ChartMetafile As System.Drawing.Imaging.Metafile
         ' Passing True hands the EMF handle to the Metafile, which deletes it on dispose; the
         ' handle must not also be freed through the chart library.
-        ChartMetafile = New System.Drawing.Imaging.Metafile(New IntPtr(MetafileHandle), True)
+        ChartMetafile = New System.Drawing.Imaging.Metafile(MetafileHandle, True)
         e.Variables.SetVariable("Chart", ChartMetafile)
 
         e.Variables.SetVariable("CycleNumber", cycleWindow.Cycle.Name)
@@ -434,14 +434,14 @@ Partial Public Class SensorgramForm
             Dim resultsWizardService As New WizardService(_data)
             Try
                 If resultsWizardService.IsResultsAvailable() Then
-                    resultsWizardService.WizardState = WizardService.WizardStates.ShowingResults
+                    resultsWizardService.WizardState = WizardService.WizardStates.InShowWizardResults
                     resultsWizardService.Wizard.ShowWizardResults(resultsWizardService.WizardDefinition, resultsWizardService)
                 End If
             Finally
                 ' Only a state left unchanged by the wizard is reset, so a wizard that moved
                 ' on to another state keeps it. The reset also runs when showing throws.
-                If resultsWizardService.WizardState = WizardService.WizardStates.ShowingResults Then
-                    resultsWizardService.WizardCloseReason = WizardCloseReason.ResultsNotShown
+                If resultsWizardService.WizardState = WizardService.WizardStates.InShowWizardResults Then
+                    resultsWizardService.WizardCloseReason = WizardCloseReason.ClosedEarly
                     resultsWizardService.WizardState = WizardService.WizardStates.Closed
                 End If
             End Try
@@ -454,7 +454,7 @@ Partial Public Class SensorgramForm
         Try
             ' The comparison is ordinal and case-sensitive, and it guards both the template
             ' and the method menu items.
-            If Not String.Equals(_data.EnvironmentVariables("Application").Value.ToString(), "Solrato S200 Control Software") Then
+            If Not String.Equals(_data.EnvironmentVariables(EnvironmentVariableKeys.SystemComponentName).Value.ToString(), "Solrato S200 Control Software") Then
                 ControlSoftware.MessageBox("This template is created by a other version of the software and cannot be opened", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
                 Return
             End If
@@ -462,14 +462,14 @@ Partial Public Class SensorgramForm
             Dim templateWizardService As New WizardService(_data)
             Try
                 If templateWizardService.IsTemplateAvailabe() Then
-                    templateWizardService.WizardState = WizardService.WizardStates.InitializingWizard
-                    templateWizardService.Wizard.StartWizard(WizardMode.Template, templateWizardService.WizardDefinition, templateWizardService)
+                    templateWizardService.WizardState = WizardService.WizardStates.InStartWizard
+                    templateWizardService.Wizard.StartWizard(WizardMode.Edit, templateWizardService.WizardDefinition, templateWizardService)
                 End If
             Finally
                 ' Same pattern as the results wizard: a wizard still initializing after
                 ' StartWizard returns or throws is marked closed as not started.
-                If templateWizardService.WizardState = WizardService.WizardStates.InitializingWizard Then
-                    templateWizardService.WizardCloseReason = WizardCloseReason.NotStarted
+                If templateWizardService.WizardState = WizardService.WizardStates.InStartWizard Then
+                    templateWizardService.WizardCloseReason = WizardCloseReason.ClosedEarly
                     templateWizardService.WizardState = WizardService.WizardStates.Closed
                 End If
             End Try

@@ -148,7 +148,7 @@ Partial Public Class SensorgramForm
             If newCurveProperties.DeltaX > 0 Then
                 ' DeltaX 1000 gives a SamplingRate of 1000 / 1000 = 1. The Else branch only
                 ' matters if DeltaX is set to 0 or below.
-                newCurveProperties.SamplingRate = CInt(Math.Round(1000 / newCurveProperties.DeltaX, MidpointRounding.AwayFromZero))
+                newCurveProperties.SamplingRate = CInt(System.Math.Round(1000 / newCurveProperties.DeltaX, MidpointRounding.AwayFromZero))
             Else
                 newCurveProperties.SamplingRate = 0
             End If
@@ -158,7 +158,7 @@ Partial Public Class SensorgramForm
             newCurveProperties.xAxisUnit = curve1.BDataCurve.XUnit
             ' Uses the same 1000-per-unit scale as DeltaX. A first X of 12.3456 gives an
             ' xOffset of 12346.
-            newCurveProperties.xOffset = CInt(Math.Round(1000 * dataX1(0), MidpointRounding.AwayFromZero))
+            newCurveProperties.xOffset = CInt(System.Math.Round(1000 * dataX1(0), MidpointRounding.AwayFromZero))
             newCurveProperties.yAxisLabel = curve1.BDataCurve.YLabel
             newCurveProperties.yAxisUnit = curve1.BDataCurve.YUnit
 

@@ -68,7 +68,7 @@ Partial Public Class SensorgramForm
 
             ' collect the keywords that exists for that curve type
             Dim numberOfCurves As Integer = _data.GetDataReader().GetCurves(criteria).Count
-            Dim keywordList As Collections.ArrayList = _data.GetDataReader().GetKeywords(criteria)
+            Dim keywordList As System.Collections.ArrayList = _data.GetDataReader().GetKeywords(criteria)
             Dim filteredKeywordList As New ArrayList
             For Each keyword As KeywordItem In keywordList
                 ' VB Select Case never falls through, so the two empty cases above drop
@@ -176,9 +176,9 @@ Partial Public Class SensorgramForm
             Select Case ex.Type
                 Case FileIOExceptionType.FileLocked
                     MyMessageBox.Show(MessageResourceId.FileLocked_OnSave, MessageBoxButtons.OK, MessageBoxIcon.Warning)
-                Case FileIOExceptionType.UnauthorizedFileAccess
+                Case FileIOExceptionType.UnauthorizedAccess
                     MyMessageBox.Show(MessageResourceId.UnauthorizedFileAccess, MessageBoxButtons.OK, MessageBoxIcon.Warning)
-                Case FileIOExceptionType.DiskFull
+                Case FileIOExceptionType.StorageMediaFullOrDamaged
                     MyMessageBox.Show(MessageResourceId.DiskFull_OnSave, MessageBoxButtons.OK, MessageBoxIcon.Warning)
                 Case Else
                     ExceptionDialogBox.ShowDialog(Me, ex)
@@ -232,14 +232,14 @@ Partial Public Class SensorgramForm
                         ' A published run drops any trailing _V<digits>, ignoring case, and takes
                         ' the unsaved audit trail version. Example: "D:\runs\Assay_v3" with
                         ' version 5 gives "D:\runs\Assay_V5.blr".
-                        resultFileFullName = IO.Path.Combine(IO.Path.GetDirectoryName(_data.FileName), IO.Path.GetFileNameWithoutExtension(_data.FileName))
+                        resultFileFullName = System.IO.Path.Combine(System.IO.Path.GetDirectoryName(_data.FileName), System.IO.Path.GetFileNameWithoutExtension(_data.FileName))
                         resultFileFullName = Regex.Replace(resultFileFullName, "_V\d+\z", "", RegexOptions.IgnoreCase)
                         resultFileFullName = resultFileFullName & "_V" & _data.AuditTrail.UnsavedAuditTrail.Version & ".blr"
                     Else
                         ' version in existing resultfile is used as default
                         Dim RE As New Regex("_V(?<version>\d+)\z", RegexOptions.IgnoreCase)
                         Try
-                            resultFileFullName = IO.Path.Combine(IO.Path.GetDirectoryName(_data.FileName), IO.Path.GetFileNameWithoutExtension(_data.FileName))
+                            resultFileFullName = System.IO.Path.Combine(System.IO.Path.GetDirectoryName(_data.FileName), System.IO.Path.GetFileNameWithoutExtension(_data.FileName))
                             ' A name without a _V suffix matches nothing, so CInt("") throws and
                             ' the catch appends _V2. Example: "Assay" becomes "Assay_V2.blr", and
                             ' "Assay_V3" becomes "Assay_V4.blr".
@@ -258,7 +258,7 @@ Partial Public Class SensorgramForm
                 ' Only an OK result records the result file directory. Any other result returns
                 ' False without saving.
                 If res = DialogResult.OK Then
-                    Dim resultFile As New IO.FileInfo(resultFileFullName)
+                    Dim resultFile As New System.IO.FileInfo(resultFileFullName)
                     S200Settings.ResultFileDirectory = resultFile.DirectoryName
                 Else
                     Return False
@@ -343,17 +343,17 @@ Partial Public Class SensorgramForm
         ' nothing.
         Select Case StateManager.Instance.ServiceModeLevel
             Case ServiceModeLevels.User
-                UsageLog.LogUsage("ServiceMode-User-Cycle", LogClass.UsageLog, LogType.EventSuccessful)
-                UsageLog.LogUsage("ServiceMode-User-Cycle", LogClass.UsageLog, LogType.Usage)
+                UsageLog.LogUsage("ServiceMode-User-Cycle", LogClass.USAGE, LogType.COUNT)
+                UsageLog.LogUsage("ServiceMode-User-Cycle", LogClass.USAGE, LogType.TIME)
             Case ServiceModeLevels.Advanced
-                UsageLog.LogUsage("ServiceMode-Advanced-Cycle", LogClass.UsageLog, LogType.EventSuccessful)
-                UsageLog.LogUsage("ServiceMode-Advanced-Cycle", LogClass.UsageLog, LogType.Usage)
+                UsageLog.LogUsage("ServiceMode-Advanced-Cycle", LogClass.USAGE, LogType.COUNT)
+                UsageLog.LogUsage("ServiceMode-Advanced-Cycle", LogClass.USAGE, LogType.TIME)
             Case ServiceModeLevels.Service
-                UsageLog.LogUsage("ServiceMode-Service-Cycle", LogClass.UsageLog, LogType.EventSuccessful)
-                UsageLog.LogUsage("ServiceMode-Service-Cycle", LogClass.UsageLog, LogType.Usage)
+                UsageLog.LogUsage("ServiceMode-Service-Cycle", LogClass.USAGE, LogType.COUNT)
+                UsageLog.LogUsage("ServiceMode-Service-Cycle", LogClass.USAGE, LogType.TIME)
             Case ServiceModeLevels.Internal
-                UsageLog.LogUsage("ServiceMode-Internal-Cycle", LogClass.UsageLog, LogType.EventSuccessful)
-                UsageLog.LogUsage("ServiceMode-Internal-Cycle", LogClass.UsageLog, LogType.Usage)
+                UsageLog.LogUsage("ServiceMode-Internal-Cycle", LogClass.USAGE, LogType.COUNT)
+                UsageLog.LogUsage("ServiceMode-Internal-Cycle", LogClass.USAGE, LogType.TIME)
         End Select
     End Sub
 
@@ -366,12 +366,12 @@ Partial Public Class SensorgramForm
             End If
             Dim data As String = _data.GetDataReader().AppDataStreams(AppDataStreams.ConfigurationDump).StreamData
             Dim resultFileFullName As String = _data.ResultFileInformation.ResultFileFullName
-            Dim resultFile As New IO.FileInfo(resultFileFullName)
+            Dim resultFile As New System.IO.FileInfo(resultFileFullName)
             ' The extension is swapped while the path is kept. Example: "Run.blr" becomes
             ' "Run.dmp". An existing file is overwritten in code page 1252.
             resultFileFullName = resultFileFullName.Substring(0, resultFileFullName.Length - resultFile.Extension.Length)
             resultFileFullName &= ".dmp"
-            Dim sw As New IO.StreamWriter(resultFileFullName, False, System.Text.Encoding.GetEncoding(1252))
+            Dim sw As New System.IO.StreamWriter(resultFileFullName, False, System.Text.Encoding.GetEncoding(1252))
             Try
                 sw.Write(data)
             Finally
@@ -385,13 +385,13 @@ Partial Public Class SensorgramForm
         Try
             Dim data As System.Text.StringBuilder = _data.GetReportPointTable(Globalization.NumberFormatInfo.CurrentInfo)
             Dim resultFileFullName As String = _data.ResultFileInformation.ResultFileFullName
-            Dim resultFile As New IO.FileInfo(resultFileFullName)
+            Dim resultFile As New System.IO.FileInfo(resultFileFullName)
             ' Example: "Run.blr" becomes "Run.rpt". Numbers use the current culture's format.
             resultFileFullName = resultFileFullName.Substring(0, resultFileFullName.Length - resultFile.Extension.Length)
             resultFileFullName &= ".rpt"
             'Avoid "wrong" linebreaks in editor footnotes....
             data.Replace(vbLf, vbCrLf)
-            Dim sw As New IO.StreamWriter(resultFileFullName, False, System.Text.Encoding.GetEncoding(1252))
+            Dim sw As New System.IO.StreamWriter(resultFileFullName, False, System.Text.Encoding.GetEncoding(1252))
             Try
                 sw.Write(data.ToString)
             Finally
@@ -406,7 +406,7 @@ Partial Public Class SensorgramForm
     Private Sub AddReportPoint()
         ' This relies on the enum order. States up to PausedMethodRun allow editing, and later
         ' states need AllowEditResultsDuringRun.
-        If (Me.AllowEditResultsDuringRun OrElse InstrumentManager.Instance.InstrumentState.MethodState <= InstrumentMethodState.PausedMethodRun) Then
+        If (Me.AllowEditResultsDuringRun OrElse InstrumentManager.Instance.InstrumentState.MethodState <= MethodState.IDLE) Then
             Dim xPos As Double
             ' A visible reference line gives the x position. Otherwise the last x of the active
             ' curve is used.
@@ -427,7 +427,7 @@ Partial Public Class SensorgramForm
     Private Sub EditReportPoint()
         ' Editing and deleting act only when exactly one report point is selected.
         If Me._reportPointListView.SelectedItems.Count = 1 Then
-            If (Me.AllowEditResultsDuringRun OrElse InstrumentManager.Instance.InstrumentState.MethodState <= InstrumentMethodState.PausedMethodRun) Then
+            If (Me.AllowEditResultsDuringRun OrElse InstrumentManager.Instance.InstrumentState.MethodState <= MethodState.IDLE) Then
                 If ReportPointDialogBox.DoModal(Me.MdiParent, _data, CType(Me._reportPointListView.SelectedItems(0).Tag, ReportPointItem), Me.AllowEditResultsDuringRun) = DialogResult.OK Then
                     Me.UpdateReportPointTable()
                     Me.UpdateReportPointMarkers()
@@ -440,7 +440,7 @@ Partial Public Class SensorgramForm
 
     Private Sub DeleteReportPoint()
         If Me._reportPointListView.SelectedItems.Count = 1 Then
-            If (Me.AllowEditResultsDuringRun OrElse InstrumentManager.Instance.InstrumentState.MethodState <= InstrumentMethodState.PausedMethodRun) Then
+            If (Me.AllowEditResultsDuringRun OrElse InstrumentManager.Instance.InstrumentState.MethodState <= MethodState.IDLE) Then
                 If DeleteReportPointDialogBox.DoModal(Me, _data, CType(Me._reportPointListView.SelectedItems(0).Tag, ReportPointItem)) = DialogResult.OK Then
                     Me.UpdateReportPointTable()
                     Me.UpdateReportPointMarkers()

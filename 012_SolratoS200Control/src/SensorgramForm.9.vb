@@ -262,8 +262,8 @@ Partial Public Class SensorgramForm
         ' A range under one unit is widened to whole numbers. For example, min 0.2 and max 0.7
         ' become 0 and 1.
         If .AxisMax - .AxisMin < 1 Then
-          .AxisMax = CSng(Math.Ceiling(.AxisMax))
-          .AxisMin = CSng(Math.Floor(.AxisMin))
+          .AxisMax = CSng(System.Math.Ceiling(.AxisMax))
+          .AxisMin = CSng(System.Math.Floor(.AxisMin))
           .AxisMinor = -1
           .AxisMajor = -1
           ' The range is changed while axis 0 is selected. Only after that is axis 2 selected.

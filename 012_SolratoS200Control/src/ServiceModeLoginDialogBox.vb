@@ -24,23 +24,23 @@ Public Class ServiceModeLoginDialogBox
         Select Case hash
             Case "DE88B1D1ABF69A8537AED23F7F62A8F0" 'for User mode
                 StateManager.Instance.ServiceModeLevel = ServiceModeLevels.User
-                UsageLog.LogUsage("ServiceMode-User", LogClass.Usage, LogType.Information)
+                UsageLog.LogUsage("ServiceMode-User", LogClass.Usage, LogType.COUNT)
             Case "492858F336018192AFDE7B41BF8D4D1D" 'for Advanced mode
                 StateManager.Instance.ServiceModeLevel = ServiceModeLevels.Advanced
-                UsageLog.LogUsage("ServiceMode-Advanced", LogClass.Usage, LogType.Information)
+                UsageLog.LogUsage("ServiceMode-Advanced", LogClass.Usage, LogType.COUNT)
             Case "7D6C4D0B263294B1CA73CFE0C7FD1A2F" 'for Service mode
                 StateManager.Instance.ServiceModeLevel = ServiceModeLevels.Service
-                UsageLog.LogUsage("ServiceMode-Service", LogClass.Usage, LogType.Information)
+                UsageLog.LogUsage("ServiceMode-Service", LogClass.Usage, LogType.COUNT)
             Case "77E69C137812518E359196BB2F5E9BB9" 'internal service mode
                 If S200Settings.DebugFullServiceMenu Then
                     StateManager.Instance.ServiceModeLevel = ServiceModeLevels.Internal
-                    UsageLog.LogUsage("ServiceMode-Internal", LogClass.Usage, LogType.Information)
+                    UsageLog.LogUsage("ServiceMode-Internal", LogClass.Usage, LogType.COUNT)
                 Else
-                    UsageLog.LogUsage("ServiceMode-Internal-NotInstalled", LogClass.Usage, LogType.Information)
+                    UsageLog.LogUsage("ServiceMode-Internal-NotInstalled", LogClass.Usage, LogType.COUNT)
                     Return False
                 End If
             Case Else
-                UsageLog.LogUsage("ServiceMode-LoginFailure", LogClass.Usage, LogType.Information)
+                UsageLog.LogUsage("ServiceMode-LoginFailure", LogClass.Usage, LogType.COUNT)
                 Return False
         End Select
         Return True

@@ -97,7 +97,7 @@ Public Class SetTemperatureDialogBox
 				Return False
 			Else
 				' temperature OK
-				returnedTemperature = CInt(Math.Round(temperature))
+				returnedTemperature = CInt(System.Math.Round(temperature))
 				Return True
 			End If
 		End If

@@ -96,7 +96,7 @@ Public Class SoftwareUpdates
 
       ' Sorts whole "id=description" lines case-insensitively, so the order and the suffixes
       ' below do not depend on file order.
-      allUpdateDefinitions.Sort(Collections.CaseInsensitiveComparer.DefaultInvariant)
+      allUpdateDefinitions.Sort(System.Collections.CaseInsensitiveComparer.DefaultInvariant)
       Dim updates As New ArrayList()
       Dim updateNameRegistration As New Hashtable(StringComparer.InvariantCultureIgnoreCase)
       For Each updateDefinition As String In allUpdateDefinitions

@@ -211,20 +211,20 @@ Public Class StateManager
     Private Shared Sub OnlineUsageLog(ByVal logTypeFlags As InstrumentManagement.LogType)
         ' "Online" is always logged with the given flags, followed by exactly one edition
         ' entry.
-        UsageLog.LogUsage("Online", InstrumentManagement.LogClass.User, logTypeFlags)
+        UsageLog.LogUsage("Online", InstrumentManagement.LogClass.USAGE, logTypeFlags)
         If InstalledAddonPackages.GxpPackagedInstalled Then
-            UsageLog.LogUsage("GxPVersion", InstrumentManagement.LogClass.User, logTypeFlags)
+            UsageLog.LogUsage("GxPVersion", InstrumentManagement.LogClass.USAGE, logTypeFlags)
             ' Access levels other than these three log no level entry.
             Select Case CurrentUserAccessLevel.CurrentUserLevel
                 Case SolratoUserAccessLevels.User
-                    UsageLog.LogUsage("BIAuser", InstrumentManagement.LogClass.User, logTypeFlags)
+                    UsageLog.LogUsage("BIAuser", InstrumentManagement.LogClass.USAGE, logTypeFlags)
                 Case SolratoUserAccessLevels.Developer
-                    UsageLog.LogUsage("BIAdeveloper", InstrumentManagement.LogClass.User, logTypeFlags)
+                    UsageLog.LogUsage("BIAdeveloper", InstrumentManagement.LogClass.USAGE, logTypeFlags)
                 Case SolratoUserAccessLevels.Administrator
-                    UsageLog.LogUsage("BIAadministrator", InstrumentManagement.LogClass.User, logTypeFlags)
+                    UsageLog.LogUsage("BIAadministrator", InstrumentManagement.LogClass.USAGE, logTypeFlags)
             End Select
         Else
-            UsageLog.LogUsage("StandardVersion", InstrumentManagement.LogClass.User, logTypeFlags)
+            UsageLog.LogUsage("StandardVersion", InstrumentManagement.LogClass.USAGE, logTypeFlags)
         End If
     End Sub
 
@@ -237,8 +237,8 @@ Public Class StateManager
         If online Then
             ' Going online logs both registration flags. Going offline logs the matching
             ' deregistration flags.
-            OnlineUsageLog(InstrumentManagement.LogType.Registration Or _
-                           InstrumentManagement.LogType.AdministratorRegistration)
+            OnlineUsageLog(InstrumentManagement.LogType.TIMINGSTART Or _
+                           InstrumentManagement.LogType.COUNT)
             ' log the software update event
             If SoftwareUpdates.IsAvailable Then
                 ' Updates are numbered from 1 in enumeration order. For example, three
@@ -252,12 +252,12 @@ Public Class StateManager
                 UsageLog.LogNoSoftwareUpdatesInstalled()
             End If
         Else
-            OnlineUsageLog(InstrumentManagement.LogType.Unregistration Or _
-                           InstrumentManagement.LogType.AdministratorDeregistration)
+            OnlineUsageLog(InstrumentManagement.LogType.TIMINGEND Or _
+                           InstrumentManagement.LogType.TIMINGEND_MAXTIME)
             ' Closes an open standby registration, so every standby registration gets a
             ' deregistration even when the instrument disconnects while in standby.
             If _isStandbyRunning Then
-                UsageLog.LogUsage("Standby", InstrumentManagement.LogClass.User, InstrumentManagement.LogType.Deregistration)
+                UsageLog.LogUsage("Standby", InstrumentManagement.LogClass.USAGE, InstrumentManagement.LogType.TIMINGEND)
                 _isStandbyRunning = False
             End If
         End If
@@ -281,7 +281,7 @@ Public Class StateManager
         Handles _instrumentManager.Connection
         Try
             ' Every connection state other than Connected is treated as offline.
-            If e.Connection = InstrumentManagement.InstrumentConnectionState.Connected Then
+            If e.Connection = InstrumentManagement.InstrumentConnectionState.Ready Then
                 GoingOnlineOrOffline(True)
             Else
                 GoingOnlineOrOffline(False)
@@ -303,25 +303,25 @@ Public Class StateManager
         Handles _instrumentManager.Standby
         Try
             Select Case e.StandbyState
-                Case InstrumentManagement.StandbyState.Standby, _
-                    InstrumentManagement.StandbyState.StandbyPending
+                Case InstrumentManagement.StandbyState.RUN, _
+                    InstrumentManagement.StandbyState.STARTING
 
                     'Registration for Standby event:
                     If Not _isStandbyRunning Then
                         ' Standby and StandbyPending can both arrive. The flag makes sure only
                         ' the first one registers.
-                        UsageLog.LogUsage("Standby", InstrumentManagement.LogClass.User, InstrumentManagement.LogType.Registration)
+                        UsageLog.LogUsage("Standby", InstrumentManagement.LogClass.USAGE, InstrumentManagement.LogType.TIMINGSTART)
                     End If
                     _isStandbyRunning = True
 
                 ' Transition counts as leaving standby and closes the registration.
-                Case InstrumentManagement.StandbyState.Transition, _
-                     InstrumentManagement.StandbyState.WakeupPending, _
-                     InstrumentManagement.StandbyState.Awake
+                Case InstrumentManagement.StandbyState.ENDING, _
+                     InstrumentManagement.StandbyState.ENDING, _
+                     InstrumentManagement.StandbyState.IDLE
 
                     'De-Registration for Standby event:
                     If _isStandbyRunning Then
-                        UsageLog.LogUsage("Standby", InstrumentManagement.LogClass.User, InstrumentManagement.LogType.Deregistration)
+                        UsageLog.LogUsage("Standby", InstrumentManagement.LogClass.USAGE, InstrumentManagement.LogType.TIMINGEND)
                     End If
                     _isStandbyRunning = False
 

@@ -95,6 +95,8 @@ Public Module StringTable
         ExecutableFilesFileFilter
         PreferencesImportProgram
         PreferencesImportPositionsProgram
+        FilePropertiesBlank
+        ModuleLbl
     End Enum
 
     ''' <summary>

@@ -178,10 +178,10 @@ Public Class ToolsDialogBox : Inherits CloseableBaseForm
 			_helpLabel.Text = wizardDefinition.Description
 			' enable/disable start button
 			_startButton.Enabled = True
-			' Relies on MethodStates being ordered so that every state from Running up counts
+			' Relies on MethodState being ordered so that every state from Running up counts
 			' as running.
-			If wizardDefinition.ToolType = ApplicationManagement.ToolType.Run AndAlso _
-			(inst.InstrumentState.MethodState >= InstrumentState.MethodStates.Running) Then
+			If wizardDefinition.ToolType = ApplicationManagement.ToolType.WIZARD AndAlso _
+			(inst.InstrumentState.MethodState >= MethodState.RUN) Then
 				' run wizards cannot be started while a method is running
 				_startButton.Enabled = False
 			End If

@@ -39,7 +39,7 @@ Public Class VacuumUnitFailureForm
         _iconPictureBox.Image = SystemIcons.Error.ToBitmap()
 
         Dim resultFile As Data.ControlDataManagement.DataManager = mainForm_gb.GetResultFile()
-        If InstrumentManagement.InstrumentManager.Instance.InstrumentState.MethodState >= InstrumentManagement.MethodState.PreMethod AndAlso Not resultFile Is Nothing Then
+        If InstrumentManagement.InstrumentManager.Instance.InstrumentState.MethodState >= InstrumentManagement.MethodState.RUN AndAlso Not resultFile Is Nothing Then
             ' Update the Failure in cycle text
             _failureLabel.Visible = False
             ' Both labels share one spot, so exactly one stays visible. Example: 3 cycles

@@ -178,14 +178,13 @@ Partial Friend Class selectTemplateDialogBoxControl
         shinfo.szDisplayName = New String(Chr(0), 260)
         shinfo.szTypeName = New String(Chr(0), 80)
 
-        ' 256 Or 1 = 257 asks for the small icon, which comes back in shinfo.hIcon.
-        Dim hImg As IntPtr = SHGetFileInfo(argPath, 0, shinfo, Marshal.SizeOf(shinfo), SHGFI_ICON Or SHGFI_SMALLICON)
-
         'Create a copy of the icon and send back for the treeView
 
         Try
-            ' A zero handle makes Icon.FromHandle throw, so a blank 16x16 bitmap is returned and
-            ' callers always get an image.
+            ' 256 Or 1 = 257 asks for the small icon, which comes back in shinfo.hIcon.
+            Dim hImg As IntPtr = SHGetFileInfo(argPath, 0, shinfo, Marshal.SizeOf(shinfo), SHGFI_ICON Or SHGFI_SMALLICON)
+            ' A zero handle makes Icon.FromHandle throw, and a system without shell32 fails the
+            ' call, so a blank 16x16 bitmap is returned and callers always get an image.
             Return System.Drawing.Icon.FromHandle(shinfo.hIcon).ToBitmap
         Catch ex As Exception
             Dim bitmap16X16 As New Bitmap(16, 16)

@@ -142,37 +142,37 @@ Friend Class AimForTargetLevel
             ' every file that was consulted.
             _configFileList &= Chr(10) & _useChip.AliasFileName
         End If
-        _configFileList &= Chr(10) & Global.WizardDefinition_gb.FileName
+        _configFileList &= Chr(10) & [Global].WizardDefinition_gb.FileName
 
         ' Get AimFor config values
         _flowRate = GetIntegerSetting(_AIMFORCONFIG_SECTION, _FLOW_KEY)
         ' A positive flow is also what keeps GetMaxLigandContactTime from dividing by zero.
         If (_flowRate <= 0) OrElse (_flowRate < FlowSupport.MinFlow) OrElse (_flowRate > FlowSupport.MaxFlow) Then
             Throw New ImmobilizationException(ImmobilizationExceptionType.InvalidAimForSetting, _
-                                              _configFileList, _
+                                              New String() {_configFileList, _
                                               "[AimForConfig]Flow=" & _flowRate.ToString, _
-                                              "Valid Range: (>0) " & FlowSupport.MinFlow.ToString & " - " & FlowSupport.MaxFlow.ToString)
+                                              "Valid Range: (>0) " & FlowSupport.MinFlow.ToString & " - " & FlowSupport.MaxFlow.ToString})
         End If
         _safetyFactor = GetDoubleSetting(_AIMFORCONFIG_SECTION, _SAFETYFACTOR_KEY)
         If (_safetyFactor < 0.001) OrElse (_safetyFactor > 10.0) Then
             Throw New ImmobilizationException(ImmobilizationExceptionType.InvalidAimForSetting, _
-                                              _configFileList, _
+                                              New String() {_configFileList, _
                                               "[AimForConfig]SafetyFactor=" & _safetyFactor.ToString, _
-                                              "Valid Range: 0.001 - 10")
+                                              "Valid Range: 0.001 - 10"})
         End If
         _minTargetLevelFactor = GetDoubleSetting(_AIMFORCONFIG_SECTION, _MINTARGETLEVELFACTOR_KEY)
         If (_minTargetLevelFactor < 0.001) OrElse (_minTargetLevelFactor > 1) Then
             Throw New ImmobilizationException(ImmobilizationExceptionType.InvalidAimForSetting, _
-                                              _configFileList, _
+                                              New String() {_configFileList, _
                                               "[AimForConfig]MinTargetLevelFactor=" & _minTargetLevelFactor.ToString, _
-                                              "Valid Range: 0.001 - 1")
+                                              "Valid Range: 0.001 - 1"})
         End If
         _maxLigandVolume = GetIntegerSetting(_AIMFORCONFIG_SECTION, _MAXLIGANDVOLUME_KEY)
         If (_maxLigandVolume < 1) OrElse (_maxLigandVolume > 1000) Then
             Throw New ImmobilizationException(ImmobilizationExceptionType.InvalidAimForSetting, _
-                                              _configFileList, _
+                                              New String() {_configFileList, _
                                               "[AimForConfig]MaxLigandVol=" & _maxLigandVolume.ToString, _
-                                              "Valid Range: 1 - 1000")
+                                              "Valid Range: 1 - 1000"})
         End If
         ' The ligand budget starts at the full MaxLigandVol and is reduced only by
         ' StartNextPulse.
@@ -182,18 +182,18 @@ Friend Class AimForTargetLevel
         _maxFirstVolume = GetIntegerSetting(_AIMFORCONFIG_SECTION, _MAXFIRSTVOLUME_KEY)
         If (_maxFirstVolume < 1) OrElse (_maxFirstVolume > _maxLigandVolume) Then
             Throw New ImmobilizationException(ImmobilizationExceptionType.InvalidAimForSetting, _
-                                              _configFileList, _
+                                              New String() {_configFileList, _
                                               "[AimForConfig]MaxFirstVol=" & _maxFirstVolume.ToString, _
-                                              "Valid Range: 1 - " & _maxLigandVolume.ToString)
+                                              "Valid Range: 1 - " & _maxLigandVolume.ToString})
         End If
         _acceptedTargetLevelDifference = GetIntegerSetting(_AIMFORCONFIG_SECTION, _ACCEPTEDTARGETLEVELDIFFERENCE_KEY)
         _maxPulseCount = GetIntegerSetting(_AIMFORCONFIG_SECTION, _MAXPULSECOUNT_KEY)
         _maxPulseVolumeIncreaseFactor = GetDoubleSetting(_AIMFORCONFIG_SECTION, _MAXPULSEVOLUMEINCREASEFACTOR_KEY)
         If (_maxPulseVolumeIncreaseFactor < 0.01) OrElse (_maxPulseVolumeIncreaseFactor > 1000.0) Then
             Throw New ImmobilizationException(ImmobilizationExceptionType.InvalidAimForSetting, _
-                                              _configFileList, _
+                                              New String() {_configFileList, _
                                               "[AimForConfig]MaxPulseVolIncFactor=" & _maxPulseVolumeIncreaseFactor.ToString, _
-                                              "Valid Range: 0.01 - 1000")
+                                              "Valid Range: 0.01 - 1000"})
         End If
 
         ' Log headers for data file 
@@ -255,7 +255,7 @@ Friend Class AimForTargetLevel
         _useFakeData = False
         ' Fake data may be used for testing purposes
         If ControlSoftware.ServiceModeLevel >= 4 Then
-            Dim logFileName As String = System.IO.Path.GetDirectoryName(Global.WizardDefinition_gb.FileName) & "\AimForFakeData.ini"
+            Dim logFileName As String = System.IO.Path.GetDirectoryName([Global].WizardDefinition_gb.FileName) & "\AimForFakeData.ini"
             If System.IO.File.Exists(logFileName) Then
                 If ControlSoftware.MessageBox(parentForm, "Do you want to use fake data to test the aim for immobilization level algorithm?", _
                                               System.Windows.Forms.MessageBoxButtons.YesNo, _
@@ -293,9 +293,9 @@ Friend Class AimForTargetLevel
             If targetLevelDifference > _targetLevel Then
                 ' To fast binding --> abort
                 Log("**Binding too fast")
-                LogCycleEvent(EMethodEvents.am_eTooFastBinding, "")
+                LogCycleEvent(EV_AIMFOR_PRECONC_TOOHIGH, "")
                 _cycle.Results(0).PreConcResult = PreConcResults.TooFast
-                customCommand.Terminate(CustomCommandExitAction.OkWithEventLogging)
+                customCommand.Terminate(CustomCommandExitAction.ExitAProg)
                 Exit Sub
             End If
 
@@ -359,9 +359,9 @@ Friend Class AimForTargetLevel
                 Else
                     ' To slow pre concentration
                     Log("**Binding too slow")
-                    LogCycleEvent(EMethodEvents.am_eTooSlowPCBinding, "")
+                    LogCycleEvent(EV_AIMFOR_PRECONC_TOOLOW, "")
                     _cycle.Results(0).PreConcResult = PreConcResults.TooSlow
-                    customCommand.Terminate(CustomCommandExitAction.OkWithEventLogging)
+                    customCommand.Terminate(CustomCommandExitAction.ExitAProg)
                     Exit Sub
                 End If
             End If
@@ -371,17 +371,17 @@ Friend Class AimForTargetLevel
             ' MaxFirstVol is validated to be at least 1, so this always lands in the range 1
             ' to MaxFirstVol. The 0 set at the start remains only when an early exit skips
             ' this line.
-            _firstVolume = Math.Max(1, Math.Min(_firstVolume, _maxFirstVolume))
+            _firstVolume = System.Math.Max(1, System.Math.Min(_firstVolume, _maxFirstVolume))
             Log("Adjused FirstVol=" & _firstVolume)
-            LogCycleEvent(EMethodEvents.am_ePreConcEndOK, "v" & _firstVolume.ToString)
+            LogCycleEvent(EV_AIMFOR_PRECONC_VALID, "v" & _firstVolume.ToString)
             _cycle.Results(0).PreConcResult = PreConcResults.Successful
-            customCommand.Terminate(CustomCommandExitAction.Ok)
+            customCommand.Terminate(CustomCommandExitAction.ExitCommand)
         Catch e As Exception
             ControlSoftware.ShowExceptionMessage(e)
             ' The command may already have been terminated before the exception was raised.
             ' Error code 1 marks pre-concentration, and 2 marks the pulse handler.
             If customCommand.IsRunning Then
-                customCommand.TerminateWithErrorCode(CustomCommandErrorCodes.eUnexpected, 1)
+                customCommand.TerminateWithErrorCode(EXITCODE_MODULEID, 1)
             End If
         End Try
     End Sub
@@ -411,7 +411,7 @@ Friend Class AimForTargetLevel
                 _baselineResponse = rp.AbsResp
                 _lastResponse = _baselineResponse
                 ' Execute first pulse
-                _firstVolume = Math.Max(1, Math.Min(_firstVolume, _maxFirstVolume))
+                _firstVolume = System.Math.Max(1, System.Math.Min(_firstVolume, _maxFirstVolume))
                 ' _firstVolume is clamped again because an early exit or a skipped evaluation
                 ' can leave it at 0 or 1.
                 StartNextPulse(_firstVolume, rp)
@@ -422,9 +422,9 @@ Friend Class AimForTargetLevel
                     ' ----------------------------------
                     Log("MaxPulseCount=" & _maxPulseCount.ToString)
                     Log("Maximum number of pulses reached, Ready")
-                    LogCycleEvent(EMethodEvents.am_eMaxNoOfPulses, "")
+                    LogCycleEvent(EV_AIMFOR_MAXNOPULSES, "")
                     _cycle.Results(0).AimForReadyReason = AimForReadyReasons.MaxNoPulses
-                    customCommand.Terminate(CustomCommandExitAction.Ok)
+                    customCommand.Terminate(CustomCommandExitAction.ExitCommand)
                 Else
                     ' This report point was produced by the subsequence that StartNextPulse
                     ' named with the same count.
@@ -439,9 +439,9 @@ Friend Class AimForTargetLevel
                         Log("rp.AbsResp=" & rp.AbsResp & "  Baseline=" & _baselineResponse)
                         Log("AcceptedTargetLevelDiff=" & _acceptedTargetLevelDifference & "   TargetLevel=" & _targetLevel)
                         Log("Reached target level, Ready")
-                        LogCycleEvent(EMethodEvents.am_eTargetLevelOK, "")
+                        LogCycleEvent(EV_AIMFOR_REACHED, "")
                         _cycle.Results(0).AimForReadyReason = AimForReadyReasons.TargetLevelReached
-                        customCommand.Terminate(CustomCommandExitAction.Ok)
+                        customCommand.Terminate(CustomCommandExitAction.ExitCommand)
                     Else
                         ' The check is skipped when PulseCount is 1, so the first pulse may
                         ' lower the response and still continue.
@@ -452,9 +452,9 @@ Friend Class AimForTargetLevel
                             ' -------------------------------------------------
                             Log("rp.AbsResp=" & rp.AbsResp & "  LastResponse=" & _lastResponse)
                             Log("Last pulse gave a response decrease, Ready")
-                            LogCycleEvent(EMethodEvents.am_eResponseDecrease, "")
+                            LogCycleEvent(EV_AIMFOR_RESPONSEDECREASE, "")
                             _cycle.Results(0).AimForReadyReason = AimForReadyReasons.ResponseDecrease
-                            customCommand.Terminate(CustomCommandExitAction.Ok)
+                            customCommand.Terminate(CustomCommandExitAction.ExitCommand)
                         Else
                             ' Every pulse consumes its volume plus PulseOverfillVolume, so
                             ' continuing needs room for at least one minimum pulse plus the
@@ -465,9 +465,9 @@ Friend Class AimForTargetLevel
                                 ' ----------------------------------
                                 Log("RemainingLigandVol=" & _remainingLigandVolume)
                                 Log("Dispenser syringe is empty, Ready")
-                                LogCycleEvent(EMethodEvents.am_eOutOfLigand, "")
+                                LogCycleEvent(EV_AIMFOR_OUTOFLIGAND, "")
                                 _cycle.Results(0).AimForReadyReason = AimForReadyReasons.OutOfLigand
-                                customCommand.Terminate(CustomCommandExitAction.Ok)
+                                customCommand.Terminate(CustomCommandExitAction.ExitCommand)
                             Else
                                 ' ----------------------------------
                                 ' Start next pulse with calculated volume
@@ -510,7 +510,7 @@ Friend Class AimForTargetLevel
         Catch e As Exception
             ControlSoftware.ShowExceptionMessage(e)
             If customCommand.IsRunning Then
-                customCommand.TerminateWithErrorCode(CustomCommandErrorCodes.eUnexpected, 2)
+                customCommand.TerminateWithErrorCode(EXITCODE_MODULEID, 2)
             End If
         End Try
     End Sub
@@ -533,9 +533,8 @@ Friend Class AimForTargetLevel
             Dim cycleCount As String = dataManager.Cycles.Count.ToString
             ' Get Curve
             Dim curveList As ArrayList
-            ' The event is stamped with the last X of the first reference-subtracted curve of
-            ' the latest cycle.
-            curveList = dataReader.GetCurves(New DataSelection(cycleCount, CurveReferenceSubtractionType.Subtract))
+            ' The event is stamped with the last X of the first active curve of the latest cycle.
+            curveList = dataReader.GetCurves(New DataSelection(cycleCount, CurveReferenceSubtractionType.Active))
             If curveList.Count = 0 Then
                 ' Failed to get a curve to use in order to add event
                 Throw New ImmobilizationException(ImmobilizationExceptionType.FailedToFetchCurveWhileSettingCycleEvent)
@@ -572,7 +571,7 @@ Friend Class AimForTargetLevel
         Dim result As String = GetIniFileValue(section, key)
         If result = "" Then
             ' Try get value from wizard definition file
-            result = Global.WizardDefinition_gb.GetString(section, key)
+            result = [Global].WizardDefinition_gb.GetString(section, key)
         End If
         Return result
     End Function
@@ -582,7 +581,7 @@ Friend Class AimForTargetLevel
         Dim valueString As String = GetIniFileValue(section, key)
         If valueString = "" Then
             ' Try get value from wizard definition file
-            Return Global.WizardDefinition_gb.GetInteger(section, key)
+            Return [Global].WizardDefinition_gb.GetInteger(section, key)
         Else
             ' Convert to double and round to integer
             Dim doubleValue As Double
@@ -594,8 +593,8 @@ Friend Class AimForTargetLevel
             End If
             If doubleValue < Int32.MinValue OrElse doubleValue > Int32.MaxValue Then
                 Throw New ImmobilizationException(ImmobilizationExceptionType.InvalidIntegerValueInChipFile, _
-                                                  _configFileList, _
-                                                  "[" & section & "]" & key & "=" & valueString)
+                                                  New String() {_configFileList, _
+                                                  "[" & section & "]" & key & "=" & valueString})
             End If
             ' The parse allows only integers within Int32 range, so CInt does not need to
             ' round here.
@@ -608,7 +607,7 @@ Friend Class AimForTargetLevel
         Dim valueString As String = GetIniFileValue(section, key)
         If valueString = "" Then
             ' Try get value from wizard definition file
-            Return Global.WizardDefinition_gb.GetDouble(section, key)
+            Return [Global].WizardDefinition_gb.GetDouble(section, key)
         Else
             ' Convert to double
             Dim doubleValue As Double
@@ -616,8 +615,8 @@ Friend Class AimForTargetLevel
             ' so "0,5" throws.
             If Double.TryParse(valueString, Globalization.NumberStyles.Float, System.Globalization.NumberFormatInfo.InvariantInfo, doubleValue) = False Then
                 Throw New ImmobilizationException(ImmobilizationExceptionType.InvalidDoubleValueInChipFile, _
-                                                  _configFileList, _
-                                                  "[" & section & "]" & key & "=" & valueString)
+                                                  New String() {_configFileList, _
+                                                  "[" & section & "]" & key & "=" & valueString})
             End If
             Return doubleValue
         End If
@@ -667,12 +666,12 @@ Friend Class AimForTargetLevel
         Log("StartNextPulse: volume=" & volume)
         ' The instrument limits are applied first and the remaining-ligand cap after them.
         ' That cap therefore wins and can push a pulse below MinPulseVolume.
-        volume = Math.Max(LigandInjectCommand.MinPulseVolume, Math.Min(LigandInjectCommand.MaxPulseVolume, volume))
+        volume = System.Math.Max(LigandInjectCommand.MinPulseVolume, System.Math.Min(LigandInjectCommand.MaxPulseVolume, volume))
         ' Also look after limitations due to volume used to "push" the cannula down into the vial
-        volume = Math.Min(volume, _remainingLigandVolume - LigandInjectCommand.PulseOverfillVolume)
+        volume = System.Math.Min(volume, _remainingLigandVolume - LigandInjectCommand.PulseOverfillVolume)
         ' If volume is substracted with PulseOverfillVolume and turns out 0 or less than MinimumPulseVolume, 
         ' set the volume to 1 that is the value that "pushes" the cannula down into the vial
-        volume = Math.Max(1, volume)
+        volume = System.Math.Max(1, volume)
         Log("Adjusted Volume=" & volume)
         ' Save relevant data
         _remainingLigandVolume = _remainingLigandVolume - volume - LigandInjectCommand.PulseOverfillVolume
@@ -695,7 +694,7 @@ Friend Class AimForTargetLevel
         nextPulseMdlLines = LigandInjectCommand.GetPulseInjectMDLLines(_ligandVialPosition, volume, _flowRate, "Pulse" & _pulseCount.ToString)
         Log("Start pulse procedure:")
         Log(nextPulseMdlLines)
-        If InstrumentManager.Instance.RunSubSequence("Pulse" & _pulseCount.ToString, nextPulseMdlLines, SubSequenceType.PSGeneratedScript) = False Then
+        If InstrumentManager.Instance.RunSubSequence("Pulse" & _pulseCount.ToString, nextPulseMdlLines, SubSequenceType.APROG) = False Then
             Throw New ImmobilizationException(ImmobilizationExceptionType.FailedToStartPulseSubSequence, nextPulseMdlLines)
         End If
     End Sub

@@ -22,7 +22,7 @@ Friend Class ChipCollection
             Call LoadChipsFromDirectory(manager.PathToSystem)
             Call LoadChipsFromDirectory(manager.PathToIFCOptions)
         Catch ex As Exception
-            ShowExceptionMessage(ex)
+            ControlSoftware.ShowExceptionMessage(ex)
         End Try
     End Sub
 
@@ -76,7 +76,7 @@ Friend Class ChipCollection
                     _chips(chip.Name) = chip
                 End If
             Catch ex As Exception
-                ShowExceptionMessage(ex)
+                ControlSoftware.ShowExceptionMessage(ex)
             End Try
         Next
     End Sub

@@ -16,11 +16,11 @@ Friend MustInherit Class CommandBase
     ''' </summary>
     ''' <param name="parent">Parent window (A WizardPage)</param>
     ''' <returns>True = OK, False = Cancel</returns>
-    Public MustOverride Function ShowAddCommandDialogBox(ByVal parent As Windows.Forms.Form) As Boolean
+    Public MustOverride Function ShowAddCommandDialogBox(ByVal parent As System.Windows.Forms.Form) As Boolean
     ''' <summary>
     ''' Same return convention as ShowAddCommandDialogBox: True for OK, False for Cancel.
     ''' </summary>
-    Public MustOverride Function ShowEditCommandDialogBox(ByVal parent As Windows.Forms.Form) As Boolean
+    Public MustOverride Function ShowEditCommandDialogBox(ByVal parent As System.Windows.Forms.Form) As Boolean
 
     ''' <summary>
     ''' Returns the command definition for storing in IFC file

@@ -30,7 +30,7 @@ Friend Class CustomMethods
         ' Both fields start as the same collection. _template is swapped for a scratch
         ' collection during change detection and restored on commit.
         _originalTemplate = template
-        Call BagIO(BagIODirection.FromXmlBag)
+        Call BagIO(BagIODirection.FromBag)
     End Sub
 
     Public Sub BagIO(ByVal direction As BagIODirection)
@@ -42,7 +42,7 @@ Friend Class CustomMethods
             Dim methodName As String
             Dim methodDefinition As String
 
-            If direction = BagIODirection.FromXmlBag Then
+            If direction = BagIODirection.FromBag Then
 
                 _methods.Clear()
 
@@ -77,7 +77,7 @@ Friend Class CustomMethods
         Catch ex As Exception
             ' Errors are shown, not thrown. After a failed read the list holds the methods
             ' read so far.
-            ShowExceptionMessage(ex)
+            ControlSoftware.ShowExceptionMessage(ex)
         End Try
     End Sub
 
@@ -88,7 +88,7 @@ Friend Class CustomMethods
         ' Writes go into a separate collection so detection leaves the saved template alone.
         ' Dirty is cleared after this first write so only later writes count.
         _template = New XmlBagCollection
-        BagIO(BagIODirection.ToXmlBag)
+        BagIO(BagIODirection.ToBag)
         _template.Dirty = False
     End Sub
 
@@ -102,7 +102,7 @@ Friend Class CustomMethods
     Public Function IsChanged() As Boolean
         ' Writes the current methods again and reports the Dirty flag. Without a prior
         ' StartTemporaryChangeDetection this writes into the saved template itself.
-        BagIO(BagIODirection.ToXmlBag)
+        BagIO(BagIODirection.ToBag)
         Return _template.Dirty
     End Function
 
@@ -110,7 +110,7 @@ Friend Class CustomMethods
         _template = _originalTemplate
         ' The saved order is the sorted order, not the insertion order.
         _methods.Sort()
-        BagIO(BagIODirection.ToXmlBag)
+        BagIO(BagIODirection.ToBag)
     End Sub
 
     Public Sub Add(ByVal newMethod As Method)

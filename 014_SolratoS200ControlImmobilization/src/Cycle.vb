@@ -131,7 +131,7 @@ Class Cycle
         ' the same name.
         cmdEnvironment.RegionName = "Immob Fc " & _flowpath
         Dim editSB As StringBuilder = New StringBuilder
-        Dim cmd As Solrato.S200.Control.ApplicationManagement.CommandBase
+        Dim cmd As CommandBase
         For Each cmd In _method
             editSB.Append(cmd.CreateMDLMethodDefinition(subMethod, Me, cmdEnvironment))
             editSB.Append(ControlChars.Lf)
@@ -196,10 +196,10 @@ Class Cycle
         End Select
         subMethod.AddVariable(_KEYWORDS_VARIABLE, keywords.ToString)
 
-        Dim r As Mdl.Region
+        Dim r As Mdl.MDLMethodPositionRegion
         r = Run.MDLMethod.CreateRegion(cmdEnvironment.RegionName, _
-            RegionRackType.ReagentAndMicroFuge, UseVialSize.All, FillOrder.BottomToTop, _
-            _defaultColors_st(Me._cycleNumber - 1), AnchorPosition.Center)
+            RegionRackType.Reagent, UseVialSize.AnySize, FillOrder.Column, _
+            _defaultColors_st(Me._cycleNumber - 1), AnchorPosition.BottomLeft)
         r.PositioningSortOrder(0).PropertyName = ""
         Return Nothing
     End Function

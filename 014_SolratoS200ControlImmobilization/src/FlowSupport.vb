@@ -32,8 +32,8 @@ Class FlowSupport
         ' The usable range is where the wizard definition and the instrument range overlap.
         ' Configured 1–100 with instrument 5–50 gives 5–50. If the two do not overlap, every flow
         ' is rejected.
-        _minFlow = Math.Max(_minFlow, fr_min)
-        _maxFlow = Math.Min(_maxFlow, fr_max)
+        _minFlow = System.Math.Max(_minFlow, fr_min)
+        _maxFlow = System.Math.Min(_maxFlow, fr_max)
 
         _methodLines = WizardDefinition_gb.GetString(_FLOW_SECTION, _METHODLINES_KEY)
     End Sub

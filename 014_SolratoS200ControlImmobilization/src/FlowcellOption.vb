@@ -46,7 +46,7 @@ Class FlowcellOption
             Dim returnMask As Integer = 0
             Dim index As Integer
             For index = 0 To _useFlowcell.GetUpperBound(0)
-                If _useFlowcell(index) Then returnMask += CInt(Math.Pow(2, index))
+                If _useFlowcell(index) Then returnMask += CInt(System.Math.Pow(2, index))
             Next
             Return returnMask
         End Get

@@ -163,7 +163,7 @@ Class FlowcellResults
     ''' </summary>
     Public Shared Function TryLoadFlowcellResults(ByVal flowcell As Integer) As FlowcellResults
         Dim TryFlowcellResults As FlowcellResults = New FlowcellResults(flowcell)
-        If TryFlowcellResults.BagIO(BagIODirection.Load) Then
+        If TryFlowcellResults.BagIO(BagIODirection.FromBag) Then
             Return TryFlowcellResults
         End If
         Return Nothing
@@ -202,9 +202,9 @@ Class FlowcellResults
         Dim bagName As String = "Flowcell " & _flowcell.ToString
         Dim wasAlreadyInTemplate As Boolean = WizardService_gb.ResultsPropertyBags.ContainsBag(bagName)
         ' Loading a missing bag returns False before any field changes or a bag is created.
-        If Not wasAlreadyInTemplate AndAlso (direction = BagIODirection.Load) Then Return False
+        If Not wasAlreadyInTemplate AndAlso (direction = BagIODirection.FromBag) Then Return False
         Dim bag As XmlBag = WizardService_gb.ResultsPropertyBags.GetOrCreateXmlBag(bagName)
-        If (direction = BagIODirection.Load) Then
+        If (direction = BagIODirection.FromBag) Then
             ' Missing keys fall back to cycle 1, TimeAndFlow, and no molecular weight (False, -1).
             _cycle = bag.GetInteger("Cycle", 1)
             _chipName = bag.GetString("ChipName", _chipName)

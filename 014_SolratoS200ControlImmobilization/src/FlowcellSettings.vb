@@ -208,7 +208,7 @@ Class FlowcellSettings
         Dim bagName As String = "Flowcell " & flowcell.ToString
         Dim wasAlreadyInTemplate As Boolean = template.ContainsBag(bagName)
         Dim bag As XmlBag = template.GetOrCreateXmlBag(bagName)
-        If (direction = BagIODirection.Load) Then
+        If (direction = BagIODirection.FromBag) Then
             ' Each key is read with the current value as its default, so keys missing from a
             ' template keep the value already held.
             _useFlowcell = bag.GetBoolean("UseFlowcell", _useFlowcell)

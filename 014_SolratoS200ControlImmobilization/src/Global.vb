@@ -173,7 +173,7 @@ Module [Global]
                 Case 6
                     flowcellSettings(index).ImobilizationMode = MULTI
             End Select
-            flowcellSettings(index).BagIO(WizardService_gb.PropertyBags, BagIODirection.ToBag, index + 1)
+            flowcellSettings(index).BagIO(WizardService_gb.PropertyBags, BagIODirection.FromBag, index + 1)
         Next
         Dim setupElement As Xml.XmlElement = readDoc.CreateElement("setup")
         immobilizationElement.AppendChild(setupElement)

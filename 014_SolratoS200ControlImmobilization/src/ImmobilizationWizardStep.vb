@@ -25,19 +25,19 @@ Friend Class ImmobilizationWizardStep
     Private _flowcellSettings(6) As FlowcellSettings
     Private _customMethods As CustomMethods
 
-    Public Function BagIO(ByVal direction As BagIODirection) As Boolean Implements IPropertyBagOwner.BagIO
+    Public Function BagIO(ByVal direction As BagIODirection) As Boolean Implements IWizardDialog.BagIO
         Dim bagExists As Boolean
         Dim n As Integer
         Dim selectedChip As Chip
         bagExists = WizardService_gb.PropertyBags.ContainsBag("Immobilization")
         Dim bag As XmlBag = WizardService_gb.PropertyBags.GetOrCreateXmlBag("Immobilization")
-        If direction = BagIODirection.Input Then
+        If direction = BagIODirection.FromBag Then
             _customMethods = New CustomMethods(WizardService_gb.PropertyBags)
             ' Initialize the dialog box
             Dim preferredInitChipName As String = CType(WizardDefinition_gb, XmlBagCollection).GetString("Config", "DefaultChip")
             ' if we have a good chip, then go with THAT
             Dim istate As InstrumentState = InstrumentManager.Instance.InstrumentState
-            If (istate.InstrumentOnline AndAlso istate.ChipState = ChipState.ChipInstalled) Then
+            If (istate.InstrumentOnline AndAlso istate.ChipState = ChipState.DOCKED) Then
                 preferredInitChipName = istate.Chip.ChipName
             End If
             ' A name that matches no chip leaves nothing selected, so the first chip is taken
@@ -82,20 +82,20 @@ Friend Class ImmobilizationWizardStep
         ' Must run first: it creates the settings objects and fills the control array that BagIO
         ' dereferences.
         InitializeControls()
-        BagIO(BagIODirection.Input)
+        BagIO(BagIODirection.FromBag)
         dr = ShowDialog(ControlSoftware.MainForm)
         Select Case dr
             Case DialogResult.OK
-                DoModal = WizardReturnValue.OK
+                DoModal = WizardReturnValue.[Next]
             Case DialogResult.Cancel
-                DoModal = WizardReturnValue.Cancel
+                DoModal = WizardReturnValue.Close
             Case DialogResult.Retry
                 ' Retry stands for the Back button and takes the wizard to the previous step.
-                DoModal = WizardReturnValue.PreviousStep
+                DoModal = WizardReturnValue.Back
         End Select
     End Function
 
-    Public Sub InitializeControls()
+    Public Sub InitializeControls() Implements IWizardDialog.InitializeControls
         Try
             ' Initialize the dialog box
 #Region " Set up _chipComboBox "
@@ -196,7 +196,7 @@ Friend Class ImmobilizationWizardStep
 
             ' Runs only after every visible row has passed, so a failed check leaves the template
             ' and Run as they were.
-            BagIO(BagIODirection.Output)
+            BagIO(BagIODirection.ToBag)
 
             ' Cleared each time so pressing Next again rebuilds the cycles rather than adding to
             ' them.
@@ -223,7 +223,7 @@ Friend Class ImmobilizationWizardStep
             ' Close and the window's close box both give Cancel; the current state is stored first
             ' so the prompt can offer to save it.
             If DialogResult = DialogResult.Cancel Then
-                BagIO(BagIODirection.Output)
+                BagIO(BagIODirection.ToBag)
                 If Not WizardService_gb.CloseAndSaveChangesInTemplatePrompt(Me) Then
                     ' Keeps the dialog open when the prompt declines.
                     e.Cancel = True
@@ -259,7 +259,7 @@ Friend Class ImmobilizationWizardStep
 
             Dim chipSelected As Chip = CType(_chipComboBox.SelectedItem, Chip)
             ' An offline instrument skips both checks and allows the run to start.
-            If InstState.InstrumentOnline AndAlso (InstState.ChipState <> ChipState.ChipInstalled) Then
+            If InstState.InstrumentOnline AndAlso (InstState.ChipState <> ChipState.DOCKED) Then
                 ' cannot run template without proper chip inserted, but tell the user that this chip can be run with the wizard template
                 If ControlSoftware.MessageBox(Me, "No sensor chip is inserted." & Microsoft.VisualBasic.vbLf & Microsoft.VisualBasic.vbLf & "You can still create and save a wizard template." & Microsoft.VisualBasic.vbLf & "However, you must close the wizard and choose Tools:Insert Chip to insert a chip before you can use the template.", MessageBoxButtons.OKCancel, MessageBoxIcon.Exclamation) _
                      <> DialogResult.OK Then

@@ -406,7 +406,7 @@ Friend Class ImmobilizeFlowcellUserControl
     ''' settings partly updated.
     ''' </summary>
     Public Function VerifySettings(ByRef settings As FlowcellSettings, _
-                                   ByRef errorControl As Control, _
+                                   ByRef errorControl As System.Windows.Forms.Control, _
                                    ByRef returnedErrorMessage As String) As Boolean
         If settings Is Nothing Then
             settings = New FlowcellSettings()

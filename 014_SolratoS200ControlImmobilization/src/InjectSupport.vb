@@ -104,7 +104,7 @@ Friend Class InjectSupport
 
 		Dim contactTime As Integer
 		' A flow of zero or less is treated as 1 µl/min, both for the range and in the message.
-		Dim flowSafe As Integer = Math.Max(1, flow)		' Prevent divide by zero
+		Dim flowSafe As Integer = System.Math.Max(1, flow)		' Prevent divide by zero
 
 		' The range keeps time × flow / 60 within the volume limits. For example, with limits of
 		' 10 and 100 µl at 10 µl/min, the range is 60 to 600 s.

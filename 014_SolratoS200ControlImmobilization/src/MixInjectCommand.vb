@@ -82,9 +82,9 @@ Friend Class MixInjectCommand
                                   ByRef returnedContactTime As Integer, ByRef returnedErrorMessage As String) As Boolean
         ' The upper volume is mix capacity minus vial dead volume, clamped at zero. It is then
         ' capped by the injection maximum.
-        Dim maxVolume As Integer = Math.Max(MixSupport.MaxVolume - MixSupport.MaxVialDeadVolume, 0)
+        Dim maxVolume As Integer = System.Math.Max(MixSupport.MaxVolume - MixSupport.MaxVialDeadVolume, 0)
         Dim minVolume As Integer = InjectSupport.MinVolume
-        maxVolume = Math.Min(maxVolume, InjectSupport.MaxVolume)
+        maxVolume = System.Math.Min(maxVolume, InjectSupport.MaxVolume)
         ' Rejecting zero and negative flow first matters, because dividing by zero gives
         ' Infinity and CInt would then throw.
         If flow <= 0 Then

@@ -44,14 +44,14 @@ Friend Class MixSupport
     ''' </summary>
     Shared Sub New()
         Dim _CommandDefinition As CommandConfiguration = InstrumentManager.Instance.CommandConfiguration
-        _commandName = WizardDefinition.GetString(_MIX_SECTION, _MIXCOMMAND_KEY)
+        _commandName = WizardDefinition_gb.GetString(_MIX_SECTION, _MIXCOMMAND_KEY)
         ' Volume and ratio limits come from the mix command's own parameter ranges, so the
         ' checks here follow the instrument's command definition.
         _CommandDefinition.GetDefinedParameterIntegerRange(_commandName, _VOLUME_VARIABLE, _minVolume, _maxVolume)
         _CommandDefinition.GetDefinedParameterIntegerRange(_commandName, _RATIO_VARIABLE, _minRatio, _maxRatio)
-        _minSourceVolume = WizardDefinition.GetInteger(_MIX_SECTION, _MINSOURCEVOLUME_KEY)
-        _maxVialDeadVolume = WizardDefinition.GetInteger(_MIX_SECTION, _MAXVIALDEADVOLUME_KEY)
-        _methodLines = WizardDefinition.GetString(_MIX_SECTION, _METHODLINES_KEY)
+        _minSourceVolume = WizardDefinition_gb.GetInteger(_MIX_SECTION, _MINSOURCEVOLUME_KEY)
+        _maxVialDeadVolume = WizardDefinition_gb.GetInteger(_MIX_SECTION, _MAXVIALDEADVOLUME_KEY)
+        _methodLines = WizardDefinition_gb.GetString(_MIX_SECTION, _METHODLINES_KEY)
     End Sub
 
     Public Shared ReadOnly Property MinVolume() As Integer
@@ -203,9 +203,9 @@ Friend Class MixSupport
                 Exit While
             Else
                 ' Grows the mix volume by the shortfall divided by component 1's share;
-                ' Math.Max makes each pass add at least 1. Example: a shortfall of 6 at 70 %
+                ' System.Math.Max makes each pass add at least 1. Example: a shortfall of 6 at 70 %
                 ' gives 6 / 0.7 = 8.57, rounded to 9.
-                volume = volume + Math.Max(1, CType((minVolume1 - requiredVolume1) / (component1Ratio / 100.0), Integer))
+                volume = volume + System.Math.Max(1, CType((minVolume1 - requiredVolume1) / (component1Ratio / 100.0), Integer))
             End If
         End While
         ' Overfill is added after the loop, so the minimum applies to the volume drawn, not to
@@ -220,7 +220,7 @@ Friend Class MixSupport
                 Exit While
             Else
                 ' Same step for component 2, scaled by its own share.
-                volume = volume + Math.Max(1, CType((minVolume2 - requiredVolume2) / (ratio / 100.0), Integer))
+                volume = volume + System.Math.Max(1, CType((minVolume2 - requiredVolume2) / (ratio / 100.0), Integer))
                 NeedToReserveExtraMixVolume = True
             End If
         End While

@@ -87,7 +87,7 @@ Friend Class PreConcCommand
             Return ""
         End If
 
-        Dim _mdlSection As New MDLSection(WizardDefinition.GetString(_PRECONC_SECTION, _METHODLINES_KEY))
+        Dim _mdlSection As New MDLSection(WizardDefinition_gb.GetString(_PRECONC_SECTION, _METHODLINES_KEY))
 
         ' Replaces the cycle's aim-for-level helper. Its flow rate is read at the end to set
         ' the environment's last flow.
@@ -176,7 +176,7 @@ Friend Class PreConcCommand
 
         commandEnvironment.LastFlow = settings.AimForLigandLevel.FlowRate
         ' The larger of the sample and wash volumes from the template.
-        commandEnvironment.LastInjectionVolume = Math.Max(preConcSampleVolume, _
+        commandEnvironment.LastInjectionVolume = System.Math.Max(preConcSampleVolume, _
                                                           positionVariable.Volume)
 
         Return _methodBuilder.ToString

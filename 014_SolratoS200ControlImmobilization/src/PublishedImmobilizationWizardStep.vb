@@ -37,16 +37,16 @@ Friend Class PublishedImmobilizationWizardStep
 		' creates.
 		If Not wiz.LoadAndVerifyTemplate(msg) Then
             ControlSoftware.MessageBox(ControlSoftware.MainForm, msg, MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
-            Return WizardReturnValue.Exit
+            Return WizardReturnValue.Close
 		End If
 
         ' Close carries DialogResult.Cancel, and so does the window's close box. OK is set only
         ' after VerifyAndBuild succeeds.
         Dim dresult As DialogResult = wiz.ShowDialog(ControlSoftware.MainForm)
         If dresult = System.Windows.Forms.DialogResult.Cancel Then
-            Return WizardReturnValue.Exit
+            Return WizardReturnValue.Close
         Else
-            Return WizardReturnValue.OK
+            Return WizardReturnValue.[Next]
         End If
     End Function
 
@@ -141,12 +141,12 @@ Friend Class PublishedImmobilizationWizardStep
     Private Sub LoadDualModeData()
 
         _flowcellSettings(4).MethodName = _useChip.DefaultMethod.Name
-        _flowcellSettings(4).BagIO([Global].WizardService_gb.PropertyBags, BagIODirection.Load, 5)
+        _flowcellSettings(4).BagIO([Global].WizardService_gb.PropertyBags, BagIODirection.FromBag, 5)
         ' Slot 4 stands for cells 1+2 (mask 3) and slot 5 for cells 3+4 (mask 12). With both used,
         ' 3 + 12 gives 15. With neither used, the mask is 0 and the list stays empty.
         If _flowcellSettings(4).UseFlowcell Then _flowcellMask = 3
         _flowcellSettings(5).MethodName = _useChip.DefaultMethod.Name
-        _flowcellSettings(5).BagIO([Global].WizardService_gb.PropertyBags, BagIODirection.Load, 6)
+        _flowcellSettings(5).BagIO([Global].WizardService_gb.PropertyBags, BagIODirection.FromBag, 6)
         If _flowcellSettings(5).UseFlowcell Then _flowcellMask += 12
 
         Dim f As FlowcellOption
@@ -177,7 +177,7 @@ Friend Class PublishedImmobilizationWizardStep
     Private _immobMode As Integer
     Private Sub LoadMultiModeData()
         _flowcellSettings(6).MethodName = _useChip.DefaultMethod.Name
-        _flowcellSettings(6).BagIO([Global].WizardService_gb.PropertyBags, BagIODirection.Load, 7)
+        _flowcellSettings(6).BagIO([Global].WizardService_gb.PropertyBags, BagIODirection.FromBag, 7)
 
 
         'if multimode 
@@ -199,7 +199,7 @@ Friend Class PublishedImmobilizationWizardStep
         Dim Iter As Integer
         For Iter = 0 To 3
             _flowcellSettings(Iter).MethodName = _useChip.DefaultMethod.Name
-            _flowcellSettings(Iter).BagIO([Global].WizardService_gb.PropertyBags, BagIODirection.Load, Iter + 1)
+            _flowcellSettings(Iter).BagIO([Global].WizardService_gb.PropertyBags, BagIODirection.FromBag, Iter + 1)
             ' Slot n sets bit 2^n. For example, slots 0 and 2 give 1 + 4 = 5, which falls to the
             ' Else branch as the only option.
             If _flowcellSettings(Iter).UseFlowcell Then _flowcellMask += CInt(2 ^ Iter)
@@ -243,7 +243,7 @@ Friend Class PublishedImmobilizationWizardStep
 #End Region
 
 #Region "Verification after wizard is closed and before assembling template to execute"
-    Private Function VerifyAndBuild(ByRef returnedErrorMessage As String, Optional ByRef offendingControl As Control = Nothing) As Boolean
+    Private Function VerifyAndBuild(ByRef returnedErrorMessage As String, Optional ByRef offendingControl As System.Windows.Forms.Control = Nothing) As Boolean
 		Try
             Dim selectedIndex As Integer
             Dim tempCycle As Cycle
@@ -289,7 +289,7 @@ Friend Class PublishedImmobilizationWizardStep
     Private Sub _nextButton_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles _nextButton.Click
         Try
             Dim errMsg As String = Nothing
-            Dim offendingControl As Control = Nothing
+            Dim offendingControl As System.Windows.Forms.Control = Nothing
             If Not VerifyAndBuild(errMsg, offendingControl) Then
                 ControlSoftware.MessageBox(Me, errMsg, MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
                 offendingControl.Focus()

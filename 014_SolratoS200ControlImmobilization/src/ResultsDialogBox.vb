@@ -233,13 +233,13 @@ Partial Friend Class ResultsDialogBox
                 ' compute width of header using bold font
                 For rowIndex = 0 To 1
                     dColumnWidth = g.MeasureString(table(rowIndex, columnIndex), fontBold).Width
-                    dMaxWidth = Math.Max(dMaxWidth, dColumnWidth)
+                    dMaxWidth = System.Math.Max(dMaxWidth, dColumnWidth)
                 Next rowIndex
 
                 ' compute width of content using standard font
                 For rowIndex = 2 To table.GetUpperBound(0)
                     dColumnWidth = g.MeasureString(table(rowIndex, columnIndex), _resultsRichTextBox.Font).Width
-                    dMaxWidth = Math.Max(dMaxWidth, dColumnWidth)
+                    dMaxWidth = System.Math.Max(dMaxWidth, dColumnWidth)
                 Next rowIndex
 
                 columnWidth(columnIndex) = dMaxWidth

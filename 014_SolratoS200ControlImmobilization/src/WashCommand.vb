@@ -130,7 +130,7 @@ Friend Class WashCommand
         mdlVariable = washSection.GetPositionVariable(_POSITION_VARIABLE)
         ' Clamps the last injection volume to the limits of the section's Pos variable.
         ' Example: limits 10 to 100 turn 150 into 100 and 5 into 10.
-        volume = Math.Max(mdlVariable.MinVolume, Math.Min(mdlVariable.MaxVolume, volume))
+        volume = System.Math.Max(mdlVariable.MinVolume, System.Math.Min(mdlVariable.MaxVolume, volume))
         washSection.AddVariable(_VOLUME_VARIABLE, volume.ToString)
 
         ' Change first position into a parameter. 

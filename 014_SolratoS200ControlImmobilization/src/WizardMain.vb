@@ -239,7 +239,7 @@ Public Class WizardMain
                     End If
                     ' Results are packed for every flowcell, whether or not the computation
                     ' succeeded, so the stored bag reflects the responses set above.
-                    flowcell.BagIO(BagIODirection.Pack)
+                    flowcell.BagIO(BagIODirection.ToBag)
 
                 Next
 
@@ -334,7 +334,7 @@ Public Class WizardMain
 
     Public Sub StartWizard(ByVal wizardMode As WizardMode, ByVal definition As WizardDefinition, ByVal wizardService As WizardService) Implements IWizard.StartWizard
         Try
-            Dim isPublishedTemplate As Boolean = (wizardMode = wizardMode.Published)
+            Dim isPublishedTemplate As Boolean = (wizardMode = wizardMode.RunPublished)
             Dim templateAvailable As Boolean = wizardService.IsTemplateAvailabe()
 
             'Save reference to WizardService and WizardDefinition
@@ -347,7 +347,7 @@ Public Class WizardMain
 
             'Only clear the dialog settings when showing a published wizard.
             'Results evaluation needs to remember the selection of dialog from previous functions.
-            If (wizardMode = WizardMode.Published) Then
+            If (wizardMode = WizardMode.RunPublished) Then
                 ' Only the published mode resets the dialog settings. Other modes keep the
                 ' selections made earlier.
                 PublishedImmobilizationWizardStep.ResetDialogSettings()
@@ -373,20 +373,20 @@ Public Class WizardMain
             ' Settings are cleared first. Default rack names from the "Config" section are
             ' then set before the template racks are loaded.
             runSettings.Clear()
-            runSettings.DefaultRackName(RackPosition.RackOne) = WizardDefinition_gb.GetString("Config", "Rack1")
-            runSettings.DefaultRackName(RackPosition.RackTwo) = WizardDefinition_gb.GetString("Config", "Rack2")
+            runSettings.DefaultRackName(RackPosition.R1) = WizardDefinition_gb.GetString("Config", "Rack1")
+            runSettings.DefaultRackName(RackPosition.R2) = WizardDefinition_gb.GetString("Config", "Rack2")
             runSettings.LoadRacksFromTemplate(wizardService)
 
             ' Stop from any dialog step returns here to the first wizard step. Any result
             ' other than Continue or Stop leaves without starting a run, and then no
             ' instrument events are handled.
             Do
-                If (wizardMode = wizardMode.Published) Then
+                If (wizardMode = wizardMode.RunPublished) Then
                     Dim returnValue As WizardReturnValue = PublishedImmobilizationWizardStep.DoModal()
-                    If (returnValue = WizardReturnValue.Stop) Then
+                    If (returnValue = WizardReturnValue.Back) Then
                         Continue Do
 
-                    ElseIf (returnValue <> WizardReturnValue.Continue) Then
+                    ElseIf (returnValue <> WizardReturnValue.[Next]) Then
                         Exit Sub
                     End If
                 Else
@@ -394,10 +394,10 @@ Public Class WizardMain
                     ' In non-published mode a new step dialog is created on every pass.
                     Dim wizardStep As New ImmobilizationWizardStep
                     returnValue = wizardStep.DoModal()
-                    If (returnValue = WizardReturnValue.Stop) Then
+                    If (returnValue = WizardReturnValue.Back) Then
                         Continue Do
 
-                    ElseIf (returnValue <> WizardReturnValue.Continue) Then
+                    ElseIf (returnValue <> WizardReturnValue.[Next]) Then
                         Exit Sub
                     End If
                 End If
@@ -415,10 +415,10 @@ Public Class WizardMain
 
                     'Create any system preparation wizard steps
                     Dim returnValue As WizardReturnValue = wizardService.ShowPrepareRunWizardSteps(Run.MDLMethod, runSettings, Nothing, -1)
-                    If (returnValue = WizardReturnValue.Stop) Then
+                    If (returnValue = WizardReturnValue.Back) Then
                         Continue Do
 
-                    ElseIf (returnValue <> WizardReturnValue.Continue) Then
+                    ElseIf (returnValue <> WizardReturnValue.[Next]) Then
                         Exit Sub
                     End If
 
@@ -429,12 +429,12 @@ Public Class WizardMain
 
                     'Show method wizard step, note the start button tries to start the run.
                     Dim wizardResult As WizardReturnValue = wizardService.DebugStartOrViewMethodWizardStep(mdlMethod)
-                    If (wizardResult = WizardReturnValue.Stop) Then
+                    If (wizardResult = WizardReturnValue.Back) Then
                         ' Stop on the method step repeats verification and the prepare-run
                         ' steps, but not the first wizard step.
                         Continue While
 
-                    ElseIf (wizardResult <> WizardReturnValue.Continue) Then
+                    ElseIf (wizardResult <> WizardReturnValue.[Next]) Then
                         Exit Sub
 
                     End If
@@ -546,7 +546,7 @@ Public Class WizardMain
     End Sub
 
 
-    Public Sub DefineTemplatePrintSections(ByVal report As ReportConfiguration)
+    Public Sub DefineTemplatePrintSections(ByVal report As ReportConfiguration) Implements IWizard.DefineTemplatePrintSections
         report.AddReportSection("Template-MethodOrTemplate", "Immobilization", Me, True)
     End Sub
 
@@ -604,7 +604,7 @@ Public Class WizardMain
     ''' </summary>
     ''' <param name="customCommand"></param>
     ''' <remarks></remarks>
-    Public Sub OnCustomCommandStart(ByVal customCommand As CustomCommand) Implements Solrato.S200.Control.ApplicationManagement.IWizard.OnCustomCommandStart
+    Public Sub OnCustomCommandStart(ByVal customCommand As CustomCommand)
         Dim cycleNumber As Integer
         Dim flowcell As Integer
         Try
@@ -653,12 +653,12 @@ Public Class WizardMain
     ''' <param name="sequenceId"></param>
     ''' <param name="errorCode"></param>
     ''' <remarks></remarks>
-    Public Sub OnSubSeqReady(ByVal sequenceId As String, ByVal errorCode As SubSequenceErrorType) Implements Solrato.S200.Control.ApplicationManagement.IWizard.OnSubSeqReady
+    Public Sub OnSubSeqReady(ByVal sequenceId As String, ByVal errorCode As SubSequenceErrorType)
         Try
             ' Any non-OK subsequence result raises an exception, which terminates the current
             ' command if it is still running.
-            If Not errorCode = SubSequenceErrorType.OK Then
-                Throw New ImmobilizationException(ImmobilizationExceptionType.SubSequenceFailure, errorCode.ToString(), sequenceId)
+            If Not errorCode = SubSequenceErrorType.Ok Then
+                Throw New ImmobilizationException(ImmobilizationExceptionType.SubSequenceFailure, New String() {errorCode.ToString(), sequenceId})
             Else
                 If Not _currentCustomCommand Is Nothing Then
                     If _currentCustomCommand.IsRunning Then
@@ -743,7 +743,7 @@ Public Class WizardMain
                 End If
                 ' Each cycle start writes three entries: method, chip with procedure, and the
                 ' procedure alone.
-                UsageLog.LogUsage(sb.ToString(), LogClass.Experiment, LogType.ImmobilisationStarted)
+                UsageLog.LogUsage(sb.ToString(), LogClass.SURFACE_PREPARATION, LogType.COUNT Or LogType.TIMINGSTART)
 
                 'log run information
                 '"chip-procedure" eg: "CM5-PreparationOfChip"
@@ -752,11 +752,11 @@ Public Class WizardMain
                 sb.Append(currentCycle.UseChip.Name)
                 sb.Append("-")
                 sb.Append(currentCycle.Procedure.ToString())
-                UsageLog.LogUsage(sb.ToString(), LogClass.Experiment, LogType.ImmobilisationStarted)
+                UsageLog.LogUsage(sb.ToString(), LogClass.SURFACE_PREPARATION, LogType.COUNT Or LogType.TIMINGSTART)
 
                 'previously logged "Procedure:[procedure name]" message at beginning of run only
                 'now log it here, since this method is called for each cycle
-                UsageLog.LogUsage(currentCycle.Procedure.ToString(), LogClass.Experiment, LogType.ImmobilisationStarted)
+                UsageLog.LogUsage(currentCycle.Procedure.ToString(), LogClass.SURFACE_PREPARATION, LogType.COUNT Or LogType.TIMINGSTART)
 
             End If
 
@@ -785,7 +785,7 @@ Public Class WizardMain
                 End If
                 ' Cycle end writes the same three entries as cycle start, under
                 ' ImmobilisationCompleted.
-                UsageLog.LogUsage(sb.ToString(), LogClass.Experiment, LogType.ImmobilisationCompleted)
+                UsageLog.LogUsage(sb.ToString(), LogClass.SURFACE_PREPARATION, LogType.TIMINGEND)
 
 
                 'log run information
@@ -795,12 +795,12 @@ Public Class WizardMain
                 sb.Append(currentCycle.UseChip.Name)
                 sb.Append("-")
                 sb.Append(currentCycle.Procedure.ToString())
-                UsageLog.LogUsage(sb.ToString(), LogClass.Experiment, LogType.ImmobilisationCompleted)
+                UsageLog.LogUsage(sb.ToString(), LogClass.SURFACE_PREPARATION, LogType.TIMINGEND)
 
                 'previously logged "Procedure:[procedure name]" message at beginning of run only
                 'now log it here, since this method is called for each cycle
                 'NOTE that this may effect the Usage Report!!!
-                UsageLog.LogUsage(currentCycle.Procedure.ToString(), LogClass.Experiment, LogType.ImmobilisationCompleted)
+                UsageLog.LogUsage(currentCycle.Procedure.ToString(), LogClass.SURFACE_PREPARATION, LogType.TIMINGEND)
 
             End If
 

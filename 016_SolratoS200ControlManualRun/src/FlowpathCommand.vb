@@ -69,11 +69,11 @@ Public Class FlowpathCommand
             ' included, ends in Bomb so the command is not left Running.
             State = CommandStates.Running
             Dim _commandSequence As String = InstrumentCommandSequence
-            If InstrumentManager.Instance.RunSubSequence(_FLOWPATH_BAG, _commandSequence, SubSequenceType.StandardCommand) Then
+            If InstrumentManager.Instance.RunSubSequence(_FLOWPATH_BAG, _commandSequence, SubSequenceType.APROG) Then
                 ' The current flow path is recorded only after the instrument accepts the
                 ' sub-sequence.
                 CurrentStatus.Flowpath = _flowpath
-                UsageLog.LogUsage(_FLOWPATH_BAG, LogClass.DataCollection, LogType.Commands)
+                UsageLog.LogUsage(_FLOWPATH_BAG, LogClass.WIZARD, LogType.COUNT)
             Else
                 Throw New ManualRunException(ManualRunExceptionType.FailedToStartSubSequence, _commandSequence)
             End If

@@ -182,7 +182,7 @@ Public Class InjectCommand
     Private Function GetVolumeAtCurrentFlow() As Integer
         ' Volume in µl is flow * seconds / 60, clamped to the configured range: flow 30 and 20
         ' s give 10 µl. The product is taken in Double and rounded by CInt before clamping.
-        Return Math.Max(Math.Min(CInt(CDbl(CurrentStatus.Flow) * _contactTime / 60), _maxVolume_st), _minVolume_st)
+        Return System.Math.Max(System.Math.Min(CInt(CDbl(CurrentStatus.Flow) * _contactTime / 60), _maxVolume_st), _minVolume_st)
     End Function
 
     Public Overrides Function VerifyBeforeStart() As Boolean
@@ -221,7 +221,7 @@ Public Class InjectCommand
             Dim subSequenceAsString As String = Me.InstrumentCommandSequence()
 
             ' Run the inject sub sequence.
-            If Not (InstrumentManager.Instance.RunSubSequence(_INJECT_COMMAND, subSequenceAsString, SubSequenceType.Runtime)) Then
+            If Not (InstrumentManager.Instance.RunSubSequence(_INJECT_COMMAND, subSequenceAsString, SubSequenceType.APROG)) Then
                 Throw New ManualRunException(ManualRunExceptionType.FailedToStartSubSequence, subSequenceAsString)
             End If
 
@@ -229,7 +229,7 @@ Public Class InjectCommand
             ' Recorded only after the sub-sequence has started, using the same clamped volume
             ' sent to the instrument.
             CurrentStatus.LastInjectionVolume = Me.GetVolumeAtCurrentFlow()
-            UsageLog.LogUsage(_INJECT_COMMAND, LogClass.Runtime, LogType.ManualScript)
+            UsageLog.LogUsage(_INJECT_COMMAND, LogClass.WIZARD, LogType.COUNT)
         Catch ex As Exception
             ControlSoftware.ShowExceptionMessage(ex)
             State = CommandStates.Bomb

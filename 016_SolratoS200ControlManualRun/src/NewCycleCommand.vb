@@ -78,7 +78,7 @@ Public Class NewCycleCommand
       State = CommandStates.Running
       ' A failure is shown to the user and marks the command Bomb instead of propagating.
       ManualRunControl.Instance.StopCycle()
-      UsageLog.LogUsage(_NEW_CYCLE_BAG, LogClass.Normal, LogType.Controlled)
+      UsageLog.LogUsage(_NEW_CYCLE_BAG, LogClass.WIZARD, LogType.COUNT)
     Catch ex As Exception
       ControlSoftware.ShowExceptionMessage(ex)
       State = CommandStates.Bomb

@@ -25,7 +25,7 @@ Partial Class RackPopupForm
         '
         Me._rackTray.Location = New System.Drawing.Point(0, 0)
         Me._rackTray.Name = "_rackTray"
-        Me._rackTray.RackTrayType = RackTrayTypes.Vials And Not RackTrayTypes.Plates
+        Me._rackTray.RackTrayType = RackTrayTypes.NoReagentStation
         Me._rackTray.SelectedVial = Nothing
         Me._rackTray.Size = New System.Drawing.Size(176, 352)
         Me._rackTray.TabIndex = 0

@@ -37,7 +37,7 @@ Partial Public Class RackPopupForm
             .ClientSize = ._rackTray.GetUsedSize()
             ' Left and right navigation rely on this order, where vials with the same row number
             ' sit next to each other in the list.
-            ._rackTray.Vials.Sort(SortOrder.Ascending, VialSortByOptions.Row, SortOrder.Ascending)
+            ._rackTray.Vials.Sort(SortOrder.Ascending, VialSortByOptions.ByRows, SortOrder.Ascending)
             ' Manual placement lets Popup's Location take effect.
             .StartPosition = FormStartPosition.Manual
         End With

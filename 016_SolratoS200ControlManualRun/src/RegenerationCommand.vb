@@ -96,7 +96,7 @@ Public Class RegenerationCommand
                 methodLines = Replace(methodLines, "$(Position)", _vialPosition, , , CompareMethod.Text)
                 ' The wash volume is the larger of the last injection volume and this
                 ' regeneration volume.
-                methodLines = Replace(methodLines, "$(WashVolume)", Math.Max(CurrentStatus.LastInjectionVolume, volume).ToString, , , CompareMethod.Text)
+                methodLines = Replace(methodLines, "$(WashVolume)", System.Math.Max(CurrentStatus.LastInjectionVolume, volume).ToString, , , CompareMethod.Text)
                 methodLines = Replace(methodLines, "$(Volume)", volume.ToString, , , CompareMethod.Text)
                 methodLines = Replace(methodLines, "$(Flow)", CurrentStatus.Flow.ToString, , , CompareMethod.Text)
                 methodLines = Replace(methodLines, "$(ContactTime)", _contactTime.ToString, , , CompareMethod.Text)
@@ -298,7 +298,7 @@ Public Class RegenerationCommand
         GetCommandInformation(_highViscousity, minVolume, maxVolume, sampleOverhead)
         ' The volume is clamped into [minVolume, maxVolume]. With range 20..50, the 60 µl
         ' above becomes 50.
-        Return Math.Max(Math.Min(volume, maxVolume), minVolume)
+        Return System.Math.Max(System.Math.Min(volume, maxVolume), minVolume)
     End Function
 
     ''' ------------------------------------------------------
@@ -348,11 +348,11 @@ Public Class RegenerationCommand
             Dim methodLines As String = Me.InstrumentCommandSequence
 
             ' -- Start the sub sequence for this manual run command
-            If Not InstrumentManager.Instance.RunSubSequence(_REGENERATION_COMMAND, methodLines, SubSequenceType.ManualRunCommand) _
+            If Not InstrumentManager.Instance.RunSubSequence(_REGENERATION_COMMAND, methodLines, SubSequenceType.APROG) _
             Then
                 Throw New ManualRunException(ManualRunExceptionType.FailedToStartSubSequence, methodLines)
             End If
-            UsageLog.LogUsage(_REGENERATION_COMMAND, LogClass.ManualRun, LogType.Regeneration)
+            UsageLog.LogUsage(_REGENERATION_COMMAND, LogClass.WIZARD, LogType.COUNT)
 
 
         Catch ex As Exception

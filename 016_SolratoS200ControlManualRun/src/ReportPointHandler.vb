@@ -58,7 +58,7 @@ Public Class ReportPointHandler
 		Public Function IsDataReady(ByVal availableTime As Double) As Boolean
 			If Time < 0 Then
 				Return False
-			ElseIf Time + Math.Ceiling(Window / 2) + 1 > availableTime Then
+			ElseIf Time + System.Math.Ceiling(Window / 2) + 1 > availableTime Then
 				Return False
 			Else
 				Return True
@@ -302,13 +302,13 @@ Public Class ReportPointHandler
 
 			Dim relativeEvent As RelativeEvents
 			Select Case e.CycleEvent.EventId
-				Case EventIds.EventInjectStart
+				Case BiaEvent.EV_INJECT_START
 					relativeEvent = ReportPointHandler.RelativeEvents.InjectStart
 
-				Case EventIds.EventNewCycle
+				Case BiaEvent.EV_START
 					AddAnyReportPointsThatAreReady()
 
-				Case EventIds.EventInjectEnd, EventIds.EventInjectEndCont
+				Case BiaEvent.EV_INJECT_READY, BiaEvent.EV_INJECT_STOP
 					relativeEvent = RelativeEvents.InjectEnd
 
 				Case Else
@@ -329,7 +329,7 @@ Public Class ReportPointHandler
 			AddAnyReportPointsThatAreReady()
 
 		Catch ex As Exception
-			ShowExceptionMessage(ex)
+			ControlSoftware.ShowExceptionMessage(ex)
 		End Try
 	End Sub
 
@@ -344,7 +344,7 @@ Public Class ReportPointHandler
 			_pendingReportPoints.Clear()
 
 		Catch ex As Exception
-			ShowExceptionMessage(ex)
+			ControlSoftware.ShowExceptionMessage(ex)
 		End Try
 	End Sub
 
@@ -356,7 +356,7 @@ Public Class ReportPointHandler
 			AddAnyReportPointsThatAreReady()
 
 		Catch ex As Exception
-			ShowExceptionMessage(ex)
+			ControlSoftware.ShowExceptionMessage(ex)
 		End Try
 	End Sub
 

@@ -37,7 +37,7 @@ Partial Class StartRunWizardStep
         Dim Rack1 As Solrato.Windows.Forms.RackTray.Rack = New Solrato.Windows.Forms.RackTray.Rack()
         Dim Rack2 As Solrato.Windows.Forms.RackTray.Rack = New Solrato.Windows.Forms.RackTray.Rack()
         Dim Rack3 As Solrato.Windows.Forms.RackTray.Rack = New Solrato.Windows.Forms.RackTray.Rack()
-        Dim resources As System.Resources.ComponentResourceManager = New System.Resources.ComponentResourceManager(GetType(StartRunWizardStep))
+        Dim resources As System.ComponentModel.ComponentResourceManager = New System.ComponentModel.ComponentResourceManager(GetType(StartRunWizardStep))
         Me._buttonsPanel = New System.Windows.Forms.Panel()
         Me._closeButton = New System.Windows.Forms.Button()
         Me._nextButton = New System.Windows.Forms.Button()
@@ -110,7 +110,7 @@ Partial Class StartRunWizardStep
         Me._rackTray.Highlight = False
         Me._rackTray.Location = New System.Drawing.Point(428, 0)
         Me._rackTray.Name = "_rackTray"
-        Me._rackTray.RackTrayType = Solrato.Windows.Forms.RackTray.RackTrayTypes.DualRack
+        Me._rackTray.RackTrayType = Solrato.Windows.Forms.RackTray.RackTrayTypes.NoReagentStation
         Rack1.EnableVialVolumeOveruseProtection = True
         Rack1.IncludeRackIdInVialDisplayNames = True
         Rack1.Locked = False

@@ -62,7 +62,7 @@ Public Class StartRunWizardStep
             Case DialogResult.Retry
                 result = WizardReturnValue.Back
             Case Else
-                result = WizardReturnValue.Cancel
+                result = WizardReturnValue.Close
         End Select
 
         Return result
@@ -100,23 +100,23 @@ Public Class StartRunWizardStep
         _rackTray.Size = New Size(Me.ClientSize.Width, Me.ClientSize.Height - _buttonsPanel.Height)
         usedSize = _rackTray.GetUsedSize
         usedSize.Width = usedSize.Width + _flowpathAndDetectionUserControl.Left + _flowpathAndDetectionUserControl.Width
-        usedSize.Height = Math.Max(usedSize.Height, _flowpathAndDetectionUserControl.Top + _flowpathAndDetectionUserControl.Height)
+        usedSize.Height = System.Math.Max(usedSize.Height, _flowpathAndDetectionUserControl.Top + _flowpathAndDetectionUserControl.Height)
         usedSize.Height = usedSize.Height + _buttonsPanel.Height
         Me.ClientSize = usedSize
 
-        rect = _rackTray.GetObjectRectangle(RackObjectIds.ReagentRackCombo)
+        rect = _rackTray.GetObjectRectangle(RackObjectIds.ReagentRackTitle)
         ' The rectangle is relative to the tray, so X is offset by the tray's Left. Y is not
         ' offset because the tray sits at Y 0.
         _reagentRackComboBox.Location = New Point(rect.Location.X + _rackTray.Left, rect.Location.Y)
         _reagentRackComboBox.Size = rect.Size
-        rect = _rackTray.GetObjectRectangle(RackObjectIds.SampleRackCombo)
+        rect = _rackTray.GetObjectRectangle(RackObjectIds.SampleRackTitle)
         _sampleRackComboBox.Location = New Point(rect.Location.X + _rackTray.Left, rect.Location.Y)
         _sampleRackComboBox.Size = rect.Size
 
         _rackTray.SetRacks(im.InstrumentState.RackBase.Rack(InstrumentManagement.RackBase.RackPositionId.R1), im.InstrumentState.RackBase.Rack(InstrumentManagement.RackBase.RackPositionId.R2))
 
         'None choices
-        currentRack = New Rack(RackType.ReagentRack)
+        currentRack = New Rack(RackType.Reagent)
         currentRack.ToStringValue = "None"
         _reagentRackComboBox.Items.Add(currentRack)
         ' The "None" entry is preselected only when the tray's rack from instrument state is
@@ -124,7 +124,7 @@ Public Class StartRunWizardStep
         If _rackTray.ReagentRack.IsEmpty() Then
             _reagentRackComboBox.SelectedItem = currentRack
         End If
-        currentRack = New Rack(RackType.SampleRack)
+        currentRack = New Rack(RackType.Sample)
         currentRack.ToStringValue = "None"
         _sampleRackComboBox.Items.Add(currentRack)
         If _rackTray.SampleRack.IsEmpty() Then
@@ -136,14 +136,14 @@ Public Class StartRunWizardStep
             ' Contents are cleared so a rack picked from the list starts empty in the tray.
             currentRack.ClearContent()
             Select Case currentRack.RackType
-                Case RackType.ReagentRack, RackType.MicroplateRack
+                Case RackType.Reagent, RackType.SampleAndReagent
                     _reagentRackComboBox.Items.Add(currentRack)
                     ' Names are compared case-insensitively. If several supported racks share a
                     ' name, the last one wins the selection.
                     If StrComp(currentRack.Name, _rackTray.ReagentRack.Name, CompareMethod.Text) = 0 Then
                         _reagentRackComboBox.SelectedItem = currentRack
                     End If
-                Case RackType.SampleRack
+                Case RackType.Sample
                     _sampleRackComboBox.Items.Add(currentRack)
                     If StrComp(currentRack.Name, _rackTray.SampleRack.Name, CompareMethod.Text) = 0 Then
                         _sampleRackComboBox.SelectedItem = currentRack

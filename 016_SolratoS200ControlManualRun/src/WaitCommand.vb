@@ -117,7 +117,7 @@ Public Class WaitCommand
 
             ' _stopEnabled records that this command turned the stop button on, so
             ' OnStateChanged turns it off only in that case.
-            ManualRunControl.Instance.EnableStopCommand(Solrato.S200.Control.StopCommandTypes.StopWait, True)
+            ManualRunControl.Instance.EnableStopCommand(StopCommandTypes.StopWait, True)
             _stopEnabled = True
 
             _readyTime = DateTime.Now.Add(TimeSpan.FromSeconds(_waitTime))
@@ -129,7 +129,7 @@ Public Class WaitCommand
             _waitTimer.Start()
 
             ' log usage
-            UsageLog.LogUsage(_WAIT_COMMAND, LogClass.ManualRunControl, LogType.StartingManualRunCommand)
+            UsageLog.LogUsage(_WAIT_COMMAND, LogClass.WIZARD, LogType.COUNT)
         Catch ex As Exception
             ControlSoftware.ShowExceptionMessage(ex)
 
@@ -146,7 +146,7 @@ Public Class WaitCommand
         If _stopEnabled Then
             If (State = CommandStates.Bomb) OrElse
                     (State = CommandStates.Ready) Then
-                ManualRunControl.Instance.EnableStopCommand(Solrato.S200.Control.StopCommandTypes.StopWait, False)
+                ManualRunControl.Instance.EnableStopCommand(StopCommandTypes.StopWait, False)
             End If
         End If
     End Sub

@@ -16,7 +16,7 @@ Public Class WizardMain
                          ByVal definition As WizardDefinition, _
                          ByVal wizardService As WizardService) Implements IWizard.StartWizard
       Try
-         Dim isNewWizard As Boolean = (wizardMode = wizardMode.Create)
+         Dim isNewWizard As Boolean = (wizardMode = wizardMode.Edit)
 
          Dim isTemplateAvailabe As Boolean = wizardService.IsTemplateAvailabe()
 
@@ -43,10 +43,10 @@ Public Class WizardMain
          ' the start step again.
          While True
             Select Case StartRunWizardStep.DoModal()
-               Case WizardReturnValue.No
+               Case WizardReturnValue.Close
                   Exit Sub
 
-               Case WizardReturnValue.Yes
+               Case WizardReturnValue.[Next]
                   With [Global].myWizardService_gb.RunSettings
                      .RunGeneratesResultFile = True  'Manual Run alway generate a resultfile.
                      .DataManager = ControlSoftware.PrepareNewRunDataManager(ControlSoftware.MainForm)

@@ -29,6 +29,7 @@ Namespace My
                 ' This pairs with the AddHandler in Startup; removing a handler that was never
                 ' added has no effect.
                 RemoveHandler System.Windows.Forms.Application.ThreadException, AddressOf ThreadExceptionHandler
+                StateManager.Instance.ExitSoftware()
             Catch ex As Exception
                 ExceptionDialogBox.ShowDialog(Nothing, ex)
             End Try
@@ -37,11 +38,11 @@ Namespace My
         Private Sub MyApplication_Startup(ByVal sender As Object, ByVal e As Global.Microsoft.VisualBasic.ApplicationServices.StartupEventArgs) Handles Me.Startup
             Try
 
-                ' .NET Framework 3.5 runs on the 2.0 runtime, so Environment.Version reports major
-                ' version 2; any other runtime, including version 4, cancels startup.
-                If (Environment.Version().Major <> 2) Then
-                    MessageBox.Show("Solrato S200 Control Software requires .NET Framework 3.5" + Environment.NewLine + _
-                                    "Microsoft .NET Framework 3.5 is not installed on this computer." + Environment.NewLine + Environment.NewLine + _
+                ' .NET Framework 4.8 runs on the 4.0 runtime, so Environment.Version reports major
+                ' version 4; any other runtime cancels startup.
+                If (Environment.Version().Major <> 4) Then
+                    MessageBox.Show("Solrato S200 Control Software requires .NET Framework 4.8" + Environment.NewLine + _
+                                    "Microsoft .NET Framework 4.8 is not installed on this computer." + Environment.NewLine + Environment.NewLine + _
                                     "Please reinstall Solrato S200 Control Software to correct the problem.", "Solrato S200 Control Software", MessageBoxButtons.OK, MessageBoxIcon.Error)
                     ' Setting e.Cancel ends the application before the main form is created.
                     e.Cancel = True
@@ -119,7 +120,7 @@ Namespace My
                 If (InstalledAddonPackages.GxpPackagedInstalled) Then
                     ' A user in none of the permitted groups has level None and may not run the
                     ' program.
-                    If (CurrentUserAccessLevel.CurrentUserLevel = SolratoUserAccessLevels.None) Then
+                    If (CurrentUserAccessLevel.CurrentUserLevel = SolratoUserAccessLevels.NotMemberOfAnySolratoGroup) Then
                         ' The splash screen is hidden before the message box so the box is shown
                         ' on its own.
                         AboutDialogBox.HideSplashScreen()
@@ -145,8 +146,6 @@ Namespace My
 
             Catch ex As Exception
                 ExceptionDialogBox.ShowDialog(Nothing, ex)
-            Finally
-                StateManager.Instance.ExitSoftware()
             End Try
         End Sub
 
