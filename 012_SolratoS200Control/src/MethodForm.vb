@@ -228,7 +228,12 @@ Public Class MethodForm
                 ' When another MDI child is active, the restored window opens minimized
                 ' without taking activation. The active window and the layout stay as they
                 ' are.
-                ShowWindow(Me.Handle, SW_SHOWMINNOACTIVE)
+                ' Without user32 (Mono) the window is shown minimized as it is.
+                Try
+                    ShowWindow(Me.Handle, SW_SHOWMINNOACTIVE)
+                Catch ex As DllNotFoundException
+                Catch ex As EntryPointNotFoundException
+                End Try
                 MyBase.Show()
             End If
         Catch ex As Exception

@@ -519,7 +519,7 @@ Namespace Mdl
 					mappedPositions = New MDLMethodPositionList
 					' Clear all positions and consequently vial content
 					rackTray.ReagentRack.ClearContent()
-					rackTray.ReagentStationRack.ClearContent()
+					rackTray.ReagentStationRack?.ClearContent()
 					rackTray.SampleRack.ClearContent()
 
 				End If

@@ -1,0 +1,60 @@
+Imports System.IO
+
+''' <summary>
+''' Runs ProgramSession once as a program beside the control software's data files, against the
+''' simulated instrument on COM1, and collects the lines it prints.
+''' </summary>
+Public Class ProgramSessionFixture
+    Public ReadOnly Lines As New List(Of String)
+
+    Public Sub New()
+        Dim program As String = GetType(ProgramSessionFixture).Assembly.Location
+        Dim start As New ProcessStartInfo("mono", """" & program & """ COM1:") With {
+            .UseShellExecute = False, .RedirectStandardOutput = True, .WorkingDirectory = Path.GetDirectoryName(program)}
+        start.EnvironmentVariables("S200_INSTRUMENT_SPEED") = "20"
+        Using session As Process = Process.Start(start)
+            Dim output As Threading.Tasks.Task(Of String) = session.StandardOutput.ReadToEndAsync()
+            If Not session.WaitForExit(180000) Then session.Kill()
+            Lines.AddRange(output.Result.Split({vbCr, vbLf}, StringSplitOptions.RemoveEmptyEntries))
+        End Using
+    End Sub
+
+    Public Function Values(ByVal name As String) As List(Of String)
+        Return Lines.Where(Function(line) line.StartsWith(name & "=")).Select(Function(line) line.Substring(name.Length + 1)).ToList()
+    End Function
+End Class
+
+Public Class MainProgramTests
+    Implements IClassFixture(Of ProgramSessionFixture)
+
+    Private ReadOnly _session As ProgramSessionFixture
+
+    Public Sub New(ByVal session As ProgramSessionFixture)
+        _session = session
+    End Sub
+
+    <Fact>
+    Public Sub StartupShowsTheLicenceAgreementThenTheMainWindowWithoutErrors()
+        Assert.Equal({"Software License Agreement"}, _session.Values("licence"))
+        Assert.Equal({"Solrato S200 Control Software"}, _session.Values("mainForm"))
+        Assert.Equal({"File,View,Run,Tools,Help"}, _session.Values("menus"))
+        Assert.Equal({"True"}, _session.Values("startPanel"))
+        Assert.True(CInt(_session.Values("toolbarButtons").Single()) > 0)
+        Assert.Empty(_session.Values("exception"))
+    End Sub
+
+    <Fact>
+    Public Sub TheMainWindowConnectsToTheInstrumentAndDocksAChip()
+        Assert.Equal({"shown"}, _session.Values("insertChip"))
+        Dim status As List(Of String) = _session.Values("status")
+        Assert.Contains("_connectionLabel:Online (COM1)", status)
+        Assert.Contains(status, Function(label) label.EndsWith(":Current chip: CM5"))
+    End Sub
+
+    <Fact>
+    Public Sub FileExitAsksAndCloses()
+        Assert.Equal({"Yes,No"}, _session.Values("question"))
+        Assert.Equal({"closing"}, _session.Values("exited"))
+    End Sub
+
+End Class

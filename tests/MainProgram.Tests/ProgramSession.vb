@@ -1,0 +1,93 @@
+Imports Microsoft.VisualBasic.ApplicationServices
+Imports Solrato.S200.Control.InstrumentManagement
+
+''' <summary>
+''' Starts the control software through its own MyApplication, as its generated Main does, and
+''' plays the user on a timer: accepts the licence agreement, docks a chip when the program asks
+''' for one, reads the status bar once the instrument is ready, and leaves through File > Exit.
+''' Prints one line per finding ("name=value").
+''' </summary>
+Public Module ProgramSession
+
+    Private _step As String = "licence"
+    Private ReadOnly _started As Date = Date.Now
+
+    <STAThread>
+    Public Function Main(ByVal args() As String) As Integer
+        Dim driver As New Timer With {.Interval = 500}
+        AddHandler driver.Tick, AddressOf PlayUser
+        driver.Start()
+        Dim applicationType As Type = Type.GetType("Solrato.S200.Control.My.MyApplication, Solrato.S200.Control", True)
+        Dim application As WindowsFormsApplicationBase = CType(Activator.CreateInstance(applicationType), WindowsFormsApplicationBase)
+        application.Run(args)
+        Console.WriteLine("exited=" & _step)
+        Return 0
+    End Function
+
+    Private Sub PlayUser(ByVal sender As Object, ByVal e As EventArgs)
+        If (Date.Now - _started).TotalSeconds > 150 Then
+            Console.WriteLine("timeout=" & _step)
+            Environment.Exit(1)
+        End If
+        ' The latest form first: a message box stands above the dialog that opened it.
+        For Each form As Form In Application.OpenForms.Cast(Of Form)().Reverse().ToList()
+            Select Case form.GetType().Name
+                Case "ExceptionDialogBox"
+                    Console.WriteLine("exception=" & String.Join(" ", Find(Of TextBoxBase)(form).Select(Function(box) box.Text.Split({vbCr, vbLf}, StringSplitOptions.RemoveEmptyEntries).FirstOrDefault())))
+                    form.Close()
+                    Return
+                Case "LicenseAgreementDialog"
+                    Console.WriteLine("licence=" & form.Text)
+                    Find(Of CheckBox)(form).First(Function(box) box.Text.StartsWith("I accept")).CheckState = CheckState.Checked
+                    Click(Find(Of Button)(form).First(Function(button) button.Text = "Accept"))
+                    _step = "mainForm"
+                    Return
+                Case "InsertChipDialogBox"
+                    Console.WriteLine("insertChip=shown")
+                    ' A chip id of its own, since the proposed one repeats within the minute.
+                    Find(Of TextBox)(form).First(Function(box) box.Name = "_chipIdTextBox").Text = "MainProgram.Tests " & Date.Now.Ticks
+                    Click(Find(Of Button)(form).First(Function(button) button.Text.Replace("&", "") = "Dock Chip"))
+                    Return
+                Case "MessageDialogBox"
+                    Console.WriteLine("question=" & String.Join(",", Find(Of Button)(form).Select(Function(button) button.Text.Replace("&", ""))))
+                    Click(Find(Of Button)(form).First(Function(button) button.Text.Replace("&", "") = "Yes" OrElse button.Text = "OK"))
+                    If _step = "exit" Then _step = "closing"
+                    Return
+            End Select
+        Next
+        Dim mainForm As Form = Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(form) form.GetType().Name = "MainForm")
+        If _step <> "mainForm" OrElse mainForm Is Nothing OrElse Not mainForm.Visible Then Return
+        Dim state As InstrumentState = InstrumentManager.Instance.InstrumentState
+        If Not state.InstrumentOnline OrElse state.ChipState <> ChipState.DOCKED Then Return
+        ' The docking countdown is still open until its worker returns.
+        If Solrato.Windows.Forms.DialogBoxManager.Instance.FormsCollection.Count > 0 Then Return
+        ' Ready: report what the window shows, then leave through File > Exit.
+        Console.WriteLine("mainForm=" & mainForm.Text)
+        Console.WriteLine("menus=" & String.Join(",", mainForm.MainMenuStrip.Items.Cast(Of ToolStripItem)().Where(Function(item) item.Visible).Select(Function(item) item.Text.Replace("&", ""))))
+        Console.WriteLine("toolbarButtons=" & Find(Of ToolStrip)(mainForm).First(Function(strip) strip.Name = "_mainToolStrip").Items.OfType(Of ToolStripButton)().Count(Function(button) button.Available))
+        Console.WriteLine("startPanel=" & Find(Of UserControl)(mainForm).Any(Function(control) control.GetType().Name = "CreateMethodStartOptionsControl" AndAlso control.Visible))
+        For Each label As ToolStripItem In Find(Of StatusStrip)(mainForm).SelectMany(Function(strip) strip.Items.Cast(Of ToolStripItem)())
+            If label.Visible AndAlso label.Text <> "" Then Console.WriteLine("status=" & label.Name & ":" & label.Text)
+        Next
+        _step = "exit"
+        Dim fileMenu As ToolStripMenuItem = mainForm.MainMenuStrip.Items.Cast(Of ToolStripMenuItem)().First(Function(item) item.Name = "_filePopupToolStripMenuItem")
+        fileMenu.ShowDropDown()
+        Dim exitItem As ToolStripItem = fileMenu.DropDownItems.Cast(Of ToolStripItem)().First(Function(item) item.Name = "_exitToolStripMenuItem")
+        mainForm.BeginInvoke(New MethodInvoker(AddressOf exitItem.PerformClick))
+    End Sub
+
+    ''' <summary>Clicks after the timer tick returns, so a dialog the click opens does not stop the timer.</summary>
+    Private Sub Click(ByVal button As Button)
+        button.BeginInvoke(New MethodInvoker(AddressOf button.PerformClick))
+    End Sub
+
+    Private Function Find(Of T As Control)(ByVal parent As Control) As List(Of T)
+        Dim found As New List(Of T)
+        For Each child As Control In parent.Controls
+            If TypeOf child Is T Then found.Add(CType(child, T))
+            found.AddRange(Find(Of T)(child))
+        Next
+        Return found
+    End Function
+
+End Module
