@@ -209,7 +209,7 @@ Public Class ToolsDialogBox : Inherits CloseableBaseForm
 
 			'if wizard cannot start when instrument is not down-docked and instrument is online
 			If Not wizardDefinition.AllowUndocked _
-			AndAlso inst.InstrumentState.ChipState <> ChipState.Undocked _
+			AndAlso inst.InstrumentState.ChipState <> ChipState.Docked _
 			AndAlso inst.InstrumentState.InstrumentOnline Then
 				' This check comes after the debug override, so it disables the button even in
 				' a debug run.

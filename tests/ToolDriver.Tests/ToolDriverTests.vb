@@ -48,7 +48,7 @@ Public Class ToolDriverTests
         Assert.Contains("plugin=BWToolDriver.WizMain", lines)
         ' The dialog before the run starts it; the run dialog shows while the method runs.
         Assert.Contains("dialog=Desorb:Cleans the flow system with desorb solutions. Press Start to begin.:&Start", lines)
-        Assert.Contains(lines, Function(line) line.StartsWith("mdl=") AndAlso line.Contains("|MAIN||FILETAGCMD Start Desorb|APROG Desorb|FILETAGCMD Stop Desorb|"))
+        Assert.Contains(lines, Function(line) line.StartsWith("mdl=") AndAlso line.Contains("|MAIN||FILETAGCMD Start Desorb|APROG Desorb|FILETAG TIMESTAMP|FILETAGCMD Stop Desorb|"))
         Assert.Contains("running=Desorb:The desorb is running.:Preparing...", lines)
         Assert.Contains("runReady=completed", lines)
         ' The run's end leads to the last dialog, which has no Next.
