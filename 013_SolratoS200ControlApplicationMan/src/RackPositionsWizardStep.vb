@@ -1644,7 +1644,7 @@ Friend Class RackPositionsWizardStep
             ClearAllPositionsRelatedToRack(_rackTray.ReagentRack)
 
             ' A change of rack type also clears the positions on the sample rack.
-            If rackReagent1.RackType <> _rackTray.ReagentRack.RackType Then
+            If rackReagent1.RackType <> _rackTray.ReagentRack?.RackType Then
                 ClearAllPositionsRelatedToRack(_rackTray.SampleRack)
             End If
 

@@ -1,0 +1,219 @@
+Imports System.IO
+Imports System.Runtime.Remoting.Messaging
+Imports System.Runtime.Remoting.Proxies
+Imports System.Threading
+Imports Solrato.Data.ControlDataManagement
+Imports Solrato.S200.Control.ApplicationManagement
+Imports Solrato.S200.Control.InstrumentManagement
+Imports Solrato.S200.Control.ManualRun
+
+''' <summary>
+''' The job the facts run in a program of their own: a manual run on the simulated instrument (COM1),
+''' started as the main program starts it (definition from the system folder, WizardService,
+''' IWizard.StartWizard), with the user played in the start step and in the control panel. It prints
+''' its findings as "name=value" lines.
+''' </summary>
+Public Module Jobs
+
+    Private _folder As String
+    Private _data As DataManager
+    Private _wizard As IWizard
+    Private _runReady As Boolean
+
+    <STAThread>
+    Public Function Main(ByVal args() As String) As Integer
+        ApplicationManager.Initialize(ControlSoftwareProxy.Create(New Form))
+        Dim manager As InstrumentManager = InstrumentManager.Instance
+        manager.ConnectToInstrument(1)
+        WaitUntil(Function() manager.InstrumentState.InstrumentConnectionState = ConnectionState.READY, 60)
+        Console.WriteLine("connection=" & manager.InstrumentState.InstrumentConnectionState.ToString())
+        _folder = Path.Combine(Path.GetTempPath(), "ManualRunTests_" & Guid.NewGuid().ToString("N"))
+        Directory.CreateDirectory(_folder)
+        Try
+            Dim chipType As String = Path.Combine(_folder, "cm5.ini")
+            File.WriteAllText(chipType, "[Config]" & vbCrLf & "DisplayName=CM5" & vbCrLf)
+            manager.PrepareToDockChip()
+            manager.DockChip(New ChipInformation(chipType, "1001", "L-1", "IFC104", "IFC104", 4, 1))
+            ManualRun()
+        Finally
+            manager.DisconnectFromInstrument()
+            Directory.Delete(_folder, True)
+        End Try
+        Return 0
+    End Function
+
+    ''' <summary>
+    ''' Start, an injection, a new cycle, a pause with a queued flow change, End Run; then the result
+    ''' file is read back.
+    ''' </summary>
+    Private Sub ManualRun()
+        Dim definition As WizardDefinition = ApplicationManager.Wizards.GetWizard("manualRunWizard")
+        Dim service As New WizardService(definition)
+        _wizard = service.Wizard
+        Using timer As New System.Windows.Forms.Timer With {.Interval = 300}
+            Dim played As Boolean = False
+            AddHandler timer.Tick, Sub()
+                                       Dim form As Form = Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(f) f.Visible AndAlso f.GetType().Name = "StartRunWizardStep")
+                                       If form Is Nothing OrElse played Then Return
+                                       played = True
+                                       form.BeginInvoke(New MethodInvoker(Sub() PlayStartStep(form)))
+                                   End Sub
+            timer.Start()
+            _wizard.StartWizard(WizardMode.Run, definition, service)
+        End Using
+
+        Dim control As ManualRunControl = ManualRunControl.Instance
+        Dim message As String = Nothing
+        For Each refused As String In New String() {"Wait 5", "Inject R99 30", "Inject R21 1", "Flow 0", "Jump 3"}
+            If Not control.AddCommandText(refused, message) Then Console.WriteLine("refused=" & refused & ":" & message)
+        Next
+
+        ' The user injects once the first cycle's sensorgram is running.
+        Pump(2)
+        RunCommand(control, "Inject R21 30")
+        Pump(3)
+        RunCommand(control, "New Cycle 30 1,2")
+        control.Pause()
+        control.AddCommandText("Flow 20", message)
+        Pump(3)
+        Console.WriteLine("paused=" & String.Join(",", control.Commands.Cast(Of CommandBase)().Skip(3).Select(Function(c) c.CommandText & ":" & c.State.ToString())))
+        control.Continue()
+        WaitUntil(Function() Last(control).State <> CommandStates.Queued AndAlso Last(control).State <> CommandStates.Running, 30)
+        Console.WriteLine("command=" & Last(control).CommandText & ":" & Last(control).State.ToString())
+
+        control.EndRun()
+        WaitUntil(Function() _runReady, 60)
+        Console.WriteLine("runReady=" & _runReady)
+        Console.WriteLine("panelClosed=" & control.IsDisposed)
+
+        Dim fileName As String = _data.FileName
+        _data.CloseFile()
+        Dim result As New DataManager("ManualRun.Tests", "1.0")
+        result.OpenResultFile(fileName)
+        Dim reader As DataReader = result.GetDataReader()
+        Console.WriteLine("cycles=" & reader.Cycles.Count)
+        For Each curve As CurveItem In reader.GetCurves(New DataSelection("1"))
+            For Each point As ReportPointItem In curve.ReportPoints
+                Console.WriteLine("reportPoint=" & curve.FlowCell & ":" & point.Name)
+            Next
+        Next
+        result.CloseFile()
+    End Sub
+
+    ''' <summary>The start step: the reagent rack, detection in all flow cells without reference, Start.</summary>
+    Private Sub PlayStartStep(ByVal form As Form)
+        Try
+            Dim racks As ComboBox = CType(form.Controls.Find("_reagentRackComboBox", True)(0), ComboBox)
+            racks.SelectedIndex = racks.Items.Count - 1
+            CType(form.Controls.Find("_fc1234ReferenceComboBox", True)(0), ComboBox).SelectedIndex = 0
+            CType(form.Controls.Find("_nextButton", True)(0), Button).PerformClick()
+            Console.WriteLine("started=" & form.DialogResult.ToString())
+        Catch ex As Exception
+            Console.WriteLine("exception=" & ex.ToString())
+        End Try
+    End Sub
+
+    Private Function Last(ByVal control As ManualRunControl) As CommandBase
+        Return CType(control.Commands(control.Commands.Count - 1), CommandBase)
+    End Function
+
+    ''' <summary>Adds a command line and waits until the command is done or failed.</summary>
+    Private Sub RunCommand(ByVal control As ManualRunControl, ByVal text As String)
+        Dim message As String = Nothing
+        If Not control.AddCommandText(text, message) Then
+            Console.WriteLine("exception=" & message)
+            Return
+        End If
+        Dim command As CommandBase = Last(control)
+        WaitUntil(Function() command.State = CommandStates.Ready OrElse command.State = CommandStates.Bomb, 60)
+        Console.WriteLine("command=" & command.CommandText & ":" & command.State.ToString())
+    End Sub
+
+#Region " What the main program does for a run "
+
+    Friend ReadOnly Property ResultFile() As DataManager
+        Get
+            Return _data
+        End Get
+    End Property
+
+    Friend Function PrepareNewRunDataManager() As DataManager
+        _data = New DataManager("ManualRun.Tests", "1.0")
+        _data.SaveResultFileAs(Path.Combine(_folder, "manual.blr"))
+        Return _data
+    End Function
+
+    ''' <summary>Starts the method and hands the method server's line requests and the run end to the wizard.</summary>
+    Friend Function StartMDLMethod(ByVal method As String, ByVal runSettings As RunSettings) As Boolean
+        AddHandler InstrumentManager.Instance.AppenLines, AddressOf AppendLines
+        AddHandler InstrumentManager.Instance.RunReady, Sub(sender, e)
+                                                            _wizard.OnRunReady(e.Aborted)
+                                                            _runReady = True
+                                                        End Sub
+        InstrumentManager.Instance.StartMethod(method, runSettings.DataManager, 0)
+        Return True
+    End Function
+
+    Private Sub AppendLines(ByVal sender As Object, ByRef e As AppendLinesEventArgs)
+        _wizard.OnAppendLines(e.Lines)
+    End Sub
+
+#End Region
+
+    ''' <summary>Pumps messages until the condition holds or the seconds have passed.</summary>
+    Private Sub WaitUntil(ByVal condition As Func(Of Boolean), ByVal seconds As Integer)
+        Dim deadline As Date = Now.AddSeconds(seconds)
+        While Not condition() AndAlso Now < deadline
+            Application.DoEvents()
+            Thread.Sleep(20)
+        End While
+    End Sub
+
+    Private Sub Pump(ByVal seconds As Integer)
+        WaitUntil(Function() False, seconds)
+    End Sub
+
+End Module
+
+''' <summary>
+''' Answers the control software's services for the job: the main form, a new result file, the rack
+''' check, the run start, message boxes (printed, answered OK) and reported exceptions; every other
+''' member returns its type's default.
+''' </summary>
+Public Class ControlSoftwareProxy
+    Inherits RealProxy
+
+    Private ReadOnly _mainForm As Form
+
+    Private Sub New(ByVal mainForm As Form)
+        MyBase.New(GetType(IControlSoftware))
+        _mainForm = mainForm
+    End Sub
+
+    Public Shared Function Create(ByVal mainForm As Form) As IControlSoftware
+        Return CType(New ControlSoftwareProxy(mainForm).GetTransparentProxy(), IControlSoftware)
+    End Function
+
+    Public Overrides Function Invoke(ByVal message As IMessage) As IMessage
+        Dim callMessage As IMethodCallMessage = CType(message, IMethodCallMessage)
+        Dim method As Reflection.MethodInfo = CType(callMessage.MethodBase, Reflection.MethodInfo)
+        Dim result As Object = Nothing
+        Select Case method.Name
+            Case "get_MainForm" : result = _mainForm
+            Case "SetupRackBaseForRun" : result = True
+            Case "PrepareNewRunDataManager" : result = Jobs.PrepareNewRunDataManager()
+            Case "GetResultFile" : result = Jobs.ResultFile
+            Case "StartMDLMethod" : result = Jobs.StartMDLMethod(CStr(callMessage.Args(0)), CType(callMessage.Args(3), RunSettings))
+            Case "AddWizardControlPanel" : Console.WriteLine("panel=" & callMessage.Args(0).GetType().Name)
+            Case "MessageBox", "CustomMessageBox"
+                Console.WriteLine("message=" & String.Join("|", callMessage.Args.OfType(Of String)()))
+                result = If(method.ReturnType Is GetType(DialogResult), CObj(DialogResult.OK), CObj(0))
+            Case "ShowExceptionMessage", "LogException"
+                Console.WriteLine("exception=" & CType(callMessage.Args(callMessage.ArgCount - 1), Exception).ToString())
+            Case Else
+                If method.ReturnType.IsValueType AndAlso method.ReturnType IsNot GetType(Void) Then result = Activator.CreateInstance(method.ReturnType)
+        End Select
+        Return New ReturnMessage(result, Nothing, 0, callMessage.LogicalCallContext, callMessage)
+    End Function
+
+End Class
