@@ -337,11 +337,11 @@ Partial Friend Class selectTemplateDialogBoxControl
             _fileExtensionAndWizardNameMap = New Hashtable(StringComparer.InvariantCultureIgnoreCase)
 
             If ApplicationManager.MethodBuilder IsNot Nothing Then
-                _fileExtensionAndWizardNameMap.Add(CType(ApplicationManager.MethodBuilder, XmlBagCollection).TemplateExtension.ToUpper, ApplicationManager.MethodBuilder.Name)
+                _fileExtensionAndWizardNameMap.Add(CType(ApplicationManager.MethodBuilder, XmlBagCollection).TemplateExtension, ApplicationManager.MethodBuilder.Name)
             End If
 
             For Each ward As WizardDefinition In ApplicationManager.Wizards
-                _fileExtensionAndWizardNameMap.Add(CType(ward, XmlBagCollection).TemplateExtension.ToUpper, ward.Name)
+                _fileExtensionAndWizardNameMap.Add(CType(ward, XmlBagCollection).TemplateExtension, ward.Name)
             Next
 
             Dim di As DirectoryInfo = New DirectoryInfo(S200Settings.TemplateDirectory)

@@ -131,7 +131,7 @@ namespace Solrato.S200.MethodRun.InstrumentSpecificCodeGenerator
 			StringBuilder returnValue = new StringBuilder();
 
 			//Add Main statement
-			returnValue.Append("MAIN " + Environment.NewLine);
+			returnValue.Append("MAIN" + Environment.NewLine);
 			// The placeholder is appended with no line break, so the text that later replaces it
 			// has to bring its own line ending before DETECTION.
 			returnValue.Append(RUN_PREPARATIONS_CODE);
