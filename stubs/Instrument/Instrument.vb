@@ -33,7 +33,8 @@ Namespace SimulatedInstrument
         Private ReadOnly _rack As Thermostat
         Private _docked As Boolean
         Private _bandPosition As Integer
-        Private _trayLoaded As Boolean
+        ''' <summary>The simulated tray starts inserted, holding the racks that the configuration names.</summary>
+        Private _trayLoaded As Boolean = True
         Private _rack1Id As Integer = 31
         Private _rack2Id As Integer = 31
         Private _flow As Integer
@@ -52,7 +53,7 @@ Namespace SimulatedInstrument
         Private Sub New(ByVal port As Integer)
             _port = port
             For Each setting As String In {"processing_unit=SolratoS200", "ifctype=TYPE104", "recovery=0",
-                                           "rack_1_file=.rack", "rack_2_file=.rack", "default_intensity=0.5",
+                                           "rack_1_file=Microplate96.rack", "rack_2_file=Reagent.rack", "default_intensity=0.5",
                                            "intensity=0.5", "door_lock=0", "therm_o_default=25",
                                            "therm_t_default=20", "prototype_rack=0", "degas=Sanwa",
                                            "use_vacuum=False", "led_last_current=120", "chipload_data=0,0",
@@ -283,6 +284,10 @@ Namespace SimulatedInstrument
                         Next
                     End SyncLock
                     job.Output("61: Thermostat: " & If(_analysis.Active, "ACTIVE", "OFF"))
+                    If _trayLoaded Then
+                        _rack1Id = RackId(job.Link.AppRootDir, "rack_1_file")
+                        _rack2Id = RackId(job.Link.AppRootDir, "rack_2_file")
+                    End If
                     job.Output("R1=" & _rack1Id.ToString(CultureInfo.InvariantCulture))
                     job.Output("R2=" & _rack2Id.ToString(CultureInfo.InvariantCulture))
                 Case "term"
