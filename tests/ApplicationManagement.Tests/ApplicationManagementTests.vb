@@ -7,36 +7,9 @@ Public Class ApplicationManagementTests
 
     Private Shared ReadOnly _bin As String = AppDomain.CurrentDomain.BaseDirectory
 
-    ''' <summary>The lines the job prints; it is stopped after two minutes.</summary>
-    Private Shared Function RunJob(ByVal job As String) As List(Of String)
-        Dim start As New ProcessStartInfo("mono", """" & Path.Combine(_bin, "ApplicationManagement.Tests.dll") & """ " & job)
-        start.UseShellExecute = False
-        start.RedirectStandardOutput = True
-        start.WorkingDirectory = _bin
-        start.EnvironmentVariables("MONO_IOMAP") = "all"
-        Dim output As New List(Of String)
-        Using process As New Process
-            process.StartInfo = start
-            AddHandler process.OutputDataReceived, Sub(sender, e)
-                                                       SyncLock output
-                                                           If e.Data IsNot Nothing Then output.Add(e.Data)
-                                                       End SyncLock
-                                                   End Sub
-            process.Start()
-            process.BeginOutputReadLine()
-            If Not process.WaitForExit(120000) Then
-                process.Kill()
-                Assert.True(False, "job " & job & " did not end")
-            End If
-            process.WaitForExit()
-            Assert.True(process.ExitCode = 0, "job " & job & " failed: " & String.Join(vbLf, output))
-        End Using
-        Return output
-    End Function
-
     <Fact>
     Public Sub InitializeLoadsTheWizardAndToolDefinitions()
-        Dim lines As List(Of String) = RunJob("registry")
+        Dim lines As List(Of String) = Job.Run("registry", Nothing, 120)
         Dim toolDriver As Boolean = File.Exists(Path.Combine(_bin, "BWToolDriver.dll"))
 
         ' The problem report is a program, so it loads without any plug-in, in its own group.
@@ -73,7 +46,7 @@ Public Class ApplicationManagementTests
 
     <Fact>
     Public Sub MdlMethodGeneratesTheMethodText()
-        Dim lines As List(Of String) = RunJob("mdl")
+        Dim lines As List(Of String) = Job.Run("mdl", Nothing, 120)
 
         ' POS: defines a position whose volume comes from the variables and an expression.
         Assert.Contains("position=Sample:Sample 1:40", lines)
@@ -97,7 +70,7 @@ Public Class ApplicationManagementTests
 
     <Fact>
     Public Sub SavedTemplateOpensWithTheSameBags()
-        Dim lines As List(Of String) = RunJob("template")
+        Dim lines As List(Of String) = Job.Run("template", Nothing, 120)
 
         Assert.Contains("saved=True", lines)
         Dim bags As New List(Of String) From {"bag=Settings:Ligand=anti-IgG", "bag=Settings:Flow=20", "bag=Settings:Concentration=2.5", "bag=Regeneration:Enabled=True"}

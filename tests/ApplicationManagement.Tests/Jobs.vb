@@ -1,6 +1,5 @@
 Imports System.IO
 Imports System.Runtime.Remoting.Messaging
-Imports System.Runtime.Remoting.Proxies
 Imports Solrato.S200.Control.ApplicationManagement
 Imports Solrato.S200.Control.ApplicationManagement.Mdl
 
@@ -13,7 +12,7 @@ Public Module Jobs
     <STAThread>
     Public Function Main(ByVal args() As String) As Integer
         Dim mainForm As New Form
-        ApplicationManager.Initialize(ControlSoftwareProxy.Create(mainForm))
+        ApplicationManager.Initialize(ControlSoftwareProxy.Create(mainForm, AddressOf Answer))
         Console.WriteLine("initialized")
         Select Case args(0)
             Case "registry" : Registry()
@@ -111,43 +110,17 @@ Public Module Jobs
         Return New WizardDefinition(fileName)
     End Function
 
-End Module
-
-''' <summary>
-''' Answers the control software's services for the jobs: the main form, valid template
-''' locations, reported exceptions; every other member returns its type's default.
-''' </summary>
-Public Class ControlSoftwareProxy
-    Inherits RealProxy
-
-    Private ReadOnly _mainForm As Form
-
-    Private Sub New(ByVal mainForm As Form)
-        MyBase.New(GetType(IControlSoftware))
-        _mainForm = mainForm
-    End Sub
-
-    Public Shared Function Create(ByVal mainForm As Form) As IControlSoftware
-        Return CType(New ControlSoftwareProxy(mainForm).GetTransparentProxy(), IControlSoftware)
-    End Function
-
-    Public Overrides Function Invoke(ByVal message As IMessage) As IMessage
-        Dim callMessage As IMethodCallMessage = CType(message, IMethodCallMessage)
-        Dim method As Reflection.MethodInfo = CType(callMessage.MethodBase, Reflection.MethodInfo)
-        Dim result As Object = Nothing
-        Select Case method.Name
-            Case "get_MainForm" : result = _mainForm
+    ''' <summary>The control software's services for the jobs: valid template locations, reported exceptions.</summary>
+    Private Function Answer(ByVal callMessage As IMethodCallMessage, ByRef result As Object) As Boolean
+        Select Case callMessage.MethodName
             Case "IsMethodLocationValid", "IsWizardTemplateLocationValid" : result = True
-            Case "ShowExceptionMessage"
-                Dim ex As Exception = CType(callMessage.Args(callMessage.ArgCount - 1), Exception)
-                Console.WriteLine("exception=" & ex.Message & If(ex.InnerException Is Nothing, "", " / " & ex.InnerException.Message))
-            Case Else
-                If method.ReturnType.IsValueType AndAlso method.ReturnType IsNot GetType(Void) Then result = Activator.CreateInstance(method.ReturnType)
+            Case "ShowExceptionMessage" : ControlSoftwareProxy.PrintException("exception", callMessage)
+            Case Else : Return False
         End Select
-        Return New ReturnMessage(result, Nothing, 0, callMessage.LogicalCallContext, callMessage)
+        Return True
     End Function
 
-End Class
+End Module
 
 ''' <summary>A wizard plug-in for the template job: it renders its template as a short text.</summary>
 Public Class TemplateWizard

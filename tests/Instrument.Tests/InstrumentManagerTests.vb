@@ -1,28 +1,13 @@
-Imports System.Diagnostics
-Imports System.IO
-
 ''' <summary>
 ''' Runs InstrumentSession once as a program beside the instrument manager's data files, against
 ''' the simulated instrument, and collects the lines it prints.
 ''' </summary>
 Public Class InstrumentSessionFixture
-    Public ReadOnly Lines As New List(Of String)
+    Inherits Job
 
     Public Sub New()
-        Dim program As String = GetType(InstrumentSessionFixture).Assembly.Location
-        Dim start As New ProcessStartInfo("mono", """" & program & """") With {
-            .UseShellExecute = False, .RedirectStandardOutput = True, .WorkingDirectory = Path.GetDirectoryName(program)}
-        start.EnvironmentVariables("S200_INSTRUMENT_SPEED") = "20"
-        Using session As Process = Process.Start(start)
-            Dim output As Threading.Tasks.Task(Of String) = session.StandardOutput.ReadToEndAsync()
-            If Not session.WaitForExit(180000) Then session.Kill()
-            Lines.AddRange(output.Result.Split({vbCr, vbLf}, StringSplitOptions.RemoveEmptyEntries))
-        End Using
+        MyBase.New("", "20", 180)
     End Sub
-
-    Public Function Values(ByVal name As String) As List(Of String)
-        Return Lines.Where(Function(line) line.StartsWith(name & "=")).Select(Function(line) line.Substring(name.Length + 1)).ToList()
-    End Function
 End Class
 
 Public Class InstrumentManagerTests

@@ -1,5 +1,4 @@
 Imports System.IO
-Imports System.Threading
 Imports Solrato.Data.ControlDataManagement
 Imports Solrato.S200.Control.InstrumentManagement
 
@@ -35,9 +34,7 @@ Public Module InstrumentSession
                                              End Sub
         AddHandler manager.RunReady, Sub(sender, e) runReady = e
 
-        manager.ConnectToInstrument(1)
-        WaitUntil(Function() manager.InstrumentState.InstrumentConnectionState = ConnectionState.READY, 60)
-        Console.WriteLine("connection=" & manager.InstrumentState.InstrumentConnectionState.ToString())
+        ConnectInstrument()
         Console.WriteLine("instrumentType=" & manager.InstrumentConfiguration.InstrumentType)
         If manager.InstrumentState.InstrumentConnectionState <> ConnectionState.READY Then Return 1
 
@@ -56,16 +53,12 @@ Public Module InstrumentSession
 
             Console.WriteLine("syntaxError=" & StartError(manager, "MAIN" & vbLf & "  APROG missing 30" & vbLf & "END" & vbLf))
 
-            Dim resultFile As String = Path.Combine(folder, "run.blr")
-            Dim data As New DataManager("Instrument.Tests", "1.0")
-            data.SaveResultFileAs(resultFile)
+            Dim data As DataManager = NewResultFile(Path.Combine(folder, "run.blr"))
             manager.StartMethod(Method, data, 0)
             WaitUntil(Function() runReady IsNot Nothing, 120)
             Console.WriteLine("runReady=" & If(runReady Is Nothing, "none", If(runReady.Aborted, "aborted", "completed")))
-            data.CloseFile()
 
-            Dim result As New DataManager("Instrument.Tests", "1.0")
-            result.OpenResultFile(resultFile)
+            Dim result As DataManager = ReopenResultFile(data)
             Dim reader As DataReader = result.GetDataReader()
             Console.WriteLine("cycles=" & reader.Cycles.Count)
             Dim curves As CurveItemCollection = reader.Curves("1", "1")
@@ -89,14 +82,5 @@ Public Module InstrumentSession
         End Try
         Return "none"
     End Function
-
-    ''' <summary>Pumps messages until the condition holds or the seconds have passed.</summary>
-    Private Sub WaitUntil(ByVal condition As Func(Of Boolean), ByVal seconds As Integer)
-        Dim deadline As Date = Now.AddSeconds(seconds)
-        While Not condition() AndAlso Now < deadline
-            Windows.Forms.Application.DoEvents()
-            Thread.Sleep(20)
-        End While
-    End Sub
 
 End Module

@@ -1,27 +1,13 @@
-Imports System.IO
-
 ''' <summary>
 ''' Runs ProgramSession once as a program beside the control software's data files, against the
 ''' simulated instrument on COM1, and collects the lines it prints.
 ''' </summary>
 Public Class ProgramSessionFixture
-    Public ReadOnly Lines As New List(Of String)
+    Inherits Job
 
     Public Sub New()
-        Dim program As String = GetType(ProgramSessionFixture).Assembly.Location
-        Dim start As New ProcessStartInfo("mono", """" & program & """ COM1:") With {
-            .UseShellExecute = False, .RedirectStandardOutput = True, .WorkingDirectory = Path.GetDirectoryName(program)}
-        start.EnvironmentVariables("S200_INSTRUMENT_SPEED") = "20"
-        Using session As Process = Process.Start(start)
-            Dim output As Threading.Tasks.Task(Of String) = session.StandardOutput.ReadToEndAsync()
-            If Not session.WaitForExit(180000) Then session.Kill()
-            Lines.AddRange(output.Result.Split({vbCr, vbLf}, StringSplitOptions.RemoveEmptyEntries))
-        End Using
+        MyBase.New("COM1:", "20", 180)
     End Sub
-
-    Public Function Values(ByVal name As String) As List(Of String)
-        Return Lines.Where(Function(line) line.StartsWith(name & "=")).Select(Function(line) line.Substring(name.Length + 1)).ToList()
-    End Function
 End Class
 
 Public Class MainProgramTests

@@ -1,7 +1,5 @@
 Imports System.IO
 Imports System.Runtime.Remoting.Messaging
-Imports System.Runtime.Remoting.Proxies
-Imports System.Threading
 Imports Solrato.Data.ControlDataManagement
 Imports Solrato.S200.Control.ApplicationManagement
 Imports Solrato.S200.Control.InstrumentManagement
@@ -22,11 +20,8 @@ Public Module Jobs
 
     <STAThread>
     Public Function Main(ByVal args() As String) As Integer
-        ApplicationManager.Initialize(ControlSoftwareProxy.Create(New Form))
-        Dim manager As InstrumentManager = InstrumentManager.Instance
-        manager.ConnectToInstrument(1)
-        WaitUntil(Function() manager.InstrumentState.InstrumentConnectionState = ConnectionState.READY, 60)
-        Console.WriteLine("connection=" & manager.InstrumentState.InstrumentConnectionState.ToString())
+        ApplicationManager.Initialize(ControlSoftwareProxy.Create(New Form, AddressOf Answer))
+        Dim manager As InstrumentManager = ConnectInstrument()
         _folder = Path.Combine(Path.GetTempPath(), "ManualRunTests_" & Guid.NewGuid().ToString("N"))
         Directory.CreateDirectory(_folder)
         Try
@@ -86,17 +81,10 @@ Public Module Jobs
         Console.WriteLine("runReady=" & _runReady)
         Console.WriteLine("panelClosed=" & control.IsDisposed)
 
-        Dim fileName As String = _data.FileName
-        _data.CloseFile()
-        Dim result As New DataManager("ManualRun.Tests", "1.0")
-        result.OpenResultFile(fileName)
+        Dim result As DataManager = ReopenResultFile(_data)
         Dim reader As DataReader = result.GetDataReader()
         Console.WriteLine("cycles=" & reader.Cycles.Count)
-        For Each curve As CurveItem In reader.GetCurves(New DataSelection("1"))
-            For Each point As ReportPointItem In curve.ReportPoints
-                Console.WriteLine("reportPoint=" & curve.FlowCell & ":" & point.Name)
-            Next
-        Next
+        PrintReportPoints(reader)
         result.CloseFile()
     End Sub
 
@@ -131,20 +119,28 @@ Public Module Jobs
 
 #Region " What the main program does for a run "
 
-    Friend ReadOnly Property ResultFile() As DataManager
-        Get
-            Return _data
-        End Get
-    End Property
-
-    Friend Function PrepareNewRunDataManager() As DataManager
-        _data = New DataManager("ManualRun.Tests", "1.0")
-        _data.SaveResultFileAs(Path.Combine(_folder, "manual.blr"))
-        Return _data
+    ''' <summary>
+    ''' The control software's services for the job: a new result file, the rack check, the run start,
+    ''' the control panel, message boxes (printed, answered OK) and reported exceptions.
+    ''' </summary>
+    Private Function Answer(ByVal callMessage As IMethodCallMessage, ByRef result As Object) As Boolean
+        Select Case callMessage.MethodName
+            Case "SetupRackBaseForRun" : result = True
+            Case "PrepareNewRunDataManager"
+                _data = NewResultFile(Path.Combine(_folder, "manual.blr"))
+                result = _data
+            Case "GetResultFile" : result = _data
+            Case "StartMDLMethod" : result = StartMDLMethod(CStr(callMessage.Args(0)), CType(callMessage.Args(3), RunSettings))
+            Case "AddWizardControlPanel" : Console.WriteLine("panel=" & callMessage.Args(0).GetType().Name)
+            Case "MessageBox", "CustomMessageBox" : result = ControlSoftwareProxy.AnswerMessage(callMessage)
+            Case "ShowExceptionMessage", "LogException" : ControlSoftwareProxy.PrintException("exception", callMessage)
+            Case Else : Return False
+        End Select
+        Return True
     End Function
 
     ''' <summary>Starts the method and hands the method server's line requests and the run end to the wizard.</summary>
-    Friend Function StartMDLMethod(ByVal method As String, ByVal runSettings As RunSettings) As Boolean
+    Private Function StartMDLMethod(ByVal method As String, ByVal runSettings As RunSettings) As Boolean
         AddHandler InstrumentManager.Instance.AppenLines, AddressOf AppendLines
         AddHandler InstrumentManager.Instance.RunReady, Sub(sender, e)
                                                             _wizard.OnRunReady(e.Aborted)
@@ -160,60 +156,4 @@ Public Module Jobs
 
 #End Region
 
-    ''' <summary>Pumps messages until the condition holds or the seconds have passed.</summary>
-    Private Sub WaitUntil(ByVal condition As Func(Of Boolean), ByVal seconds As Integer)
-        Dim deadline As Date = Now.AddSeconds(seconds)
-        While Not condition() AndAlso Now < deadline
-            Application.DoEvents()
-            Thread.Sleep(20)
-        End While
-    End Sub
-
-    Private Sub Pump(ByVal seconds As Integer)
-        WaitUntil(Function() False, seconds)
-    End Sub
-
 End Module
-
-''' <summary>
-''' Answers the control software's services for the job: the main form, a new result file, the rack
-''' check, the run start, message boxes (printed, answered OK) and reported exceptions; every other
-''' member returns its type's default.
-''' </summary>
-Public Class ControlSoftwareProxy
-    Inherits RealProxy
-
-    Private ReadOnly _mainForm As Form
-
-    Private Sub New(ByVal mainForm As Form)
-        MyBase.New(GetType(IControlSoftware))
-        _mainForm = mainForm
-    End Sub
-
-    Public Shared Function Create(ByVal mainForm As Form) As IControlSoftware
-        Return CType(New ControlSoftwareProxy(mainForm).GetTransparentProxy(), IControlSoftware)
-    End Function
-
-    Public Overrides Function Invoke(ByVal message As IMessage) As IMessage
-        Dim callMessage As IMethodCallMessage = CType(message, IMethodCallMessage)
-        Dim method As Reflection.MethodInfo = CType(callMessage.MethodBase, Reflection.MethodInfo)
-        Dim result As Object = Nothing
-        Select Case method.Name
-            Case "get_MainForm" : result = _mainForm
-            Case "SetupRackBaseForRun" : result = True
-            Case "PrepareNewRunDataManager" : result = Jobs.PrepareNewRunDataManager()
-            Case "GetResultFile" : result = Jobs.ResultFile
-            Case "StartMDLMethod" : result = Jobs.StartMDLMethod(CStr(callMessage.Args(0)), CType(callMessage.Args(3), RunSettings))
-            Case "AddWizardControlPanel" : Console.WriteLine("panel=" & callMessage.Args(0).GetType().Name)
-            Case "MessageBox", "CustomMessageBox"
-                Console.WriteLine("message=" & String.Join("|", callMessage.Args.OfType(Of String)()))
-                result = If(method.ReturnType Is GetType(DialogResult), CObj(DialogResult.OK), CObj(0))
-            Case "ShowExceptionMessage", "LogException"
-                Console.WriteLine("exception=" & CType(callMessage.Args(callMessage.ArgCount - 1), Exception).ToString())
-            Case Else
-                If method.ReturnType.IsValueType AndAlso method.ReturnType IsNot GetType(Void) Then result = Activator.CreateInstance(method.ReturnType)
-        End Select
-        Return New ReturnMessage(result, Nothing, 0, callMessage.LogicalCallContext, callMessage)
-    End Function
-
-End Class

@@ -1,6 +1,5 @@
 Imports System.IO
 Imports System.Runtime.Remoting.Messaging
-Imports System.Runtime.Remoting.Proxies
 Imports Solrato.Data.ControlDataManagement
 Imports Solrato.S200.Control.ApplicationManagement
 Imports Solrato.S200.Control.InstrumentManagement
@@ -14,17 +13,16 @@ Imports Solrato.S200.Control.InstrumentManagement
 Public Module Jobs
 
     Private _answered As Form
+    Private _resultFile As DataManager
+    Private _runSettings As RunSettings
+    Private _wizardService As WizardService
 
     <STAThread>
     Public Function Main(ByVal args() As String) As Integer
         Dim mainForm As New Form
         mainForm.Show()
-        Dim controlSoftware As ControlSoftwareProxy = ControlSoftwareProxy.Create(mainForm)
-        ApplicationManager.Initialize(CType(controlSoftware.GetTransparentProxy(), IControlSoftware))
-        Dim manager As InstrumentManager = InstrumentManager.Instance
-        manager.ConnectToInstrument(1)
-        WaitUntil(Function() manager.InstrumentState.InstrumentConnectionState = ConnectionState.READY, 60)
-        Console.WriteLine("connection=" & manager.InstrumentState.InstrumentConnectionState.ToString())
+        ApplicationManager.Initialize(ControlSoftwareProxy.Create(mainForm, AddressOf Answer))
+        Dim manager As InstrumentManager = ConnectInstrument()
         ' The maintenance tools run with the maintenance chip docked.
         manager.PrepareToDockChip()
         manager.DockChip(New ChipInformation(Path.Combine(manager.PathToSystem, "Maintenance.ChipType"), "1", "M-1", "IFC104", "IFC104", 4, 1))
@@ -40,12 +38,13 @@ Public Module Jobs
         Console.WriteLine("closed=" & service.WizardCloseReason.ToString())
         If service.IsResultsAvailable() Then
             ' The results are shown again from the saved result file, as its sensorgram window does.
-            Dim results As New WizardService(controlSoftware.ReopenResultFile())
+            _resultFile = ReopenResultFile(_resultFile)
+            Dim results As New WizardService(_resultFile)
             results.Wizard.ShowWizardResults(results.WizardDefinition, results)
         End If
         driver.Stop()
         manager.DisconnectFromInstrument()
-        controlSoftware.DeleteResultFile()
+        DeleteResultFile()
         Return 0
     End Function
 
@@ -86,66 +85,28 @@ Public Module Jobs
         Return form.Controls.Find(name, True)(0)
     End Function
 
-    ''' <summary>Pumps messages until the condition holds or the seconds have passed.</summary>
-    Private Sub WaitUntil(ByVal condition As Func(Of Boolean), ByVal seconds As Integer)
-        Dim deadline As Date = Now.AddSeconds(seconds)
-        While Not condition() AndAlso Now < deadline
-            Application.DoEvents()
-            Threading.Thread.Sleep(20)
-        End While
-    End Sub
-
-End Module
-
-''' <summary>
-''' The control software's services as the main program gives them to a tool: the main form, the
-''' start of the method on the instrument into a new result file, the run's end passed to the
-''' wizard; messages and exceptions are printed, every other member returns its type's default.
-''' </summary>
-Public Class ControlSoftwareProxy
-    Inherits RealProxy
-
-    Private ReadOnly _mainForm As Form
-    Private _resultFile As DataManager
-    Private _runSettings As RunSettings
-    Private _wizardService As WizardService
-
-    Private Sub New(ByVal mainForm As Form)
-        MyBase.New(GetType(IControlSoftware))
-        _mainForm = mainForm
-    End Sub
-
-    Public Shared Function Create(ByVal mainForm As Form) As ControlSoftwareProxy
-        Return New ControlSoftwareProxy(mainForm)
-    End Function
-
-    Public Overrides Function Invoke(ByVal message As IMessage) As IMessage
-        Dim callMessage As IMethodCallMessage = CType(message, IMethodCallMessage)
-        Dim method As Reflection.MethodInfo = CType(callMessage.MethodBase, Reflection.MethodInfo)
+    ''' <summary>
+    ''' The control software's services as the main program gives them to a tool: the start of the
+    ''' method on the instrument into a new result file, the run's end passed to the wizard; messages
+    ''' and exceptions are printed.
+    ''' </summary>
+    Private Function Answer(ByVal callMessage As IMethodCallMessage, ByRef result As Object) As Boolean
         Dim args() As Object = callMessage.Args
-        Dim result As Object = Nothing
-        Select Case method.Name
-            Case "get_MainForm" : result = _mainForm
+        Select Case callMessage.MethodName
             Case "IsMethodLocationValid", "IsWizardTemplateLocationValid" : result = True
             Case "DebugStartOrViewMethodWizardStep" : result = WizardReturnValue.Next
             Case "GetResultFile" : result = _resultFile
             Case "StartMDLMethod" : result = StartMDLMethod(CStr(args(0)), CType(args(3), RunSettings), CType(args(4), WizardService), CBool(args(5)))
-            Case "MessageBox"
-                Console.WriteLine("message=" & CStr(args.First(Function(arg) TypeOf arg Is String)))
-                result = DialogResult.OK
-            Case "ShowExceptionMessage"
-                Dim ex As Exception = CType(args(args.Length - 1), Exception)
-                Console.WriteLine("exception=" & ex.ToString().Replace(vbLf, " "))
-            Case Else
-                If method.ReturnType.IsValueType AndAlso method.ReturnType IsNot GetType(Void) Then result = Activator.CreateInstance(method.ReturnType)
+            Case "MessageBox" : result = ControlSoftwareProxy.AnswerMessage(callMessage)
+            Case "ShowExceptionMessage" : ControlSoftwareProxy.PrintException("exception", callMessage)
+            Case Else : Return False
         End Select
-        Return New ReturnMessage(result, Nothing, 0, callMessage.LogicalCallContext, callMessage)
+        Return True
     End Function
 
     Private Function StartMDLMethod(ByVal text As String, ByVal runSettings As RunSettings, ByVal wizardService As WizardService, ByVal allowStartWithoutChip As Boolean) As Boolean
         Console.WriteLine("mdl=" & text.Replace(vbCr, "").Replace(vbLf, "|"))
-        _resultFile = New DataManager("ToolDriver.Tests", "1.0")
-        _resultFile.SaveResultFileAs(Path.Combine(Path.GetTempPath(), "ToolDriverTests_" & Guid.NewGuid().ToString("N") & ".blr"))
+        _resultFile = NewResultFile(Path.Combine(Path.GetTempPath(), "ToolDriverTests_" & Guid.NewGuid().ToString("N") & ".blr"))
         _runSettings = runSettings
         _wizardService = wizardService
         AddHandler InstrumentManager.Instance.RunReady, AddressOf RunReady
@@ -166,20 +127,11 @@ Public Class ControlSoftwareProxy
         End If
     End Sub
 
-    ''' <summary>Closes the run's result file and opens it again as the open result file.</summary>
-    Public Function ReopenResultFile() As DataManager
-        Dim fileName As String = _resultFile.FileName
-        _resultFile.CloseFile()
-        _resultFile = New DataManager("ToolDriver.Tests", "1.0")
-        _resultFile.OpenResultFile(fileName)
-        Return _resultFile
-    End Function
-
-    Public Sub DeleteResultFile()
+    Private Sub DeleteResultFile()
         If _resultFile Is Nothing Then Return
         Dim fileName As String = _resultFile.FileName
         _resultFile.CloseFile()
         File.Delete(fileName)
     End Sub
 
-End Class
+End Module

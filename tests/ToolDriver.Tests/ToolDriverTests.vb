@@ -6,36 +6,11 @@ Imports System.IO
 ''' </summary>
 Public Class ToolDriverTests
 
-    Private Shared ReadOnly _bin As String = AppDomain.CurrentDomain.BaseDirectory
-
     ''' <summary>The lines the job prints from the instrument's connection on; it is stopped after
     ''' three minutes.</summary>
     Private Shared Function RunJob(ByVal tool As String) As List(Of String)
-        Dim start As New ProcessStartInfo("mono", """" & Path.Combine(_bin, "ToolDriver.Tests.dll") & """ """ & tool & """")
-        start.UseShellExecute = False
-        start.RedirectStandardOutput = True
-        start.WorkingDirectory = _bin
-        start.EnvironmentVariables("MONO_IOMAP") = "all"
-        start.EnvironmentVariables("S200_INSTRUMENT_SPEED") = "50"
-        Dim output As New List(Of String)
-        Using process As New Process
-            process.StartInfo = start
-            AddHandler process.OutputDataReceived, Sub(sender, e)
-                                                       SyncLock output
-                                                           If e.Data IsNot Nothing Then output.Add(e.Data)
-                                                       End SyncLock
-                                                   End Sub
-            process.Start()
-            process.BeginOutputReadLine()
-            If Not process.WaitForExit(180000) Then
-                process.Kill()
-                Assert.True(False, "tool " & tool & " did not end: " & String.Join(vbLf, output))
-            End If
-            process.WaitForExit()
-            Assert.True(process.ExitCode = 0, "tool " & tool & " failed: " & String.Join(vbLf, output))
-        End Using
         ' Definitions of other plug-ins that are not built are reported while the registry loads.
-        Dim lines As List(Of String) = output.SkipWhile(Function(line) Not line.StartsWith("connection=")).ToList()
+        Dim lines As List(Of String) = Job.Run("""" & tool & """", "50", 180).SkipWhile(Function(line) Not line.StartsWith("connection=")).ToList()
         Assert.Contains("connection=READY", lines)
         Assert.DoesNotContain(lines, Function(line) line.StartsWith("exception=") OrElse line.StartsWith("message="))
         Return lines
