@@ -1727,7 +1727,7 @@ Public Class Cycle
             If (fieldsList.Count = 0 AndAlso requiresDeveloperDefinedFields = True AndAlso developerDefinedVariables IsNot Nothing AndAlso developerDefinedVariables.Count > 0) Then
                 returnValue = False
                 message.Append(MessageManager.Instance.GetMessageText("cycleVerificationMessages", "emptyDeveloperValues") & Environment.NewLine)
-            ElseIf (commandVerificationMode = BaseCommand.verificationMode.templateMode AndAlso fieldsList.Count = 0 AndAlso
+            ElseIf (commandVerificationMode = BaseCommand.verificationMode.runMode AndAlso fieldsList.Count = 0 AndAlso
             userDefinedVariables IsNot Nothing AndAlso userDefinedVariables.Count > 0) Then
                 message.Append(MessageManager.Instance.GetMessageText("cycleVerificationMessages", "emptyUserValues") & Environment.NewLine)
                 returnValue = False

@@ -485,8 +485,8 @@ Public Class RunSettings
 		'
 		' RackNames
 		'
-		_defaultRackNames(0) = "MICRO96"
-		_defaultRackNames(1) = "REAG2"
+		_defaultRackNames(0) = "MICROPLATE96"
+		_defaultRackNames(1) = "REAGENT"
 
 		_rackNames(0) = _defaultRackNames(0)
 		_rackNames(1) = _defaultRackNames(1)

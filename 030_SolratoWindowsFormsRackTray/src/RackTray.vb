@@ -158,7 +158,7 @@ Partial Public Class RackTray : Inherits System.Windows.Forms.Control
             Return myRackTrayType
         End Get
         Set(ByVal value As RackTrayTypes)
-            LayoutRackTray(value)
+            If value <> myRackTrayType Then LayoutRackTray(value)
         End Set
     End Property
 

@@ -254,6 +254,8 @@ Namespace SimulatedInstrument
     Friend Class MethodRun
         ''' <summary>The curve length that asks the host for its dynamic length.</summary>
         Friend Const DynamicCurveLength As Integer = 1966
+        ''' <summary>Simulated seconds the instrument takes to load a sample before an injection starts.</summary>
+        Private Const SampleLoading As Double = 15
         Private Const CurveCommandId As Integer = 1
         Private Const WindowId As Integer = 1
 
@@ -281,7 +283,7 @@ Namespace SimulatedInstrument
         Private _reference As Integer
         Private _referenceTime As Double
         Private _reportPointOffset As Double
-        Private _random As Random
+        Private _random As New Random(0)
         ' Per flow cell: the bound response at the start of the current phase, the level it moves to,
         ' its rate and the bulk response of the solution over the surface.
         Private ReadOnly _bound(Instrument.FlowCells) As Double
@@ -289,6 +291,8 @@ Namespace SimulatedInstrument
         Private ReadOnly _rate(Instrument.FlowCells) As Double
         Private ReadOnly _bulk(Instrument.FlowCells) As Double
         Private _phaseStart As Double
+        ' The flow cells the last DETECTION named (all before one): only these send curves.
+        Private _detected As New List(Of Integer)(Enumerable.Range(1, Instrument.FlowCells))
 
         Friend Property Locked As Boolean
 
@@ -350,10 +354,13 @@ Namespace SimulatedInstrument
                     If MdlMethod.IsCall(statement) Then
                         RunCycle(_method.ProgramOf(statement), statement.Words.Skip(2).ToList())
                     ElseIf statement.Text.Equals("APPEND LINES", StringComparison.OrdinalIgnoreCase) Then
-                        ' The host hands over the next main statements, e.g. the next cycle and another APPEND LINES.
+                        ' The host hands over the next main statements, e.g. the next cycle; the server asks again after
+                        ' them (unless they hold an APPEND LINES of their own) until the host hands over nothing.
                         Dim lines As String = ""
                         If Not _link.Send(Sub(sink) sink.AppendLines(lines), _abort) Then Exit While
-                        statements.InsertRange(index, MdlMethod.Statements(If(lines, "")))
+                        Dim appended As List(Of MdlLine) = MdlMethod.Statements(If(lines, ""))
+                        If appended.Count > 0 AndAlso Not appended.Exists(Function(line) line.Text.Equals(statement.Text, StringComparison.OrdinalIgnoreCase)) Then appended.Add(statement)
+                        statements.InsertRange(index, appended)
                     Else
                         Execute(New MdlStep(statement, Nothing))
                     End If
@@ -398,21 +405,25 @@ Namespace SimulatedInstrument
                     Case "CAPTION"
                         _link.Post(Sub(sink) sink.ChartTitle(cycle, WindowId, String.Join(" ", item.Args)))
                     Case "DETECTION"
+                        _detected = String.Join(",", item.Args.Where(Function(arg) Not arg.StartsWith("-"))).Where(Function(c) c >= "1"c AndAlso c <= ChrW(AscW("0"c) + Instrument.FlowCells)).Select(Function(c) AscW(c) - AscW("0"c)).Distinct().ToList()
                         Dim pairs As String = String.Join(",", item.Args.Where(Function(arg) arg.Contains("-") AndAlso Not arg.StartsWith("-")))
                         If pairs <> "" Then _link.Post(Sub(sink) sink.ReferenceMode(pairs))
                 End Select
             Next
             _link.Post(Sub(sink) sink.RefPt(0, 0))
             _link.Post(Sub(sink) sink.CycleStartReady(cycle))
-            For flowCell As Integer = 1 To Instrument.FlowCells
+            For Each flowCell As Integer In _detected
                 _instrument.SendToClient(_clientId, BeginPackage(flowCell))
             Next
+            ' Custom commands and sub-sequences take time the schedule does not know: the later commands follow on.
+            Dim delay As Double = 0
             For Each command As MdlStep In steps
                 If Ended Then Exit For
-                AdvanceTo(command.Start)
+                AdvanceTo(command.Start + delay)
                 Execute(command)
+                delay = Math.Max(delay, _time - command.Start - command.Duration())
             Next
-            AdvanceTo(ending)
+            AdvanceTo(ending + delay)
             ' Report points the host evaluates keep the program locked for a while.
             Dim deadline As Date = Now.AddSeconds(5)
             While Locked AndAlso Now < deadline AndAlso Not _abort.WaitOne(50)
@@ -435,6 +446,8 @@ Namespace SimulatedInstrument
         End Property
 
         Private Sub Execute(ByVal command As MdlStep)
+            ' The sample is loaded while buffer flows on; the injection (and its reference point) starts after that.
+            If command.Injection() IsNot Nothing Then AdvanceTo(_time + SampleLoading)
             If command.Reference Then
                 _reference += 1
                 _referenceTime = _time
@@ -489,7 +502,8 @@ Namespace SimulatedInstrument
             Dim baseline As Boolean = command.Args.Any(Function(arg) arg.Equals("-b", StringComparison.OrdinalIgnoreCase))
             Dim name As String = command.Name
             AddDump(String.Format(CultureInfo.InvariantCulture, "Report point {0} '{1}' at {2:0.0} s", id, name, _referenceTime + time / 1000.0))
-            _link.Post(Sub(sink) sink.RPoint(time, reference, CurveCommandId, CInt(window * 1000), baseline, name, id, False))
+            ' Raised and handled before the method goes on, so the host's LockAProg holds the next command.
+            _link.Send(Sub(sink) sink.RPoint(time, reference, CurveCommandId, CInt(window * 1000), baseline, name, id, False), _abort)
         End Sub
 
         ''' <summary>An injection over the flow cells of the flow path: binding during the contact time
@@ -497,12 +511,12 @@ Namespace SimulatedInstrument
         Private Sub Inject(ByVal command As MdlStep, ByVal contact As Double, ByVal dissociation As Double)
             Dim regeneration As Boolean = command.Command.EndsWith("REGEN")
             Dim path() As String = _instrument.FlowPath.Split(","c)
-            _instrument.SendEvent(_time, 33, "")
+            _instrument.SendEvent(_time, 33, "p" & command.Name)
             StartPhase(Function(flowCell) If(path.Contains(flowCell.ToString(CultureInfo.InvariantCulture)),
                                              If(regeneration, 0, 40.0 * (flowCell - 1)), Double.NaN),
                        If(regeneration, 0.2, 0.05), If(regeneration, 300, 50))
             AdvanceTo(_time + contact)
-            _instrument.SendEvent(_time, 34, "")
+            _instrument.SendEvent(_time, 34, "p" & command.Name)
             StartPhase(Function(flowCell) 0, 0.005, 0)
             AdvanceTo(_time + dissociation)
         End Sub
@@ -551,15 +565,25 @@ Namespace SimulatedInstrument
                 points.Add(_dataTime)
             End While
             If points.Count = 0 Then Return
-            For flowCell As Integer = 1 To Instrument.FlowCells
+            For Each flowCell As Integer In _detected
                 Dim cell As Integer = flowCell
                 Dim values As IEnumerable(Of String) = points.Select(Function(time) Response(cell, time).ToString("0.00", CultureInfo.InvariantCulture))
                 _instrument.SendToClient(_clientId, flowCell.ToString(CultureInfo.InvariantCulture) & ";" & String.Join(" ", values))
             Next
         End Sub
 
+        ''' <summary>Measures on while the host holds the program to evaluate report points (LockAProg), as the
+        ''' method server does before a custom command or the end of a sub-sequence, which may read them.</summary>
+        Private Sub HoldWhileLocked()
+            Dim deadline As Date = Now.AddSeconds(5)
+            While Locked AndAlso Now < deadline AndAlso Not _abort.WaitOne(0)
+                AdvanceTo(_time + DeltaX / 1000.0)
+            End While
+        End Sub
+
         ''' <summary>Hands a CUSTCMD to the host and measures on until the host has ended it.</summary>
         Private Sub CustomCommand(ByVal commandLine As String)
+            HoldWhileLocked()
             _customId += 1
             Dim id As Integer = _customId
             Dim exitAction As Integer = MethodCustCmdExitActions.mcceaExitCmd
@@ -609,6 +633,7 @@ Namespace SimulatedInstrument
                             Execute(command)
                         Next
                     End If
+                    HoldWhileLocked()
                     _link.Post(Sub(sink) sink.SubSeqReady(file, result))
                 Loop
             Finally

@@ -13,7 +13,7 @@ Public Class ImmobilizationFixture
         start.RedirectStandardOutput = True
         start.WorkingDirectory = bin
         start.EnvironmentVariables("MONO_IOMAP") = "all"
-        start.EnvironmentVariables("S200_INSTRUMENT_SPEED") = "20"
+        start.EnvironmentVariables("S200_INSTRUMENT_SPEED") = "50"
         Using job As Process = Process.Start(start)
             Dim output As Threading.Tasks.Task(Of String) = job.StandardOutput.ReadToEndAsync()
             If Not job.WaitForExit(240000) Then job.Kill()
@@ -36,19 +36,30 @@ Public Class ImmobilizationTests
     End Sub
 
     <Fact>
-    Public Sub AimForLevelOnOneFlowCellIsSetUpAndReachesThePrepareRunSteps()
+    Public Sub AimForLevelOnOneFlowCellRunsAndShowsItsResults()
         Dim all As String = String.Join(vbLf, _job.Lines)
         Assert.Equal({"READY"}, _job.Values("connection"))
         Dim dialogs As List(Of String) = _job.Values("dialog")
-        Assert.True(dialogs.Count >= 2 AndAlso dialogs(0) = "ImmobilizationWizardStep" AndAlso dialogs(1) = "SystemPreparationWizardStep", all)
+        Assert.True(dialogs.Count >= 3 AndAlso dialogs(0) = "ImmobilizationWizardStep" AndAlso dialogs(1) = "SystemPreparationWizardStep" AndAlso dialogs.Last() = "ResultsDialogBox", all)
         Assert.Empty(_job.Values("exception"))
+        Assert.Equal({"True"}, _job.Values("runReady"))
+        ' The results dialog lists flow cell 2 with its bound and final levels.
+        Dim row As String = Assert.Single(_job.Values("result").Where(Function(line) line.StartsWith("2" & vbTab)))
+        Dim cells() As String = row.Split(ControlChars.Tab)
+        Assert.Equal({"2", "Target level", "Amine", "Protein A"}, cells.Take(4).ToArray())
+        Assert.True(Double.TryParse(cells(5), Globalization.NumberStyles.Float, Globalization.CultureInfo.InvariantCulture, Nothing) AndAlso Double.TryParse(cells(6), Globalization.NumberStyles.Float, Globalization.CultureInfo.InvariantCulture, Nothing), row)
+        ' The aim-for-level custom commands ran ligand pulses as sub-sequences before the last injection.
+        Dim points As List(Of String) = _job.Values("reportPoint")
+        For Each point As String In {"2:PreConc5", "2:EDC/NHS", "2:Pulse1", "2:Ligand", "2:Immobilized"}
+            Assert.Contains(point, points)
+        Next
     End Sub
 
     <Fact>
     Public Sub TheCycleRunsTheChipMethodWithTheAimForLevelCommands()
         Dim mdl As String = Assert.Single(_job.Values("mdl")).Replace("\n", vbLf)
         ' The chip's default method (Amine: pre-concentration, EDC/NHS, ligand, ethanolamine) on flow cell 2.
-        For Each part As String In New String() {"DEFINE APROG Amine_1", "KEYWORD TargetLevel# 30", "FLOWPATH 2", _
+        For Each part As String In New String() {"DEFINE APROG Amine_1", "KEYWORD TargetLevel# 20", "FLOWPATH 2", _
                 "5 RPOINT PreConc1", "CUSTCMD PRECONCEVAL 1 2", "CUSTCMD PULSEINJECT 1 2 ", "-10 RPOINT Baseline -b", _
                 "-10 RPOINT Ligand", "10 RPOINT Immobilized", "MAIN" & vbLf & "! System Preparation" & vbLf & vbLf & "APROG Amine_1"}
             Assert.Contains(part, mdl)

@@ -18,12 +18,11 @@ Public Module Jobs
     Private _data As DataManager
     Private _wizard As IWizard
     Private _runReady As Boolean
-    ''' <summary>The prepare-run steps of the control software do not place the solutions yet (issue in
-    ''' 013's vial mapping), so the job stops there.</summary>
-    Private _stopBeforeRun As Boolean = True
 
     <STAThread>
     Public Function Main(ByVal args() As String) As Integer
+        ' As the main program: an exception in a dialog's message loop is reported and the dialog goes on.
+        AddHandler Application.ThreadException, Sub(sender, e) Console.WriteLine("threadException=" & e.Exception.Message)
         ApplicationManager.Initialize(ControlSoftwareProxy.Create(New Form))
         Dim manager As InstrumentManager = InstrumentManager.Instance
         manager.ConnectToInstrument(1)
@@ -78,23 +77,19 @@ Public Module Jobs
             Console.WriteLine("dialog=" & form.GetType().Name)
             Select Case form.GetType().Name
                 Case "ImmobilizationWizardStep"
-                    ' Flow cell 2 of the single-flow-cell layout: aim for 30 RU of Protein A.
+                    ' Flow cell 2 of the single-flow-cell layout: aim for 20 RU of Protein A.
                     Dim flowCell As Control = form.Controls.Find("_flowcell2UserControl", True)(0)
                     CType(flowCell.Controls.Find("_flowcellCheckBox", True)(0), CheckBox).Checked = True
                     CType(flowCell.Controls.Find("_aimRadioButton", True)(0), RadioButton).Checked = True
                     flowCell.Controls.Find("_ligandTextBox", True)(0).Text = "Protein A"
-                    flowCell.Controls.Find("_tagetLevelTextBox", True)(0).Text = "30"
+                    flowCell.Controls.Find("_tagetLevelTextBox", True)(0).Text = "20"
                     Click(form, "_nextButton")
                 Case "SystemPreparationWizardStep"
                     ' The run the setup made, before the prepare-run steps place its solutions.
                     Dim run As Type = Type.GetType("Solrato.S200.Control.Immobilization.Run, Solrato.S200.Control.Immobilization", True)
                     Dim method As Mdl.MDLMethod = CType(run.GetProperty("MDLMethod").GetValue(Nothing), Mdl.MDLMethod)
                     Console.WriteLine("mdl=" & method.GenerateMethodIgnorePositions().Replace(vbCr, "").Replace(vbLf, "\n"))
-                    If _stopBeforeRun Then
-                        form.DialogResult = DialogResult.Cancel
-                    Else
-                        Click(form, "_nextButton")
-                    End If
+                    Click(form, "_nextButton")
                 Case "ResultsDialogBox"
                     For Each line As String In form.Controls.Find("_resultsRichTextBox", True)(0).Text.Split({vbCr, vbLf}, StringSplitOptions.RemoveEmptyEntries)
                         Console.WriteLine("result=" & line.Trim())
@@ -127,12 +122,16 @@ Public Module Jobs
         End Get
     End Property
 
-    ''' <summary>Starts the method into a new result file and hands the run end to the wizard.</summary>
-    Friend Function StartMDLMethod(ByVal method As String, ByVal runSettings As RunSettings) As Boolean
-        Console.WriteLine("method=" & method.Replace(vbCr, "").Replace(vbLf, "\n"))
+    ''' <summary>The new result file the prepare-run steps ask for.</summary>
+    Friend Function NewResultFile() As DataManager
         _data = New DataManager("Immobilization.Tests", "1.0")
         _data.SaveResultFileAs(Path.Combine(_folder, "immobilization.blr"))
-        runSettings.DataManager = _data
+        Return _data
+    End Function
+
+    ''' <summary>Starts the method into the result file and hands the run end to the wizard.</summary>
+    Friend Function StartMDLMethod(ByVal method As String, ByVal runSettings As RunSettings) As Boolean
+        Console.WriteLine("method=" & method.Replace(vbCr, "").Replace(vbLf, "\n"))
         AddHandler InstrumentManager.Instance.RunReady, Sub(sender, e)
                                                             _wizard.OnRunReady(e.Aborted)
                                                             _runReady = True
@@ -182,6 +181,7 @@ Public Class ControlSoftwareProxy
             Case "SetupRackBaseForRun", "IsMethodLocationValid", "IsWizardTemplateLocationValid" : result = True
             Case "DebugStartOrViewMethodWizardStep" : result = WizardReturnValue.[Next]
             Case "GetResultFile" : result = Jobs.ResultFile
+            Case "PrepareNewRunDataManager" : result = Jobs.NewResultFile()
             Case "GetInstrumentChip" : result = InstrumentManager.Instance.InstrumentState.Chip
             Case "StartMDLMethod" : result = Jobs.StartMDLMethod(CStr(callMessage.Args(0)), CType(callMessage.Args(3), RunSettings))
             Case "MessageBox", "CustomMessageBox"

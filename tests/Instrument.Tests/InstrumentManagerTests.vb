@@ -42,6 +42,14 @@ Public Class InstrumentManagerTests
     End Sub
 
     <Fact>
+    Public Sub InjectionEventsOfTheRunAreLabelledFromTheResultFile()
+        ' The host adds the injection id (INJECTID) to the instrument's inject start and end events.
+        Dim events As List(Of String) = _session.Values("event")
+        Assert.Contains("33:Inject start at r1a1.", events)
+        Assert.Contains("34:Inject ready, solutions N/A.", events)
+    End Sub
+
+    <Fact>
     Public Sub StartMethodRefusesAMissingChipAndAMethodWithErrors()
         Assert.Equal({"NoChipDocked"}, _session.Values("startWithoutChip"))
         Assert.Equal({"SyntaxErrorInMethod"}, _session.Values("syntaxError"))

@@ -14,6 +14,7 @@ Public Module InstrumentSession
         "  PARAM %flow" & vbLf &
         "  KEYWORD Sample Buffer" & vbLf &
         "  FLOW %flow" & vbLf &
+        "  INJECTID sample_1" & vbLf &
         "  * INJECT r1a1 10 %flow 5" & vbLf &
         "  -0:05 RPOINT baseline -b" & vbLf &
         "  0:25 RPOINT binding" & vbLf &
@@ -64,6 +65,10 @@ Public Module InstrumentSession
             Dim curves As CurveItemCollection = reader.Curves("1", "1")
             For index As Integer = 0 To curves.Count - 1
                 Console.WriteLine("curve=" & curves(index).FlowCell & ":" & curves(index).BDataCurve.NumberOfPoints)
+            Next
+            ' The event labels, as the sensorgram window formats them.
+            For Each cycleEvent As CycleEventItem In reader.GetCycleEvents(New DataSelection("1"))
+                Console.WriteLine("event=" & cycleEvent.EventId & ":" & Solrato.S200.SharedModules.CycleEventFormatter.FormatEvent(cycleEvent.EventId, cycleEvent.Parameters))
             Next
             result.CloseFile()
         Finally

@@ -77,6 +77,11 @@ Public Module Jobs
         manager.FetchBlockAdapter(regenerationStep).BlockType = "Startup"
         manager.ConnectBlockToCycle(regenerationStep, regenerationCycle.CycleId, message)
         Console.WriteLine("connected=" & message.ToString())
+        ' No sample entered yet: the method verifies as a template (the samples come at run setup), not as a run.
+        For Each mode As VerificationMode In New VerificationMode() {VerificationMode.templateMode, VerificationMode.runMode}
+            Dim verification As New System.Text.StringBuilder
+            Console.WriteLine(mode.ToString() & "=" & manager.VerifyMethod(verification, mode) & ":" & verification.ToString().Contains("Empty user values"))
+        Next
         ' The sample solution is entered per cycle in the assay step's table: two cycles.
         Dim table As CycleDataTableAdapter = manager.FetchBlockAdapter(sampleStep).GetCycleDataTableAdapter()
         For row As Integer = 0 To 1

@@ -40,6 +40,9 @@ Public Class MethodBuilderTests
         Dim all As String = String.Join(vbLf, lines)
 
         Assert.True(lines.Contains("saved=True"), all)
+        ' Before any sample is entered the template verifies; a run needs the samples.
+        Assert.True(lines.Contains("templateMode=True:False"), all)
+        Assert.True(lines.Contains("runMode=False:True"), all)
         ' The opened template holds both cycle types with their commands, in two assay steps.
         Assert.True(lines.Contains("cycle=Binding:Sample"), all)
         Assert.True(lines.Contains("cycle=Regenerate:Regeneration"), all)

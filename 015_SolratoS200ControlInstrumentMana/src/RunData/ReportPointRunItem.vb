@@ -45,7 +45,7 @@ Public Class ReportPointRunItem
         _baseLine = baseLine
         ' Assigned through the property, after the offset is stored, so that _time is computed
         ' from both. Moving this above the offset assignment would leave Time missing the offset.
-        ReferencePointTime = referencePointTime
+        Me.ReferencePointTime = referencePointTime
     End Sub
 
 #End Region
