@@ -146,6 +146,11 @@ Public Class WindowItemBase
         _sensorgramCaption = caption
     End Sub
 
+    ''' <summary>The text a cycle list shows for the window: its cycle's name.</summary>
+    Public Overrides Function ToString() As String
+        Return Convert.ToString(_cycle)
+    End Function
+
     ''' <summary>The window's "Properties" stream: number, caption, title and one line per axis.</summary>
     Public Function GetSaveStream() As String
         Dim sb As New StringBuilder

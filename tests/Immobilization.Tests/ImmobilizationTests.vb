@@ -1,29 +1,12 @@
-Imports System.IO
-
 ''' <summary>
 ''' Runs the job of <see cref="Jobs"/> once as a program from bin/ and checks the lines it prints.
 ''' </summary>
 Public Class ImmobilizationFixture
-    Public ReadOnly Lines As New List(Of String)
+    Inherits Job
 
     Public Sub New()
-        Dim bin As String = AppDomain.CurrentDomain.BaseDirectory
-        Dim start As New ProcessStartInfo("mono", """" & Path.Combine(bin, "Immobilization.Tests.dll") & """")
-        start.UseShellExecute = False
-        start.RedirectStandardOutput = True
-        start.WorkingDirectory = bin
-        start.EnvironmentVariables("MONO_IOMAP") = "all"
-        start.EnvironmentVariables("S200_INSTRUMENT_SPEED") = "50"
-        Using job As Process = Process.Start(start)
-            Dim output As Threading.Tasks.Task(Of String) = job.StandardOutput.ReadToEndAsync()
-            If Not job.WaitForExit(240000) Then job.Kill()
-            Lines.AddRange(output.Result.Split({vbCr, vbLf}, StringSplitOptions.RemoveEmptyEntries))
-        End Using
+        MyBase.New("", "50", 240)
     End Sub
-
-    Public Function Values(ByVal name As String) As List(Of String)
-        Return Lines.Where(Function(line) line.StartsWith(name & "=")).Select(Function(line) line.Substring(name.Length + 1)).ToList()
-    End Function
 End Class
 
 Public Class ImmobilizationTests

@@ -1,7 +1,5 @@
 Imports System.IO
 Imports System.Runtime.Remoting.Messaging
-Imports System.Runtime.Remoting.Proxies
-Imports System.Threading
 Imports Solrato.Data.ControlDataManagement
 Imports Solrato.S200.Control.ApplicationManagement
 Imports Solrato.S200.Control.InstrumentManagement
@@ -23,11 +21,8 @@ Public Module Jobs
     Public Function Main(ByVal args() As String) As Integer
         ' As the main program: an exception in a dialog's message loop is reported and the dialog goes on.
         AddHandler Application.ThreadException, Sub(sender, e) Console.WriteLine("threadException=" & e.Exception.Message)
-        ApplicationManager.Initialize(ControlSoftwareProxy.Create(New Form))
-        Dim manager As InstrumentManager = InstrumentManager.Instance
-        manager.ConnectToInstrument(1)
-        WaitUntil(Function() manager.InstrumentState.InstrumentConnectionState = ConnectionState.READY, 60)
-        Console.WriteLine("connection=" & manager.InstrumentState.InstrumentConnectionState.ToString())
+        ApplicationManager.Initialize(ControlSoftwareProxy.Create(New Form, AddressOf Answer))
+        Dim manager As InstrumentManager = ConnectInstrument()
         _folder = Path.Combine(Path.GetTempPath(), "ImmobilizationTests_" & Guid.NewGuid().ToString("N"))
         Directory.CreateDirectory(_folder)
         Try
@@ -59,15 +54,8 @@ Public Module Jobs
         End Using
         Console.WriteLine("runReady=" & _runReady)
         If _data Is Nothing Then Return
-        Dim fileName As String = _data.FileName
-        _data.CloseFile()
-        Dim result As New DataManager("Immobilization.Tests", "1.0")
-        result.OpenResultFile(fileName)
-        For Each curve As CurveItem In result.GetDataReader().GetCurves(New DataSelection("1"))
-            For Each point As ReportPointItem In curve.ReportPoints
-                Console.WriteLine("reportPoint=" & curve.FlowCell & ":" & point.Name)
-            Next
-        Next
+        Dim result As DataManager = ReopenResultFile(_data)
+        PrintReportPoints(result.GetDataReader())
         result.CloseFile()
     End Sub
 
@@ -116,21 +104,30 @@ Public Module Jobs
 
 #Region " What the main program does for a run "
 
-    Friend ReadOnly Property ResultFile() As DataManager
-        Get
-            Return _data
-        End Get
-    End Property
-
-    ''' <summary>The new result file the prepare-run steps ask for.</summary>
-    Friend Function NewResultFile() As DataManager
-        _data = New DataManager("Immobilization.Tests", "1.0")
-        _data.SaveResultFileAs(Path.Combine(_folder, "immobilization.blr"))
-        Return _data
+    ''' <summary>
+    ''' The control software's services for the job: the racks, the result file the prepare-run steps ask
+    ''' for, the run start, the docked chip, message boxes (printed; OK, or "Do not save" for the template)
+    ''' and reported exceptions.
+    ''' </summary>
+    Private Function Answer(ByVal callMessage As IMethodCallMessage, ByRef result As Object) As Boolean
+        Select Case callMessage.MethodName
+            Case "SetupRackBaseForRun", "IsMethodLocationValid", "IsWizardTemplateLocationValid" : result = True
+            Case "DebugStartOrViewMethodWizardStep" : result = WizardReturnValue.[Next]
+            Case "GetResultFile" : result = _data
+            Case "PrepareNewRunDataManager"
+                _data = NewResultFile(Path.Combine(_folder, "immobilization.blr"))
+                result = _data
+            Case "GetInstrumentChip" : result = InstrumentManager.Instance.InstrumentState.Chip
+            Case "StartMDLMethod" : result = StartMDLMethod(CStr(callMessage.Args(0)), CType(callMessage.Args(3), RunSettings))
+            Case "MessageBox", "CustomMessageBox" : result = ControlSoftwareProxy.AnswerMessage(callMessage, "Do not save")
+            Case "ShowExceptionMessage", "LogException" : ControlSoftwareProxy.PrintException("exception", callMessage)
+            Case Else : Return False
+        End Select
+        Return True
     End Function
 
     ''' <summary>Starts the method into the result file and hands the run end to the wizard.</summary>
-    Friend Function StartMDLMethod(ByVal method As String, ByVal runSettings As RunSettings) As Boolean
+    Private Function StartMDLMethod(ByVal method As String, ByVal runSettings As RunSettings) As Boolean
         Console.WriteLine("method=" & method.Replace(vbCr, "").Replace(vbLf, "\n"))
         AddHandler InstrumentManager.Instance.RunReady, Sub(sender, e)
                                                             _wizard.OnRunReady(e.Aborted)
@@ -142,60 +139,4 @@ Public Module Jobs
 
 #End Region
 
-    ''' <summary>Pumps messages until the condition holds or the seconds have passed.</summary>
-    Private Sub WaitUntil(ByVal condition As Func(Of Boolean), ByVal seconds As Integer)
-        Dim deadline As Date = Now.AddSeconds(seconds)
-        While Not condition() AndAlso Now < deadline
-            Application.DoEvents()
-            Thread.Sleep(20)
-        End While
-    End Sub
-
 End Module
-
-''' <summary>
-''' Answers the control software's services for the job: the main form, the racks, the run start and
-''' its result file, the docked chip, message boxes (printed, answered OK) and reported exceptions;
-''' every other member returns its type's default.
-''' </summary>
-Public Class ControlSoftwareProxy
-    Inherits RealProxy
-
-    Private ReadOnly _mainForm As Form
-
-    Private Sub New(ByVal mainForm As Form)
-        MyBase.New(GetType(IControlSoftware))
-        _mainForm = mainForm
-    End Sub
-
-    Public Shared Function Create(ByVal mainForm As Form) As IControlSoftware
-        Return CType(New ControlSoftwareProxy(mainForm).GetTransparentProxy(), IControlSoftware)
-    End Function
-
-    Public Overrides Function Invoke(ByVal message As IMessage) As IMessage
-        Dim callMessage As IMethodCallMessage = CType(message, IMethodCallMessage)
-        Dim method As Reflection.MethodInfo = CType(callMessage.MethodBase, Reflection.MethodInfo)
-        Dim result As Object = Nothing
-        Select Case method.Name
-            Case "get_MainForm" : result = _mainForm
-            Case "SetupRackBaseForRun", "IsMethodLocationValid", "IsWizardTemplateLocationValid" : result = True
-            Case "DebugStartOrViewMethodWizardStep" : result = WizardReturnValue.[Next]
-            Case "GetResultFile" : result = Jobs.ResultFile
-            Case "PrepareNewRunDataManager" : result = Jobs.NewResultFile()
-            Case "GetInstrumentChip" : result = InstrumentManager.Instance.InstrumentState.Chip
-            Case "StartMDLMethod" : result = Jobs.StartMDLMethod(CStr(callMessage.Args(0)), CType(callMessage.Args(3), RunSettings))
-            Case "MessageBox", "CustomMessageBox"
-                ' OK, or "Do not save" when the wizard asks to save its template.
-                Dim texts() As String = callMessage.Args.OfType(Of String)().ToArray()
-                Console.WriteLine("message=" & String.Join("|", texts))
-                Dim buttons As List(Of String) = String.Join("|", texts).Split("|"c).Skip(1).ToList()
-                result = If(method.ReturnType Is GetType(DialogResult), CObj(DialogResult.OK), CObj(System.Math.Max(0, buttons.IndexOf("Do not save"))))
-            Case "ShowExceptionMessage", "LogException"
-                Console.WriteLine("exception=" & CType(callMessage.Args(callMessage.ArgCount - 1), Exception).ToString())
-            Case Else
-                If method.ReturnType.IsValueType AndAlso method.ReturnType IsNot GetType(Void) Then result = Activator.CreateInstance(method.ReturnType)
-        End Select
-        Return New ReturnMessage(result, Nothing, 0, callMessage.LogicalCallContext, callMessage)
-    End Function
-
-End Class

@@ -1,6 +1,5 @@
 Imports System.IO
 Imports System.Runtime.Remoting.Messaging
-Imports System.Runtime.Remoting.Proxies
 Imports Solrato.MethodRun.Model
 Imports Solrato.S200.Control.ApplicationManagement
 
@@ -18,7 +17,7 @@ Public Module Jobs
 
     <STAThread>
     Public Function Main(ByVal args() As String) As Integer
-        ApplicationManager.Initialize(ControlSoftwareProxy.Create(New Form))
+        ApplicationManager.Initialize(ControlSoftwareProxy.Create(New Form, AddressOf Answer))
         Console.WriteLine("initialized")
         Select Case args(0)
             Case "builder" : Builder()
@@ -210,42 +209,17 @@ Public Module Jobs
         Return AllControls(parent).OfType(Of T)().FirstOrDefault()
     End Function
 
-End Module
-
-''' <summary>
-''' Answers the control software's services for the jobs: the main form, valid method locations,
-''' Save in the save-changes prompt, reported exceptions; every other member returns its type's
-''' default.
-''' </summary>
-Public Class ControlSoftwareProxy
-    Inherits RealProxy
-
-    Private ReadOnly _mainForm As Form
-
-    Private Sub New(ByVal mainForm As Form)
-        MyBase.New(GetType(IControlSoftware))
-        _mainForm = mainForm
-    End Sub
-
-    Public Shared Function Create(ByVal mainForm As Form) As IControlSoftware
-        Return CType(New ControlSoftwareProxy(mainForm).GetTransparentProxy(), IControlSoftware)
-    End Function
-
-    Public Overrides Function Invoke(ByVal message As IMessage) As IMessage
-        Dim callMessage As IMethodCallMessage = CType(message, IMethodCallMessage)
-        Dim method As Reflection.MethodInfo = CType(callMessage.MethodBase, Reflection.MethodInfo)
-        Dim result As Object = Nothing
-        Select Case method.Name
-            Case "get_MainForm" : result = _mainForm
+    ''' <summary>
+    ''' The control software's services for the jobs: valid method locations, reported exceptions
+    ''' (those only logged, e.g. the definitions of wizards whose plug-ins are not built, as "logged=").
+    ''' </summary>
+    Private Function Answer(ByVal callMessage As IMethodCallMessage, ByRef result As Object) As Boolean
+        Select Case callMessage.MethodName
             Case "IsMethodLocationValid", "IsWizardTemplateLocationValid" : result = True
-            Case "ShowExceptionMessage", "LogException"
-                ' Logged only: e.g. the definitions of wizards whose plug-ins are not built.
-                Dim ex As Exception = CType(callMessage.Args(callMessage.ArgCount - 1), Exception)
-                Console.WriteLine(If(method.Name = "LogException", "logged=", "exception=") & ex.ToString())
-            Case Else
-                If method.ReturnType.IsValueType AndAlso method.ReturnType IsNot GetType(Void) Then result = Activator.CreateInstance(method.ReturnType)
+            Case "ShowExceptionMessage", "LogException" : ControlSoftwareProxy.PrintException(If(callMessage.MethodName = "LogException", "logged", "exception"), callMessage)
+            Case Else : Return False
         End Select
-        Return New ReturnMessage(result, Nothing, 0, callMessage.LogicalCallContext, callMessage)
+        Return True
     End Function
 
-End Class
+End Module

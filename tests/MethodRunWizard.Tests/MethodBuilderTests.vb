@@ -1,42 +1,11 @@
-Imports System.IO
-
 ''' <summary>
 ''' Runs the jobs of <see cref="Jobs"/> as a program from bin/ and checks the lines it prints.
 ''' </summary>
 Public Class MethodBuilderTests
 
-    Private Shared ReadOnly _bin As String = AppDomain.CurrentDomain.BaseDirectory
-
-    ''' <summary>The lines the job prints; it is stopped after three minutes.</summary>
-    Private Shared Function RunJob(ByVal job As String) As List(Of String)
-        Dim start As New ProcessStartInfo("mono", """" & Path.Combine(_bin, "MethodRunWizard.Tests.dll") & """ " & job)
-        start.UseShellExecute = False
-        start.RedirectStandardOutput = True
-        start.WorkingDirectory = _bin
-        start.EnvironmentVariables("MONO_IOMAP") = "all"
-        Dim output As New List(Of String)
-        Using process As New Process
-            process.StartInfo = start
-            AddHandler process.OutputDataReceived, Sub(sender, e)
-                                                       SyncLock output
-                                                           If e.Data IsNot Nothing Then output.Add(e.Data)
-                                                       End SyncLock
-                                                   End Sub
-            process.Start()
-            process.BeginOutputReadLine()
-            If Not process.WaitForExit(180000) Then
-                process.Kill()
-                Assert.True(False, "job " & job & " did not end: " & String.Join(vbLf, output))
-            End If
-            process.WaitForExit()
-            Assert.True(process.ExitCode = 0, "job " & job & " failed: " & String.Join(vbLf, output))
-        End Using
-        Return output
-    End Function
-
     <Fact>
     Public Sub MethodBuilderMakesSavesReopensAndSetsUpAMethodRun()
-        Dim lines As List(Of String) = RunJob("builder")
+        Dim lines As List(Of String) = Job.Run("builder", Nothing, 180)
         Dim all As String = String.Join(vbLf, lines)
 
         Assert.True(lines.Contains("saved=True"), all)

@@ -173,6 +173,33 @@ Public Class GridTests
     End Sub
 
     <Fact>
+    Public Sub CellTurnedIntoATextBox_GivesItsTextBoxBeforeEditing_AndComboCellsShowTheHeldItemsDisplayMember()
+        Using form As New Form(), grid As GridControl = NewGrid(3, 3)
+            form.Controls.Add(grid)
+            form.Show()
+            grid(1, 1).CellType = GridCellTypeName.Static
+            grid(1, 1).Text = "Cycle 1"
+            grid.CurrentCell.MoveTo(1, 1)
+            grid(1, 1).CellType = GridCellTypeName.OriginalTextBox
+            Dim box As TextBox = CType(grid.CurrentCellRenderer.Control, TextBox)
+            Assert.True(grid.CurrentCell.BeginEdit(True))
+            Assert.Equal("Cycle 1", box.Text)
+            Assert.Equal(7, box.SelectionLength)
+
+            Dim items As New ArrayList From {New KeyValuePair(Of String, String)("1:1", "Sample"), New KeyValuePair(Of String, String)("2:1", "Buffer")}
+            grid.ColStyles(2).CellType = GridCellTypeName.ComboBox
+            grid.ColStyles(2).DisplayMember = "Value"
+            grid.ColStyles(2).DataSource = items
+            grid(1, 2).CellValue = items(0)
+            grid.CurrentCell.MoveTo(1, 2)
+            Assert.True(grid.CurrentCell.BeginEdit())
+            Assert.Equal("Sample", grid.CurrentCell.Renderer.ControlText)
+            grid.CurrentCell.EndEdit()
+            Assert.Equal(items(0), grid(1, 2).CellValue)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub DataBoundGrid_ShowsAndWritesItsTable_SortsAndFilters()
         Dim table As New DataTable()
         table.Columns.Add("Name", GetType(String))

@@ -26,6 +26,9 @@ namespace Syncfusion.Windows.Forms.Grid
 
         public abstract GridCellRendererBase CreateRenderer(GridControlBase control);
 
+        /// <summary>The text a cell shows for its value.</summary>
+        internal virtual string GetText(GridStyleInfo style) => style.FormattedText;
+
         /// <summary>The text of a cell, or the editor's text while the cell is being edited.</summary>
         public string GetActiveText(int rowIndex, int colIndex)
         {
@@ -53,7 +56,7 @@ namespace Syncfusion.Windows.Forms.Grid
         /// <summary>The size the cell's text needs.</summary>
         protected virtual Size OnQueryPrefferedClientSize(Graphics g, int rowIndex, int colIndex, GridStyleInfo style, GridQueryBounds queryBounds)
         {
-            string text = style.FormattedText;
+            string text = GetText(style);
             var font = style.GdipFont;
             if (string.IsNullOrEmpty(text)) return new Size(0, font.Height);
             var size = g.MeasureString(text, font);
@@ -75,8 +78,9 @@ namespace Syncfusion.Windows.Forms.Grid
         public int ColIndex { get; internal set; } = -1;
 
         /// <summary>The control that edits the cell (the grid itself when the cell has no editor).</summary>
-        public Control Control => Editor ?? (Control)Grid;
+        public Control Control => Editor ?? IdleControl ?? Grid;
         internal virtual Control Editor => null;
+        internal virtual Control IdleControl => null;
 
         public virtual string ControlText
         {
@@ -318,17 +322,26 @@ namespace Syncfusion.Windows.Forms.Grid
 
         public GridTextBoxCellRenderer(GridControlBase grid, GridCellModelBase cellModel) : base(grid, cellModel) { }
         internal override Control Editor => _textBox != null && _textBox.Visible ? _textBox : null;
+        internal override Control IdleControl => TextBox;
         internal override bool CanEdit(GridStyleInfo style) => style.Enabled && !style.ReadOnly && !Grid.ReadOnly;
 
-        internal override void StartEditing(Rectangle bounds, GridStyleInfo style, string initialText, bool selectAll)
+        /// <summary>The text box that edits the cell; it stays hidden until editing starts.</summary>
+        public TextBox TextBox
         {
-            if (_textBox == null)
+            get
             {
+                if (_textBox != null) return _textBox;
                 _textBox = new TextBox { BorderStyle = BorderStyle.None, Visible = false };
                 _textBox.TextChanged += (s, e) => { if (!_loading) Grid.OnEditorTextChanged(); };
                 Grid.HookEditor(_textBox);
                 Grid.Controls.Add(_textBox);
+                return _textBox;
             }
+        }
+
+        internal override void StartEditing(Rectangle bounds, GridStyleInfo style, string initialText, bool selectAll)
+        {
+            _ = TextBox; // made on first use
             _loading = true;
             _textBox.Multiline = style.WrapText && bounds.Height > style.GdipFont.Height * 2;
             _textBox.Font = style.GdipFont;
@@ -450,6 +463,19 @@ namespace Syncfusion.Windows.Forms.Grid
         public GridComboBoxCellModel(GridModel grid) : base(grid) { ButtonBarSize = new Size(16, 16); }
         protected GridComboBoxCellModel(SerializationInfo info, StreamingContext context) : base(info, context) { }
         public override GridCellRendererBase CreateRenderer(GridControlBase control) => new GridComboBoxCellRenderer(control, this);
+
+        /// <summary>With a data source and a display member, the display member of the item the cell's value names.</summary>
+        internal override string GetText(GridStyleInfo style)
+        {
+            if (style.DataSource == null || string.IsNullOrEmpty(style.DisplayMember)) return style.FormattedText;
+            // Without a value member the cell holds the item itself.
+            if (string.IsNullOrEmpty(style.ValueMember))
+                return style.CellValue != null && !(style.CellValue is string) ? Convert.ToString(GridComboBoxCellRenderer.Member(style.CellValue, style.DisplayMember)) : style.FormattedText;
+            foreach (var item in GridComboBoxCellRenderer.Items(style))
+                if (Equals(GridComboBoxCellRenderer.Member(item, style.ValueMember)?.ToString(), GridStyleInfo.ValueToText(style.CellValue, null)))
+                    return Convert.ToString(GridComboBoxCellRenderer.Member(item, style.DisplayMember));
+            return style.FormattedText;
+        }
     }
 
     /// <summary>Edits a cell with a ComboBox filled from the ChoiceList or the DataSource of the style.</summary>
@@ -465,17 +491,12 @@ namespace Syncfusion.Windows.Forms.Grid
 
         internal override string GetDisplayText(int rowIndex, int colIndex, GridStyleInfo style)
         {
-            // With a data source the cell holds the value member and shows the display member.
-            if (style.DataSource != null && !string.IsNullOrEmpty(style.DisplayMember) && !string.IsNullOrEmpty(style.ValueMember))
-            {
-                foreach (var item in Items(style))
-                    if (Equals(Member(item, style.ValueMember)?.ToString(), GridStyleInfo.ValueToText(style.CellValue, null)))
-                        return Convert.ToString(Member(item, style.DisplayMember));
-            }
+            // With a data source the cell holds the value member (or the item) and shows the display member.
+            if (style.DataSource != null && !string.IsNullOrEmpty(style.DisplayMember)) return Model.GetText(style);
             return base.GetDisplayText(rowIndex, colIndex, style);
         }
 
-        private static IEnumerable Items(GridStyleInfo style)
+        internal static IEnumerable Items(GridStyleInfo style)
         {
             var ds = style.DataSource;
             if (ds is DataTable dt) return dt.DefaultView;
@@ -483,7 +504,7 @@ namespace Syncfusion.Windows.Forms.Grid
             return ds as IEnumerable ?? new object[0];
         }
 
-        private static object Member(object item, string name)
+        internal static object Member(object item, string name)
         {
             if (string.IsNullOrEmpty(name)) return item;
             var p = TypeDescriptor.GetProperties(item)[name];
@@ -516,7 +537,7 @@ namespace Syncfusion.Windows.Forms.Grid
             string current = style.Text;
             int index = -1;
             for (int i = 0; i < _combo.Items.Count; i++)
-                if (_combo.Items[i] is ComboItem ci ? Equals(Convert.ToString(ci.Value), current) : Equals(_combo.Items[i], current)) index = i;
+                if (_combo.Items[i] is ComboItem ci ? (string.IsNullOrEmpty(_valueMember) ? Equals(ci.Value, style.CellValue) : Equals(Convert.ToString(ci.Value), current)) : Equals(_combo.Items[i], current)) index = i;
             _combo.SelectedIndex = index;
             if (index < 0 && _combo.DropDownStyle == ComboBoxStyle.DropDown) _combo.Text = initialText ?? current;
             _loading = false;

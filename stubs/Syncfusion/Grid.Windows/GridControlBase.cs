@@ -148,6 +148,7 @@ namespace Syncfusion.Windows.Forms.Grid
         internal void OnModelLayoutChanged()
         {
             if (_updateCount > 0 || IsDisposed) return;
+            CurrentCell.RefreshRenderer();
             UpdateScrollBars();
             CurrentCell.RepositionEditor();
             Invalidate();
@@ -156,6 +157,7 @@ namespace Syncfusion.Windows.Forms.Grid
         internal void InvalidateCell(int row, int col)
         {
             if (_updateCount > 0) return;
+            if (row == CurrentCell.RowIndex && col == CurrentCell.ColIndex) CurrentCell.RefreshRenderer();
             var r = RangeInfoToRectangle(GridRangeInfo.Cell(row, col));
             if (r.IsEmpty) return;
             r.Inflate(2, 2);
@@ -883,6 +885,17 @@ namespace Syncfusion.Windows.Forms.Grid
             Renderer = _grid.GetCellRenderer(rowIndex, colIndex);
             Renderer.RowIndex = rowIndex; Renderer.ColIndex = colIndex;
             _grid.Invalidate();
+        }
+
+        /// <summary>Takes the renderer of the current cell's cell type again after its style changed (not while editing).</summary>
+        internal void RefreshRenderer()
+        {
+            if (!HasCurrentCell || IsEditing || Renderer == null) return;
+            var renderer = _grid.GetCellRenderer(RowIndex, ColIndex);
+            if (renderer == Renderer) return;
+            Renderer = renderer;
+            Renderer.RowIndex = RowIndex; Renderer.ColIndex = ColIndex;
+            Renderer.ResetControlValue();
         }
 
         private void Activate(int rowIndex, int colIndex)
