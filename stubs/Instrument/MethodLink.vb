@@ -424,10 +424,8 @@ Namespace SimulatedInstrument
                 delay = Math.Max(delay, _time - command.Start - command.Duration())
             Next
             AdvanceTo(ending + delay)
-            ' Report points the host evaluates keep the program locked for a while.
-            Dim deadline As Date = Now.AddSeconds(5)
-            While Locked AndAlso Now < deadline AndAlso Not _abort.WaitOne(50)
-            End While
+            ' Report points the host evaluates keep the program locked for a while; the host evaluates them on the data that follow.
+            HoldWhileLocked()
             AddDump(String.Format(CultureInfo.InvariantCulture, "Cycle {0} ended at {1:0.0} s", cycle, _time))
             _link.Post(Sub(sink) sink.CycleEnd(cycle, MethodLink.SaveFlags))
         End Sub
