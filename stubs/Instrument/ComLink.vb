@@ -38,40 +38,13 @@ Namespace SimulatedInstrument
 
 #Region " Properties "
 
-        Public Property _Spawn As String Implements _DBComLnk._Spawn
-            Get
-                Return _lastSpawn
-            End Get
-            Set(ByVal value As String)
-                Spawn = value
-            End Set
-        End Property
-
-        Public Property Spawn As String Implements _DBComLnk.Spawn
+        Public Property Spawn As String Implements _DBComLnk.Spawn, _DBComLnk._Spawn, _DBComLnk.QueueSpawn, _DBComLnk.OS9Spawn
             Get
                 Return _lastSpawn
             End Get
             Set(ByVal value As String)
                 _lastSpawn = value
                 Enqueue(New Job(Me, value, Nothing))
-            End Set
-        End Property
-
-        Public Property QueueSpawn As String Implements _DBComLnk.QueueSpawn
-            Get
-                Return _lastSpawn
-            End Get
-            Set(ByVal value As String)
-                Spawn = value
-            End Set
-        End Property
-
-        Public Property OS9Spawn As String Implements _DBComLnk.OS9Spawn
-            Get
-                Return _lastSpawn
-            End Get
-            Set(ByVal value As String)
-                Spawn = value
             End Set
         End Property
 
@@ -203,20 +176,12 @@ Namespace SimulatedInstrument
         Public Sub Xmit(ByVal iChar As Short) Implements _DBComLnk.Xmit
         End Sub
 
-        Public Sub DownloadText(ByVal pszPCFile As String, ByVal pszOS9File As String, ByVal bAppend As Boolean) Implements _DBComLnk.DownloadText
+        Public Sub DownloadText(ByVal pszPCFile As String, ByVal pszOS9File As String, ByVal bAppend As Boolean) Implements _DBComLnk.DownloadText, _DBComLnk.DownloadBinary
             Enqueue(New Job(Me, "download " & pszOS9File, Function(job) job.Instrument.Download(pszPCFile, pszOS9File, bAppend)))
         End Sub
 
-        Public Sub DownloadBinary(ByVal pszPCFile As String, ByVal pszOS9File As String, ByVal bAppend As Boolean) Implements _DBComLnk.DownloadBinary
-            DownloadText(pszPCFile, pszOS9File, bAppend)
-        End Sub
-
-        Public Sub UploadText(ByVal pszOS9File As String, ByVal pszPCFile As String, ByVal bAppend As Boolean) Implements _DBComLnk.UploadText
+        Public Sub UploadText(ByVal pszOS9File As String, ByVal pszPCFile As String, ByVal bAppend As Boolean) Implements _DBComLnk.UploadText, _DBComLnk.UploadBinary
             Enqueue(New Job(Me, "upload " & pszOS9File, Function(job) job.Instrument.Upload(pszOS9File, pszPCFile, bAppend)))
-        End Sub
-
-        Public Sub UploadBinary(ByVal pszOS9File As String, ByVal pszPCFile As String, ByVal bAppend As Boolean) Implements _DBComLnk.UploadBinary
-            UploadText(pszOS9File, pszPCFile, bAppend)
         End Sub
 
         Public Function LastExitcode() As Integer Implements _DBComLnk.LastExitcode
