@@ -79,7 +79,7 @@ Public Module Jobs
         ' No sample entered yet: the method verifies as a template (the samples come at run setup), not as a run.
         For Each mode As VerificationMode In New VerificationMode() {VerificationMode.templateMode, VerificationMode.runMode}
             Dim verification As New System.Text.StringBuilder
-            Console.WriteLine(mode.ToString() & "=" & manager.VerifyMethod(verification, mode) & ":" & verification.ToString().Contains("Empty user values"))
+            Console.WriteLine(mode.ToString() & "=" & manager.VerifyMethod(verification, mode) & ":" & verification.ToString().Contains("No values are entered for the variables of the cycle type"))
         Next
         ' The sample solution is entered per cycle in the assay step's table: two cycles.
         Dim table As CycleDataTableAdapter = manager.FetchBlockAdapter(sampleStep).GetCycleDataTableAdapter()

@@ -101,7 +101,7 @@ Public Class MethodManagerTests
 
         carryOver.FlowRate = 500
         Assert.False(MethodManager.Instance.VerifyMethod(message, VerificationMode.templateMode))
-        Assert.Contains("Invalid flow rate", message.ToString())
+        Assert.Contains("the flow rate is not valid", message.ToString())
 
         carryOver.FlowRate = 30
         message = New StringBuilder
