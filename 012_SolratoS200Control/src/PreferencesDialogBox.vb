@@ -150,7 +150,8 @@ Partial Public Class PreferencesDialogBox
             End If
         Next
 
-        _rackCompartmentAutoCloseTimeComboBox.DataSource = _rackCompartmentAutoCloseTimeComboBox.Items
+        ' A copy: Mono refills the items from the source, so a combo bound to its own items ends empty.
+        _rackCompartmentAutoCloseTimeComboBox.DataSource = New ArrayList(_rackCompartmentAutoCloseTimeComboBox.Items)
         ' SaveChanges reads SelectedValue through CInt, so this name must match the Time property.
         _rackCompartmentAutoCloseTimeComboBox.ValueMember = "Time"
         _rackCompartmentAutoCloseTimeComboBox.DisplayMember = "DisplayTime"
@@ -310,14 +311,14 @@ Partial Public Class PreferencesDialogBox
     ''' </summary>
     Private Shared Function VerifyDirectory(ByRef directory As String, ByVal entryName As String, Optional ByVal maxPathLength As Integer = 255) As Boolean
         ' Backslash and colon are not in this list, so separators and drive-qualified paths pass
-        ' this check.
+        ' this check; the system's own separator (/ under Mono) is taken out of it below.
         Const InvalidPathNameChars As String = "/*?""<>|"
         Try
             If directory.Trim.Length = 0 Then
                 MyMessageBox.Show(MessageResourceId.FolderNameNeeded, MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
                 Return False
             End If
-            If directory.IndexOfAny(InvalidPathNameChars.ToCharArray) <> -1 Then
+            If directory.IndexOfAny(InvalidPathNameChars.Replace(System.IO.Path.DirectorySeparatorChar.ToString(), "").ToCharArray) <> -1 Then
                 MyMessageBox.Show(TwoParameterMessageResourceId.InvalidCharactersInPath, directory, InvalidPathNameChars, MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
                 Return False
             End If
