@@ -38,6 +38,15 @@ Public Class MainProgramTests
     End Sub
 
     <Fact>
+    Public Sub ToolsPreferencesAsksAboutAMissingFolderAndShowsWhatItSaved()
+        Assert.Equal({"Yes,No"}, _session.Values("folderQuestion"))
+        Assert.Equal({"_foldersTabPage"}, _session.Values("preferencesPage"))
+        Dim saved As String = _session.Values("preferencesSet").Single()
+        Assert.StartsWith("True:", saved)
+        Assert.Equal({saved}, _session.Values("preferencesShown"))
+    End Sub
+
+    <Fact>
     Public Sub FileExitAsksAndCloses()
         Assert.Equal({"Yes,No"}, _session.Values("question"))
         Assert.Equal({"closing"}, _session.Values("exited"))

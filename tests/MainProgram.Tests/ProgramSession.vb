@@ -4,13 +4,15 @@ Imports Solrato.S200.Control.InstrumentManagement
 ''' <summary>
 ''' Starts the control software through its own MyApplication, as its generated Main does, and
 ''' plays the user on a timer: accepts the licence agreement, docks a chip when the program asks
-''' for one, reads the status bar once the instrument is ready, and leaves through File > Exit.
+''' for one, reads the status bar once the instrument is ready, sets preferences in Tools > Preferences
+''' and opens it again, and leaves through File > Exit.
 ''' Prints one line per finding ("name=value").
 ''' </summary>
 Public Module ProgramSession
 
     Private _step As String = "licence"
     Private ReadOnly _started As Date = Date.Now
+    Private _templates As String
 
     <STAThread>
     Public Function Main(ByVal args() As String) As Integer
@@ -19,7 +21,11 @@ Public Module ProgramSession
         driver.Start()
         Dim applicationType As Type = Type.GetType("Solrato.S200.Control.My.MyApplication, Solrato.S200.Control", True)
         Dim application As WindowsFormsApplicationBase = CType(Activator.CreateInstance(applicationType), WindowsFormsApplicationBase)
+        ' The preferences the session sets are put back afterwards.
+        Dim preferences As String = IO.Path.Combine(Windows.Forms.Application.StartupPath, "AppData", "State.ini")
+        Dim kept As String = If(IO.File.Exists(preferences), IO.File.ReadAllText(preferences), Nothing)
         application.Run(args)
+        If kept IsNot Nothing Then IO.File.WriteAllText(preferences, kept)
         Console.WriteLine("exited=" & _step)
         Return 0
     End Function
@@ -49,14 +55,34 @@ Public Module ProgramSession
                     Click(Find(Of Button)(form).First(Function(button) button.Text.Replace("&", "") = "Dock Chip"))
                     Return
                 Case "MessageDialogBox"
+                    If _step = "folder" Then
+                        ' Preferences asks about the missing templates folder: No keeps the dialog open.
+                        Console.WriteLine("folderQuestion=" & String.Join(",", Find(Of Button)(form).Select(Function(button) button.Text.Replace("&", ""))))
+                        Click(Find(Of Button)(form).First(Function(button) button.Text.Replace("&", "") = "No"))
+                        _step = "folderAnswered"
+                        Return
+                    End If
                     Console.WriteLine("question=" & String.Join(",", Find(Of Button)(form).Select(Function(button) button.Text.Replace("&", ""))))
                     Click(Find(Of Button)(form).First(Function(button) button.Text.Replace("&", "") = "Yes" OrElse button.Text = "OK"))
                     If _step = "exit" Then _step = "closing"
                     Return
+                Case "PreferencesDialogBox"
+                    SetPreferences(form)
+                    Return
             End Select
         Next
         Dim mainForm As Form = Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(form) form.GetType().Name = "MainForm")
-        If _step <> "mainForm" OrElse mainForm Is Nothing OrElse Not mainForm.Visible Then Return
+        If mainForm Is Nothing OrElse Not mainForm.Visible Then Return
+        If _step = "reopen" Then
+            _step = "reopened"
+            ClickMenu(mainForm, "_toolsPopupToolStripMenuItem", "_preferencesToolStripMenuItem")
+        ElseIf _step = "leave" Then
+            ' OnClosed saves the settings: the templates folder goes back to what it was.
+            Solrato.S200.Control.S200Settings.TemplateDirectory = _templates
+            _step = "exit"
+            ClickMenu(mainForm, "_filePopupToolStripMenuItem", "_exitToolStripMenuItem")
+        End If
+        If _step <> "mainForm" Then Return
         Dim state As InstrumentState = InstrumentManager.Instance.InstrumentState
         If Not state.InstrumentOnline OrElse state.ChipState <> ChipState.DOCKED Then Return
         ' The docking countdown is still open until its worker returns.
@@ -69,11 +95,46 @@ Public Module ProgramSession
         For Each label As ToolStripItem In Find(Of StatusStrip)(mainForm).SelectMany(Function(strip) strip.Items.Cast(Of ToolStripItem)())
             If label.Visible AndAlso label.Text <> "" Then Console.WriteLine("status=" & label.Name & ":" & label.Text)
         Next
-        _step = "exit"
-        Dim fileMenu As ToolStripMenuItem = mainForm.MainMenuStrip.Items.Cast(Of ToolStripMenuItem)().First(Function(item) item.Name = "_filePopupToolStripMenuItem")
-        fileMenu.ShowDropDown()
-        Dim exitItem As ToolStripItem = fileMenu.DropDownItems.Cast(Of ToolStripItem)().First(Function(item) item.Name = "_exitToolStripMenuItem")
-        mainForm.BeginInvoke(New MethodInvoker(AddressOf exitItem.PerformClick))
+        _step = "preferences"
+        ClickMenu(mainForm, "_toolsPopupToolStripMenuItem", "_preferencesToolStripMenuItem")
+    End Sub
+
+    ''' <summary>
+    ''' Tools > Preferences: the first time, a missing templates folder, an import program and the next
+    ''' auto-close time, then the templates folder as it was; the second time, prints what it shows.
+    ''' </summary>
+    Private Sub SetPreferences(ByVal dialog As Form)
+        Dim templates As TextBox = Find(Of TextBox)(dialog).First(Function(box) box.Name = "_templatesFolderTextBox")
+        Dim enableImport As CheckBox = Find(Of CheckBox)(dialog).First(Function(box) box.Name = "_enableImportCheckBox")
+        Dim program As TextBox = Find(Of TextBox)(dialog).First(Function(box) box.Name = "_importProgramTextBox")
+        Dim autoClose As ComboBox = Find(Of ComboBox)(dialog).First(Function(box) box.Name = "_rackCompartmentAutoCloseTimeComboBox")
+        Select Case _step
+            Case "preferences"
+                _templates = templates.Text
+                templates.Text = IO.Path.Combine(_templates, "no such folder")
+                enableImport.Checked = True
+                program.Text = IO.Path.Combine(Application.StartupPath, "PellaTec.exe")
+                autoClose.SelectedIndex = (autoClose.SelectedIndex + 1) Mod autoClose.Items.Count
+                Console.WriteLine("preferencesSet=" & enableImport.Checked & ":" & program.Text & ":" & CInt(autoClose.SelectedValue))
+                _step = "folder"
+            Case "folderAnswered"
+                Console.WriteLine("preferencesPage=" & Find(Of TabControl)(dialog).Single().SelectedTab.Name)
+                templates.Text = _templates
+                _step = "reopen"
+            Case "reopened"
+                Console.WriteLine("preferencesShown=" & enableImport.Checked & ":" & program.Text & ":" & CInt(autoClose.SelectedValue))
+                _step = "leave"
+            Case Else
+                Return
+        End Select
+        Click(Find(Of Button)(dialog).First(Function(button) button.Name = "_okButton"))
+    End Sub
+
+    Private Sub ClickMenu(ByVal mainForm As Form, ByVal popupName As String, ByVal itemName As String)
+        Dim popup As ToolStripMenuItem = mainForm.MainMenuStrip.Items.Cast(Of ToolStripMenuItem)().First(Function(item) item.Name = popupName)
+        popup.ShowDropDown()
+        Dim menuItem As ToolStripItem = popup.DropDownItems.Cast(Of ToolStripItem)().First(Function(item) item.Name = itemName)
+        mainForm.BeginInvoke(New MethodInvoker(AddressOf menuItem.PerformClick))
     End Sub
 
     ''' <summary>Clicks after the timer tick returns, so a dialog the click opens does not stop the timer.</summary>
