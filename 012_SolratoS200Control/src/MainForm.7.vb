@@ -176,7 +176,7 @@ Partial Public Class [MainForm]
             ' then does nothing.
             Dim wizardDef As WizardDefinition = CType(_loadedMenuTools(sender), WizardDefinition)
 
-            If wizardDef IsNot Nothing Then
+            If wizardDef IsNot Nothing AndAlso MayStartWithChipState(wizardDef) Then
 
                 ' Timing is switched off before every tool start, so a Yes given for one tool does
                 ' not carry over to a tool that is never asked about.

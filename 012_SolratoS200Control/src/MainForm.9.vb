@@ -255,6 +255,7 @@ Partial Public Class MainForm
         _useTools = ApplicationManagement.ApplicationManager.Tools
 
         _startWizard = _useTools.GetWizard(id)
+        If Not MayStartWithChipState(_startWizard) Then Return
         Select Case _startWizard.ToolType
             Case ApplicationManagement.ToolType.Wizard
                 _startWizard.StartWizard(ApplicationManagement.WizardMode.Run)
@@ -265,6 +266,19 @@ Partial Public Class MainForm
                             ApplicationManagement.ApplicationManagementExceptionType.InvalidToolType)
         End Select
     End Sub
+
+    ''' <summary>
+    ''' A tool that does not allow undocked starts needs a docked chip on an online instrument, as in
+    ''' the Tools dialog and the Tools menu; otherwise the user is told so and False is returned.
+    ''' </summary>
+    Private Function MayStartWithChipState(ByVal definition As ApplicationManagement.WizardDefinition) As Boolean
+        If Not definition.AllowUndocked AndAlso _instrumentManager.InstrumentState.InstrumentOnline _
+           AndAlso _instrumentManager.InstrumentState.ChipState <> InstrumentManagement.ChipState.Docked Then
+            MyMessageBox.Show(MessageResourceId.ToolRequiresChip, MessageBoxButtons.OK, MessageBoxIcon.Hand)
+            Return False
+        End If
+        Return True
+    End Function
 
 #End Region
 

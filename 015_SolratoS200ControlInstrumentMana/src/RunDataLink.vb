@@ -95,7 +95,8 @@ Friend Class RunDataLink
       _degasserSnapshot = InstrumentManager.Instance.InstrumentState.GetDegasserLogSnapshot()
       _vacuumUnitSnapshot = InstrumentManager.Instance.InstrumentState.GetVacuumUnitLogSnapshot()
 
-      dataModifier.SetChipInformation(InstrumentManager.Instance.InstrumentState.Chip.Clone())
+      ' A run started without a chip (AllowStartWithoutChip) keeps the file's empty chip information.
+      If InstrumentManager.Instance.InstrumentState.Chip IsNot Nothing Then dataModifier.SetChipInformation(InstrumentManager.Instance.InstrumentState.Chip.Clone())
 
       _data.SaveResultFile()
     Else

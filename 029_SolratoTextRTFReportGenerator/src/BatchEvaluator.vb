@@ -285,11 +285,13 @@ Public Class BatchEvaluator
     End Sub
 
     ''' <summary>
-    ''' The script runs over this result file: its tags select the protocol, and SaveResultFile
-    ''' saves it.
+    ''' The script runs over this result file: its tags select the protocol, SaveResultFile
+    ''' saves it, and GetItem(column, n, lookup column, value, ...) reads the n-th matching
+    ''' report point, e.g. GetItem("AbsResp", 2, "Id", "Check").
     ''' </summary>
     Friend Sub AttachToResultFile(ByVal resultFile As ResultFile)
         _resultFile = resultFile
+        If resultFile IsNot Nothing Then Functions.AddOrOverrideFunction(New FunctionDelegate("GetItem", AddressOf resultFile.ReportPoints.GetItem, 4, True))
     End Sub
 
     Friend Sub SetFoundMatchingProtocol(ByVal match As Boolean)

@@ -12,6 +12,7 @@ Public Class ResultFile
     Private _loadFileName As String
     Private _displayFileName As String
     Private _fileTags As New List(Of String)
+    Private _reportPoints As New ReportPointTable
 
     Public Sub New(ByVal fileName As String)
         Me.New(fileName, fileName)
@@ -27,6 +28,7 @@ Public Class ResultFile
             For Each tag As FileTagItem In data.FileTags
                 _fileTags.Add(tag.Value)
             Next
+            _reportPoints.InitializeTableFromTabLFSeparatedText(data.GetReportPointTable(Globalization.NumberFormatInfo.InvariantInfo).ToString())
         Finally
             data.CloseFile()
         End Try
@@ -35,6 +37,13 @@ Public Class ResultFile
     Public ReadOnly Property FileTags() As String()
         Get
             Return _fileTags.ToArray
+        End Get
+    End Property
+
+    ''' <summary>The report points of the file's curves, a row each (columns Cycle, Fc, Curve, Id, AbsResp, RelResp, ...).</summary>
+    Public ReadOnly Property ReportPoints() As ReportPointTable
+        Get
+            Return _reportPoints
         End Get
     End Property
 

@@ -390,7 +390,7 @@ Namespace SimulatedInstrument
             _referenceTime = 0
             _reportPointOffset = 0
             _endCycle = False
-            _random = New Random(_cycle)
+            _random = New Random(_cycle Xor Environment.TickCount) ' the noise differs from run to run, as a detector's does
             Dim cycle As Integer = _cycle
             Dim clientId As String = ""
             If Not _link.Send(Sub(sink) sink.CycleStart(cycle, clientId), _abort) Then Return
