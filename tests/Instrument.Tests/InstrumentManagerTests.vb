@@ -56,6 +56,11 @@ Public Class InstrumentManagerTests
     End Sub
 
     <Fact>
+    Public Sub MethodAllowedToStartWithoutAChipRunsAndItsFileKeepsNoChip()
+        Assert.Equal({"completed:"}, _session.Values("undockedRun"))
+    End Sub
+
+    <Fact>
     Public Sub InstrumentErrorIsWordedFromTheErrorList()
         Dim message As String = Assert.Single(_session.Values("instrumentError"))
         Assert.Contains("[082:002]", message)

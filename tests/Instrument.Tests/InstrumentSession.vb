@@ -46,6 +46,13 @@ Public Module InstrumentSession
         Dim folder As String = Path.Combine(Path.GetTempPath(), "InstrumentTests_" & Guid.NewGuid().ToString("N"))
         Directory.CreateDirectory(folder)
         Try
+            ' A method allowed to start without a chip (a tool's AllowStartWithoutChip) runs; its file keeps no chip.
+            Dim undocked As DataManager = NewResultFile(Path.Combine(folder, "undocked.blr"))
+            manager.StartMethod(Method, undocked, 0, True)
+            WaitUntil(Function() runReady IsNot Nothing, 120)
+            Console.WriteLine("undockedRun=" & If(runReady Is Nothing, "none", If(runReady.Aborted, "aborted", "completed")) & ":" & ReopenResultFile(undocked).ResultFileInformation.ChipInformation.ChipId)
+            runReady = Nothing
+
             Dim chipType As String = Path.Combine(folder, "cm5.ini")
             File.WriteAllText(chipType, "[Config]" & vbCrLf & "DisplayName=CM5" & vbCrLf)
             manager.PrepareToDockChip()

@@ -38,6 +38,12 @@ Public Class MainProgramTests
     End Sub
 
     <Fact>
+    Public Sub ToolsTabRefusesToolsThatNeedAChipWhenNoneIsDocked()
+        Assert.Equal({"Tool requires chip.", "Tool requires chip."}, _session.Values("refused"))
+        Assert.Empty(_session.Values("exception"))
+    End Sub
+
+    <Fact>
     Public Sub FileExitAsksAndCloses()
         Assert.Equal({"Yes,No"}, _session.Values("question"))
         Assert.Equal({"closing"}, _session.Values("exited"))

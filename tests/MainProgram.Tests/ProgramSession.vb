@@ -3,13 +3,16 @@ Imports Solrato.S200.Control.InstrumentManagement
 
 ''' <summary>
 ''' Starts the control software through its own MyApplication, as its generated Main does, and
-''' plays the user on a timer: accepts the licence agreement, docks a chip when the program asks
-''' for one, reads the status bar once the instrument is ready, and leaves through File > Exit.
+''' plays the user on a timer: accepts the licence agreement, docks no chip when the program first
+''' asks for one, starts the Tools tab's Desorb and Prime without a chip, then docks one through the
+''' tab's Insert Chip, reads the status bar once the instrument is ready, and leaves through File > Exit.
 ''' Prints one line per finding ("name=value").
 ''' </summary>
 Public Module ProgramSession
 
     Private _step As String = "licence"
+    ''' <summary>The tools started with no chip docked: ahead, undocked, tools, done.</summary>
+    Private _noChip As String = "ahead"
     Private ReadOnly _started As Date = Date.Now
 
     <STAThread>
@@ -43,12 +46,22 @@ Public Module ProgramSession
                     _step = "mainForm"
                     Return
                 Case "InsertChipDialogBox"
+                    If _noChip = "ahead" Then
+                        _noChip = "undocked"
+                        Click(Find(Of Button)(form).First(Function(button) button.Text.Replace("&", "") = "Cancel"))
+                        Return
+                    End If
                     Console.WriteLine("insertChip=shown")
                     ' A chip id of its own, since the proposed one repeats within the minute.
                     Find(Of TextBox)(form).First(Function(box) box.Name = "_chipIdTextBox").Text = "MainProgram.Tests " & Date.Now.Ticks
                     Click(Find(Of Button)(form).First(Function(button) button.Text.Replace("&", "") = "Dock Chip"))
                     Return
                 Case "MessageDialogBox"
+                    If _noChip = "tools" Then
+                        Console.WriteLine("refused=" & CStr(form.GetType().GetField("_messageText", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(form)))
+                        Click(Find(Of Button)(form).First(Function(button) button.Text = "OK"))
+                        Return
+                    End If
                     Console.WriteLine("question=" & String.Join(",", Find(Of Button)(form).Select(Function(button) button.Text.Replace("&", ""))))
                     Click(Find(Of Button)(form).First(Function(button) button.Text.Replace("&", "") = "Yes" OrElse button.Text = "OK"))
                     If _step = "exit" Then _step = "closing"
@@ -58,6 +71,17 @@ Public Module ProgramSession
         Dim mainForm As Form = Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(form) form.GetType().Name = "MainForm")
         If _step <> "mainForm" OrElse mainForm Is Nothing OrElse Not mainForm.Visible Then Return
         Dim state As InstrumentState = InstrumentManager.Instance.InstrumentState
+        If _noChip = "undocked" AndAlso state.InstrumentOnline AndAlso Solrato.Windows.Forms.DialogBoxManager.Instance.FormsCollection.Count = 0 Then
+            ' What the Tools tab's buttons call with their tags.
+            _noChip = "tools"
+            Dim tab As Object = mainForm
+            mainForm.BeginInvoke(New MethodInvoker(Sub()
+                                                       tab.Tools_DesorbButton_Click("Desorb")
+                                                       tab.Tools_Prime_Click("&Prime...")
+                                                       _noChip = "done"
+                                                       tab.Tools_Insert_Chip_Click()
+                                                   End Sub))
+        End If
         If Not state.InstrumentOnline OrElse state.ChipState <> ChipState.DOCKED Then Return
         ' The docking countdown is still open until its worker returns.
         If Solrato.Windows.Forms.DialogBoxManager.Instance.FormsCollection.Count > 0 Then Return

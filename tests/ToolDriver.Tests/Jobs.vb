@@ -30,8 +30,8 @@ Public Module Jobs
         Dim driver As New Timer With {.Interval = 200}
         AddHandler driver.Tick, AddressOf AnswerDialogs
         driver.Start()
-        ' A tool of the start panel by its id, or a definition file.
-        Dim definition As WizardDefinition = If(File.Exists(args(0)), New WizardDefinition(args(0)), ApplicationManager.Tools.GetWizard(args(0)))
+        ' A tool of the start panel or the Tools menu by its id, or a definition file.
+        Dim definition As WizardDefinition = If(File.Exists(args(0)), New WizardDefinition(args(0)), ApplicationManager.AllTools.GetWizard(args(0)))
         Dim service As WizardService = definition.StartTool()
         Console.WriteLine("plugin=" & service.Wizard.GetType().FullName)
         WaitUntil(Function() service.WizardState = WizardService.WizardStates.Closed, 120)

@@ -1,4 +1,5 @@
 Imports System.IO
+Imports System.Text.RegularExpressions
 
 ''' <summary>
 ''' Runs tools through the tool driver as <see cref="Jobs"/> does, in a program of their own from
@@ -35,13 +36,32 @@ Public Class ToolDriverTests
     Public Sub SystemCheckShowsItsResultAndShowsItAgainFromTheResultFile()
         Dim lines As List(Of String) = RunJob("SysChk")
 
-        ' The report definition is evaluated on the run's result file; its protocol follows the file tags.
+        ' The report definition reads the run's report points: each cycle's Check less its Baseline,
+        ' then their mean and CV.
         Dim results As List(Of String) = lines.FindAll(Function(line) line.StartsWith("result="))
         Assert.Equal(2, results.Count)
-        Assert.StartsWith("result=System Check:Run summary: Single run", results(0))
-        Assert.Contains("Result: No replicates to check", results(0))
+        Dim figures As Match = Regex.Match(results(0), "injections: ([-\d.]+), ([-\d.]+), ([-\d.]+) RU Mean response: ([-\d.]+) RU CV: ([-\d.]+) % Result: Passed")
+        Assert.True(figures.Success, results(0))
+        Dim values() As Double = Enumerable.Range(1, 5).Select(Function(i) Double.Parse(figures.Groups(i).Value, Globalization.CultureInfo.InvariantCulture)).ToArray()
+        Dim responses() As Double = values.Take(3).ToArray()
+        ' The stand-in's check solution gives a bulk response of 50 RU with the detector's noise.
+        Assert.All(responses, Sub(response) Assert.InRange(response, 48.0, 52.0))
+        Assert.InRange(Math.Abs(values(3) - responses.Average()), 0, 0.01)
+        Dim sd As Double = Math.Sqrt(responses.Sum(Function(r) (r - responses.Average()) ^ 2) / 2)
+        Assert.InRange(Math.Abs(values(4) - 100 * sd / responses.Average()), 0, 0.02)
         Assert.True(lines.IndexOf(results(0)) < lines.IndexOf("closed=Completed"))
         Assert.Equal(results(0).Replace("result=System Check:", "result=Results - System Check:"), results(1))
+    End Sub
+
+    <Fact>
+    Public Sub PrimeAndShutdownOfTheToolsMenuRunTheirMethodsToTheEnd()
+        For Each tool As String In {"Prime", "Shutdown"}
+            Dim lines As List(Of String) = RunJob(tool)
+
+            Assert.Contains(lines, Function(line) line.StartsWith("mdl=") AndAlso line.Contains("|APROG " & tool & "|"))
+            Assert.Contains("runReady=completed", lines)
+            Assert.Contains("closed=Completed", lines)
+        Next
     End Sub
 
     <Fact>
