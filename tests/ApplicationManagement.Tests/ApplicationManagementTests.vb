@@ -26,9 +26,10 @@ Public Class ApplicationManagementTests
         ' Groups are ordered by their sort order: Maintenance (1) before Support (2).
         If toolDriver Then Assert.True(lines.IndexOf("listed=Tools:Maintenance:Desorb:WIZARD") < lines.IndexOf("listed=Tools:Support:BProblem:EXE"))
         Assert.Equal(If(toolDriver, 10, 1), lines.FindAll(Function(line) line.StartsWith("listed=Tools:")).Count)
-        ' AllTools holds the user, menu and service tools; only user tools ship.
-        Assert.Equal(lines.Find(Function(line) line.StartsWith("count=Tools:")).Substring(12), lines.Find(Function(line) line.StartsWith("count=AllTools:")).Substring(15))
-        Assert.Contains("count=MenuTools:0", lines)
+        ' AllTools holds the user, menu and service tools; user and menu tools (Prime, Shutdown) ship.
+        Dim count As Func(Of String, Integer) = Function(name) CInt(lines.Find(Function(line) line.StartsWith("count=" & name & ":")).Substring(name.Length + 7))
+        Assert.Equal(count("Tools") + count("MenuTools"), count("AllTools"))
+        Assert.Equal(If(toolDriver, 2, 0), count("MenuTools"))
 
         ' The Manual Run and the Method Builder have no group: they are found by id but not
         ' listed among the template wizards.
