@@ -48,7 +48,7 @@ Public Class MainProgramTests
 
     <Fact>
     Public Sub ToolsTabRefusesToolsThatNeedAChipWhenNoneIsDocked()
-        Assert.Equal({"Tool requires chip.", "Tool requires chip."}, _session.Values("refused"))
+        Assert.Equal({"This tool needs a docked chip.", "This tool needs a docked chip."}, _session.Values("refused"))
         Assert.Empty(_session.Values("exception"))
     End Sub
 

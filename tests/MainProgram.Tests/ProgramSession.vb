@@ -52,12 +52,12 @@ Public Module ProgramSession
                     _step = "mainForm"
                     Return
                 Case "InsertChipDialogBox"
-                    Console.WriteLine("insertChip=shown")
                     If _noChip = "ahead" Then
                         _noChip = "undocked"
                         Click(Find(Of Button)(form).First(Function(button) button.Text.Replace("&", "") = "Cancel"))
                         Return
                     End If
+                    Console.WriteLine("insertChip=shown")
                     ' A chip id of its own, since the proposed one repeats within the minute.
                     Find(Of TextBox)(form).First(Function(box) box.Name = "_chipIdTextBox").Text = "MainProgram.Tests " & Date.Now.Ticks
                     Click(Find(Of Button)(form).First(Function(button) button.Text.Replace("&", "") = "Dock Chip"))
