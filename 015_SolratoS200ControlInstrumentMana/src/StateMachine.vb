@@ -273,14 +273,17 @@ Public Class StateMachine
   ''' <summary>
   ''' The execution state belongs to the calling thread. RestorePowerOptions must run on the
   ''' thread that called PreventPowerOptionTurnOffSystem to undo it. The return value is the
-  ''' previous state, or 0 if the call failed. It stands in for the Windows call of that name
-  ''' (kernel32), which other platforms lack: it keeps the flags and returns the previous ones.
+  ''' previous state, or 0 if the call failed. Outside Windows kernel32 has no such call: the
+  ''' power settings stay as they are and 0 is returned.
   ''' </summary>
-  <ThreadStatic()> Private Shared _executionState As Integer
+  Private Declare Function SetThreadExecutionStateApi Lib "kernel32" Alias "SetThreadExecutionState" (ByVal ByValesFlags As Integer) As Integer
   Private Shared Function SetThreadExecutionState(ByVal ByValesFlags As Integer) As Integer
-    Dim previous As Integer = _executionState Or EXECUTION_STATE.ES_CONTINUOUS
-    _executionState = ByValesFlags
-    Return previous
+    Try
+      Return SetThreadExecutionStateApi(ByValesFlags)
+    Catch ex As EntryPointNotFoundException
+    Catch ex As DllNotFoundException
+    End Try
+    Return 0
   End Function
 
   ''' <summary>

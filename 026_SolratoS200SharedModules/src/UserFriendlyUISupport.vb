@@ -236,14 +236,30 @@ Public Class SaveFileDialogAPI
 
                 End With
 
-                ' comdlg32 (GetSaveFileName) is absent under Mono: the .NET SaveFileDialog shows the
-                ' dialog with the same properties, owned by dialogToPass, and sets FileName itself.
-                If usePropertiesFrom.ShowDialog(dialogToPass) <> System.Windows.Forms.DialogResult.OK Then
+                ' False means either cancel or failure; CommDlgExtendedError returns 0 for a plain
+                ' cancel.
+                Dim saved As Boolean, errorNumber As Integer
+                Try
+                    saved = GetSaveFileName(openFileStruct)
+                    If Not saved Then errorNumber = CommDlgExtendedError()
+                Catch ex As DllNotFoundException
+                    ' comdlg32 is absent under Mono: the .NET SaveFileDialog shows the dialog with
+                    ' the same properties, owned by dialogToPass, and its choice is taken instead.
+                    saved = usePropertiesFrom.ShowDialog(dialogToPass) = System.Windows.Forms.DialogResult.OK
+                    openFileStruct.lpstrFile = usePropertiesFrom.FileName
+                End Try
+                If Not saved Then
 
+                    'Error number is specified MSDN for CommDlgExtendedError, it is set to 0
+                    'if the dialog box was cancelled. In this case we use the variable "Result" to check.
                     'Per design, Abort button sets this variable to 'System.Windows.Forms.DialogResult.Abort' and
                     'Cancel sets it to system.Windows.Forms.DialogResult.Cancel.
                     If dialogToPass.DialogResult = System.Windows.Forms.DialogResult.Abort Then
                         Return DialogResult.Abort
+                    ElseIf errorNumber <> 0 Then
+                        ' The extended error code is carried as the exception's only string
+                        ' argument.
+                        Throw New SharedModulesException(SharedModulesExceptionType.SaveFileDialogError, New String() {errorNumber.ToString()})
                     Else
                         Return System.Windows.Forms.DialogResult.Cancel
                     End If
@@ -252,6 +268,9 @@ Public Class SaveFileDialogAPI
 
                 'update original control usePropertiesFrom
                 With usePropertiesFrom
+                    'there is no Property on usePropertiesFrom to set FileName so use variable.
+                    'The same trick is being used to get the file
+                    .FileName = openFileStruct.lpstrFile
 
                     'since we don't use a filter (ignored) there is no need to
                     'check when the user chooses a filter to pass to ValidateDefaultExt

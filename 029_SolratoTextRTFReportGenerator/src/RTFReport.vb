@@ -236,6 +236,7 @@ Public Class RTFReport
         ' selection of _richTextBox.
         _printRichTextBox.Rtf = pageRtfText
         FormatRange(_printRichTextBox, True, e, 0, _printRichTextBox.TextLength)
+        FormatRangeDone(_printRichTextBox)
 
         PrintFooter(e, pageNumber)
     End Function
@@ -375,34 +376,51 @@ Public Class RTFReport
                                     ByVal page As System.Drawing.Rectangle) _
                                                         As Specialized.StringCollection
         ' Splits each logical page into printer pages by measuring how much text fits inside
-        ' the margin rectangle.
+        ' the margin rectangle. The printer HDC is held for the whole loop and released in
+        ' Finally.
         Dim rtfPage As String
         Dim idx As Integer, newIdx As Integer
         Dim printerPages As New Specialized.StringCollection
+        Dim hdc_Printer As IntPtr = g.GetHdc
 
-        For Each rtfPage In _rtfPages
-            _printRichTextBox.Rtf = rtfPage
-            idx = 0
+        Try
+            For Each rtfPage In _rtfPages
+                _printRichTextBox.Rtf = rtfPage
+                idx = 0
 
-            Do
-                ' Passing False only measures. The result is the index of the first
-                ' character that did not fit on one sheet.
-                newIdx = FormatRange(_printRichTextBox, False, _
-                                g, margin, page, idx, _printRichTextBox.TextLength)
+                Do
+                    ' Passing False only measures. The result is the index of the first
+                    ' character that did not fit on one sheet.
+                    newIdx = FormatRange(_printRichTextBox, False, _
+                                    hdc_Printer, margin, page, idx, _printRichTextBox.TextLength)
+                    ' Where the rich edit control measures nothing (Mono's user32 answers 0),
+                    ' the text is measured as plain text.
+                    If newIdx <= idx Then
+                        g.ReleaseHdc(hdc_Printer)
+                        newIdx = FormatRange(_printRichTextBox, False, g, margin, page, idx, _printRichTextBox.TextLength)
+                        hdc_Printer = g.GetHdc
+                    End If
 
-                ' Stop when nothing fits, so the loop cannot spin forever on a page that
-                ' makes no progress.
-                If newIdx <= idx Then Exit Do
+                    ' Stop when nothing fits, so the loop cannot spin forever on a page that
+                    ' makes no progress.
+                    If newIdx <= idx Then Exit Do
 
-                ' Mono's RichTextBox selects nothing when a selection that runs to the end
-                ' starts where the one before it ended, so the selection is cleared first.
-                _printRichTextBox.Select(0, 0)
-                _printRichTextBox.Select(idx, newIdx - idx)
-                printerPages.Add(_printRichTextBox.SelectedRtf)
-                idx = newIdx
+                    ' Mono's RichTextBox selects nothing when a selection that runs to the end
+                    ' starts where the one before it ended, so the selection is cleared first.
+                    _printRichTextBox.Select(0, 0)
+                    _printRichTextBox.Select(idx, newIdx - idx)
+                    printerPages.Add(_printRichTextBox.SelectedRtf)
+                    idx = newIdx
 
-            Loop While newIdx < _printRichTextBox.TextLength
-        Next
+                Loop While newIdx < _printRichTextBox.TextLength
+
+                ' Frees the layout data the control cached for the measuring calls on this
+                ' page.
+                FormatRangeDone(_printRichTextBox)
+            Next
+        Finally
+            g.ReleaseHdc(hdc_Printer)
+        End Try
 
         Return printerPages
     End Function
@@ -541,16 +559,32 @@ Public Class RTFReport
     Private Function FormatRange(ByVal richTextBox As RichTextBox, ByVal print As Boolean, _
                               ByVal e As System.Drawing.Printing.PrintPageEventArgs, _
                               ByVal charFrom As Integer, ByVal charTo As Integer) As Integer
-        Return FormatRange(richTextBox, print, e.Graphics, _
-                                    e.MarginBounds, e.PageBounds, _
-                                    charFrom, charTo)
+        Dim hdc As IntPtr = e.Graphics.GetHdc()
+        Dim result As Integer
+
+        Try
+            result = FormatRange(richTextBox, print, hdc, _
+                                        e.MarginBounds, e.PageBounds, _
+                                        charFrom, charTo)
+        Finally
+            e.Graphics.ReleaseHdc(hdc)
+        End Try
+
+        ' Where the rich edit control formats nothing (Mono's user32 answers 0 and draws
+        ' nothing), the text is printed as plain text.
+        If result > charFrom OrElse charFrom >= charTo Then Return result
+        Return FormatRange(richTextBox, print, e.Graphics, e.MarginBounds, e.PageBounds, charFrom, charTo)
     End Function
+
+    Private Declare Auto Function SendMessage Lib "user32.dll" _
+        (ByVal hWnd As IntPtr, ByVal msg As Int32, ByVal wParam As Int32, _
+        ByVal lParam As IntPtr) As Int32
 
     ''' <summary>
     ''' Formats a range of the contents of the RichTextBox to the graphics 
-    ''' device of the printer. 
+    ''' device including the specified printer Hdc in it. 
     ''' </summary>
-    ''' <param name="g"> Specifies the graphics object from the PrintDocument you are using. </param>
+    ''' <param name="hdc"> Specifies the graphics object from the PrintDocument you are using. </param>
     ''' <param name="margin">This rectangle represents the area of the page (bounded by the printer margins) 
     ''' where the text can be placed</param>
     ''' <param name="page">This rectangle represents the area of the page
@@ -563,6 +597,84 @@ Public Class RTFReport
     ''' within the RichTextBox control to stop formatting.</param>
     ''' <returns>Returns the specified index of the character after 
     ''' the last formatted character.</returns>
+    Private Function FormatRange(ByVal richTextBox As RichTextBox, ByVal print As Boolean, _
+                                ByVal hdc As System.IntPtr, _
+                                ByVal margin As System.Drawing.Rectangle, _
+                                ByVal page As System.Drawing.Rectangle, _
+                                ByVal charFrom As Integer, ByVal charTo As Integer) As Integer
+        Dim charRange As STRUCT_CHARRANGE
+        With charRange
+            .cpMin = charFrom
+            .cpMax = charTo
+        End With
+
+        Dim fmtRange As STRUCT_FORMATRANGE
+        Dim renderInfoPtr As System.IntPtr
+        Dim rectMargin As STRUCT_RECT
+        With rectMargin
+            .top = HundredthInchToTwips(margin.Top)
+            .bottom = HundredthInchToTwips(margin.Bottom)
+            .left = HundredthInchToTwips(margin.Left)
+            .right = HundredthInchToTwips(margin.Right)
+        End With
+
+        Dim rectPage As STRUCT_RECT
+        With rectPage
+            .top = HundredthInchToTwips(page.Top)
+            .bottom = HundredthInchToTwips(page.Bottom)
+            .left = HundredthInchToTwips(page.Left)
+            .right = HundredthInchToTwips(page.Right)
+        End With
+
+        With fmtRange
+            .chrg = charRange
+            .hdc = hdc
+            ' Measuring and drawing use the same DC, so line breaks match what is printed.
+            .hdcTarget = hdc
+            .rc = rectMargin
+            .rcPage = rectPage
+        End With
+
+        Dim result, printMode As Integer
+        If print Then
+            ' EM_FORMATRANGE draws when wParam is non-zero and only measures when it is 0.
+            printMode = 1
+        Else
+            printMode = 0
+        End If
+
+        'Copy the STRUCT_fmtRange structure to a pre-allocated block 
+        'of unmanaged memory
+        renderInfoPtr = System.Runtime.InteropServices.Marshal.AllocCoTaskMem(System.Runtime.InteropServices.Marshal.SizeOf(fmtRange))
+        ' The control reads the structure only during SendMessage, so the block can be freed
+        ' right after the call returns.
+        System.Runtime.InteropServices.Marshal.StructureToPtr(fmtRange, renderInfoPtr, False)
+
+        'Send the Windows message EM_FORMATRANGE to the RichTextBox
+        result = SendMessage(richTextBox.Handle, EM_FORMATRANGE, printMode, renderInfoPtr)
+
+        'Release the COM memory and eliminate the IntPtr reference, otherwise we're out of RAM!
+        System.Runtime.InteropServices.Marshal.FreeCoTaskMem(renderInfoPtr)
+
+        Return result
+    End Function
+
+    ''' <summary>
+    ''' Frees the cached data from a rich edit control after a EM_FORMATRANGE message is sent. 
+    ''' </summary>
+    Private Sub FormatRangeDone(ByVal richTextBox As RichTextBox)
+        Dim IParam As New IntPtr(0)
+
+        ' A null lParam tells the control to drop the layout data cached by earlier
+        ' EM_FORMATRANGE calls.
+        SendMessage(richTextBox.Handle, EM_FORMATRANGE, 0, IParam)
+    End Sub
+
+    ''' <summary>
+    ''' The plain-text fallback of the rich edit print: lays the text from charFrom to charTo
+    ''' out in the control's font in the margin rectangle of g, and returns the index after the
+    ''' last character that fits.
+    ''' </summary>
     Private Function FormatRange(ByVal richTextBox As RichTextBox, ByVal print As Boolean, _
                                 ByVal g As System.Drawing.Graphics, _
                                 ByVal margin As System.Drawing.Rectangle, _
@@ -766,6 +878,38 @@ Public Class RTFReport
     End Sub
 
     Private _hardMarginX As Integer, _hardMarginY As Integer
+
+    Private Const WM_USER As Int32 = &H400
+    ''' <summary>
+    ''' &amp;H400 + 57 = &amp;H439.
+    ''' </summary>
+    Private Const EM_FORMATRANGE As Int32 = WM_USER + 57
+    ''' <summary>
+    ''' Sequential layout and this field order must match the native structures that
+    ''' EM_FORMATRANGE reads.
+    ''' </summary>
+    <StructLayout(LayoutKind.Sequential)> _
+    Private Structure STRUCT_CHARRANGE
+        Public cpMin As Int32 'First character of range (0 for start of doc) 
+        Public cpMax As Int32 'Last character of range (-1 for end of doc) 
+    End Structure
+
+    <StructLayout(LayoutKind.Sequential)> _
+    Private Structure STRUCT_RECT
+        Public left As Int32
+        Public top As Int32
+        Public right As Int32
+        Public bottom As Int32
+    End Structure
+
+    <StructLayout(LayoutKind.Sequential)> _
+    Private Structure STRUCT_FORMATRANGE
+        Public hdc As IntPtr 'Actual DC to draw on 
+        Public hdcTarget As IntPtr 'Target DC used to determine text formatting 
+        Public rc As STRUCT_RECT 'Region of DC to draw to (in twips) 
+        Public rcPage As STRUCT_RECT 'Region of the whole DC (page size) (in twips)
+        Public chrg As STRUCT_CHARRANGE 'Range of text to draw (see earlier declaration) 
+    End Structure
 
     ''' <summary>
     ''' Prints the header for a given page of the report.
