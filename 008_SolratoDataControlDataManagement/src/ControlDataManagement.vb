@@ -504,9 +504,9 @@ Public Class NumberFormatter
             Dim pos As Integer = expString.IndexOf("E"c)
             Dim eTxt As String = expString.Substring(0, pos + 2)
 
-            ' Minimize number of exponent digits
-            If exponent < 0 Then exponent = -exponent
-            result = eTxt + exponent.ToString()
+            ' Minimize number of exponent digits, taken from the text, where rounding may have
+            ' carried into the exponent (999999 with 3 digits gives "1.00E+006").
+            result = eTxt + Integer.Parse(expString.Substring(pos + 2)).ToString()
 
         End If
         Return result
