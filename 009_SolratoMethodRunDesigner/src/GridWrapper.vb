@@ -68,7 +68,6 @@ Public Class BlockViewException
     End Property
 End Class
 
-#If False Then ' these two are built once, in 026 (Solrato.S200.SharedModules.Grid)
 <Serializable()> _
 Public Class GridWrapperException
     Inherits Solrato.ExceptionManagement.SolratoException
@@ -118,7 +117,6 @@ Public Class GridWrapperCutPasteException
 
 #End Region 'Constructor
 End Class
-#End If
 
 #End Region 'Exceptions
 
