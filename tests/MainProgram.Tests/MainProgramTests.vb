@@ -38,6 +38,13 @@ Public Class MainProgramTests
     End Sub
 
     <Fact>
+    Public Sub ServiceLoginRefusesAWrongPasswordAndKeepsTheLevel()
+        Assert.Single(_session.Values("serviceLogin"))
+        Assert.Contains("password", _session.Values("serviceMessage").Single(), StringComparison.OrdinalIgnoreCase)
+        Assert.Equal({"None", "None"}, _session.Values("serviceLevel"))
+    End Sub
+
+    <Fact>
     Public Sub FileExitAsksAndCloses()
         Assert.Equal({"Yes,No"}, _session.Values("question"))
         Assert.Equal({"closing"}, _session.Values("exited"))

@@ -4,7 +4,8 @@ Imports Solrato.S200.Control.InstrumentManagement
 ''' <summary>
 ''' Starts the control software through its own MyApplication, as its generated Main does, and
 ''' plays the user on a timer: accepts the licence agreement, docks a chip when the program asks
-''' for one, reads the status bar once the instrument is ready, and leaves through File > Exit.
+''' for one, reads the status bar once the instrument is ready, tries the service login
+''' (Ctrl+Alt+S) with a wrong password, and leaves through File > Exit.
 ''' Prints one line per finding ("name=value").
 ''' </summary>
 Public Module ProgramSession
@@ -48,7 +49,20 @@ Public Module ProgramSession
                     Find(Of TextBox)(form).First(Function(box) box.Name = "_chipIdTextBox").Text = "MainProgram.Tests " & Date.Now.Ticks
                     Click(Find(Of Button)(form).First(Function(button) button.Text.Replace("&", "") = "Dock Chip"))
                     Return
+                Case "ServiceModeLoginDialogBox"
+                    ' Typed once; the dialog closes after the message that refuses the password.
+                    If _step <> "service" Then Return
+                    Console.WriteLine("serviceLogin=" & form.Text)
+                    Find(Of TextBox)(form).First(Function(box) box.Name = "_passwordTextBox").Text = "not the password"
+                    Click(Find(Of Button)(form).First(Function(button) button.Name = "_okButton"))
+                    _step = "serviceRefused"
+                    Return
                 Case "MessageDialogBox"
+                    If _step = "serviceRefused" Then
+                        Console.WriteLine("serviceMessage=" & CStr(form.GetType().GetField("_messageText", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(form)))
+                        Click(Find(Of Button)(form).First(Function(button) button.Text = "OK"))
+                        Return
+                    End If
                     Console.WriteLine("question=" & String.Join(",", Find(Of Button)(form).Select(Function(button) button.Text.Replace("&", ""))))
                     Click(Find(Of Button)(form).First(Function(button) button.Text.Replace("&", "") = "Yes" OrElse button.Text = "OK"))
                     If _step = "exit" Then _step = "closing"
@@ -56,6 +70,13 @@ Public Module ProgramSession
             End Select
         Next
         Dim mainForm As Form = Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(form) form.GetType().Name = "MainForm")
+        If _step = "serviceRefused" Then
+            ' The login dialog has closed: the level after the refused password, then File > Exit.
+            Console.WriteLine("serviceLevel=" & StateManagerLevel())
+            _step = "exit"
+            ExitThroughFileMenu(mainForm)
+            Return
+        End If
         If _step <> "mainForm" OrElse mainForm Is Nothing OrElse Not mainForm.Visible Then Return
         Dim state As InstrumentState = InstrumentManager.Instance.InstrumentState
         If Not state.InstrumentOnline OrElse state.ChipState <> ChipState.DOCKED Then Return
@@ -69,7 +90,17 @@ Public Module ProgramSession
         For Each label As ToolStripItem In Find(Of StatusStrip)(mainForm).SelectMany(Function(strip) strip.Items.Cast(Of ToolStripItem)())
             If label.Visible AndAlso label.Text <> "" Then Console.WriteLine("status=" & label.Name & ":" & label.Text)
         Next
-        _step = "exit"
+        ' Ctrl+Alt+S, as the main window's key handler receives it.
+        Console.WriteLine("serviceLevel=" & StateManagerLevel())
+        _step = "service"
+        mainForm.BeginInvoke(New MethodInvoker(Sub() GetType(Control).GetMethod("OnKeyDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(mainForm, {New KeyEventArgs(Keys.Control Or Keys.Alt Or Keys.S)})))
+    End Sub
+
+    Private Function StateManagerLevel() As String
+        Return Solrato.S200.Control.StateManager.Instance.ServiceModeLevel.ToString()
+    End Function
+
+    Private Sub ExitThroughFileMenu(ByVal mainForm As Form)
         Dim fileMenu As ToolStripMenuItem = mainForm.MainMenuStrip.Items.Cast(Of ToolStripMenuItem)().First(Function(item) item.Name = "_filePopupToolStripMenuItem")
         fileMenu.ShowDropDown()
         Dim exitItem As ToolStripItem = fileMenu.DropDownItems.Cast(Of ToolStripItem)().First(Function(item) item.Name = "_exitToolStripMenuItem")

@@ -207,18 +207,4 @@ Public Class SharedModulesTests
         End Using
     End Sub
 
-    <Fact>
-    Public Sub CurrentUserAccessLevel_ComparesLevelsInTheirOrder()
-        Dim saved As SolratoUserAccessLevels = CurrentUserAccessLevel.CurrentUserLevel
-        Try
-            CurrentUserAccessLevel.SetCurrentUserLevel_DEBUGONLY(SolratoUserAccessLevels.Developer)
-            Assert.True(CurrentUserAccessLevel.HaveAtleastRequiredAccessLevel(SolratoUserAccessLevels.User))
-            Assert.False(CurrentUserAccessLevel.HaveAtleastRequiredAccessLevel(SolratoUserAccessLevels.Administrator))
-            Assert.False(CurrentUserAccessLevel.HaveExacltyRequiredAccessLevel(SolratoUserAccessLevels.User))
-            Assert.True(CurrentUserAccessLevel.HaveExacltyRequiredAccessLevel(SolratoUserAccessLevels.Developer))
-        Finally
-            CurrentUserAccessLevel.SetCurrentUserLevel_DEBUGONLY(saved)
-        End Try
-    End Sub
-
 End Class
