@@ -6,7 +6,8 @@ Imports Solrato.S200.Control.InstrumentManagement
 ''' plays the user on a timer: accepts the licence agreement, docks no chip when the program first
 ''' asks for one, starts the Tools tab's Desorb and Prime without a chip, then docks one through the
 ''' tab's Insert Chip, reads the status bar once the instrument is ready, sets preferences in
-''' Tools > Preferences and opens it again, and leaves through File > Exit.
+''' Tools > Preferences and opens it again, tries the service login (Ctrl+Alt+S) with a wrong
+''' password, and leaves through File > Exit.
 ''' Prints one line per finding ("name=value").
 ''' </summary>
 Public Module ProgramSession
@@ -62,7 +63,20 @@ Public Module ProgramSession
                     Find(Of TextBox)(form).First(Function(box) box.Name = "_chipIdTextBox").Text = "MainProgram.Tests " & Date.Now.Ticks
                     Click(Find(Of Button)(form).First(Function(button) button.Text.Replace("&", "") = "Dock Chip"))
                     Return
+                Case "ServiceModeLoginDialogBox"
+                    ' Typed once; the dialog closes after the message that refuses the password.
+                    If _step <> "service" Then Return
+                    Console.WriteLine("serviceLogin=" & form.Text)
+                    Find(Of TextBox)(form).First(Function(box) box.Name = "_passwordTextBox").Text = "not the password"
+                    Click(Find(Of Button)(form).First(Function(button) button.Name = "_okButton"))
+                    _step = "serviceRefused"
+                    Return
                 Case "MessageDialogBox"
+                    If _step = "serviceRefused" Then
+                        Console.WriteLine("serviceMessage=" & CStr(form.GetType().GetField("_messageText", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(form)))
+                        Click(Find(Of Button)(form).First(Function(button) button.Text = "OK"))
+                        Return
+                    End If
                     If _noChip = "tools" Then
                         Console.WriteLine("refused=" & CStr(form.GetType().GetField("_messageText", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(form)))
                         Click(Find(Of Button)(form).First(Function(button) button.Text = "OK"))
@@ -92,6 +106,13 @@ Public Module ProgramSession
         ElseIf _step = "leave" Then
             ' OnClosed saves the settings: the templates folder goes back to what it was.
             Solrato.S200.Control.S200Settings.TemplateDirectory = _templates
+            ' Ctrl+Alt+S, as the main window's key handler receives it.
+            Console.WriteLine("serviceLevel=" & StateManagerLevel())
+            _step = "service"
+            mainForm.BeginInvoke(New MethodInvoker(Sub() GetType(Control).GetMethod("OnKeyDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(mainForm, {New KeyEventArgs(Keys.Control Or Keys.Alt Or Keys.S)})))
+        ElseIf _step = "serviceRefused" Then
+            ' The login dialog has closed: the level after the refused password, then File > Exit.
+            Console.WriteLine("serviceLevel=" & StateManagerLevel())
             _step = "exit"
             ClickMenu(mainForm, "_filePopupToolStripMenuItem", "_exitToolStripMenuItem")
         End If
@@ -153,6 +174,10 @@ Public Module ProgramSession
         End Select
         Click(Find(Of Button)(dialog).First(Function(button) button.Name = "_okButton"))
     End Sub
+
+    Private Function StateManagerLevel() As String
+        Return Solrato.S200.Control.StateManager.Instance.ServiceModeLevel.ToString()
+    End Function
 
     Private Sub ClickMenu(ByVal mainForm As Form, ByVal popupName As String, ByVal itemName As String)
         Dim popup As ToolStripMenuItem = mainForm.MainMenuStrip.Items.Cast(Of ToolStripMenuItem)().First(Function(item) item.Name = popupName)
