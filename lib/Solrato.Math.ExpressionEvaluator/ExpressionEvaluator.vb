@@ -8,6 +8,7 @@
 ''' #NA. "+" joins two strings. An operator with an NA operand gives that NA. A variable that has
 ''' no value raises UnknownVariable; if no handler gives a value, its name may still be passed to
 ''' a function (which may take it as the name of something else), but any other use fails.
+''' If(condition, valueIfTrue, valueIfFalse) evaluates only the value it chooses.
 ''' </remarks>
 Public Class ExpressionEvaluator
 
@@ -116,6 +117,8 @@ Public Class ExpressionEvaluator
         Private _expression As String
         Private _lexemes As New List(Of Lexeme)
         Private _index As Integer
+        ''' <summary>Above 0 while the branch of an If that is not chosen is read: nothing in it is evaluated.</summary>
+        Private _skipping As Integer
 
         Public Sub New(ByVal evaluator As ExpressionEvaluator, ByVal expression As String)
             _evaluator = evaluator
@@ -227,7 +230,7 @@ Public Class ExpressionEvaluator
                 If precedence = 0 OrElse precedence < minimumPrecedence Then Return left
                 _index += 1
                 Dim right As Token = ParseExpression(If(op = "^", precedence, precedence + 1))
-                left = Operate(op, left, right)
+                If _skipping = 0 Then left = Operate(op, left, right)
             Loop
         End Function
 
@@ -236,12 +239,14 @@ Public Class ExpressionEvaluator
                 Dim negate As Boolean = IsSymbol("-")
                 _index += 1
                 Dim operand As Token = ParseExpression(PrecedencePower)
+                If _skipping > 0 Then Return operand
                 Dim value As Double = Number(operand)
                 If operand.IsNA Then Return operand
                 Return New Token(If(negate, -value, value))
             ElseIf IsSymbol("NOT") Then
                 _index += 1
                 Dim operand As Token = ParseExpression(PrecedenceNot + 1)
+                If _skipping > 0 Then Return operand
                 If Not Usable(operand) Then Return operand
                 Return New Token(Not operand.GetBoolean())
             End If
@@ -256,8 +261,9 @@ Public Class ExpressionEvaluator
                     Return lexeme.Value
                 Case LexemeKind.Name
                     _index += 1
-                    If Not IsSymbol("(") Then Return _evaluator.GetVariable(lexeme.Text)
+                    If Not IsSymbol("(") Then Return If(_skipping > 0, New Token(0.0), _evaluator.GetVariable(lexeme.Text))
                     _index += 1
+                    If String.Equals(lexeme.Text, "If", StringComparison.OrdinalIgnoreCase) Then Return ParseIf()
                     Dim parameters As New TokenArray
                     If IsSymbol(")") Then
                         _index += 1
@@ -270,6 +276,7 @@ Public Class ExpressionEvaluator
                         Loop
                         _index += 1
                     End If
+                    If _skipping > 0 Then Return New Token(0.0)
                     Dim [function] As FunctionDelegate = Nothing
                     If Not _evaluator.Functions.TryGetFunction(lexeme.Text, [function]) Then
                         Throw New ExpressionEvaluatorException(ExpressionEvaluatorExceptionType.UnknownFunction, New String() {lexeme.Text})
@@ -285,6 +292,29 @@ Public Class ExpressionEvaluator
                     End If
                     Throw Unexpected()
             End Select
+        End Function
+
+        ''' <summary>If(condition, valueIfTrue, valueIfFalse): only the value chosen is evaluated, so the other one
+        ''' may use values that are not there, e.g. an argument that a command line does not have.</summary>
+        Private Function ParseIf() As Token
+            Dim condition As Token = ParseExpression(0)
+            Dim choice As Boolean = _skipping > 0 OrElse condition.GetBoolean()
+            Dim whenTrue As Token = ParseBranch(Not choice)
+            Dim whenFalse As Token = ParseBranch(choice)
+            If Not IsSymbol(")") Then Throw Unexpected()
+            _index += 1
+            Return If(choice, whenTrue, whenFalse)
+        End Function
+
+        Private Function ParseBranch(ByVal skip As Boolean) As Token
+            If Not IsSymbol(",") Then Throw Unexpected()
+            _index += 1
+            If skip Then _skipping += 1
+            Try
+                Return ParseExpression(0)
+            Finally
+                If skip Then _skipping -= 1
+            End Try
         End Function
 
         ''' <summary>False for NA, which operators pass on; an unknown name throws.</summary>

@@ -78,6 +78,10 @@ Public Module Jobs
                     Dim method As Mdl.MDLMethod = CType(run.GetProperty("MDLMethod").GetValue(Nothing), Mdl.MDLMethod)
                     Console.WriteLine("mdl=" & method.GenerateMethodIgnorePositions().Replace(vbCr, "").Replace(vbLf, "\n"))
                     Click(form, "_nextButton")
+                Case "PrepareRunWizardStep"
+                    ' The run's estimates, as the step shows them.
+                    Console.WriteLine("estimate=" & form.Controls.Find("_estimatedRuntimeLabel", True)(0).Text & "|" & form.Controls.Find("_bufferANameLabel", True)(0).Text.Replace(vbCr, "").Replace(vbLf, " "))
+                    Click(form, "_nextButton")
                 Case "ResultsDialogBox"
                     For Each line As String In form.Controls.Find("_resultsRichTextBox", True)(0).Text.Split({vbCr, vbLf}, StringSplitOptions.RemoveEmptyEntries)
                         Console.WriteLine("result=" & line.Trim())
