@@ -38,6 +38,17 @@ Public Class ImmobilizationTests
         Next
     End Sub
 
+    ''' <summary>Prepare Run estimates the run time and buffer from the method's commands (cmd.ini formulas).</summary>
+    <Fact>
+    Public Sub PrepareRunEstimatesTheRunTimeAndBufferNearTheSimulatedRun()
+        Dim estimate As String = Assert.Single(_job.Values("estimate"))
+        Dim minutes As Integer = CInt(estimate.Substring(0, estimate.IndexOf(" min")))
+        Assert.Matches("\|Running buffer +[1-9][0-9]* ml for the run", estimate)
+        ' The cycle's last report point comes shortly before its end.
+        Dim lastPoint As Double = Double.Parse(Assert.Single(_job.Values("lastReportPointTime")), Globalization.CultureInfo.InvariantCulture)
+        Assert.InRange(minutes * 60.0, lastPoint * 0.8, lastPoint * 1.2 + 60)
+    End Sub
+
     <Fact>
     Public Sub TheCycleRunsTheChipMethodWithTheAimForLevelCommands()
         Dim mdl As String = Assert.Single(_job.Values("mdl")).Replace("\n", vbLf)

@@ -56,6 +56,9 @@ Public Module Jobs
         If _data Is Nothing Then Return
         Dim result As DataManager = ReopenResultFile(_data)
         PrintReportPoints(result.GetDataReader())
+        For Each curve As CurveItem In result.GetDataReader().GetCurves(New DataSelection("1"))
+            Console.WriteLine("lastReportPointTime=" & curve.ReportPoints.Cast(Of ReportPointItem)().Max(Function(point) point.Time).ToString(Globalization.CultureInfo.InvariantCulture))
+        Next
         result.CloseFile()
     End Sub
 

@@ -47,7 +47,9 @@ Public Module Jobs
                       New KeyValuePair(Of String, UserStep)("RunSetUp", AddressOf ChooseFlowPath), _
                       New KeyValuePair(Of String, UserStep)("EnterRunVariablesForm", AddressOf PressNext), _
                       New KeyValuePair(Of String, UserStep)("CycleRunList", AddressOf ShowRunList), _
-                      New KeyValuePair(Of String, UserStep)("SystemPreparationWizardStep", AddressOf StopBeforeRun))
+                      New KeyValuePair(Of String, UserStep)("SystemPreparationWizardStep", AddressOf PressNext), _
+                      New KeyValuePair(Of String, UserStep)("RackPositionsWizardStep", AddressOf PressNext), _
+                      New KeyValuePair(Of String, UserStep)("PrepareRunWizardStep", AddressOf StopBeforeRun))
         Finally
             Directory.Delete(folder, True)
         End Try
@@ -63,6 +65,7 @@ Public Module Jobs
         ' The wizard made one assay step and one cycle type for the new method.
         Dim sampleCycle As CycleAdapter = manager.FetchCycleAdapter(CStr(manager.FetchAllCycles().Item(0).Key))
         sampleCycle.Name = "Binding"
+        sampleCycle.InsertCommand(classes.Values.First(Function(name) name.Contains("Capture")))
         sampleCycle.InsertCommand(classes("Sample"))
         Dim message As New System.Text.StringBuilder
         Dim sampleStep As String = CStr(manager.FetchAllBlocks().Item(0).Key)
@@ -75,6 +78,13 @@ Public Module Jobs
         Dim regenerationStep As String = manager.InsertBlock()
         manager.FetchBlockAdapter(regenerationStep).BlockType = "Startup"
         manager.ConnectBlockToCycle(regenerationStep, regenerationCycle.CycleId, message)
+        ' A solvent correction cycle in a step of its own.
+        Dim solventCycle As CycleAdapter = manager.FetchCycleAdapter(manager.InsertCycle())
+        solventCycle.Name = "Solvent"
+        solventCycle.InsertCommand(classes.Values.First(Function(name) name.Contains("SolventCorrection")))
+        Dim solventStep As String = manager.InsertBlock()
+        manager.FetchBlockAdapter(solventStep).BlockType = "Solvent correction"
+        manager.ConnectBlockToCycle(solventStep, solventCycle.CycleId, message)
         Console.WriteLine("connected=" & message.ToString())
         ' No sample entered yet: the method verifies as a template (the samples come at run setup), not as a run.
         For Each mode As VerificationMode In New VerificationMode() {VerificationMode.templateMode, VerificationMode.runMode}
@@ -145,6 +155,8 @@ Public Module Jobs
 
     ''' <summary>The prepare-run steps of the control software: starting the run needs the main program.</summary>
     Private Function StopBeforeRun(ByVal form As Form) As Boolean
+        ' The run's estimates, as the step shows them.
+        Console.WriteLine("estimate=" & form.Controls.Find("_estimatedRuntimeLabel", True)(0).Text & "|" & form.Controls.Find("_bufferANameLabel", True)(0).Text.Replace(vbCr, "").Replace(vbLf, " "))
         Click(form, "_closeButton")
         Return True
     End Function
@@ -215,7 +227,7 @@ Public Module Jobs
     ''' </summary>
     Private Function Answer(ByVal callMessage As IMethodCallMessage, ByRef result As Object) As Boolean
         Select Case callMessage.MethodName
-            Case "IsMethodLocationValid", "IsWizardTemplateLocationValid" : result = True
+            Case "IsMethodLocationValid", "IsWizardTemplateLocationValid", "SetupRackBaseForRun" : result = True
             Case "ShowExceptionMessage", "LogException" : ControlSoftwareProxy.PrintException(If(callMessage.MethodName = "LogException", "logged", "exception"), callMessage)
             Case Else : Return False
         End Select

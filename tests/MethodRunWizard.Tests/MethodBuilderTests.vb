@@ -13,21 +13,27 @@ Public Class MethodBuilderTests
         Assert.True(lines.Contains("templateMode=True:False"), all)
         Assert.True(lines.Contains("runMode=False:True"), all)
         ' The opened template holds both cycle types with their commands, in two assay steps.
+        Assert.True(lines.Contains("cycle=Binding:Capture"), all)
         Assert.True(lines.Contains("cycle=Binding:Sample"), all)
         Assert.True(lines.Contains("cycle=Regenerate:Regeneration"), all)
-        Assert.True(lines.Contains("steps=2"), all)
+        Assert.True(lines.Contains("cycle=Solvent:Solvent correction"), all)
+        Assert.True(lines.Contains("steps=3"), all)
         ' Run: run setup, the run variables, the cycle run list with the entered samples, and the
         ' control software's prepare-run steps; every step of both sessions was played.
         Assert.True(lines.Contains("flowPath=1,2,3,4"), all)
         Assert.True(lines.Contains("runList=Assay step1|Sample 2"), all)
-        Assert.True(lines.Contains("dialog=SystemPreparationWizardStep"), all)
+        Assert.True(lines.Contains("dialog=PrepareRunWizardStep"), all)
         Assert.Equal(2, lines.FindAll(Function(line) line = "stepsLeft=0").Count)
         ' The MDL text holds both cycles, the chosen detection and the report points.
         Dim mdl As String = lines.Find(Function(line) line.StartsWith("mdl="))
         Assert.True(mdl IsNot Nothing, all)
-        For Each part As String In New String() {"INJECTID ""Sample_1""", "* Regen ", "DETECTION 1,2,3,4", "RPOINT ""Binding""", "RPOINT ""Regeneration"""}
+        For Each part As String In New String() {"INJECTID ""Sample_1""", "* Regen ", "* SCInject ", "DETECTION 1,2,3,4", "RPOINT ""Binding""", "RPOINT ""Regeneration"""}
             Assert.Contains(part, mdl)
         Next
+        ' Prepare Run estimates the four cycles (two sample cycles with their capture injections, the
+        ' regeneration and the solvent correction) from their injections and waits.
+        Dim estimate As String = lines.Find(Function(line) line.StartsWith("estimate="))
+        Assert.Matches("^estimate=([5-9]|1[0-9]) min .*\|Buffer A +[1-9][0-9]* ml for the run", estimate)
         Dim session As List(Of String) = lines.GetRange(lines.IndexOf("initialized"), lines.Count - lines.IndexOf("initialized"))
         Assert.DoesNotContain(session, Function(line) line.StartsWith("exception=") OrElse line.StartsWith("unexpected="))
     End Sub
