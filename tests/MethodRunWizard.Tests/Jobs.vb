@@ -14,6 +14,9 @@ Public Module Jobs
     Private Delegate Function UserStep(ByVal form As Form) As Boolean
 
     Private _steps As Queue(Of KeyValuePair(Of String, UserStep))
+    Private _folder As String
+    Private _data As Solrato.Data.ControlDataManagement.DataManager
+    Private _runReady As String
 
     <STAThread>
     Public Function Main(ByVal args() As String) As Integer
@@ -26,8 +29,9 @@ Public Module Jobs
     End Function
 
     ''' <summary>
-    ''' A new method with a sample cycle and a regeneration cycle is saved as a template, opened
-    ''' again, and taken through run setup and the cycle run list to the prepare-run steps.
+    ''' A new method with a sample cycle (capture and sample), a regeneration cycle and a solvent
+    ''' correction cycle is saved as a template, opened again, taken through run setup, the cycle run
+    ''' list and the prepare-run steps, and run on the simulated instrument (COM1) to its end.
     ''' </summary>
     Private Sub Builder()
         Dim definition As WizardDefinition = ApplicationManager.Wizards.GetWizard("methodRunWizard")
@@ -41,6 +45,11 @@ Public Module Jobs
             RunWizard(service, New KeyValuePair(Of String, UserStep)("MainForm", AddressOf BuildMethod))
             Console.WriteLine("saved=" & File.ReadAllText(templateFile).Contains("MethodRunFile"))
 
+            ' The run goes to the simulated instrument with a chip docked.
+            Dim instrument As Solrato.S200.Control.InstrumentManagement.InstrumentManager = ConnectInstrument()
+            instrument.PrepareToDockChip()
+            instrument.DockChip(New Solrato.Data.ControlDataManagement.ChipInformation(Path.Combine(instrument.PathToSystem, "CM5.ChipType"), "1001", "L-1", "IFC104", "IFC104", 4, 1))
+            _folder = folder
             Dim reopened As New WizardService(definition, templateFile)
             RunWizard(reopened, _
                       New KeyValuePair(Of String, UserStep)("MainForm", AddressOf RunOpenedMethod), _
@@ -49,13 +58,19 @@ Public Module Jobs
                       New KeyValuePair(Of String, UserStep)("CycleRunList", AddressOf ShowRunList), _
                       New KeyValuePair(Of String, UserStep)("SystemPreparationWizardStep", AddressOf PressNext), _
                       New KeyValuePair(Of String, UserStep)("RackPositionsWizardStep", AddressOf PressNext), _
-                      New KeyValuePair(Of String, UserStep)("PrepareRunWizardStep", AddressOf StopBeforeRun))
+                      New KeyValuePair(Of String, UserStep)("PrepareRunWizardStep", AddressOf StartRun))
+            WaitUntil(Function() _runReady IsNot Nothing, 150)
+            Console.WriteLine("runReady=" & _runReady)
+            For Each line As String In File.ReadAllLines(Path.Combine(instrument.PathToApplicationData, "Dump1.dmp"))
+                If line.Contains(" ended at ") Then Console.WriteLine("simulated=" & line)
+            Next
+            instrument.DisconnectFromInstrument()
         Finally
             Directory.Delete(folder, True)
         End Try
     End Sub
 
-    ''' <summary>The new method's editor: two cycle types, each in an assay step of its own, then Save and Close.</summary>
+    ''' <summary>The new method's editor: three cycle types, each in an assay step of its own, then Save and Close.</summary>
     Private Function BuildMethod(ByVal form As Form) As Boolean
         Dim manager As MethodManager = MethodManager.Instance
         Dim classes As New Dictionary(Of String, String)
@@ -153,11 +168,11 @@ Public Module Jobs
         Return True
     End Function
 
-    ''' <summary>The prepare-run steps of the control software: starting the run needs the main program.</summary>
-    Private Function StopBeforeRun(ByVal form As Form) As Boolean
+    ''' <summary>The last prepare-run step: its estimates, then the run starts.</summary>
+    Private Function StartRun(ByVal form As Form) As Boolean
         ' The run's estimates, as the step shows them.
         Console.WriteLine("estimate=" & form.Controls.Find("_estimatedRuntimeLabel", True)(0).Text & "|" & form.Controls.Find("_bufferANameLabel", True)(0).Text.Replace(vbCr, "").Replace(vbLf, " "))
-        Click(form, "_closeButton")
+        Click(form, "_nextButton")
         Return True
     End Function
 
@@ -228,6 +243,24 @@ Public Module Jobs
     Private Function Answer(ByVal callMessage As IMethodCallMessage, ByRef result As Object) As Boolean
         Select Case callMessage.MethodName
             Case "IsMethodLocationValid", "IsWizardTemplateLocationValid", "SetupRackBaseForRun" : result = True
+            Case "DebugStartOrViewMethodWizardStep" : result = WizardReturnValue.[Next]
+            Case "GetResultFile" : result = _data
+            Case "PrepareNewRunDataManager"
+                _data = NewResultFile(Path.Combine(_folder, "builder.blr"))
+                result = _data
+            Case "GetInstrumentChip" : result = Solrato.S200.Control.InstrumentManagement.InstrumentManager.Instance.InstrumentState.Chip
+            Case "MessageBox", "CustomMessageBox" : result = ControlSoftwareProxy.AnswerMessage(callMessage, "Do not save")
+            Case "StartMDLMethod"
+                Dim instrument As Solrato.S200.Control.InstrumentManagement.InstrumentManager = Solrato.S200.Control.InstrumentManagement.InstrumentManager.Instance
+                ' As the main program: the method server's line requests (the cycles) and the run end go to the wizard.
+                Dim wizard As IWizard = CType(callMessage.Args(3), Solrato.S200.Control.ApplicationManagement.RunSettings).OwnedByWizard
+                AddHandler instrument.AppenLines, Sub(sender As Object, ByRef e As Solrato.S200.Control.InstrumentManagement.AppendLinesEventArgs) wizard.OnAppendLines(e.Lines)
+                AddHandler instrument.RunReady, Sub(sender, e)
+                                                    wizard.OnRunReady(e.Aborted)
+                                                    _runReady = If(e.Aborted, "aborted", "completed")
+                                                End Sub
+                instrument.StartMethod(CStr(callMessage.Args(0)), _data, 0)
+                result = True
             Case "ShowExceptionMessage", "LogException" : ControlSoftwareProxy.PrintException(If(callMessage.MethodName = "LogException", "logged", "exception"), callMessage)
             Case Else : Return False
         End Select

@@ -5,14 +5,14 @@ Public Class MethodBuilderTests
 
     <Fact>
     Public Sub MethodBuilderMakesSavesReopensAndSetsUpAMethodRun()
-        Dim lines As List(Of String) = Job.Run("builder", Nothing, 180)
+        Dim lines As List(Of String) = Job.Run("builder", "50", 240)
         Dim all As String = String.Join(vbLf, lines)
 
         Assert.True(lines.Contains("saved=True"), all)
         ' Before any sample is entered the template verifies; a run needs the samples.
         Assert.True(lines.Contains("templateMode=True:False"), all)
         Assert.True(lines.Contains("runMode=False:True"), all)
-        ' The opened template holds both cycle types with their commands, in two assay steps.
+        ' The opened template holds the three cycle types with their commands, in three assay steps.
         Assert.True(lines.Contains("cycle=Binding:Capture"), all)
         Assert.True(lines.Contains("cycle=Binding:Sample"), all)
         Assert.True(lines.Contains("cycle=Regenerate:Regeneration"), all)
@@ -30,10 +30,15 @@ Public Class MethodBuilderTests
         For Each part As String In New String() {"INJECTID ""Sample_1""", "* Regen ", "* SCInject ", "DETECTION 1,2,3,4", "RPOINT ""Binding""", "RPOINT ""Regeneration"""}
             Assert.Contains(part, mdl)
         Next
-        ' Prepare Run estimates the four cycles (two sample cycles with their capture injections, the
-        ' regeneration and the solvent correction) from their injections and waits.
+        ' The run of the four cycles (two sample cycles with their capture injections, the regeneration
+        ' and the solvent correction) ends on the simulated instrument; Prepare Run estimated its time
+        ' and buffer from their injections and waits (cmd.ini formulas) near the simulated length.
+        Assert.True(lines.Contains("runReady=completed"), all)
+        Dim simulated As Double = lines.Where(Function(line) line.StartsWith("simulated=")).Sum(Function(line) Double.Parse(line.Split(" "c)(4), Globalization.CultureInfo.InvariantCulture))
+        Assert.Equal(4, lines.FindAll(Function(line) line.StartsWith("simulated=")).Count)
         Dim estimate As String = lines.Find(Function(line) line.StartsWith("estimate="))
-        Assert.Matches("^estimate=([5-9]|1[0-9]) min .*\|Buffer A +[1-9][0-9]* ml for the run", estimate)
+        Assert.Matches("^estimate=[0-9]+ min .*\|Buffer A +[1-9][0-9]* ml for the run", estimate)
+        Assert.InRange(CInt(estimate.Substring(9, estimate.IndexOf(" min") - 9)) * 60.0, simulated * 0.8, simulated * 1.2 + 60)
         Dim session As List(Of String) = lines.GetRange(lines.IndexOf("initialized"), lines.Count - lines.IndexOf("initialized"))
         Assert.DoesNotContain(session, Function(line) line.StartsWith("exception=") OrElse line.StartsWith("unexpected="))
     End Sub
