@@ -63,6 +63,7 @@ Public Class FunctionTable
         AddOrOverrideFunction(New FunctionDelegate("Average", AddressOf Functions.Average, 1, True))
         AddOrOverrideFunction(New FunctionDelegate("Concat", AddressOf Functions.Concat, 1, True))
         AddOrOverrideFunction(New FunctionDelegate("Intercept", AddressOf Functions.Intercept, 2, True))
+        AddOrOverrideFunction(New FunctionDelegate("IsNumber", AddressOf Functions.IsNumber, 1, False, True))
         AddOrOverrideFunction(New FunctionDelegate("Max", AddressOf Functions.Max, 1, True))
         AddOrOverrideFunction(New FunctionDelegate("Min", AddressOf Functions.Min, 1, True))
         AddOrOverrideFunction(New FunctionDelegate("Median", AddressOf Functions.Median, 1, True))

@@ -1,6 +1,6 @@
 ''' <summary>
-''' The statistical functions every evaluator starts with. Each returns the first NA parameter
-''' if there is one. Too few values for a result give a number that is not finite (IsError).
+''' The statistical functions every evaluator starts with, and IsNumber. Each statistical function
+''' returns the first NA parameter if there is one. Too few values for a result give a number that is not finite (IsError).
 ''' Slope and Intercept take x and y values in turn: x1, y1, x2, y2, ...
 ''' </summary>
 Public NotInheritable Class Functions
@@ -90,6 +90,11 @@ Public NotInheritable Class Functions
             text.Append(t.GetString(caller.NumberFormat))
         Next
         Return New Token(text.ToString())
+    End Function
+
+    ''' <summary>True for a number, False for a string, boolean or NA, e.g. an argument a command line does not have.</summary>
+    Public Shared Function IsNumber(ByVal caller As ExpressionEvaluator, ByVal parameterArray As TokenArray) As Token
+        Return New Token(parameterArray(0).IsNumber())
     End Function
 
     Public Shared Function Slope(ByVal caller As ExpressionEvaluator, ByVal parameterArray As TokenArray) As Token

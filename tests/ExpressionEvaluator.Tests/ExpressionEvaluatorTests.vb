@@ -75,7 +75,7 @@ Public Class ExpressionEvaluatorTests
         evaluator.SetVariableValue("PRM2", 50.0)
         evaluator.SetVariableValue("PRM3", 100.0)
         AddHandler evaluator.UnknownVariable, Sub(sender, e) e.ReturnValue = New EE.Token("__" & e.Name)
-        Assert.Equal(30.0, evaluator.EvaluateNumber("If(Concat(PRM4) = ""__PRM4"", PRM2/PRM3*60, PRM3/PRM4*60)"))
+        Assert.Equal(30.0, evaluator.EvaluateNumber("If(IsNumber(PRM4), PRM3/PRM4*60, PRM2/PRM3*60)"))
         Assert.Equal(7.0, evaluator.EvaluateNumber("1 + If(not 2 > 1, -Max(PRM4), If(True, 6, 0))"))
         Assert.Throws(Of EE.ExpressionEvaluatorException)(Function() evaluator.Evaluate("If(PRM2, 1, 0)"))
     End Sub
