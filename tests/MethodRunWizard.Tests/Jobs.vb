@@ -29,9 +29,9 @@ Public Module Jobs
     End Function
 
     ''' <summary>
-    ''' A new method with a sample cycle (capture and sample), a regeneration cycle and a solvent
-    ''' correction cycle is saved as a template, opened again, taken through run setup, the cycle run
-    ''' list and the prepare-run steps, and run on the simulated instrument (COM1) to its end.
+    ''' A new method with a sample cycle (capture, sample and enhancement), a regeneration cycle and
+    ''' a solvent correction cycle is saved as a template, opened again, taken through run setup, the
+    ''' cycle run list and the prepare-run steps, and run on the simulated instrument (COM1) to its end.
     ''' </summary>
     Private Sub Builder()
         Dim definition As WizardDefinition = ApplicationManager.Wizards.GetWizard("methodRunWizard")
@@ -82,6 +82,7 @@ Public Module Jobs
         sampleCycle.Name = "Binding"
         sampleCycle.InsertCommand(classes.Values.First(Function(name) name.Contains("Capture")))
         sampleCycle.InsertCommand(classes("Sample"))
+        sampleCycle.InsertCommand(classes.Values.First(Function(name) name.Contains("Enhancement")))
         Dim message As New System.Text.StringBuilder
         Dim sampleStep As String = CStr(manager.FetchAllBlocks().Item(0).Key)
         manager.FetchBlockAdapter(sampleStep).BlockType = "Sample"

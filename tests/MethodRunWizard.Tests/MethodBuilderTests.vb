@@ -15,6 +15,7 @@ Public Class MethodBuilderTests
         ' The opened template holds the three cycle types with their commands, in three assay steps.
         Assert.True(lines.Contains("cycle=Binding:Capture"), all)
         Assert.True(lines.Contains("cycle=Binding:Sample"), all)
+        Assert.True(lines.Contains("cycle=Binding:Enhancement"), all)
         Assert.True(lines.Contains("cycle=Regenerate:Regeneration"), all)
         Assert.True(lines.Contains("cycle=Solvent:Solvent correction"), all)
         Assert.True(lines.Contains("steps=3"), all)
@@ -30,9 +31,10 @@ Public Class MethodBuilderTests
         For Each part As String In New String() {"INJECTID ""Sample_1""", "* Regen ", "* SCInject ", "DETECTION 1,2,3,4", "RPOINT ""Binding""", "RPOINT ""Regeneration"""}
             Assert.Contains(part, mdl)
         Next
-        ' The run of the four cycles (two sample cycles with their capture injections, the regeneration
-        ' and the solvent correction) ends on the simulated instrument; Prepare Run estimated its time
-        ' and buffer from their injections and waits (cmd.ini formulas) near the simulated length.
+        ' The run of the four cycles (two sample cycles with their capture and enhancement injections,
+        ' the regeneration and the solvent correction) ends on the simulated instrument; Prepare Run
+        ' estimated its time and buffer from their injections and waits (cmd.ini formulas) near the
+        ' simulated length.
         Assert.True(lines.Contains("runReady=completed"), all)
         Dim simulated As Double = lines.Where(Function(line) line.StartsWith("simulated=")).Sum(Function(line) Double.Parse(line.Split(" "c)(4), Globalization.CultureInfo.InvariantCulture))
         Assert.Equal(4, lines.FindAll(Function(line) line.StartsWith("simulated=")).Count)
