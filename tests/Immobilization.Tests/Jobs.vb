@@ -56,6 +56,9 @@ Public Module Jobs
         If _data Is Nothing Then Return
         Dim result As DataManager = ReopenResultFile(_data)
         PrintReportPoints(result.GetDataReader())
+        For Each curve As CurveItem In result.GetDataReader().GetCurves(New DataSelection("1"))
+            Console.WriteLine("lastReportPointTime=" & curve.ReportPoints.Cast(Of ReportPointItem)().Max(Function(point) point.Time).ToString(Globalization.CultureInfo.InvariantCulture))
+        Next
         result.CloseFile()
     End Sub
 
@@ -77,6 +80,10 @@ Public Module Jobs
                     Dim run As Type = Type.GetType("Solrato.S200.Control.Immobilization.Run, Solrato.S200.Control.Immobilization", True)
                     Dim method As Mdl.MDLMethod = CType(run.GetProperty("MDLMethod").GetValue(Nothing), Mdl.MDLMethod)
                     Console.WriteLine("mdl=" & method.GenerateMethodIgnorePositions().Replace(vbCr, "").Replace(vbLf, "\n"))
+                    Click(form, "_nextButton")
+                Case "PrepareRunWizardStep"
+                    ' The run's estimates, as the step shows them.
+                    Console.WriteLine("estimate=" & form.Controls.Find("_estimatedRuntimeLabel", True)(0).Text & "|" & form.Controls.Find("_bufferANameLabel", True)(0).Text.Replace(vbCr, "").Replace(vbLf, " "))
                     Click(form, "_nextButton")
                 Case "ResultsDialogBox"
                     For Each line As String In form.Controls.Find("_resultsRichTextBox", True)(0).Text.Split({vbCr, vbLf}, StringSplitOptions.RemoveEmptyEntries)

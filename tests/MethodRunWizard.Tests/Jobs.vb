@@ -14,6 +14,9 @@ Public Module Jobs
     Private Delegate Function UserStep(ByVal form As Form) As Boolean
 
     Private _steps As Queue(Of KeyValuePair(Of String, UserStep))
+    Private _folder As String
+    Private _data As Solrato.Data.ControlDataManagement.DataManager
+    Private _runReady As String
 
     <STAThread>
     Public Function Main(ByVal args() As String) As Integer
@@ -26,8 +29,9 @@ Public Module Jobs
     End Function
 
     ''' <summary>
-    ''' A new method with a sample cycle and a regeneration cycle is saved as a template, opened
-    ''' again, and taken through run setup and the cycle run list to the prepare-run steps.
+    ''' A new method with a sample cycle (capture, sample and enhancement), a regeneration cycle and
+    ''' a solvent correction cycle is saved as a template, opened again, taken through run setup, the
+    ''' cycle run list and the prepare-run steps, and run on the simulated instrument (COM1) to its end.
     ''' </summary>
     Private Sub Builder()
         Dim definition As WizardDefinition = ApplicationManager.Wizards.GetWizard("methodRunWizard")
@@ -41,19 +45,32 @@ Public Module Jobs
             RunWizard(service, New KeyValuePair(Of String, UserStep)("MainForm", AddressOf BuildMethod))
             Console.WriteLine("saved=" & File.ReadAllText(templateFile).Contains("MethodRunFile"))
 
+            ' The run goes to the simulated instrument with a chip docked.
+            Dim instrument As Solrato.S200.Control.InstrumentManagement.InstrumentManager = ConnectInstrument()
+            instrument.PrepareToDockChip()
+            instrument.DockChip(New Solrato.Data.ControlDataManagement.ChipInformation(Path.Combine(instrument.PathToSystem, "CM5.ChipType"), "1001", "L-1", "IFC104", "IFC104", 4, 1))
+            _folder = folder
             Dim reopened As New WizardService(definition, templateFile)
             RunWizard(reopened, _
                       New KeyValuePair(Of String, UserStep)("MainForm", AddressOf RunOpenedMethod), _
                       New KeyValuePair(Of String, UserStep)("RunSetUp", AddressOf ChooseFlowPath), _
                       New KeyValuePair(Of String, UserStep)("EnterRunVariablesForm", AddressOf PressNext), _
                       New KeyValuePair(Of String, UserStep)("CycleRunList", AddressOf ShowRunList), _
-                      New KeyValuePair(Of String, UserStep)("SystemPreparationWizardStep", AddressOf StopBeforeRun))
+                      New KeyValuePair(Of String, UserStep)("SystemPreparationWizardStep", AddressOf PressNext), _
+                      New KeyValuePair(Of String, UserStep)("RackPositionsWizardStep", AddressOf PressNext), _
+                      New KeyValuePair(Of String, UserStep)("PrepareRunWizardStep", AddressOf StartRun))
+            WaitUntil(Function() _runReady IsNot Nothing, 150)
+            Console.WriteLine("runReady=" & _runReady)
+            For Each line As String In File.ReadAllLines(Path.Combine(instrument.PathToApplicationData, "Dump1.dmp"))
+                If line.Contains(" ended at ") Then Console.WriteLine("simulated=" & line)
+            Next
+            instrument.DisconnectFromInstrument()
         Finally
             Directory.Delete(folder, True)
         End Try
     End Sub
 
-    ''' <summary>The new method's editor: two cycle types, each in an assay step of its own, then Save and Close.</summary>
+    ''' <summary>The new method's editor: three cycle types, each in an assay step of its own, then Save and Close.</summary>
     Private Function BuildMethod(ByVal form As Form) As Boolean
         Dim manager As MethodManager = MethodManager.Instance
         Dim classes As New Dictionary(Of String, String)
@@ -63,7 +80,9 @@ Public Module Jobs
         ' The wizard made one assay step and one cycle type for the new method.
         Dim sampleCycle As CycleAdapter = manager.FetchCycleAdapter(CStr(manager.FetchAllCycles().Item(0).Key))
         sampleCycle.Name = "Binding"
+        sampleCycle.InsertCommand(classes.Values.First(Function(name) name.Contains("Capture")))
         sampleCycle.InsertCommand(classes("Sample"))
+        sampleCycle.InsertCommand(classes.Values.First(Function(name) name.Contains("Enhancement")))
         Dim message As New System.Text.StringBuilder
         Dim sampleStep As String = CStr(manager.FetchAllBlocks().Item(0).Key)
         manager.FetchBlockAdapter(sampleStep).BlockType = "Sample"
@@ -75,6 +94,13 @@ Public Module Jobs
         Dim regenerationStep As String = manager.InsertBlock()
         manager.FetchBlockAdapter(regenerationStep).BlockType = "Startup"
         manager.ConnectBlockToCycle(regenerationStep, regenerationCycle.CycleId, message)
+        ' A solvent correction cycle in a step of its own.
+        Dim solventCycle As CycleAdapter = manager.FetchCycleAdapter(manager.InsertCycle())
+        solventCycle.Name = "Solvent"
+        solventCycle.InsertCommand(classes.Values.First(Function(name) name.Contains("SolventCorrection")))
+        Dim solventStep As String = manager.InsertBlock()
+        manager.FetchBlockAdapter(solventStep).BlockType = "Solvent correction"
+        manager.ConnectBlockToCycle(solventStep, solventCycle.CycleId, message)
         Console.WriteLine("connected=" & message.ToString())
         ' No sample entered yet: the method verifies as a template (the samples come at run setup), not as a run.
         For Each mode As VerificationMode In New VerificationMode() {VerificationMode.templateMode, VerificationMode.runMode}
@@ -143,9 +169,11 @@ Public Module Jobs
         Return True
     End Function
 
-    ''' <summary>The prepare-run steps of the control software: starting the run needs the main program.</summary>
-    Private Function StopBeforeRun(ByVal form As Form) As Boolean
-        Click(form, "_closeButton")
+    ''' <summary>The last prepare-run step: its estimates, then the run starts.</summary>
+    Private Function StartRun(ByVal form As Form) As Boolean
+        ' The run's estimates, as the step shows them.
+        Console.WriteLine("estimate=" & form.Controls.Find("_estimatedRuntimeLabel", True)(0).Text & "|" & form.Controls.Find("_bufferANameLabel", True)(0).Text.Replace(vbCr, "").Replace(vbLf, " "))
+        Click(form, "_nextButton")
         Return True
     End Function
 
@@ -215,7 +243,25 @@ Public Module Jobs
     ''' </summary>
     Private Function Answer(ByVal callMessage As IMethodCallMessage, ByRef result As Object) As Boolean
         Select Case callMessage.MethodName
-            Case "IsMethodLocationValid", "IsWizardTemplateLocationValid" : result = True
+            Case "IsMethodLocationValid", "IsWizardTemplateLocationValid", "SetupRackBaseForRun" : result = True
+            Case "DebugStartOrViewMethodWizardStep" : result = WizardReturnValue.[Next]
+            Case "GetResultFile" : result = _data
+            Case "PrepareNewRunDataManager"
+                _data = NewResultFile(Path.Combine(_folder, "builder.blr"))
+                result = _data
+            Case "GetInstrumentChip" : result = Solrato.S200.Control.InstrumentManagement.InstrumentManager.Instance.InstrumentState.Chip
+            Case "MessageBox", "CustomMessageBox" : result = ControlSoftwareProxy.AnswerMessage(callMessage, "Do not save")
+            Case "StartMDLMethod"
+                Dim instrument As Solrato.S200.Control.InstrumentManagement.InstrumentManager = Solrato.S200.Control.InstrumentManagement.InstrumentManager.Instance
+                ' As the main program: the method server's line requests (the cycles) and the run end go to the wizard.
+                Dim wizard As IWizard = CType(callMessage.Args(3), Solrato.S200.Control.ApplicationManagement.RunSettings).OwnedByWizard
+                AddHandler instrument.AppenLines, Sub(sender As Object, ByRef e As Solrato.S200.Control.InstrumentManagement.AppendLinesEventArgs) wizard.OnAppendLines(e.Lines)
+                AddHandler instrument.RunReady, Sub(sender, e)
+                                                    wizard.OnRunReady(e.Aborted)
+                                                    _runReady = If(e.Aborted, "aborted", "completed")
+                                                End Sub
+                instrument.StartMethod(CStr(callMessage.Args(0)), _data, 0)
+                result = True
             Case "ShowExceptionMessage", "LogException" : ControlSoftwareProxy.PrintException(If(callMessage.MethodName = "LogException", "logged", "exception"), callMessage)
             Case Else : Return False
         End Select
