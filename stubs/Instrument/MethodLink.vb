@@ -293,6 +293,7 @@ Namespace SimulatedInstrument
         Private _phaseStart As Double
         ' The flow cells the last DETECTION named (all before one): only these send curves.
         Private _detected As New List(Of Integer)(Enumerable.Range(1, Instrument.FlowCells))
+        Private _pairs As String = ""
 
         Friend Property Locked As Boolean
 
@@ -405,11 +406,12 @@ Namespace SimulatedInstrument
                     Case "CAPTION"
                         _link.Post(Sub(sink) sink.ChartTitle(cycle, WindowId, String.Join(" ", item.Args)))
                     Case "DETECTION"
-                        _detected = String.Join(",", item.Args.Where(Function(arg) Not arg.StartsWith("-"))).Where(Function(c) c >= "1"c AndAlso c <= ChrW(AscW("0"c) + Instrument.FlowCells)).Select(Function(c) AscW(c) - AscW("0"c)).Distinct().ToList()
-                        Dim pairs As String = String.Join(",", item.Args.Where(Function(arg) arg.Contains("-") AndAlso Not arg.StartsWith("-")))
-                        If pairs <> "" Then _link.Post(Sub(sink) sink.ReferenceMode(pairs))
+                        Detect(item)
                 End Select
             Next
+            ' The detection holds from where the method sets it (in MAIN or in the cycle) for the cycles that follow.
+            Dim pairs As String = _pairs
+            If pairs <> "" Then _link.Post(Sub(sink) sink.ReferenceMode(pairs))
             _link.Post(Sub(sink) sink.RefPt(0, 0))
             _link.Post(Sub(sink) sink.CycleStartReady(cycle))
             For Each flowCell As Integer In _detected
@@ -432,6 +434,12 @@ Namespace SimulatedInstrument
 
         ''' <summary>The begin package of the curve of a flow cell: curve id, flow cell, diode row, time
         ''' between points, then after ";P" class 1 (sensorgram), name 1, window, command, axes and length.</summary>
+        ''' <summary>DETECTION: the flow cells that send curves, and the reference pairs ("2-1") of the subtracted curves.</summary>
+        Private Sub Detect(ByVal command As MdlStep)
+            _detected = String.Join(",", command.Args.Where(Function(arg) Not arg.StartsWith("-"))).Where(Function(c) c >= "1"c AndAlso c <= ChrW(AscW("0"c) + Instrument.FlowCells)).Select(Function(c) AscW(c) - AscW("0"c)).Distinct().ToList()
+            _pairs = String.Join(",", command.Args.Where(Function(arg) arg.Contains("-") AndAlso Not arg.StartsWith("-")))
+        End Sub
+
         Private Function BeginPackage(ByVal flowCell As Integer) As String
             Return String.Format(CultureInfo.InvariantCulture, "B{0};C{0};R{0};S{1};M{2};PT1,N1,W{3},R{4},X1,Y2,L{5}",
                                  flowCell, DeltaX, If(_link.DefaultCrvMean, 1, 0), WindowId, CurveCommandId, _link.DefaultNoCrvPts)
@@ -468,6 +476,8 @@ Namespace SimulatedInstrument
                     Dim flowCells As String = String.Join(",", String.Join(",", command.Args).Where(Function(c) c >= "1"c AndAlso c <= ChrW(AscW("0"c) + Instrument.FlowCells)).Distinct())
                     _instrument.FlowPath = flowCells
                     _instrument.SendEvent(_time, 27, "c" & flowCells.Replace(","c, "-"c))
+                Case "DETECTION"
+                    Detect(command)
                 Case "INJECTID"
                     _instrument.SendEvent(_time, 84, "i" & command.Name)
                 Case "BUFFER"

@@ -37,7 +37,8 @@ Public Class InstrumentManagerTests
         Assert.Equal({"completed"}, _session.Values("runReady"))
         Assert.Equal({"1"}, _session.Values("cycles"))
         Dim curves As List(Of String) = _session.Values("curve")
-        Assert.Equal({"1", "2", "3", "4"}, curves.Select(Function(curve) curve.Split(":"c)(0)))
+        ' DETECTION 2-1,4-3 in MAIN, as generated methods set it: the flow cells and their reference-subtracted curves.
+        Assert.Equal({"1", "2", "3", "4", "2-1", "4-3"}, curves.Select(Function(curve) curve.Split(":"c)(0)).OrderBy(Function(name) name.Length).ThenBy(Function(name) name))
         Assert.All(curves, Sub(curve) Assert.True(CInt(curve.Split(":"c)(1)) > 10, curve))
     End Sub
 

@@ -20,6 +20,7 @@ Public Module InstrumentSession
         "  0:25 RPOINT binding" & vbLf &
         "END" & vbLf & vbLf &
         "MAIN" & vbLf &
+        "  DETECTION 2-1,4-3" & vbLf &
         "  APROG measure 30" & vbLf &
         "END" & vbLf
 
