@@ -533,8 +533,11 @@ Friend Class AimForTargetLevel
             Dim cycleCount As String = dataManager.Cycles.Count.ToString
             ' Get Curve
             Dim curveList As ArrayList
-            ' The event is stamped with the last X of the first active curve of the latest cycle.
-            curveList = dataReader.GetCurves(New DataSelection(cycleCount, CurveReferenceSubtractionType.Active))
+            ' The event is stamped with the last X of the first reference-subtracted curve of
+            ' the latest cycle.
+            curveList = dataReader.GetCurves(New DataSelection(cycleCount, CurveReferenceSubtractionType.ReferenceSubtracted))
+            ' A cycle that detects without a reference has none: its first active curve stamps the event.
+            If curveList.Count = 0 Then curveList = dataReader.GetCurves(New DataSelection(cycleCount, CurveReferenceSubtractionType.Active))
             If curveList.Count = 0 Then
                 ' Failed to get a curve to use in order to add event
                 Throw New ImmobilizationException(ImmobilizationExceptionType.FailedToFetchCurveWhileSettingCycleEvent)

@@ -20,6 +20,8 @@ Namespace SimulatedInstrument
         Friend ReadOnly Number As Integer
         Friend ReadOnly Text As String
         Friend ReadOnly Words As List(Of String)
+        ''' <summary>The comment ("! ...") just before the statement, e.g. the solution an injection takes.</summary>
+        Friend Comment As String = ""
 
         Friend Sub New(ByVal number As Integer, ByVal text As String)
             Me.Number = number
@@ -82,10 +84,14 @@ Namespace SimulatedInstrument
         Friend ReadOnly Offset As Double?
         ''' <summary>The command starts a new reference point ("*").</summary>
         Friend ReadOnly Reference As Boolean
+        Friend ReadOnly Comment As String
         Friend Start As Double
+        ''' <summary>The seconds a report point averages (and fits its slope) over when its RPOINT gives no -w.</summary>
+        Friend Const ReportPointWindow As String = "5"
 
         Friend Sub New(ByVal line As MdlLine, ByVal parameters As Dictionary(Of String, String))
             Me.Line = line.Number
+            Comment = line.Comment
             Dim words As New List(Of String)(line.Words)
             If words(0) = "*" OrElse words(0).StartsWith("*") Then
                 Reference = True
@@ -183,7 +189,7 @@ Namespace SimulatedInstrument
                         offset += command.Numbers().FirstOrDefault()
                     Case "RPOINT"
                         Dim window As Double
-                        MdlLine.TryParseTime(If(command.OptionValue("-w"), "0"), window)
+                        MdlLine.TryParseTime(If(command.OptionValue("-w"), MdlStep.ReportPointWindow), window)
                         ending = Math.Max(ending, reference + command.Offset.GetValueOrDefault() + offset + window + 1)
                     Case Else
                         If command.Reference Then
@@ -250,6 +256,7 @@ Namespace SimulatedInstrument
         Friend Shared Function Statements(ByVal text As String) As List(Of MdlLine)
             Dim lines() As String = text.Replace(vbCrLf, vbLf).Replace(vbCr, vbLf).Split(ControlChars.Lf)
             Dim result As New List(Of MdlLine)
+            Dim comment As String = ""
             Dim i As Integer = 0
             While i < lines.Length
                 Dim number As Integer = i + 1
@@ -259,7 +266,12 @@ Namespace SimulatedInstrument
                     line &= lines(i).TrimStart().Substring(3)
                     i += 1
                 End While
-                If line <> "" AndAlso Not line.StartsWith("!") Then result.Add(New MdlLine(number, line))
+                If line.StartsWith("!") Then
+                    comment = line.TrimStart("!"c).Trim()
+                ElseIf line <> "" Then
+                    result.Add(New MdlLine(number, line) With {.Comment = comment})
+                    comment = ""
+                End If
             End While
             Return result
         End Function

@@ -291,6 +291,10 @@ Namespace SimulatedInstrument
         Private ReadOnly _rate(Instrument.FlowCells) As Double
         Private ReadOnly _bulk(Instrument.FlowCells) As Double
         Private _phaseStart As Double
+        ' Per flow cell: the ligand coupled to the surface and whether EDC/NHS has activated it; the solutions the method named per position.
+        Private ReadOnly _coupled(Instrument.FlowCells) As Double
+        Private ReadOnly _activated(Instrument.FlowCells) As Boolean
+        Private ReadOnly _solutions As New Dictionary(Of String, String)(StringComparer.OrdinalIgnoreCase)
         ' The flow cells the last DETECTION named (all before one): only these send curves.
         Private _detected As New List(Of Integer)(Enumerable.Range(1, Instrument.FlowCells))
         Private _pairs As String = ""
@@ -502,7 +506,7 @@ Namespace SimulatedInstrument
 
         Private Sub ReportPoint(ByVal command As MdlStep)
             Dim window As Double
-            MdlLine.TryParseTime(If(command.OptionValue("-w"), "0"), window)
+            MdlLine.TryParseTime(If(command.OptionValue("-w"), MdlStep.ReportPointWindow), window)
             _uniqueId += 1
             Dim id As Integer = _uniqueId
             Dim reference As Integer = _reference
@@ -515,16 +519,34 @@ Namespace SimulatedInstrument
         End Sub
 
         ''' <summary>An injection over the flow cells of the flow path: binding during the contact time
-        ''' (regeneration removes it), then dissociation.</summary>
+        ''' (regeneration removes it), then dissociation. A solution the method names (the comment before
+        ''' the injection, "! -- Inject EDC/NHS") is a reagent or a ligand: EDC/NHS activates the surface and
+        ''' ethanolamine deactivates it; a ligand concentrates at a rate of its own, and over an activated
+        ''' surface it couples, so its level stays after the injection.</summary>
         Private Sub Inject(ByVal command As MdlStep, ByVal contact As Double, ByVal dissociation As Double)
             Dim regeneration As Boolean = command.Command.EndsWith("REGEN")
             Dim path() As String = _instrument.FlowPath.Split(","c)
+            Dim inPath As Func(Of Integer, Boolean) = Function(flowCell) path.Contains(flowCell.ToString(CultureInfo.InvariantCulture))
+            Dim named As String = command.Comment.TrimStart("-"c, " "c)
+            If command.Comment.StartsWith("--") Then _solutions(command.Name) = If(named.Contains(":"), named.Substring(named.LastIndexOf(":"c) + 1), named.Substring(named.IndexOf(" "c) + 1)).Trim()
+            Dim solution As String = If(_solutions.ContainsKey(command.Name), _solutions(command.Name), "")
+            Dim reagent As Boolean = {"EDC", "NHS", "ethanolamine"}.Any(Function(word) solution.IndexOf(word, StringComparison.OrdinalIgnoreCase) >= 0)
+            Dim ligand As Boolean = solution <> "" AndAlso Not reagent AndAlso Not regeneration
+            ' A ligand rises at 5-15 RU/s, by its name, towards the level of 100 s at that rate.
+            Dim ligandRate As Double = 5 + solution.Sum(Function(c) AscW(c)) Mod 11
             _instrument.SendEvent(_time, 33, "p" & command.Name)
-            StartPhase(Function(flowCell) If(path.Contains(flowCell.ToString(CultureInfo.InvariantCulture)),
-                                             If(regeneration, 0, 40.0 * (flowCell - 1)), Double.NaN),
-                       If(regeneration, 0.2, 0.05), If(regeneration, 300, 50))
+            StartPhase(Function(flowCell) If(Not inPath(flowCell), Double.NaN, If(ligand, 100 * ligandRate, If(regeneration, 0, If(reagent, Bound(flowCell, _time), 40.0 * (flowCell - 1))))),
+                       If(ligand, 0.01, If(regeneration, 0.2, 0.05)), If(regeneration, 300, 50))
             AdvanceTo(_time + contact)
             _instrument.SendEvent(_time, 34, "p" & command.Name)
+            For flowCell As Integer = 1 To Instrument.FlowCells
+                If ligand AndAlso inPath(flowCell) AndAlso _activated(flowCell) Then
+                    _coupled(flowCell) += Bound(flowCell, _time)
+                    _bound(flowCell) = 0
+                    _target(flowCell) = 0
+                End If
+                If reagent AndAlso inPath(flowCell) Then _activated(flowCell) = solution.IndexOf("ethanolamine", StringComparison.OrdinalIgnoreCase) < 0
+            Next
             StartPhase(Function(flowCell) 0, 0.005, 0)
             AdvanceTo(_time + dissociation)
         End Sub
@@ -547,9 +569,9 @@ Namespace SimulatedInstrument
             Return _target(flowCell) + (_bound(flowCell) - _target(flowCell)) * Math.Exp(-_rate(flowCell) * (time - _phaseStart))
         End Function
 
-        ''' <summary>Response units of a flow cell: the surface, the bound material, the bulk and some noise.</summary>
+        ''' <summary>Response units of a flow cell: the surface, the coupled and bound material, the bulk and some noise.</summary>
         Private Function Response(ByVal flowCell As Integer, ByVal time As Double) As Double
-            Return 12000 + 800 * flowCell + 0.002 * time + Bound(flowCell, time) + _bulk(flowCell) + (_random.NextDouble() - 0.5) * 0.6
+            Return 12000 + 800 * flowCell + 0.002 * time + _coupled(flowCell) + Bound(flowCell, time) + _bulk(flowCell) + (_random.NextDouble() - 0.5) * 0.6
         End Function
 
         ''' <summary>Lets simulated time pass to the given cycle time, sending the sensorgram points on the way.
@@ -559,7 +581,8 @@ Namespace SimulatedInstrument
                 While _link.Pause <> 0 AndAlso Not _abort.WaitOne(100)
                 End While
                 RunSubSequences()
-                Dim stepSize As Double = Math.Min(time - _time, Math.Max(DeltaX / 1000.0, 0.1 * Instrument.TimeScale))
+                ' A sub-sequence run on the way may have passed the time already.
+                Dim stepSize As Double = Math.Max(0, Math.Min(time - _time, Math.Max(DeltaX / 1000.0, 0.1 * Instrument.TimeScale)))
                 If _abort.WaitOne(Instrument.RealTime(stepSize)) Then Exit While
                 _time += stepSize
                 SendData()

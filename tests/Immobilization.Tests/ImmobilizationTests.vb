@@ -5,7 +5,7 @@ Public Class ImmobilizationFixture
     Inherits Job
 
     Public Sub New()
-        MyBase.New("", "50", 240)
+        MyBase.New("", "100", 240)
     End Sub
 End Class
 
@@ -19,21 +19,29 @@ Public Class ImmobilizationTests
     End Sub
 
     <Fact>
-    Public Sub AimForLevelOnOneFlowCellRunsAndShowsItsResults()
+    Public Sub AimForLevelReachesEachTargetOrSaysWhyNot()
         Dim all As String = String.Join(vbLf, _job.Lines)
         Assert.Equal({"READY"}, _job.Values("connection"))
         Dim dialogs As List(Of String) = _job.Values("dialog")
         Assert.True(dialogs.Count >= 3 AndAlso dialogs(0) = "ImmobilizationWizardStep" AndAlso dialogs(1) = "SystemPreparationWizardStep" AndAlso dialogs.Last() = "ResultsDialogBox", all)
         Assert.Empty(_job.Values("exception"))
         Assert.Equal({"True"}, _job.Values("runReady"))
-        ' The results dialog lists flow cell 2 with its bound and final levels.
-        Dim row As String = Assert.Single(_job.Values("result").Where(Function(line) line.StartsWith("2" & vbTab)))
-        Dim cells() As String = row.Split(ControlChars.Tab)
-        Assert.Equal({"2", "Target level", "Amine", "Protein A"}, cells.Take(4).ToArray())
-        Assert.True(Double.TryParse(cells(5), Globalization.NumberStyles.Float, Globalization.CultureInfo.InvariantCulture, Nothing) AndAlso Double.TryParse(cells(6), Globalization.NumberStyles.Float, Globalization.CultureInfo.InvariantCulture, Nothing), row)
+        ' The results dialog: flow cells 1 and 2 bound their targets (500 and 1500 RU, less the accepted
+        ' difference of 5 RU); 50000 RU lies beyond what pre-concentration shows the ligand can give.
+        For Each target As KeyValuePair(Of String, Integer) In New Dictionary(Of String, Integer) From {{"1", 500}, {"2", 1500}, {"3", 50000}}
+            Dim row As String = Assert.Single(_job.Values("result").Where(Function(line) line.StartsWith(target.Key & vbTab)))
+            Dim cells() As String = row.Split(ControlChars.Tab)
+            Assert.Equal({target.Key, "Target level", "Amine", "Protein A"}, cells.Take(4).ToArray())
+            If target.Value = 50000 Then
+                Assert.Equal("No - Preconcentration binding is too slow", cells.Last())
+            Else
+                Assert.Equal("Yes", cells.Last())
+                Assert.True(Double.Parse(cells(5), Globalization.CultureInfo.InvariantCulture) >= target.Value - 5, row)
+            End If
+        Next
         ' The aim-for-level custom commands ran ligand pulses as sub-sequences before the last injection.
         Dim points As List(Of String) = _job.Values("reportPoint")
-        For Each point As String In {"2:PreConc5", "2:EDC/NHS", "2:Pulse1", "2:Ligand", "2:Immobilized"}
+        For Each point As String In {"1:PreConc5", "1:EDC/NHS", "1:Pulse1", "1:Ligand", "1:Immobilized"}
             Assert.Contains(point, points)
         Next
     End Sub
@@ -41,9 +49,9 @@ Public Class ImmobilizationTests
     <Fact>
     Public Sub TheCycleRunsTheChipMethodWithTheAimForLevelCommands()
         Dim mdl As String = Assert.Single(_job.Values("mdl")).Replace("\n", vbLf)
-        ' The chip's default method (Amine: pre-concentration, EDC/NHS, ligand, ethanolamine) on flow cell 2.
-        For Each part As String In New String() {"DEFINE APROG Amine_1", "KEYWORD TargetLevel# 20", "FLOWPATH 2", _
-                "5 RPOINT PreConc1", "CUSTCMD PRECONCEVAL 1 2", "CUSTCMD PULSEINJECT 1 2 ", "-10 RPOINT Baseline -b", _
+        ' The chip's default method (Amine: pre-concentration, EDC/NHS, ligand, ethanolamine) on flow cell 1.
+        For Each part As String In New String() {"DEFINE APROG Amine_1", "KEYWORD TargetLevel# 500", "FLOWPATH 1", _
+                "5 RPOINT PreConc1", "CUSTCMD PRECONCEVAL 1 1", "CUSTCMD PULSEINJECT 1 1 ", "-10 RPOINT Baseline -b", _
                 "-10 RPOINT Ligand", "10 RPOINT Immobilized", "MAIN" & vbLf & "! System Preparation" & vbLf & vbLf & "APROG Amine_1"}
             Assert.Contains(part, mdl)
         Next

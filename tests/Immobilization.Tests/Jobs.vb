@@ -6,7 +6,7 @@ Imports Solrato.S200.Control.InstrumentManagement
 
 ''' <summary>
 ''' The job the facts run in a program of their own: the Immobilization wizard on the simulated
-''' instrument (COM1), started as the main program starts it, sets up flow cell 2 with 'Aim for level',
+''' instrument (COM1), started as the main program starts it, sets up flow cells 1-3 with 'Aim for level',
 ''' runs and shows its results. A timer plays the user in the dialogs; any dialog not expected is
 ''' reported and closed. Findings are printed as "name=value" lines.
 ''' </summary>
@@ -65,12 +65,14 @@ Public Module Jobs
             Console.WriteLine("dialog=" & form.GetType().Name)
             Select Case form.GetType().Name
                 Case "ImmobilizationWizardStep"
-                    ' Flow cell 2 of the single-flow-cell layout: aim for 20 RU of Protein A.
-                    Dim flowCell As Control = form.Controls.Find("_flowcell2UserControl", True)(0)
-                    CType(flowCell.Controls.Find("_flowcellCheckBox", True)(0), CheckBox).Checked = True
-                    CType(flowCell.Controls.Find("_aimRadioButton", True)(0), RadioButton).Checked = True
-                    flowCell.Controls.Find("_ligandTextBox", True)(0).Text = "Protein A"
-                    flowCell.Controls.Find("_tagetLevelTextBox", True)(0).Text = "20"
+                    ' Flow cells 1-3 of the single-flow-cell layout aim for 500, 1500 and 50000 RU of Protein A.
+                    For Each target As KeyValuePair(Of Integer, String) In New Dictionary(Of Integer, String) From {{1, "500"}, {2, "1500"}, {3, "50000"}}
+                        Dim flowCell As Control = form.Controls.Find("_flowcell" & target.Key & "UserControl", True)(0)
+                        CType(flowCell.Controls.Find("_flowcellCheckBox", True)(0), CheckBox).Checked = True
+                        CType(flowCell.Controls.Find("_aimRadioButton", True)(0), RadioButton).Checked = True
+                        flowCell.Controls.Find("_ligandTextBox", True)(0).Text = "Protein A"
+                        flowCell.Controls.Find("_tagetLevelTextBox", True)(0).Text = target.Value
+                    Next
                     Click(form, "_nextButton")
                 Case "SystemPreparationWizardStep"
                     ' The run the setup made, before the prepare-run steps place its solutions.
