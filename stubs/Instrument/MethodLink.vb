@@ -436,14 +436,14 @@ Namespace SimulatedInstrument
             _link.Post(Sub(sink) sink.CycleEnd(cycle, MethodLink.SaveFlags))
         End Sub
 
-        ''' <summary>The begin package of the curve of a flow cell: curve id, flow cell, diode row, time
-        ''' between points, then after ";P" class 1 (sensorgram), name 1, window, command, axes and length.</summary>
         ''' <summary>DETECTION: the flow cells that send curves, and the reference pairs ("2-1") of the subtracted curves.</summary>
         Private Sub Detect(ByVal command As MdlStep)
             _detected = String.Join(",", command.Args.Where(Function(arg) Not arg.StartsWith("-"))).Where(Function(c) c >= "1"c AndAlso c <= ChrW(AscW("0"c) + Instrument.FlowCells)).Select(Function(c) AscW(c) - AscW("0"c)).Distinct().ToList()
             _pairs = String.Join(",", command.Args.Where(Function(arg) arg.Contains("-") AndAlso Not arg.StartsWith("-")))
         End Sub
 
+        ''' <summary>The begin package of the curve of a flow cell: curve id, flow cell, diode row, time
+        ''' between points, then after ";P" class 1 (sensorgram), name 1, window, command, axes and length.</summary>
         Private Function BeginPackage(ByVal flowCell As Integer) As String
             Return String.Format(CultureInfo.InvariantCulture, "B{0};C{0};R{0};S{1};M{2};PT1,N1,W{3},R{4},X1,Y2,L{5}",
                                  flowCell, DeltaX, If(_link.DefaultCrvMean, 1, 0), WindowId, CurveCommandId, _link.DefaultNoCrvPts)
