@@ -785,7 +785,7 @@ Public Class ControlSoftwareServices
 
 				With importProcess.StartInfo
 					.UseShellExecute = True
-					.WorkingDirectory = System.IO.Path.GetFullPath(S200Settings.ImportProgram)
+					.WorkingDirectory = System.IO.Path.GetDirectoryName(System.IO.Path.GetFullPath(S200Settings.ImportProgram))
 					.FileName = S200Settings.ImportProgram
 					.Arguments = file
 					.WindowStyle = ProcessWindowStyle.Normal

@@ -45,7 +45,7 @@ Partial Public Class SensorgramForm
                     .ErrorDialog = True
                     .ErrorDialogParentHandle = ControlSoftware.MainForm.Handle
                     .UseShellExecute = True
-                    .FileName = Application.StartupPath & "\DipCheck.exe"
+                    .FileName = Path.Combine(Application.StartupPath, "DipCheck.exe")
                     .Arguments = "/FILE=" & tempFileName & " /RUNNAME=" & fileName
                     .WindowStyle = ProcessWindowStyle.Normal
                 End With

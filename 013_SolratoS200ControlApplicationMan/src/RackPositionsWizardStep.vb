@@ -1172,7 +1172,7 @@ Friend Class RackPositionsWizardStep
             Dim startInfo As ProcessStartInfo = importProcess.StartInfo
 
             startInfo.UseShellExecute = True
-            startInfo.WorkingDirectory = System.IO.Path.GetFullPath(ControlSoftware.ImportRackPositionsProgram)
+            startInfo.WorkingDirectory = System.IO.Path.GetDirectoryName(System.IO.Path.GetFullPath(ControlSoftware.ImportRackPositionsProgram))
             startInfo.FileName = ControlSoftware.ImportRackPositionsProgram
             ' The path is quoted only when a space occurs after the first character, so a path
             ' with spaces reaches the program as one argument.

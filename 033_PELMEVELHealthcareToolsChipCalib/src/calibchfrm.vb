@@ -784,19 +784,21 @@ Friend Class CalibChFrm
             ' Check if this is a status report. If so put it in the textbox
             Dim szResultArray() As String
             ' Select Case True takes the first true branch, so the order matters. While
-            ' bConfigFlag is set, lines go to the config branches, and the first line that matches
-            ' neither clears the flag. Sensor replies arriving in that window are not shown.
+            ' bConfigFlag is set, lines go to the config branches; the config reply clears the flag,
+            ' and so does a first line that matches neither, which is then not shown.
             Select Case True
                 Case (eventArgs.szLine Like "*chipload_data*") And bConfigFlag
                     szResultArray = Split(eventArgs.szLine, "=")
                     szVerifyPositionCalib = Split(szResultArray(1), ",")
                     Text1.Text = szResultArray(1)
                     Me.Enabled = True
+                    bConfigFlag = False
                 Case (eventArgs.szLine Like "*chipload_offset*") And bConfigFlag
                     szResultArray = Split(eventArgs.szLine, "=")
                     szVerifyPositionOffset = szResultArray(1)
                     Text1.Text = szResultArray(1)
                     Me.Enabled = True
+                    bConfigFlag = False
                 Case bConfigFlag
 
                     bConfigFlag = False

@@ -25,6 +25,10 @@ Namespace SimulatedInstrument
         Private Shared _timeScale As Double = ReadTimeScale()
 
         Private ReadOnly _port As Integer
+        ''' <summary>Keeps what the device keeps across connections for the programs on the port.</summary>
+        Private ReadOnly _stateFile As String
+        Private ReadOnly _stateLock As New Object
+        Private _stateText As String = ""
         Private ReadOnly _config As New Dictionary(Of String, String)(StringComparer.OrdinalIgnoreCase)
         Private ReadOnly _files As New Dictionary(Of String, Byte())(StringComparer.OrdinalIgnoreCase)
         Private ReadOnly _links As New Dictionary(Of String, ComLink)
@@ -72,6 +76,60 @@ Namespace SimulatedInstrument
             _config("norm_limits") = "0," & DipPixels.ToString(CultureInfo.InvariantCulture)
             _analysis = New Thermostat(Number(_config("therm_o_default")))
             _rack = New Thermostat(Number(_config("therm_t_default")))
+            ' A device that other programs used keeps their state; its temperatures have settled.
+            _stateFile = Path.Combine(Path.GetTempPath(), "S200Instrument.COM" & port.ToString(CultureInfo.InvariantCulture) & ".state")
+            LoadState()
+            _analysis = New Thermostat(_analysis.Target)
+            _rack = New Thermostat(_rack.Target)
+        End Sub
+
+        ''' <summary>Takes over the state (chip docked, band position, temperatures set, configuration
+        ''' written) that a program on the port left in the state file, one "key=value" a line.</summary>
+        Private Sub LoadState()
+            Dim text As String
+            SyncLock _stateLock
+                Try
+                    text = File.ReadAllText(_stateFile)
+                Catch ex As IOException
+                    Return
+                End Try
+                ' A file being written is empty or lacks its last line feed.
+                If text = _stateText OrElse Not text.EndsWith(vbLf) Then Return
+                _stateText = text
+                For Each line As String In text.Split({vbLf}, StringSplitOptions.RemoveEmptyEntries)
+                    Dim key As String = line.Substring(0, line.IndexOf("="c))
+                    Dim value As String = line.Substring(key.Length + 1)
+                    Select Case key
+                        Case "#docked"
+                            _docked = (value = "1")
+                        Case "#band"
+                            _bandPosition = CInt(Number(value))
+                        Case "#temp_o"
+                            If _analysis.Target <> Number(value) Then _analysis.Target = Number(value)
+                        Case "#temp_t"
+                            If _rack.Target <> Number(value) Then _rack.Target = Number(value)
+                        Case Else
+                            SyncLock _config
+                                _config(key) = value
+                            End SyncLock
+                    End Select
+                Next
+            End SyncLock
+        End Sub
+
+        ''' <summary>Writes the state to the state file when a command has changed it.</summary>
+        Private Sub SaveState()
+            Dim lines As New List(Of String) From {"#docked=" & If(_docked, "1", "0"), "#band=" & _bandPosition.ToString(CultureInfo.InvariantCulture),
+                                                   "#temp_o=" & Format1(_analysis.Target), "#temp_t=" & Format1(_rack.Target)}
+            SyncLock _config
+                lines.AddRange(_config.Select(Function(setting) setting.Key & "=" & setting.Value))
+            End SyncLock
+            Dim text As String = String.Join(vbLf, lines) & vbLf
+            SyncLock _stateLock
+                If text = _stateText Then Return
+                _stateText = text
+                File.WriteAllText(_stateFile, text)
+            End SyncLock
         End Sub
 
         ''' <summary>The instrument on the COM port (1 and up), created at first use.</summary>
@@ -225,7 +283,9 @@ Namespace SimulatedInstrument
                     job.Target = target
                     words.RemoveAt(words.Count - 1)
                 End If
+                LoadState()
                 Dim exitcode As Integer = Run(job, words(0).ToLowerInvariant(), words.Skip(1).ToList())
+                SaveState()
                 If exitcode <> 0 Then Return exitcode
             Next
             Return 0
@@ -395,6 +455,7 @@ Namespace SimulatedInstrument
                 If items.Count > 0 Then job.Output(String.Join(";", items) & ";")
                 If delay <= 0 Then Return 0
                 If Not job.Sleep(delay) Then Return ExitKilled
+                LoadState()
             Loop
         End Function
 
@@ -534,6 +595,8 @@ Namespace SimulatedInstrument
                     job.Output(String.Join(";", values.Skip(first).Take(16)))
                 Next
             Next
+            ' The device ends the data with a prompt line ("%"), which the readers skip or end on.
+            job.Output("%END_OF_DATA")
             Return 0
         End Function
 

@@ -14,12 +14,15 @@ Public Class Job
     Public ReadOnly ExitCode As Integer = -1
 
     ''' <param name="speed">S200_INSTRUMENT_SPEED for the simulated instrument, or Nothing.</param>
-    Public Sub New(ByVal arguments As String, ByVal speed As String, ByVal seconds As Integer)
+    ''' <param name="tempFolder">The job's temp folder, where the simulated instrument keeps its state per
+    ''' port; Nothing gives it a new one, an instrument of its own.</param>
+    Public Sub New(ByVal arguments As String, ByVal speed As String, ByVal seconds As Integer, Optional ByVal tempFolder As String = Nothing)
         Dim program As String = GetType(Job).Assembly.Location
         Dim start As New ProcessStartInfo("mono", """" & program & """ " & arguments) With {
             .UseShellExecute = False, .RedirectStandardOutput = True, .WorkingDirectory = Path.GetDirectoryName(program)}
         start.EnvironmentVariables("MONO_IOMAP") = "all"
         If speed IsNot Nothing Then start.EnvironmentVariables("S200_INSTRUMENT_SPEED") = speed
+        start.EnvironmentVariables("TMPDIR") = If(tempFolder, Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), "Job" & Guid.NewGuid().ToString("N"))).FullName)
         Using run As Process = Process.Start(start)
             Dim output As Tasks.Task(Of String) = run.StandardOutput.ReadToEndAsync()
             If run.WaitForExit(seconds * 1000) Then

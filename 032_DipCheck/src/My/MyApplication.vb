@@ -5,7 +5,7 @@ Namespace My
         ''' <summary>
         ''' Started as "DipCheck.exe /FILE=path /RUNNAME=name" (View Dips of the control software)
         ''' the program shows the dips of that file; started without /FILE= it reads dips from the
-        ''' instrument.
+        ''' instrument, or with /DETECTOR shows the detector view (DetectorViewForm) read from the instrument.
         ''' </summary>
         Protected Overrides Sub OnCreateMainForm()
             ' The arguments are joined again, because the caller does not quote a path or run
@@ -13,7 +13,7 @@ Namespace My
             Dim arguments As String = String.Join(" ", CommandLineArgs.ToArray())
             Dim fileStart As Integer = arguments.IndexOf("/FILE=", StringComparison.OrdinalIgnoreCase)
             If fileStart = -1 Then
-                Me.MainForm = New Global.DipCheck.ReadDipsFromInstrumentForm()
+                If arguments.IndexOf("/DETECTOR", StringComparison.OrdinalIgnoreCase) <> -1 Then Me.MainForm = New Global.DipCheck.DetectorViewForm() Else Me.MainForm = New Global.DipCheck.ReadDipsFromInstrumentForm()
                 Return
             End If
             Dim filePath As String = arguments.Substring(fileStart + 6)
