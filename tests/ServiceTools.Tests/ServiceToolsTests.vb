@@ -40,6 +40,28 @@ Public Class ServiceToolsTests
     End Sub
 
     <Fact>
+    Public Sub ChipCalibrationSensorStepKeepsItsButtonsAfterUpdate()
+        Using form As New CalibrationForm()
+            form.Show()
+            PumpUntil(Function() form.Text1.Text <> "" AndAlso form.DockBtn.Enabled)
+            form.nextBtn.PerformClick()
+            PumpUntil(Function() form.homeBtn.Enabled)
+            form.homeBtn.PerformClick()
+            PumpUntil(Function() form.Text2.Text = "HOME" AndAlso Not form.BComLnk1.Busy)
+            form.OutBtn.PerformClick()
+            PumpUntil(Function() form.Text2.Text = "0" AndAlso form.OutPosBtn.Enabled)
+            form.OutPosBtn.PerformClick()
+            PumpUntil(Function() form.Text2.Text <> "0" AndAlso form.updateBtn.Enabled)
+            Dim adjusted = form.Text2.Text.Trim()
+            form.updateBtn.PerformClick()
+            PumpUntil(Function() form.Text1.Text = adjusted AndAlso form.Enabled)
+            ' Back to the dock step: the optical unit's reply gives the buttons back.
+            form.backBtn.PerformClick()
+            PumpUntil(Function() form.testBtn.Enabled AndAlso form.chipSensorBtn.Enabled, 10)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub AirSensorCalibrationValuesAreReadAndWritten()
         Using host As New Form(), link As New AxBComLnk()
             CType(link, ComponentModel.ISupportInitialize).BeginInit()
