@@ -50,6 +50,34 @@ Public Class DipCheckTests
     End Sub
 
     <Fact>
+    Public Sub DetectorViewReadsTheDetectorAndChartsARowAndAPixel()
+        ' As "DipCheck.exe /DETECTOR" starts it, on the instrument on COM7 with a chip docked.
+        Using chip As New ComLink()
+            chip.ComPort = 7
+            chip.Spawn = "dock D"
+            PumpUntil(Function() Not chip.Busy)
+        End Using
+        [Global].ComPort = 7
+
+        Using form As New DetectorViewForm()
+            form.Show()
+            PumpUntil(Function() form._initiatingPanel.Text = "Initiating: Finished" AndAlso Not form._spotMapLink.Busy)
+            form._ReadButton.PerformClick()
+            PumpUntil(Function() form._rowsPanel.Text = "Rows: 4" AndAlso Not form._dipLink.Busy AndAlso form._ReadButton.Enabled)
+            ' Every row is shown, the last too; diode row r has its dip at pixel 25 + 2r.
+            For row As Short = 0 To 3
+                Dim values = form.detectorViewControl.GetRowData(row).Split(";"c).Select(Function(v) CDbl(v)).ToList()
+                Assert.Equal(64, values.Count)
+                Assert.Equal(26 + 2 * row, values.IndexOf(values.Min()))
+            Next
+            ' A click on the detector charts the row (64 pixels) and the pixel (4 rows).
+            form.GetType().GetMethod("detectorViewControl_CellClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(form, {form.detectorViewControl, New BarClickEventArgs(1, 28)})
+            Assert.Contains(64, Enumerable.Range(1, 9).Select(Function(id) BChart5.cCrvGetNoPts(form._rowChart.lChart, id)))
+            Assert.Contains(4, Enumerable.Range(1, 9).Select(Function(id) BChart5.cCrvGetNoPts(form._pixelChart.lChart, id)))
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub ShowsTheDipsOfARunAndFiltersThem()
         ' Started by View Dips, DipCheck gets the run's dip stream as a temporary file and deletes it.
         Dim dipFile As String = Path.Combine(Path.GetTempPath(), "dip" & Guid.NewGuid().ToString("N") & ".tmp")
