@@ -1,19 +1,30 @@
+Imports System.IO
+Imports System.Reflection
 Imports Microsoft.VisualBasic.ApplicationServices
+Imports Solrato.Data.ControlDataManagement
+Imports Solrato.Data.DataManagementBase
 Imports Solrato.S200.Control.InstrumentManagement
 
 ''' <summary>
 ''' Starts the control software through its own MyApplication, as its generated Main does, and
 ''' plays the user on a timer: accepts the licence agreement, docks a chip when the program asks
 ''' for one, reads the status bar once the instrument is ready, and leaves through File > Exit.
-''' Prints one line per finding ("name=value").
+''' Started with a result file that holds dips it views them and imports samples; with
+''' "rundips file" it runs a method that reads the dips into that result file; with "dips" it
+''' reads the dips in DipCheck. Prints one line per finding ("name=value").
 ''' </summary>
 Public Module ProgramSession
 
     Private _step As String = "licence"
     Private ReadOnly _started As Date = Date.Now
+    ''' <summary>The result file with dips that the session opens, or Nothing.</summary>
+    Private _resultFile As String
 
     <STAThread>
     Public Function Main(ByVal args() As String) As Integer
+        If args(0) = "dips" Then Return ReadDips()
+        If args(0) = "rundips" Then Return RunReadingDips(args(1))
+        If args(0).EndsWith(".blr") Then _resultFile = args(0)
         Dim driver As New Timer With {.Interval = 500}
         AddHandler driver.Tick, AddressOf PlayUser
         driver.Start()
@@ -56,6 +67,10 @@ Public Module ProgramSession
             End Select
         Next
         Dim mainForm As Form = Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(form) form.GetType().Name = "MainForm")
+        If _resultFile IsNot Nothing AndAlso mainForm IsNot Nothing Then
+            ViewDipsThenImport(mainForm)
+            Return
+        End If
         If _step <> "mainForm" OrElse mainForm Is Nothing OrElse Not mainForm.Visible Then Return
         Dim state As InstrumentState = InstrumentManager.Instance.InstrumentState
         If Not state.InstrumentOnline OrElse state.ChipState <> ChipState.DOCKED Then Return
@@ -75,6 +90,86 @@ Public Module ProgramSession
         Dim exitItem As ToolStripItem = fileMenu.DropDownItems.Cast(Of ToolStripItem)().First(Function(item) item.Name = "_exitToolStripMenuItem")
         mainForm.BeginInvoke(New MethodInvoker(AddressOf exitItem.PerformClick))
     End Sub
+
+    ''' <summary>
+    ''' On the result file's window: View Dips (behind the service login, at the window's own handler),
+    ''' then the sample import of a run setup, with the import enabled as Preferences enables it.
+    ''' </summary>
+    Private Sub ViewDipsThenImport(ByVal mainForm As Form)
+        Select Case _step
+            Case "mainForm"
+                Dim sensorgram As Form = Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(form) form.GetType().Name = "SensorgramForm")
+                If sensorgram Is Nothing Then Return
+                _step = "viewDips"
+                sensorgram.GetType().GetMethod("_viewResultFileDipsMenuItem_Click", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(sensorgram, {Nothing, EventArgs.Empty})
+            Case "viewDips"
+                ' DipCheck deletes the dip file once it has read it, and shows the dips until closed.
+                If Not CloseStartedProgram("DipCheck.exe", Directory.GetFiles(Path.GetTempPath(), "dip*.tmp").Length = 0) Then Return
+                _step = "import"
+                Solrato.S200.Control.S200Settings.ImportEnabled = True
+                Dim sampleFile As String = Path.Combine(Path.GetTempPath(), "SampleImport.xml")
+                File.Copy(Path.Combine(Application.StartupPath, "Samples", "PellaTec", "SampleImport.xml"), sampleFile)
+                mainForm.BeginInvoke(New MethodInvoker(Sub()
+                                                           Console.WriteLine("import=" & Solrato.S200.Control.ApplicationManagement.ControlSoftware.ImportSamleInformation(sampleFile, mainForm))
+                                                           Environment.Exit(0)
+                                                       End Sub))
+            Case "import"
+                CloseStartedProgram("Solrato S200 Sample and Position Import.exe", True)
+        End Select
+    End Sub
+
+    ''' <summary>
+    ''' Closes the program this session started whose command line names the file, once it has run
+    ''' for 3 seconds and the condition holds, and prints "started=command line, working folder".
+    ''' </summary>
+    Private Function CloseStartedProgram(ByVal file As String, ByVal condition As Boolean) As Boolean
+        For Each folder As String In Directory.GetDirectories("/proc")
+            Dim status As String = "", commandLine As String = ""
+            Try
+                status = IO.File.ReadAllText(Path.Combine(folder, "status"))
+                commandLine = IO.File.ReadAllText(Path.Combine(folder, "cmdline")).Replace(vbNullChar, " ").Trim()
+            Catch ex As Exception
+            End Try
+            If Not status.Contains("PPid:" & vbTab & Process.GetCurrentProcess().Id & vbLf) OrElse Not commandLine.Contains(file) Then Continue For
+            Dim started As Process = Process.GetProcessById(CInt(Path.GetFileName(folder)))
+            If (Date.Now - started.StartTime).TotalSeconds < 3 OrElse Not condition Then Return False
+            Console.WriteLine("started=" & commandLine & ", " & New DirectoryInfo(Path.Combine(folder, "cwd")).GetFiles(file).Length)
+            started.Kill()
+            Return True
+        Next
+        Return False
+    End Function
+
+    ''' <summary>Docks a chip on COM1 and runs a method that reads the dips (READDIP) into the result file.</summary>
+    Private Function RunReadingDips(ByVal fileName As String) As Integer
+        Dim manager As InstrumentManager = ConnectInstrument()
+        Dim runReady As RunReadyEventArgs = Nothing
+        AddHandler manager.RunReady, Sub(sender, e) runReady = e
+        manager.PrepareToDockChip()
+        manager.DockChip(New ChipInformation(Path.Combine(manager.PathToSystem, "CM5.ChipType"), "1001", "L-1", "IFC104", "IFC104", 4, 1))
+        Dim data As DataManager = NewResultFile(fileName)
+        manager.StartMethod("DEFINE APROG dips" & vbLf & "  CUSTCMD READDIP" & vbLf & "END" & vbLf & vbLf & "MAIN" & vbLf & "  APROG dips 20" & vbLf & "END" & vbLf, data, 0)
+        WaitUntil(Function() runReady IsNot Nothing, 120)
+        Console.WriteLine("dips=" & data.AppDataStreams.ContainsKey(AppDataStreams.Dip))
+        data.CloseFile()
+        manager.DisconnectFromInstrument()
+        Return 0
+    End Function
+
+    ''' <summary>Reads the dips in DipCheck from the instrument on COM1 and prints their minima ("dipMin=").</summary>
+    Private Function ReadDips() As Integer
+        DipCheck.Global.ComPort = 1
+        Using form As New DipCheck.ReadDipsFromInstrumentForm()
+            form.Show()
+            WaitUntil(Function() form._readFromInstrumentButton.Enabled AndAlso Not form._spotMapLink.Busy, 60)
+            form._readFromInstrumentButton.PerformClick()
+            WaitUntil(Function() form._dipComboBox.Items.Count = 4 AndAlso Not form._dipLink.Busy, 60)
+            For Each curve As DipCheck.XYCurve In form._dipComboBox.Items
+                Console.WriteLine("dipMin=" & CStr(curve.Tag))
+            Next
+        End Using
+        Return 0
+    End Function
 
     ''' <summary>Clicks after the timer tick returns, so a dialog the click opens does not stop the timer.</summary>
     Private Sub Click(ByVal button As Button)

@@ -1,1 +1,2 @@
 <Assembly: System.Runtime.CompilerServices.InternalsVisibleTo("DipCheck.Tests")>
+<Assembly: System.Runtime.CompilerServices.InternalsVisibleTo("MainProgram.Tests")>
