@@ -128,7 +128,11 @@ Namespace SimulatedInstrument
             SyncLock _stateLock
                 If text = _stateText Then Return
                 _stateText = text
-                File.WriteAllText(_stateFile, text)
+                Try
+                    File.WriteAllText(_stateFile, text)
+                Catch ex As IOException
+                    ' Another program on the port is writing it: its state stands.
+                End Try
             End SyncLock
         End Sub
 
