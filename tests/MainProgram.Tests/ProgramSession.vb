@@ -119,21 +119,22 @@ Public Module ProgramSession
     End Sub
 
     ''' <summary>
-    ''' Closes the program this session started whose command line names the file, once it has run
-    ''' for 3 seconds and the condition holds, and prints "started=command line, working folder".
+    ''' Closes the program this session started whose command line names it, once it has run for 3
+    ''' seconds and the condition holds, and prints "started=command line, 1" when its working folder
+    ''' holds it ("0" otherwise).
     ''' </summary>
-    Private Function CloseStartedProgram(ByVal file As String, ByVal condition As Boolean) As Boolean
+    Private Function CloseStartedProgram(ByVal program As String, ByVal condition As Boolean) As Boolean
         For Each folder As String In Directory.GetDirectories("/proc")
             Dim status As String = "", commandLine As String = ""
             Try
-                status = IO.File.ReadAllText(Path.Combine(folder, "status"))
-                commandLine = IO.File.ReadAllText(Path.Combine(folder, "cmdline")).Replace(vbNullChar, " ").Trim()
+                status = File.ReadAllText(Path.Combine(folder, "status"))
+                commandLine = File.ReadAllText(Path.Combine(folder, "cmdline")).Replace(vbNullChar, " ").Trim()
             Catch ex As Exception
             End Try
-            If Not status.Contains("PPid:" & vbTab & Process.GetCurrentProcess().Id & vbLf) OrElse Not commandLine.Contains(file) Then Continue For
+            If Not status.Contains("PPid:" & vbTab & Process.GetCurrentProcess().Id & vbLf) OrElse Not commandLine.Contains(program) Then Continue For
             Dim started As Process = Process.GetProcessById(CInt(Path.GetFileName(folder)))
             If (Date.Now - started.StartTime).TotalSeconds < 3 OrElse Not condition Then Return False
-            Console.WriteLine("started=" & commandLine & ", " & New DirectoryInfo(Path.Combine(folder, "cwd")).GetFiles(file).Length)
+            Console.WriteLine("started=" & commandLine & ", " & New DirectoryInfo(Path.Combine(folder, "cwd")).GetFiles(program).Length)
             started.Kill()
             Return True
         Next
