@@ -52,9 +52,8 @@ Public Class ImmobilizationTests
         Dim estimate As String = Assert.Single(_job.Values("estimate"))
         Dim minutes As Integer = CInt(estimate.Substring(0, estimate.IndexOf(" min")))
         Assert.Matches("\|Running buffer +[1-9][0-9]* ml for the run", estimate)
-        ' The cycle's last report point comes shortly before its end.
-        Dim lastPoint As Double = Double.Parse(Assert.Single(_job.Values("lastReportPointTime")), Globalization.CultureInfo.InvariantCulture)
-        Assert.InRange(minutes * 60.0, lastPoint * 0.8, lastPoint * 1.2 + 60)
+        Dim runLength As Double = Double.Parse(Assert.Single(_job.Values("runLength")), Globalization.CultureInfo.InvariantCulture)
+        Assert.InRange(minutes * 60.0, runLength * 0.8, runLength * 1.2 + 60)
     End Sub
 
     <Fact>

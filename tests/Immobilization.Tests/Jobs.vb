@@ -56,9 +56,12 @@ Public Module Jobs
         If _data Is Nothing Then Return
         Dim result As DataManager = ReopenResultFile(_data)
         PrintReportPoints(result.GetDataReader())
-        For Each curve As CurveItem In result.GetDataReader().GetCurves(New DataSelection("1"))
-            Console.WriteLine("lastReportPointTime=" & curve.ReportPoints.Cast(Of ReportPointItem)().Max(Function(point) point.Time).ToString(Globalization.CultureInfo.InvariantCulture))
+        ' The run's length: each cycle ends shortly after its last report point.
+        Dim runLength As Double = 0
+        For cycle As Integer = 1 To result.GetDataReader().Cycles.Count
+            runLength += result.GetDataReader().GetCurves(New DataSelection(CStr(cycle))).Cast(Of CurveItem)().SelectMany(Function(curve) curve.ReportPoints.Cast(Of ReportPointItem)()).Max(Function(point) point.Time)
         Next
+        Console.WriteLine("runLength=" & runLength.ToString(Globalization.CultureInfo.InvariantCulture))
         result.CloseFile()
     End Sub
 
