@@ -44,6 +44,7 @@ Namespace SimulatedInstrument
         Private _flow As Integer
         Private _flowPath As String = ""
         Private _standby As Char = "N"c
+        Private _standbyStart As Double
         Private _degasser As Char = "P"c
         Private _vacuum As Char = "O"c
         Private _light As Char = "D"c
@@ -61,7 +62,7 @@ Namespace SimulatedInstrument
                                            "intensity=0.5", "door_lock=0", "therm_o_default=25",
                                            "therm_t_default=20", "prototype_rack=0", "degas=Sanwa",
                                            "use_vacuum=False", "led_last_current=120", "chipload_data=0,0",
-                                           "chipload_offset=0", "therm_air_calib=8017,3003,1311"}
+                                           "chipload_offset=0", "therm_air_calib=8017,3003,1311", "standby_time=604800"}
                 Dim parts() As String = setting.Split("="c)
                 _config(parts(0)) = parts(1)
             Next
@@ -510,10 +511,12 @@ Namespace SimulatedInstrument
             Return ExitKilled
         End Function
 
-        ''' <summary>standby s starts standby, e ends it, m reports the state ("S" and N/S/R/E), with -dN repeatedly.</summary>
+        ''' <summary>standby s starts standby, e ends it, m reports the state ("S" and N/S/R/E), with -dN repeatedly
+        ''' and then, while running, the seconds left ("T") until standby_time seconds from its start end it.</summary>
         Private Function Standby(ByVal job As Job, ByVal args As List(Of String)) As Integer
             Select Case If(args.FirstOrDefault(), "").ToLowerInvariant()
                 Case "s"
+                    _standbyStart = Clock()
                     Return ChangeStandby(job, "S"c, "R"c)
                 Case "e"
                     If _standby = "N"c Then
@@ -527,10 +530,13 @@ Namespace SimulatedInstrument
                     job.Output("S" & reported)
                     While delay > 0
                         If Not job.Sleep(delay) Then Return ExitKilled
+                        Dim left As Double = Number(Setting("standby_time")) - (Clock() - _standbyStart)
+                        If _standby = "R"c AndAlso left <= 0 Then _standby = "N"c : _flow = 0
                         If _standby <> reported Then
                             reported = _standby
                             job.Output("S" & reported)
                         End If
+                        If reported = "R"c Then job.Output("T" & Math.Ceiling(left).ToString(CultureInfo.InvariantCulture))
                     End While
                     Return 0
             End Select

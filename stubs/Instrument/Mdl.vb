@@ -130,6 +130,8 @@ Namespace SimulatedInstrument
             If Not (Command.EndsWith("INJECT") OrElse Command.EndsWith("REGEN") OrElse Command = "CARRYOVER") Then Return Nothing
             Dim values As List(Of Double) = Numbers()
             Dim regeneration As Boolean = Command.EndsWith("REGEN")
+            ' SeqKInject predip position volume flow dissociation counter [-L]
+            If Command = "SEQKINJECT" AndAlso Args.Count >= 5 Then values = Args.Skip(2).Take(3).Select(Function(arg) Val(arg)).ToList()
             If values.Count >= 3 AndAlso Not regeneration Then values = values.Skip(values.Count - 3).ToList() Else values.Add(0)
             If values.Count < 3 OrElse values(values.Count - 2) <= 0 Then Return Tuple.Create(60.0, 0.0)
             Dim volume As Double = values(values.Count - 3)

@@ -62,6 +62,14 @@ Public Class InstrumentManagerTests
     End Sub
 
     <Fact>
+    Public Sub StandbyRunsWithTheTimeLeftUntilStopped()
+        Dim standby() As String = Assert.Single(_session.Values("standby")).Split(":"c)
+        Assert.Equal("RUN", standby(0))
+        Assert.True(CInt(standby(1)) > 0, standby(1))
+        Assert.Equal({"IDLE"}, _session.Values("standbyStopped"))
+    End Sub
+
+    <Fact>
     Public Sub InstrumentErrorIsWordedFromTheErrorList()
         Dim message As String = Assert.Single(_session.Values("instrumentError"))
         Assert.Contains("[082:002]", message)

@@ -79,6 +79,15 @@ Public Module InstrumentSession
                 Console.WriteLine("event=" & cycleEvent.EventId & ":" & Solrato.S200.SharedModules.CycleEventFormatter.FormatEvent(cycleEvent.EventId, cycleEvent.Parameters))
             Next
             result.CloseFile()
+
+            ' Tools > Standby and Stop Standby: the monitor's lines give the running state and the seconds left.
+            Dim standbyLeft As Integer
+            AddHandler manager.Standby, Sub(sender, e) If e.StandbyState = StandbyState.RUN Then standbyLeft = e.TimeInSeconds
+            manager.StartStandby(True)
+            WaitUntil(Function() standbyLeft > 0, 30)
+            Console.WriteLine("standby=" & manager.InstrumentState.StandbyState.ToString() & ":" & standbyLeft)
+            manager.StopStandby()
+            Console.WriteLine("standbyStopped=" & manager.InstrumentState.StandbyState.ToString())
         Finally
             manager.DisconnectFromInstrument()
             Directory.Delete(folder, True)
