@@ -52,6 +52,8 @@ Public Class Message
     ''' colon, so they are always shown.
     ''' </summary>
     Public Sub ReplaceInText(ByVal ParamArray arguments() As Object)
+        ' A caller may hand over its argument array unset (Nothing): no arguments.
+        If arguments Is Nothing Then Return
         Dim unused As New List(Of String)
         For i As Integer = 0 To arguments.Length - 1
             Dim place As String = "{" & i.ToString() & "}"

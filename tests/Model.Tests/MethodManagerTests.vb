@@ -108,4 +108,16 @@ Public Class MethodManagerTests
         Assert.True(MethodManager.Instance.VerifyMethod(message, VerificationMode.templateMode), message.ToString())
         Assert.True(carryOver.Verify(message))
     End Sub
+
+    <Fact>
+    Public Sub VerificationFlagsAReportPointWithoutAName()
+        Dim classes = NewMethod()
+        Dim cycle As CycleAdapter = AddCycleInAssayStep("Unnamed")
+        Dim commandId As String = cycle.InsertCommand(classes("Sample"))
+        cycle.AddReportPoint(Nothing, 10, CycleAdapter.TypeBeforeAfter.afterInject, CycleAdapter.TypeStartEnd.injectEnd, commandId, "Sample", "", 5, CycleAdapter.TypeBaseLine.no, "")
+        Dim message As New StringBuilder
+
+        Assert.False(MethodManager.Instance.VerifyMethod(message, VerificationMode.templateMode))
+        Assert.Contains("A report point has a name that is missing or not valid.", message.ToString())
+    End Sub
 End Class
