@@ -18,15 +18,19 @@ Public Class DipCheckTests
         Loop
     End Sub
 
-    <Fact>
-    Public Sub ReadsTheDipsOfTheIfcRowsAndFindsTheirCentres()
-        ' A chip is docked on the instrument on COM7, so its rows show dips.
+    Private Shared Sub DockChipOnCom7()
         Using chip As New ComLink()
             chip.ComPort = 7
             chip.Spawn = "dock D"
             PumpUntil(Function() Not chip.Busy)
         End Using
         [Global].ComPort = 7
+    End Sub
+
+    <Fact>
+    Public Sub ReadsTheDipsOfTheIfcRowsAndFindsTheirCentres()
+        ' A chip is docked on the instrument on COM7, so its rows show dips.
+        DockChipOnCom7()
 
         Using form As New ReadDipsFromInstrumentForm()
             form.Show()
@@ -52,12 +56,7 @@ Public Class DipCheckTests
     <Fact>
     Public Sub DetectorViewReadsTheDetectorAndChartsARowAndAPixel()
         ' As "DipCheck.exe /DETECTOR" starts it, on the instrument on COM7 with a chip docked.
-        Using chip As New ComLink()
-            chip.ComPort = 7
-            chip.Spawn = "dock D"
-            PumpUntil(Function() Not chip.Busy)
-        End Using
-        [Global].ComPort = 7
+        DockChipOnCom7()
 
         Using form As New DetectorViewForm()
             form.Show()
