@@ -17,6 +17,7 @@ Public Module Jobs
     Private _folder As String
     Private _data As Solrato.Data.ControlDataManagement.DataManager
     Private _runReady As String
+    Private _importProgram As String
 
     <STAThread>
     Public Function Main(ByVal args() As String) As Integer
@@ -24,6 +25,7 @@ Public Module Jobs
         Console.WriteLine("initialized")
         Select Case args(0)
             Case "builder" : Builder()
+            Case "positions" : Positions()
         End Select
         Return 0
     End Function
@@ -69,6 +71,74 @@ Public Module Jobs
             Directory.Delete(folder, True)
         End Try
     End Sub
+
+    ''' <summary>
+    ''' Setup Run's position import: a new method with two samples is taken to the rack positions step,
+    ''' whose Custom Position Import starts the import program (007) as installed on the step's positions.
+    ''' The program places the samples where its last sample import placed them (test data: the file the
+    ''' user's Send saved, named in its settings, under the job's folder as the user's data folder), and
+    ''' the step takes back what it wrote.
+    ''' </summary>
+    Private Sub Positions()
+        _folder = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), "PositionImport_" & Guid.NewGuid().ToString("N"))).FullName
+        _importProgram = Path.Combine(Application.StartupPath, "Sample And Position Import", "Solrato S200 Sample and Position Import.exe")
+        Dim saved As String = Path.Combine(_folder, "run.sampledata")
+        Dim samples As New System.Text.StringBuilder("<sampleData><AssayStep><AssayStepIndex>1</AssayStepIndex><AssayStepName>Assay step1</AssayStepName></AssayStep>")
+        For Each placed As String() In {New String() {"1", "R1 B3"}, New String() {"2", "R1 C4"}}
+            samples.Append("<Command><AssayStepIndex>1</AssayStepIndex><CommandName>Sample 1</CommandName><Position>" & placed(1) & "</Position><RowNumber>" & placed(0) & "</RowNumber></Command>")
+            samples.Append("<FieldValue><AssayStepIndex>1</AssayStepIndex><RowNumber>" & placed(0) & "</RowNumber><CommandName>Sample 1</CommandName><FieldName>Sample solution</FieldName><Value>Sample " & placed(0) & "</Value></FieldValue>")
+        Next
+        File.WriteAllText(saved, samples.ToString() & "<GeneralSettings><Setting>Rack1</Setting><Value>96 Well Microplate</Value></GeneralSettings><GeneralSettings><Setting>Rack2</Setting><Value>Reagent Rack 2</Value></GeneralSettings></sampleData>")
+        ' Its settings as Mono keeps them per user and program location (the hash of the program's URI).
+        Environment.SetEnvironmentVariable("XDG_DATA_HOME", _folder)
+        Dim hash As String = String.Concat(Security.Cryptography.SHA1.Create().ComputeHash(System.Text.Encoding.UTF8.GetBytes(New Uri(_importProgram).AbsoluteUri)).Select(Function(b) b.ToString("x2")))
+        Dim settings As String = Directory.CreateDirectory(Path.Combine(_folder, "PellaTec", Path.GetFileName(_importProgram) & "_Url_" & hash)).FullName
+        Const section As String = "System.Configuration.{0}, System, Version=4.0.0.0, Culture=neutral, PublicKeyToken=b77a5c561934e089"
+        File.WriteAllText(Path.Combine(settings, "user.config"), "<configuration><configSections><sectionGroup name=""userSettings"" type=""" & String.Format(section, "UserSettingsGroup") & """><section name=""PellaTec.My.MySettings"" type=""" & String.Format(section, "ClientSettingsSection") & """ /></sectionGroup></configSections>" & _
+                          "<userSettings><PellaTec.My.MySettings><setting name=""FileNames"" serializeAs=""Xml""><value><ArrayOfString><string>" & saved & "</string></ArrayOfString></value></setting></PellaTec.My.MySettings></userSettings></configuration>")
+        Try
+            RunWizard(New WizardService(ApplicationManager.Wizards.GetWizard("methodRunWizard")), _
+                      New KeyValuePair(Of String, UserStep)("MainForm", AddressOf RunSampleMethod), _
+                      New KeyValuePair(Of String, UserStep)("RunSetUp", AddressOf ChooseFlowPath), _
+                      New KeyValuePair(Of String, UserStep)("EnterRunVariablesForm", AddressOf PressNext), _
+                      New KeyValuePair(Of String, UserStep)("CycleRunList", AddressOf PressNext), _
+                      New KeyValuePair(Of String, UserStep)("SystemPreparationWizardStep", AddressOf PressNext), _
+                      New KeyValuePair(Of String, UserStep)("RackPositionsWizardStep", AddressOf ImportPositions), _
+                      New KeyValuePair(Of String, UserStep)("WaitingForImportDialogBox", Function(form) True))
+        Finally
+            Directory.Delete(_folder, True)
+        End Try
+    End Sub
+
+    ''' <summary>The new method's editor: a sample cycle with two samples, then Run.</summary>
+    Private Function RunSampleMethod(ByVal form As Form) As Boolean
+        Dim manager As MethodManager = MethodManager.Instance
+        Dim cycle As CycleAdapter = manager.FetchCycleAdapter(CStr(manager.FetchAllCycles().Item(0).Key))
+        cycle.InsertCommand(MethodManager.GetAvailableCommands().Cast(Of AvailableCommandInformation)().First(Function(command) command.CommandName = "Sample").CommandClassName)
+        Dim sampleStep As String = CStr(manager.FetchAllBlocks().Item(0).Key)
+        manager.FetchBlockAdapter(sampleStep).BlockType = "Sample"
+        manager.ConnectBlockToCycle(sampleStep, cycle.CycleId, New System.Text.StringBuilder)
+        Dim table As CycleDataTableAdapter = manager.FetchBlockAdapter(sampleStep).GetCycleDataTableAdapter()
+        For row As Integer = 0 To 1
+            table.AddRow()
+            table.UpdateVariableValue(row, CStr(table.CreateFields().Cast(Of DictionaryEntry)().First(Function(field) table.IsUserDefined(CStr(field.Key))).Key), "Sample " & (row + 1))
+        Next
+        Click(form, "_runButton")
+        Return True
+    End Function
+
+    ''' <summary>The rack positions step: its positions, Menu > Custom Position Import, its positions again, then Close.</summary>
+    Private Function ImportPositions(ByVal form As Form) As Boolean
+        Dim grid As Syncfusion.Windows.Forms.Grid.GridControl = FindControl(Of Syncfusion.Windows.Forms.Grid.GridControl)(form)
+        For Each stage As String In {"before", "after"}
+            For row As Integer = 1 To grid.RowCount
+                Console.WriteLine(stage & "=" & grid(row, 1).Text & "|" & grid(row, 3).Text)
+            Next
+            If stage = "before" Then CType(form.GetType().GetProperty("_automaticPositionImportMenuItem", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(form), MenuItem).PerformClick()
+        Next
+        Click(form, "_closeButton")
+        Return True
+    End Function
 
     ''' <summary>The new method's editor: three cycle types, each in an assay step of its own, then Save and Close.</summary>
     Private Function BuildMethod(ByVal form As Form) As Boolean
@@ -249,6 +319,8 @@ Public Module Jobs
             Case "PrepareNewRunDataManager"
                 _data = NewResultFile(Path.Combine(_folder, "builder.blr"))
                 result = _data
+            Case "get_ImportRackPositionsEnabled" : result = _importProgram IsNot Nothing
+            Case "get_ImportRackPositionsProgram" : result = _importProgram
             Case "GetInstrumentChip" : result = Solrato.S200.Control.InstrumentManagement.InstrumentManager.Instance.InstrumentState.Chip
             Case "MessageBox", "CustomMessageBox" : result = ControlSoftwareProxy.AnswerMessage(callMessage, "Do not save")
             Case "StartMDLMethod"

@@ -45,4 +45,15 @@ Public Class MethodBuilderTests
         Assert.DoesNotContain(session, Function(line) line.StartsWith("exception=") OrElse line.StartsWith("unexpected="))
     End Sub
 
+    <Fact>
+    Public Sub SetupRunPositionImportTakesBackThePositionsTheImportProgramWrote()
+        Dim lines As List(Of String) = Job.Run("positions", Nothing, 60)
+        Dim all As String = String.Join(vbLf, lines)
+        ' The step placed the samples itself; the import program placed them as its last sample import did.
+        Assert.True(lines.Contains("before=R1 H12|Sample 1"), all)
+        Assert.True(lines.Contains("message=All positions have been imported."), all)
+        Assert.True(lines.Contains("after=R1 B3|Sample 1"), all)
+        Assert.True(lines.Contains("after=R1 C4|Sample 2"), all)
+    End Sub
+
 End Class
