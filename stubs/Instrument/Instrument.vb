@@ -30,7 +30,8 @@ Namespace SimulatedInstrument
         Private ReadOnly _stateLock As New Object
         Private _stateText As String = ""
         Private ReadOnly _config As New Dictionary(Of String, String)(StringComparer.OrdinalIgnoreCase)
-        Private ReadOnly _files As New Dictionary(Of String, Byte())(StringComparer.OrdinalIgnoreCase)
+        ''' <summary>Guards the device's files, kept in a folder beside the state file as the device keeps them.</summary>
+        Private ReadOnly _filesLock As New Object
         Private ReadOnly _links As New Dictionary(Of String, ComLink)
         Private ReadOnly _eventPumps As New List(Of Job)
         Private ReadOnly _analysis As Thermostat
@@ -224,17 +225,25 @@ Namespace SimulatedInstrument
         Friend Function Download(ByVal pcFile As String, ByVal os9File As String, ByVal append As Boolean) As Integer
             If Not File.Exists(pcFile) Then Return ExitNotFound
             Dim data() As Byte = File.ReadAllBytes(pcFile)
-            SyncLock _files
-                If append AndAlso _files.ContainsKey(os9File) Then data = _files(os9File).Concat(data).ToArray()
-                _files(os9File) = data
+            SyncLock _filesLock
+                Dim stored As String = StoredFile(os9File)
+                If append AndAlso File.Exists(stored) Then data = File.ReadAllBytes(stored).Concat(data).ToArray()
+                Directory.CreateDirectory(Path.GetDirectoryName(stored))
+                File.WriteAllBytes(stored, data)
             End SyncLock
             Return 0
         End Function
 
+        ''' <summary>Where the device keeps a file: its names ignore case.</summary>
+        Private Function StoredFile(ByVal os9File As String) As String
+            Return Path.Combine(_stateFile & ".files", Uri.EscapeDataString(os9File.ToLowerInvariant()))
+        End Function
+
         Friend Function Upload(ByVal os9File As String, ByVal pcFile As String, ByVal append As Boolean) As Integer
             Dim data() As Byte = Nothing
-            SyncLock _files
-                If Not _files.TryGetValue(os9File, data) Then Return ExitNoFile
+            SyncLock _filesLock
+                If Not File.Exists(StoredFile(os9File)) Then Return ExitNoFile
+                data = File.ReadAllBytes(StoredFile(os9File))
             End SyncLock
             If append AndAlso File.Exists(pcFile) Then data = File.ReadAllBytes(pcFile).Concat(data).ToArray()
             File.WriteAllBytes(pcFile, data)

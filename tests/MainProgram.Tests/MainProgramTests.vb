@@ -89,6 +89,13 @@ Public Class MainProgramTests
     End Sub
 
     <Fact>
+    Public Sub AChipDockedInTheMainProgramIsStillDockedWhenTheProgramConnectsAgain()
+        ' The instrument kept the chip information the program downloaded when it docked the chip.
+        Dim reconnect As New Job("reconnect", Nothing, 90, ProgramSessionFixture.TempFolder)
+        Assert.Equal({"DOCKED"}, reconnect.Values("reconnectedChip"))
+    End Sub
+
+    <Fact>
     Public Sub FileExitAsksAndCloses()
         Assert.Equal({"Yes,No"}, _session.Values("question"))
         Assert.Equal({"closing"}, _session.Values("exited"))

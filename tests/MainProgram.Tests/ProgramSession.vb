@@ -29,6 +29,7 @@ Public Module ProgramSession
     <STAThread>
     Public Function Main(ByVal args() As String) As Integer
         If args(0) = "dips" Then Return ReadDips()
+        If args(0) = "reconnect" Then Return Reconnect()
         If args(0) = "rundips" Then Return RunReadingDips(args(1))
         If args(0).EndsWith(".blr") Then _resultFile = args(0)
         Dim driver As New Timer With {.Interval = 500}
@@ -263,6 +264,14 @@ Public Module ProgramSession
         WaitUntil(Function() runReady IsNot Nothing, 120)
         Console.WriteLine("dips=" & data.AppDataStreams.ContainsKey(AppDataStreams.Dip))
         data.CloseFile()
+        manager.DisconnectFromInstrument()
+        Return 0
+    End Function
+
+    ''' <summary>Connects again to the instrument on COM1 and prints its chip state ("reconnectedChip=").</summary>
+    Private Function Reconnect() As Integer
+        Dim manager As InstrumentManager = ConnectInstrument()
+        Console.WriteLine("reconnectedChip=" & manager.InstrumentState.ChipState.ToString())
         manager.DisconnectFromInstrument()
         Return 0
     End Function
