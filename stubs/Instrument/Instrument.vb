@@ -242,8 +242,9 @@ Namespace SimulatedInstrument
         Friend Function Upload(ByVal os9File As String, ByVal pcFile As String, ByVal append As Boolean) As Integer
             Dim data() As Byte = Nothing
             SyncLock _filesLock
-                If Not File.Exists(StoredFile(os9File)) Then Return ExitNoFile
-                data = File.ReadAllBytes(StoredFile(os9File))
+                Dim stored As String = StoredFile(os9File)
+                If Not File.Exists(stored) Then Return ExitNoFile
+                data = File.ReadAllBytes(stored)
             End SyncLock
             If append AndAlso File.Exists(pcFile) Then data = File.ReadAllBytes(pcFile).Concat(data).ToArray()
             File.WriteAllBytes(pcFile, data)

@@ -84,13 +84,9 @@ Public Module ProgramSession
                     _step = "serviceRefused"
                     Return
                 Case "MessageDialogBox"
-                    If _step = "serviceRefused" Then
-                        Console.WriteLine("serviceMessage=" & CStr(form.GetType().GetField("_messageText", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(form)))
-                        Click(Find(Of Button)(form).First(Function(button) button.Text = "OK"))
-                        Return
-                    End If
-                    If _noChip = "tools" Then
-                        Console.WriteLine("refused=" & CStr(form.GetType().GetField("_messageText", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(form)))
+                    If _step = "serviceRefused" OrElse _noChip = "tools" Then
+                        ' A message the user only acknowledges: the refused password or a tool that needs a chip.
+                        Console.WriteLine(If(_step = "serviceRefused", "serviceMessage=", "refused=") & CStr(form.GetType().GetField("_messageText", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(form)))
                         Click(Find(Of Button)(form).First(Function(button) button.Text = "OK"))
                         Return
                     End If
