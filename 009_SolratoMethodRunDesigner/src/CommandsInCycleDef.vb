@@ -163,6 +163,7 @@ Public Class CommandsInCycleDef
     Private Sub PopulateCommandsTreeView()
 
         _commandSequenceTreeView.Nodes.Clear()
+        _currentCommandIdNode = Nothing
 
         ' When called inside an update, the caller decides what happens to the editing area.
         If Not _uiUpdateInprogress Then

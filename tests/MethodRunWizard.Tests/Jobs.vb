@@ -26,6 +26,7 @@ Public Module Jobs
         Select Case args(0)
             Case "builder" : Builder()
             Case "positions" : Positions()
+            Case "cycletypes" : RunWizard(New WizardService(ApplicationManager.Wizards.GetWizard("methodRunWizard")), New KeyValuePair(Of String, UserStep)("MainForm", AddressOf NewCycleType))
         End Select
         Return 0
     End Function
@@ -109,6 +110,30 @@ Public Module Jobs
             Directory.Delete(_folder, True)
         End Try
     End Sub
+
+    ''' <summary>
+    ''' Cycle Types of a new method: Capture and Sample inserted into Cycle_1, then New, and Solvent
+    ''' correction and Regeneration inserted into the new cycle type; then each cycle type selected in turn.
+    ''' </summary>
+    Private Function NewCycleType(ByVal form As Form) As Boolean
+        Click(form, "_defineCyclesButton")
+        Dim commands As ComboBox = CType(form.Controls.Find("_availableCommandsComboBox", True)(0), ComboBox)
+        For Each command As String In {"Capture", "Sample", "New", "Solvent correction", "Regeneration"}
+            If command = "New" Then Click(form, "_newCycleButton") : Continue For
+            commands.SelectedIndex = commands.FindStringExact(command)
+            Click(form, "_insertCommandButton")
+        Next
+        Dim grid As Syncfusion.Windows.Forms.Grid.GridControl = CType(form.Controls.Find("_cyclesInMethodGrid", True)(0), Syncfusion.Windows.Forms.Grid.GridControl)
+        For Each row As Integer In {1, 2, 1, 2}
+            grid.CurrentCell.MoveTo(row, 1, Syncfusion.Windows.Forms.Grid.GridSetCurrentCellOptions.SendMouseEvent)
+            Application.DoEvents()
+        Next
+        For Each cycle As DictionaryEntry In MethodManager.Instance.FetchAllCycles()
+            Console.WriteLine("cycle=" & CStr(cycle.Value) & ":" & String.Join(",", From command As CommandInformation In MethodManager.Instance.FetchCycleAdapter(CStr(cycle.Key)).GetListOfCommandInformation() Select command.CommandName))
+        Next
+        Click(form, "_closeButton")
+        Return True
+    End Function
 
     ''' <summary>The new method's editor: a sample cycle with two samples, then Run.</summary>
     Private Function RunSampleMethod(ByVal form As Form) As Boolean

@@ -56,4 +56,13 @@ Public Class MethodBuilderTests
         Assert.True(lines.Contains("after=R1 C4|Sample 2"), all)
     End Sub
 
+    <Fact>
+    Public Sub ANewCycleTypeTakesTheCommandsInsertedIntoIt()
+        Dim lines As List(Of String) = Job.Run("cycletypes", Nothing, 60)
+        Dim all As String = String.Join(vbLf, lines)
+        Assert.True(lines.Contains("cycle=Cycle_1:Capture,Sample"), all)
+        Assert.True(lines.Contains("cycle=Cycle_2:Solvent correction,Regeneration"), all)
+        Assert.DoesNotContain(lines, Function(line) line.StartsWith("exception=") OrElse line.StartsWith("unexpected="))
+    End Sub
+
 End Class
