@@ -26,6 +26,11 @@ Public Module Jobs
         Select Case args(0)
             Case "builder" : Builder()
             Case "positions" : Positions()
+            Case "variables"
+                RunWizard(New WizardService(ApplicationManager.Wizards.GetWizard("methodRunWizard")), _
+                          New KeyValuePair(Of String, UserStep)("MainForm", AddressOf RunSampleMethod), _
+                          New KeyValuePair(Of String, UserStep)("RunSetUp", AddressOf ChooseFlowPath), _
+                          New KeyValuePair(Of String, UserStep)("EnterRunVariablesForm", AddressOf ChangeVariables))
         End Select
         Return 0
     End Function
@@ -124,6 +129,26 @@ Public Module Jobs
             table.UpdateVariableValue(row, CStr(table.CreateFields().Cast(Of DictionaryEntry)().First(Function(field) table.IsUserDefined(CStr(field.Key))).Key), "Sample " & (row + 1))
         Next
         Click(form, "_runButton")
+        Return True
+    End Function
+
+    ''' <summary>
+    ''' The run variables step: the samples are changed in the model, as an import changes them, and the
+    ''' view is initialized again, as the import then does; the variables grid's values, then Close.
+    ''' </summary>
+    Private Function ChangeVariables(ByVal form As Form) As Boolean
+        Dim table As CycleDataTableAdapter = MethodManager.Instance.FetchBlockAdapter(CStr(MethodManager.Instance.FetchAllBlocks().Item(0).Key)).GetCycleDataTableAdapter()
+        Dim field As String = CStr(table.CreateFields().Cast(Of DictionaryEntry)().First(Function(entry) table.IsUserDefined(CStr(entry.Key))).Key)
+        table.AddRow()
+        For row As Integer = 0 To 2
+            table.UpdateVariableValue(row, field, "Imported " & (row + 1))
+        Next
+        FindControl(Of Solrato.MethodRun.Designer.MethodVariablesView)(form).Initialize(Solrato.MethodRun.Designer.EnterVariablesViewPurpose.RunSetup, True)
+        Dim grid As Syncfusion.Windows.Forms.Grid.GridControl = CType(form.Controls.Find("_variablesGridControl", True)(0), Syncfusion.Windows.Forms.Grid.GridControl)
+        For row As Integer = 1 To grid.RowCount
+            Console.WriteLine("variables=" & String.Join("|", From col As Integer In Enumerable.Range(1, grid.ColCount) Select grid(row, col).Text))
+        Next
+        Click(form, "_closeButton")
         Return True
     End Function
 

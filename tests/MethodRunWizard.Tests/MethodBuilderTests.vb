@@ -56,4 +56,13 @@ Public Class MethodBuilderTests
         Assert.True(lines.Contains("after=R1 C4|Sample 2"), all)
     End Sub
 
+    <Fact>
+    Public Sub RunVariablesShowTheChangedSamplesWhenInitializedAgain()
+        Dim lines As List(Of String) = Job.Run("variables", Nothing, 60)
+        Dim all As String = String.Join(vbLf, lines)
+        ' As after a sample import: the three samples now in the model, not the two from before.
+        Assert.Equal(3, lines.FindAll(Function(line) line.StartsWith("variables=") AndAlso line.Contains("Imported ")).Count)
+        Assert.DoesNotContain(lines, Function(line) line.StartsWith("variables=") AndAlso line.Contains("Sample "))
+    End Sub
+
 End Class

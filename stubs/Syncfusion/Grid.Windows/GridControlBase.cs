@@ -148,6 +148,8 @@ namespace Syncfusion.Windows.Forms.Grid
         internal void OnModelLayoutChanged()
         {
             if (_updateCount > 0 || IsDisposed) return;
+            // No current cell stays in rows or columns the grid no longer has.
+            if (CurrentCell.RowIndex > RowCount || CurrentCell.ColIndex > ColCount) CurrentCell.Deactivate(true);
             CurrentCell.RefreshRenderer();
             UpdateScrollBars();
             CurrentCell.RepositionEditor();
