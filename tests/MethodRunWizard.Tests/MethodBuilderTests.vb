@@ -59,10 +59,8 @@ Public Class MethodBuilderTests
     <Fact>
     Public Sub RunVariablesShowTheChangedSamplesWhenInitializedAgain()
         Dim lines As List(Of String) = Job.Run("variables", Nothing, 60)
-        Dim all As String = String.Join(vbLf, lines)
         ' As after a sample import: the three samples now in the model, not the two from before.
-        Assert.Equal(3, lines.FindAll(Function(line) line.StartsWith("variables=") AndAlso line.Contains("Imported ")).Count)
-        Assert.DoesNotContain(lines, Function(line) line.StartsWith("variables=") AndAlso line.Contains("Sample "))
+        Assert.Equal(New String() {"variables=Imported 1", "variables=Imported 2", "variables=Imported 3"}, lines.Where(Function(line) line Like "variables=* #").ToArray())
     End Sub
 
 End Class
