@@ -65,4 +65,11 @@ Public Class MethodBuilderTests
         Assert.DoesNotContain(lines, Function(line) line.StartsWith("exception=") OrElse line.StartsWith("unexpected="))
     End Sub
 
+    <Fact>
+    Public Sub RunVariablesShowTheChangedSamplesWhenInitializedAgain()
+        Dim lines As List(Of String) = Job.Run("variables", Nothing, 60)
+        ' As after a sample import: the three samples now in the model, not the two from before.
+        Assert.Equal(New String() {"variables=Imported 1", "variables=Imported 2", "variables=Imported 3"}, lines.Where(Function(line) line Like "variables=* #").ToArray())
+    End Sub
+
 End Class
