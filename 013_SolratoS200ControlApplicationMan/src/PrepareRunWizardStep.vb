@@ -450,6 +450,8 @@ Friend Class PrepareRunWizardStep
                 winHeight = winHeight - _fontStyleToolStrip.Height
             End If
 
+            ' A stored size is already autoscaled; the form's own scaling on Load would enlarge it again.
+            If hasBag Then AutoScale = False
             Size = New Size(winWidth, winHeight)
 
             _wizardService.SetWizardPosition(Me)

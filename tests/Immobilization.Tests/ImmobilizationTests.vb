@@ -56,6 +56,14 @@ Public Class ImmobilizationTests
         Assert.InRange(minutes * 60.0, runLength * 0.8, runLength * 1.2 + 60)
     End Sub
 
+    ''' <summary>A template saved at Prepare Run and opened again shows that step at the width it was saved with.</summary>
+    <Fact>
+    Public Sub AReopenedTemplateShowsPrepareRunAtItsSavedSize()
+        Dim widths As List(Of String) = Job.Run("reopen", Nothing, 120).Where(Function(line) line.StartsWith("prepareRun=")).ToList()
+        Assert.Equal(2, widths.Count)
+        Assert.Equal(widths(0), widths(1))
+    End Sub
+
     <Fact>
     Public Sub TheCycleRunsTheChipMethodWithTheAimForLevelCommands()
         Dim mdl As String = Assert.Single(_job.Values("mdl")).Replace("\n", vbLf)

@@ -16,6 +16,7 @@ Public Module Jobs
     Private _data As DataManager
     Private _wizard As IWizard
     Private _runReady As Boolean
+    Private _reopen As Boolean
 
     <STAThread>
     Public Function Main(ByVal args() As String) As Integer
@@ -28,7 +29,8 @@ Public Module Jobs
         Try
             manager.PrepareToDockChip()
             manager.DockChip(New ChipInformation(Path.Combine(manager.PathToSystem, "CM5.ChipType"), "1001", "L-1", "IFC104", "IFC104", 4, 1))
-            Immobilize()
+            Dim definition As WizardDefinition = ApplicationManager.Wizards.GetWizard("immobilizationWizard")
+            If args.Contains("reopen") Then Reopen(definition) Else Immobilize(New WizardService(definition))
         Finally
             manager.DisconnectFromInstrument()
             Directory.Delete(_folder, True)
@@ -36,9 +38,7 @@ Public Module Jobs
         Return 0
     End Function
 
-    Private Sub Immobilize()
-        Dim definition As WizardDefinition = ApplicationManager.Wizards.GetWizard("immobilizationWizard")
-        Dim service As New WizardService(definition)
+    Private Sub Immobilize(ByVal service As WizardService)
         _wizard = service.Wizard
         Using timer As New System.Windows.Forms.Timer With {.Interval = 300}
             Dim seen As New HashSet(Of Form)
@@ -48,7 +48,7 @@ Public Module Jobs
                                        Next
                                    End Sub
             timer.Start()
-            _wizard.StartWizard(WizardMode.Edit, definition, service)
+            _wizard.StartWizard(WizardMode.Edit, service.WizardDefinition, service)
             Console.WriteLine("started=" & (_data IsNot Nothing))
             If _data IsNot Nothing Then WaitUntil(Function() _runReady, 150)
         End Using
@@ -63,6 +63,20 @@ Public Module Jobs
         Next
         Console.WriteLine("runLength=" & runLength.ToString(Globalization.CultureInfo.InvariantCulture))
         result.CloseFile()
+    End Sub
+
+    ''' <summary>
+    ''' A new wizard closed at Prepare Run, its template saved there (Save), then opened again and closed at
+    ''' Prepare Run: the step's window width each time ("prepareRun=").
+    ''' </summary>
+    Private Sub Reopen(ByVal definition As WizardDefinition)
+        _reopen = True
+        Dim service As New WizardService(definition)
+        Dim template As String = Path.Combine(_folder, "Immob." & definition.TemplateExtension)
+        ' The file name the Save As dialog would give, so that Save writes in place.
+        service.PropertyBags.Save(template)
+        Immobilize(service)
+        Immobilize(New WizardService(definition, template))
     End Sub
 
     ''' <summary>The user in a dialog the wizard or the prepare-run steps open.</summary>
@@ -87,6 +101,11 @@ Public Module Jobs
                     Console.WriteLine("mdl=" & method.GenerateMethodIgnorePositions().Replace(vbCr, "").Replace(vbLf, "\n"))
                     Click(form, "_nextButton")
                 Case "PrepareRunWizardStep"
+                    If _reopen Then
+                        Console.WriteLine("prepareRun=" & form.Width)
+                        Click(form, "_closeButton")
+                        Exit Select
+                    End If
                     ' The run's estimates, as the step shows them.
                     Console.WriteLine("estimate=" & form.Controls.Find("_estimatedRuntimeLabel", True)(0).Text & "|" & form.Controls.Find("_bufferANameLabel", True)(0).Text.Replace(vbCr, "").Replace(vbLf, " "))
                     Click(form, "_nextButton")
@@ -131,7 +150,7 @@ Public Module Jobs
                 result = _data
             Case "GetInstrumentChip" : result = InstrumentManager.Instance.InstrumentState.Chip
             Case "StartMDLMethod" : result = StartMDLMethod(CStr(callMessage.Args(0)), CType(callMessage.Args(3), RunSettings))
-            Case "MessageBox", "CustomMessageBox" : result = ControlSoftwareProxy.AnswerMessage(callMessage, "Do not save")
+            Case "MessageBox", "CustomMessageBox" : result = ControlSoftwareProxy.AnswerMessage(callMessage, If(_reopen, "Save", "Do not save"))
             Case "ShowExceptionMessage", "LogException" : ControlSoftwareProxy.PrintException("exception", callMessage)
             Case Else : Return False
         End Select
