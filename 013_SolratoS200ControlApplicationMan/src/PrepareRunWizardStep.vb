@@ -572,8 +572,6 @@ Friend Class PrepareRunWizardStep
         _fontsToolStripComboBox.SelectedItem = "Tahoma"
         If _fontsToolStripComboBox.SelectedItem Is Nothing Then _fontsToolStripComboBox.SelectedItem = "Times New Roman"
 
-        ResetFontSizeComboBox()
-        ChangeFont()
         InitializeBuffers()
 
     End Sub
@@ -744,6 +742,8 @@ Friend Class PrepareRunWizardStep
     Protected Overrides Sub OnShown(ByVal e As System.EventArgs)
         MyBase.OnShown(e)
 
+        ResetFontSizeComboBox()
+        ChangeFont()
         _nextButton.Focus()
     End Sub
 

@@ -68,4 +68,14 @@ Public Class ImmobilizationTests
         ' Pre-concentration comes before the ligand pulses, which come before the final injection.
         Assert.True(mdl.IndexOf("PRECONCEVAL") < mdl.IndexOf("PULSEINJECT") AndAlso mdl.IndexOf("PULSEINJECT") < mdl.IndexOf("Ethanolamine"), mdl)
     End Sub
+
+    ''' <summary>A session's second Prepare Run step (Back from the first, then Next) opens without an exception, and the run starts.</summary>
+    <Fact>
+    Public Sub ASecondPrepareRunStepOpensWithoutAnException()
+        Dim job As New Job("back", "100", 240)
+        Assert.Equal(2, job.Values("dialog").Where(Function(name) name = "PrepareRunWizardStep").Count())
+        Assert.Empty(job.Values("threadException"))
+        Assert.Empty(job.Values("exception"))
+        Assert.Equal({"True"}, job.Values("started"))
+    End Sub
 End Class

@@ -16,10 +16,13 @@ Public Module Jobs
     Private _data As DataManager
     Private _wizard As IWizard
     Private _runReady As Boolean
+    ''' <summary>Set by the argument "back": the first Prepare Run step goes Back, so the session opens a second one.</summary>
+    Private _back As Boolean
 
     <STAThread>
     Public Function Main(ByVal args() As String) As Integer
         ' As the main program: an exception in a dialog's message loop is reported and the dialog goes on.
+        _back = args.Contains("back")
         AddHandler Application.ThreadException, Sub(sender, e) Console.WriteLine("threadException=" & e.Exception.Message)
         ApplicationManager.Initialize(ControlSoftwareProxy.Create(New Form, AddressOf Answer))
         Dim manager As InstrumentManager = ConnectInstrument()
@@ -87,6 +90,11 @@ Public Module Jobs
                     Console.WriteLine("mdl=" & method.GenerateMethodIgnorePositions().Replace(vbCr, "").Replace(vbLf, "\n"))
                     Click(form, "_nextButton")
                 Case "PrepareRunWizardStep"
+                    If _back Then
+                        _back = False
+                        Click(form, "_backButton")
+                        Exit Select
+                    End If
                     ' The run's estimates, as the step shows them.
                     Console.WriteLine("estimate=" & form.Controls.Find("_estimatedRuntimeLabel", True)(0).Text & "|" & form.Controls.Find("_bufferANameLabel", True)(0).Text.Replace(vbCr, "").Replace(vbLf, " "))
                     Click(form, "_nextButton")
