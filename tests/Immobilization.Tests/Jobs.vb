@@ -17,10 +17,13 @@ Public Module Jobs
     Private _wizard As IWizard
     Private _runReady As Boolean
     Private _reopen As Boolean
+    ''' <summary>Set by the argument "back": the first Prepare Run step goes Back, so the session opens a second one.</summary>
+    Private _back As Boolean
 
     <STAThread>
     Public Function Main(ByVal args() As String) As Integer
         ' As the main program: an exception in a dialog's message loop is reported and the dialog goes on.
+        _back = args.Contains("back")
         AddHandler Application.ThreadException, Sub(sender, e) Console.WriteLine("threadException=" & e.Exception.Message)
         ApplicationManager.Initialize(ControlSoftwareProxy.Create(New Form, AddressOf Answer))
         Dim manager As InstrumentManager = ConnectInstrument()
@@ -104,6 +107,11 @@ Public Module Jobs
                     If _reopen Then
                         Console.WriteLine("prepareRun=" & form.Width)
                         Click(form, "_closeButton")
+                        Exit Select
+                    End If
+                    If _back Then
+                        _back = False
+                        Click(form, "_backButton")
                         Exit Select
                     End If
                     ' The run's estimates, as the step shows them.
