@@ -16,6 +16,7 @@ Public Module Jobs
     Private _data As DataManager
     Private _wizard As IWizard
     Private _runReady As Boolean
+    ''' <summary>Set by the argument "reopen": see Reopen.</summary>
     Private _reopen As Boolean
     ''' <summary>Set by the argument "back": the first Prepare Run step goes Back, so the session opens a second one.</summary>
     Private _back As Boolean
@@ -24,6 +25,7 @@ Public Module Jobs
     Public Function Main(ByVal args() As String) As Integer
         ' As the main program: an exception in a dialog's message loop is reported and the dialog goes on.
         _back = args.Contains("back")
+        _reopen = args.Contains("reopen")
         AddHandler Application.ThreadException, Sub(sender, e) Console.WriteLine("threadException=" & e.Exception.Message)
         ApplicationManager.Initialize(ControlSoftwareProxy.Create(New Form, AddressOf Answer))
         Dim manager As InstrumentManager = ConnectInstrument()
@@ -33,7 +35,7 @@ Public Module Jobs
             manager.PrepareToDockChip()
             manager.DockChip(New ChipInformation(Path.Combine(manager.PathToSystem, "CM5.ChipType"), "1001", "L-1", "IFC104", "IFC104", 4, 1))
             Dim definition As WizardDefinition = ApplicationManager.Wizards.GetWizard("immobilizationWizard")
-            If args.Contains("reopen") Then Reopen(definition) Else Immobilize(New WizardService(definition))
+            If _reopen Then Reopen(definition) Else Immobilize(New WizardService(definition))
         Finally
             manager.DisconnectFromInstrument()
             Directory.Delete(_folder, True)
@@ -73,7 +75,6 @@ Public Module Jobs
     ''' Prepare Run: the step's window width each time ("prepareRun=").
     ''' </summary>
     Private Sub Reopen(ByVal definition As WizardDefinition)
-        _reopen = True
         Dim service As New WizardService(definition)
         Dim template As String = Path.Combine(_folder, "Immob." & definition.TemplateExtension)
         ' The file name the Save As dialog would give, so that Save writes in place.
