@@ -12,6 +12,7 @@ Friend Class PrepareRunWizardStep
 
     Private _wizardService As WizardService
     Private _runSettings As RunSettings
+    Private _storedSize As Size
 
 #End Region
 
@@ -450,8 +451,8 @@ Friend Class PrepareRunWizardStep
                 winHeight = winHeight - _fontStyleToolStrip.Height
             End If
 
-            ' A stored size is already autoscaled; the form's own scaling on Load would enlarge it again.
-            If hasBag Then AutoScale = False
+            ' A stored size is already autoscaled; OnLoad sets it again after the form's own scaling.
+            If hasBag Then _storedSize = New Size(winWidth, winHeight)
             Size = New Size(winWidth, winHeight)
 
             _wizardService.SetWizardPosition(Me)
@@ -739,6 +740,15 @@ Friend Class PrepareRunWizardStep
         Catch ex As Exception
             ControlSoftware.ShowExceptionMessage(Me, ex)
         End Try
+    End Sub
+
+    Protected Overrides Sub OnLoad(ByVal e As System.EventArgs)
+        MyBase.OnLoad(e)
+
+        If Not _storedSize.IsEmpty Then
+            Size = _storedSize
+            _wizardService.SetWizardPosition(Me)
+        End If
     End Sub
 
     Protected Overrides Sub OnShown(ByVal e As System.EventArgs)

@@ -56,7 +56,7 @@ Public Class ImmobilizationTests
         Assert.InRange(minutes * 60.0, runLength * 0.8, runLength * 1.2 + 60)
     End Sub
 
-    ''' <summary>A template saved at Prepare Run and opened again shows that step at the width it was saved with.</summary>
+    ''' <summary>A template saved at Prepare Run and opened again shows that step at the width it was saved with, its controls scaled as in the first.</summary>
     <Fact>
     Public Sub AReopenedTemplateShowsPrepareRunAtItsSavedSize()
         Dim widths As List(Of String) = Job.Run("reopen", Nothing, 120).Where(Function(line) line.StartsWith("prepareRun=")).ToList()

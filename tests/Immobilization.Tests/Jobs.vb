@@ -72,7 +72,7 @@ Public Module Jobs
 
     ''' <summary>
     ''' A new wizard closed at Prepare Run, its template saved there (Save), then opened again and closed at
-    ''' Prepare Run: the step's window width each time ("prepareRun=").
+    ''' Prepare Run: the step's window width and the place and width of controls inside it each time ("prepareRun=").
     ''' </summary>
     Private Sub Reopen(ByVal definition As WizardDefinition)
         Dim service As New WizardService(definition)
@@ -106,7 +106,8 @@ Public Module Jobs
                     Click(form, "_nextButton")
                 Case "PrepareRunWizardStep"
                     If _reopen Then
-                        Console.WriteLine("prepareRun=" & form.Width)
+                        ' The window's width, the estimate value's place beside its caption and the protocol box's width.
+                        Console.WriteLine("prepareRun=" & form.Width & " " & form.Controls.Find("_estimatedRuntimeLabel", True)(0).Left & " " & form.Controls.Find("_protocolRichTextBox", True)(0).Width)
                         Click(form, "_closeButton")
                         Exit Select
                     End If
