@@ -33,6 +33,7 @@ namespace PELMEVEL.Healthcare.Solrato.ServiceTools.ThermAirCalib
             if (ConnectionStateChanged != null)
                 ConnectionStateChanged(this, new ConnectionStateChangedEventArgs { ConnectionState = ConnectionState.Offline });
             _logManager.Add(string.Format("Connecting to instrument @ COMPORT: {0}", comport));
+            _isConnected = false;
             _bComLnk.ComPort = comport;
         }
 
