@@ -1022,16 +1022,16 @@ Public Class Enhancement
         ' forced.
         If (Not IsFieldUserDefined(userDefinedVariables, _DYN_DATA_CONTACT_TIME) And Not IsFieldUserDefined(userDefinedVariables, _DYN_DATA_FLOW_RATE)) Or unconditionalVerification Then
             field = CType(GetDataClassifierObject(_DYN_DATA_FLOW_RATE), FieldData)
-            If field.IsVariable Then
-                ' For a variable field the value is taken from fieldList, so fieldList must not be
-                ' Nothing in that case. The string is converted to Integer implicitly.
+            If field.IsVariable AndAlso fieldList IsNot Nothing Then
+                ' For a variable field the value is taken from fieldList when one is given,
+                ' otherwise the stored value is used. The string is converted to Integer implicitly.
                 flow = CType(fieldList.ItemValue(field.Id), String)
             Else
                 flow = Me.flowRate
             End If
 
             field = CType(GetDataClassifierObject(_DYN_DATA_CONTACT_TIME), FieldData)
-            If field.IsVariable Then
+            If field.IsVariable AndAlso fieldList IsNot Nothing Then
                 contactTime = CType(fieldList.ItemValue(field.Id), String)
             Else
                 contactTime = Me.contactTime
@@ -1760,8 +1760,8 @@ Public Class Enhancement
 
         parts = Me.RefereableParts()
         For i = 0 To parts.Count - 1
-            ' Keys take the form Id:part and display names are GuiName followed by the part; for
-            ' example, Id "c7" gives the key "c7:INJECT".
+            ' Keys take the form Id:part value and display names are GuiName followed by the part
+            ' value; for example, Id "c7" gives the keys "c7:" and "c7: - Dissociation Time".
             refereable.Add(Me.Id & ":" & CType(parts.Item(i).Value, String), Me.GuiName & CType(parts.Item(i).Value, String))
         Next i
 
