@@ -629,7 +629,9 @@ Public Class EnhancementControl
         'This call is required by the Windows Form Designer.
         InitializeComponent()
 
-        Initialize()
+        If Not _enhancementReference Is Nothing Then
+            Initialize()
+        End If
 
     End Sub
 
