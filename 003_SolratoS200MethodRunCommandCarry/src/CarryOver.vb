@@ -174,12 +174,13 @@ Public Class CarryOver
     End Sub
 
     Public Overrides Sub Initialize(ByVal id As String)
-        ' A failure to get the section is only written to the console. Initialization still
-        ' goes on and reads CarryOverConfiguration.Instance.
+        ' A failure to get the section is written to the console and rethrown, so
+        ' initialization stops before reading CarryOverConfiguration.Instance.
         Try
             Dim tempObject As Object = ConfigurationManager.Instance.GetSection(CARRY_OVER_CONFIGURATION_SECTION_NAME)
         Catch ex As Exception
             Console.WriteLine(ex.Message)
+            Throw
         End Try
 
         ' Limits are clamped before CreateInternalDataPlaceholders because the flow-rate
