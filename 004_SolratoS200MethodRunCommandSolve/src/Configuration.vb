@@ -172,11 +172,13 @@ Public Class SolventCorrectionConfigurationHandler
     Dim value As String
 
     Dim node As XmlNode
-    ' The constraints element must exist, and each child needs key and value attributes.
+    ' The constraints element must exist, and each child other than a comment needs key and value attributes.
     For Each node In constraintsNode
-      key = node.Attributes("key").Value
-      value = node.Attributes("value").Value
-      constraints.Add(key, value)
+      If node.NodeType <> XmlNodeType.Comment Then
+        key = node.Attributes("key").Value
+        value = node.Attributes("value").Value
+        constraints.Add(key, value)
+      End If
     Next
     SolventCorrectionConfiguration.Instance.SetConstraints(constraints)
   End Sub
@@ -191,11 +193,13 @@ Public Class SolventCorrectionConfigurationHandler
     Dim value As String
 
     Dim node As XmlNode
-    ' The settings element must exist, and each child needs key and value attributes.
+    ' The settings element must exist, and each child other than a comment needs key and value attributes.
     For Each node In settingsNode
-      key = node.Attributes("key").Value
-      value = node.Attributes("value").Value
-      settings.Add(key, value)
+      If node.NodeType <> XmlNodeType.Comment Then
+        key = node.Attributes("key").Value
+        value = node.Attributes("value").Value
+        settings.Add(key, value)
+      End If
     Next
     SolventCorrectionConfiguration.Instance.SetSettings(settings)
   End Sub
