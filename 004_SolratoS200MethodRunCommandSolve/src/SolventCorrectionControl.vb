@@ -37,16 +37,18 @@ Public Class SolventCorrectionControl
 
 
   ''' <summary>
-  ''' Expects _solventCorrectionReference to be set; the command constructor assigns it before
-  ''' calling.
+  ''' Fills the controls from _solventCorrectionReference when it is set; the command constructor
+  ''' assigns it before calling.
   ''' </summary>
   Private Sub Initialize()
 
     ' True only while code fills the controls.
     _uiUpdateInprogress = True
 
-    _solventCorrectionGroupBox.Text = _TEXT_GROUP_BOX_PRE & _solventCorrectionReference.GuiName
-    _informationLabel.Text = _solventCorrectionReference.DisplayText()
+    If _solventCorrectionReference IsNot Nothing Then
+      _solventCorrectionGroupBox.Text = _TEXT_GROUP_BOX_PRE & _solventCorrectionReference.GuiName
+      _informationLabel.Text = _solventCorrectionReference.DisplayText()
+    End If
 
     _uiUpdateInprogress = False
 
