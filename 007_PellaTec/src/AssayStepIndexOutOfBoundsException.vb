@@ -22,7 +22,7 @@ Public Class AssayStepIndexOutOfBoundsException
         Dim message As New StringBuilder()
         ' "{index}" is filled first, then every "{range}" becomes min-max, e.g. 1 and 12 give
         ' "1-12".
-        message.Append(Regex.Replace(My.Resources.ASSAY_STEP_INVALID, "{index}", _invalidAssayStepIndex))
+        message.Append(My.Resources.ASSAY_STEP_INVALID.Replace("{index}", _invalidAssayStepIndex))
         message.Replace("{range}", (_minAssayStepIndex.ToString & "-" & _maxAssayStepIndex.ToString))
         Return message.ToString
     End Function
