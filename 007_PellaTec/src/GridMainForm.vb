@@ -102,6 +102,10 @@ Public Class GridMainForm
             strSeparator(0) = ControlChars.CrLf
             ' Records split only on CrLf, so text using bare LF line breaks arrives as one record.
             strArray0 = strpastestring.Split(strSeparator, StringSplitOptions.None)
+            ' A trailing line break leaves an empty last record, which is not pasted.
+            If strArray0.Length > 1 AndAlso strArray0(strArray0.Length - 1).Length = 0 Then
+                ReDim Preserve strArray0(strArray0.Length - 2)
+            End If
 
             'Store initial selection and first row/col.
             Dim rowSelectIndex As Integer = Integer.MaxValue
@@ -203,7 +207,7 @@ Public Class GridMainForm
                         If ((colSelectIndex + columnOffset) >= _dataGridView.ColumnCount) Then Exit For
                         cell = _dataGridView.Item(colSelectIndex + columnOffset, rowIndex)
                     End If
-                    Dim col As ColumnBase = TryCast(_dataGridView.Columns.Item(colSelectIndex), ColumnBase)
+                    Dim col As ColumnBase = TryCast(_dataGridView.Columns.Item(colSelectIndex + columnOffset), ColumnBase)
                     If Not (col Is Nothing) Then
                         ' Values are converted with the current culture, so decimal separators
                         ' follow the regional settings. A field that won't convert throws
