@@ -80,6 +80,7 @@ Public NotInheritable Class SampleDataHandler
             _rowNumberColumnIndex = -1
             _positionColumnIndexes.Clear()
             _fieldColumnIndexes.Clear()
+            _solutionFieldColumnIndexes.Clear()
         End Sub
 
     End Class
@@ -152,7 +153,7 @@ Public NotInheritable Class SampleDataHandler
     End Function
 
     Public Shared Function ReadSampleInformation() As Boolean
-        Dim sr As StreamReader
+        Dim sr As StreamReader = Nothing
         Dim ds As sampleData = Nothing
         Dim doc As XmlDocument = New XmlDocument()
         Dim assayStepsNode As XmlNode
@@ -285,6 +286,11 @@ Public NotInheritable Class SampleDataHandler
                 doc = Nothing
             End If
 
+            If Not sr Is Nothing Then
+                sr.Close()
+                sr = Nothing
+            End If
+
             If Not ds Is Nothing Then
                 ds.Dispose()
                 ds = Nothing
@@ -303,7 +309,7 @@ Public NotInheritable Class SampleDataHandler
         Dim assayStepRowNumElem As XmlElement = Nothing
         Dim assayStepDataElem As XmlElement
         Dim sw As StreamWriter
-        Dim sr As StreamReader
+        Dim sr As StreamReader = Nothing
         Dim tempAssayStepIndex As Int16
         Dim tempRowNumber As Integer
         Dim assayStepView As DataView = New DataView()
@@ -332,7 +338,13 @@ Public NotInheritable Class SampleDataHandler
 
                 assayStepView.Sort = "AssayStepIndex ASC"
 
+                Dim sortedRows As List(Of DataRowView) = New List(Of DataRowView)()
                 For Each drv As DataRowView In assayStepView
+                    sortedRows.Add(drv)
+                Next
+                sortedRows.Sort(AddressOf CompareAssayStepRowViews)
+
+                For Each drv As DataRowView In sortedRows
                     row = TryCast(drv.Row, sampleData.AssayStepRow)
                     assayStepIndex = CShort(row.AssayStepIndex)
 
@@ -409,6 +421,11 @@ Public NotInheritable Class SampleDataHandler
         Finally
             If Not xmlDoc Is Nothing Then
                 xmlDoc = Nothing
+            End If
+
+            If Not sr Is Nothing Then
+                sr.Close()
+                sr = Nothing
             End If
 
             If Not assayStepView Is Nothing Then
@@ -548,6 +565,8 @@ Public NotInheritable Class SampleDataHandler
                 End If
             Next
         End If
+
+        Return True
     End Function
 
     Public Shared Function CreateCopyOfFlatDataset(ByVal ds As DataSet) As DataSet
@@ -763,7 +782,11 @@ Public NotInheritable Class SampleDataHandler
         ' its own exception.
         If assayStepIndexValues.Count > 0 Then
             If tableContainsNoData Then
-                Throw New EmptyTableException(dt.Columns(_columnIndexHandler.SolutionFieledColumnIndexes(0)).ColumnName)
+                If _columnIndexHandler.SolutionFieledColumnIndexes.Count > 0 Then
+                    Throw New EmptyTableException(dt.Columns(_columnIndexHandler.SolutionFieledColumnIndexes(0)).ColumnName)
+                Else
+                    Throw New EmptyTableException(dt.Columns(_columnIndexHandler.AssayStepColumnIndex).ColumnName)
+                End If
             Else
                 Throw New AssayStepIndexNotUsedException(0, _
                     dt.Columns(_columnIndexHandler.AssayStepColumnIndex).ColumnName, assayStepIndexValues)
@@ -939,6 +962,11 @@ Public NotInheritable Class SampleDataHandler
 
     Private Shared Function GetPositionColumnName(ByVal commandName As String) As String
         Return commandName & "Position"
+    End Function
+
+    Private Shared Function CompareAssayStepRowViews(ByVal x As DataRowView, ByVal y As DataRowView) As Integer
+        Return CShort(DirectCast(x.Row, sampleData.AssayStepRow).AssayStepIndex).CompareTo( _
+            CShort(DirectCast(y.Row, sampleData.AssayStepRow).AssayStepIndex))
     End Function
 
     ''' <summary>
@@ -1360,7 +1388,7 @@ Public NotInheritable Class SampleDataHandler
 
         ' Only "R1" (sample rack) and "R2" (reagent rack) are accepted prefixes. The space after
         ' the prefix is optional because the rest is trimmed.
-        If position.Substring(0, 1) = "R" Then
+        If position.Length > 1 AndAlso position.Substring(0, 1) = "R" Then
 
             If position.Substring(1, 1) = "1" Then
 
@@ -1396,6 +1424,10 @@ Public NotInheritable Class SampleDataHandler
 
         ' The first character is the rack column letter. Everything after it must be digits and is
         ' the rack row. Example: "B12" is column "B", row 12.
+        If position = "" Then
+            Throw New PositionNotValidException(rowNumber, GetPositionColumnName(commandItem.CommandName), position)
+        End If
+
         columnString = position.Substring(0, 1).ToUpper()
 
         If Not rackType.ValidColumn(columnString) Then
