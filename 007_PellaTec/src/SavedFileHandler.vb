@@ -112,6 +112,7 @@ Public NotInheritable Class SavedFileHandler
     ''' still full is the oldest dropped. The new name then goes at the end.
     ''' </summary>
     Private Shared Sub AddFileToListOfFiles(fileName As String)
+        My.Settings.FileNames.Remove(fileName)
         If (My.Settings.FileNames.Count = MAX_NUMBER_OF_SAVED_FILE_NAMES) Then
             CleanUpList()
         End If
