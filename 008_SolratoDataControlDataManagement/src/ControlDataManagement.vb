@@ -383,7 +383,8 @@ Public Class SpotInformationItemCollection
         For flowCellNumber = 1 To _chipInformation.NumberOfFlowCells
             For spotNumber = 1 To _chipInformation.NumberOfSpotsPerFlowCell
                 spot = New SpotInformationItem(CType(_chipInformation, ChipInformation), flowCellNumber, spotNumber)
-                spot.ResultFileOpen(resultBlockHandle)
+                Dim ret As Integer = spot.ResultFileOpen(resultBlockHandle)
+                If ret < 0 Then Return ret
                 _spotInformations.Add(spot.Name, spot)
             Next
         Next
@@ -609,7 +610,7 @@ Public Class NumberFormatter
         exponent -= expMod3
 
         ' Calculate numberFormat to use
-        Dim digitsBefore As Integer = CType(Math.Ceiling(Math.Log10(Math.Abs(number * Math.Pow(10, -exponent)))), Integer)
+        Dim digitsBefore As Integer = CType(Math.Floor(Math.Log10(Math.Abs(number * Math.Pow(10, -exponent)))), Integer) + 1
         formatString = New String("0"c, Math.Max(1, digitsBefore)) + "." + New String("0"c, Math.Max(0, numberOfDigits - digitsBefore))
         result = (number * Math.Pow(10, -exponent)).ToString(formatString, numberFormatInfo)
         If removeEndingZeros Then result = ZapEndingZeros(result, numberFormatInfo)
