@@ -387,9 +387,8 @@ Public Class CurveItem
     '--------------------------------------------------------------------------------------------
     Public Function Clone() As Object Implements System.ICloneable.Clone
 
-        ' Curve data, report points and keywords are cloned. Area points, DeltaX and the
-        ' subtraction type are not copied, so the clone has an empty area collection, DeltaX 0
-        ' and the enum default.
+        ' Curve data, report points and keywords are cloned, and DeltaX and the subtraction
+        ' type are copied. Area points are not: the collection's Add keeps none.
         Dim clonedCurve As New CurveItem(DirectCast(Me._window, WindowItem))
 
         ' clone BDataCurve
@@ -402,6 +401,9 @@ Public Class CurveItem
         Next
 
         clonedCurve._keywords = DirectCast(DirectCast(Me._keywords, KeywordItemCollection).Clone(), KeywordItemCollection)
+
+        clonedCurve._deltaX = Me._deltaX
+        clonedCurve._curveReferenceSubtractionType = Me._curveReferenceSubtractionType
 
         Return clonedCurve
     End Function
