@@ -402,6 +402,8 @@ Public Class DataManager
 					Throw New ControlDataManagementException(ControlDataManagementExceptionType.FileOpenAbortedByUser)
 				End If
 				_transactionReader = New TransactedFileReader(fileName)
+			Catch AbortEx As ControlDataManagementException
+				Throw
 			Catch FileEx As Exception
 				Throw New FileIOException(FileIOExceptionType.FileLocked)
 			End Try
@@ -579,6 +581,9 @@ Public Class DataManager
 		Catch ex As Exception
 			' A failed open releases both writer and reader, so the file is not left locked
 			' and FileName returns "".
+			If ResultFile <> 0 Then
+				Bdata2.dRFClose(ResultFile)
+			End If
 			If Not _transactionWriter Is Nothing Then
 				' Abort read transaction
 				_transactionWriter.Close()
@@ -761,7 +766,7 @@ Public Class DataManager
 				StorageID = Nothing
 			End If
 
-			If _transactionWriter.TransactionActive Then
+			If Not _transactionWriter Is Nothing AndAlso _transactionWriter.TransactionActive Then
 				_transactionWriter.EndTransaction(TransactionEndTypes.AbortTransaction)
 			End If
 			' The transaction is aborted rather than committed, and the manager is marked
@@ -1218,7 +1223,7 @@ Public Class DataManager
 			If L = 0 Then
 				PathBuffer = Application.ExecutablePath
 			Else
-				PathBuffer = PathBuffer.Substring(0, L - 1)
+				PathBuffer = PathBuffer.Substring(0, L)
 			End If
 
 			Return System.IO.Path.GetFileName(PathBuffer)
