@@ -381,6 +381,7 @@ Public Class DataModifier
 
     Public Sub SetChipInformation(ByVal chip As ChipInformation)
         _data.ResultFileInformation.SetChipInformation(chip)
+        _data.IsDirty = True
     End Sub
 
     Private _data As DataManager
