@@ -90,7 +90,7 @@ Public Class ResultFileInformation
             _notebook = Space(info)
             info = dRFLoadNotebook(resultBlockHandle, _notebook, Len(_notebook))
             ' A negative result from the second read gives an empty notebook.
-            _notebook = IIf(info >= 0, Microsoft.VisualBasic.Left(_notebook, info), "")
+            _notebook = If(info >= 0, Microsoft.VisualBasic.Left(_notebook, info), "")
         ElseIf info = -42 Then
             _notebook = ""
         End If
