@@ -53,7 +53,7 @@ Public Class WindowItem
 #Region " Result file handling "
 
     ''' <summary>
-    ''' Returns 0 on success or the first nonzero code from listing or reading curves. Any
+    ''' Returns 0 on success or the first nonzero code from reading the run, listing or reading curves. Any
     ''' curves held before are replaced.
     ''' </summary>
     Friend Function OpenResultFile(ByVal resultBlockHandle As Integer, ByVal runIndex As Integer, ByVal keywordIndex As Hashtable) As Integer
@@ -71,6 +71,7 @@ Public Class WindowItem
         Dim curveNumber As Integer
 
         i = Bdata2.dRFGetRun(resultBlockHandle, runIndex, unused, _windowNumber, _sensorgramCaption, Len(_sensorgramCaption), _windowTitle, Len(_windowTitle))
+        If i <> 0 Then Return i
         _sensorgramCaption = Solrato.Data.DataManagementBase.Util.Convert2BasicString(_sensorgramCaption)
         _windowTitle = Solrato.Data.DataManagementBase.Util.Convert2BasicString(_windowTitle)
 
