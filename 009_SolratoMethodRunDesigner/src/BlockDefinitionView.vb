@@ -443,6 +443,11 @@ Public Class BlockDefinitionView
         'Connect the block to the selected cycle
         If Not cycleId.Equals(CYCLE_NOT_CONNECTED) Then
             MethodManager.Instance.ConnectBlockToCycle(_selectedBlock.BlockId, cycleId, msgBuilder)
+            If msgBuilder.Length > 0 Then
+                MessageBox.Show(Me.ParentForm, msgBuilder.ToString())
+                UpdateBlockDetails()
+                Return False
+            End If
         End If
 
     End Function
@@ -1089,8 +1094,9 @@ Public Class BlockDefinitionView
     Private Sub _simulateCycleRunList_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles _simulateCycleRunList.Click
         Try
             ' The run list is shown as a modal dialog, so the view waits until it closes.
-            Dim frm As New SimulatedCycleRunList()
-            frm.ShowDialog()
+            Using frm As New SimulatedCycleRunList()
+                frm.ShowDialog()
+            End Using
         Catch ex As Exception
             ExceptionManagement.ExceptionManager.Instance.ShowDialog(Me.ParentForm, ex)
         End Try
