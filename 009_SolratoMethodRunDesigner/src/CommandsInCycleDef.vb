@@ -52,6 +52,9 @@ Public Class CommandsInCycleDef
             _currentCommandId = Nothing
         End If
 
+        For index As Integer = CommandPanel.Controls.Count - 1 To 0 Step -1
+            CommandPanel.Controls(index).Dispose()
+        Next
         CommandPanel.Controls.Clear()
         ' The command list is filled only on the first call. Later calls keep the existing
         ' entries and choice.
@@ -287,14 +290,14 @@ Public Class CommandsInCycleDef
         Try
             _uiUpdateInprogress = True
             If Not _commandSequenceTreeView.SelectedNode Is Nothing Then
-                tempCmdInfo = DirectCast(_commandSequenceTreeView.SelectedNode, SelectedCommandsTreeNode)
+                tempCmdInfo = GetMarkedCommand()
                 ' The neighbour to select is picked before the rebuild clears the tree. Only
                 ' its CommandId is used afterwards. It prefers the previous sibling, then the
                 ' next one, then nothing.
-                If Not _commandSequenceTreeView.SelectedNode.PrevNode Is Nothing Then
-                    nodeToSelect = DirectCast(_commandSequenceTreeView.SelectedNode.PrevNode, SelectedCommandsTreeNode)
-                ElseIf Not _commandSequenceTreeView.SelectedNode.NextNode Is Nothing Then
-                    nodeToSelect = DirectCast(_commandSequenceTreeView.SelectedNode.NextNode, SelectedCommandsTreeNode)
+                If Not tempCmdInfo.PrevNode Is Nothing Then
+                    nodeToSelect = DirectCast(tempCmdInfo.PrevNode, SelectedCommandsTreeNode)
+                ElseIf Not tempCmdInfo.NextNode Is Nothing Then
+                    nodeToSelect = DirectCast(tempCmdInfo.NextNode, SelectedCommandsTreeNode)
                 Else
                     nodeToSelect = Nothing
                 End If
@@ -394,8 +397,8 @@ Public Class CommandsInCycleDef
             Try
                 _instructionsTextBox.Hide()
                 _instructionsTextBox.Enabled = False
-                For Each panelControl As Control In CommandPanel.Controls
-                    panelControl.Dispose()
+                For index As Integer = CommandPanel.Controls.Count - 1 To 0 Step -1
+                    CommandPanel.Controls(index).Dispose()
                 Next
                 CommandPanel.Controls.Clear()
                 Dim sequenceCommandsNode As SelectedCommandsTreeNode = DirectCast(_commandSequenceTreeView.SelectedNode, SelectedCommandsTreeNode)
