@@ -410,6 +410,7 @@ Public Class CycleDefinitionView
         Dim cId As String = MethodManager.Instance.InsertCycle()
         If cId Is Nothing Then ' insert failed
             MessageManager.Instance.ShowDialog(ParentForm, _CYCLE_DEFINITION_VIEW, _INSERT_FAILED)
+            Exit Sub
         End If
         ' A new cycle is named after its id, so the grid shows the id until the user renames it.
         MethodManager.Instance.FetchCycleAdapter(cId).Name = cId
@@ -492,6 +493,9 @@ Public Class CycleDefinitionView
             Else
 
                 _cyclesInMethodGrid.CurrentCell.MoveTo(row, col, GridSetCurrentCellOptions.SendMouseEvent)
+                SetSelectedCycle()
+                RefreshLayout()
+                _cyclesInMethodGrid.Refresh()
             End If
 
             c.Focus()
