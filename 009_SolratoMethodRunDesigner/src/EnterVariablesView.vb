@@ -168,6 +168,7 @@ Public Class EnterVariablesView
             Try
                 hasUserDevelopedFields = MethodManager.Instance.FetchBlockAdapter(block.Key).GetCycleDataTableAdapter.HasUserDefinedFields()
             Catch ex As SolratoException
+                hasUserDevelopedFields = False
             End Try
             ' Rows are 1-based because header row 0 is hidden and no header rows are used. Each
             ' block adds one row: its key in hidden column 0 and its display name in column 1.
@@ -573,7 +574,7 @@ Public Class EnterVariablesView
         Dim depth As Integer
 
         If Not CType(node.Value, FieldData).IsVariable Then
-            Return 0
+            Return colCount
         End If
         ' Each mode shows the other half of the fields. Development shows the fields the developer
         ' fills in now; run setup shows the fields marked user-defined.
@@ -820,6 +821,8 @@ Public Class EnterVariablesView
                 Me._variablesGridControl.Visible = True
             Else
                 MessageManager.Instance.ShowDialog(Me.ParentForm, _MESSAGE_SECTION, _BLOCK_NOT_CONNECTED_MESSAGE)
+                Me._userViewPanel.Visible = False
+                Me._userViewPanel.Enabled = False
                 Me._runSetupVariablesGridControl.Visible = False
                 Me._runSetupVariablesGridControl.Enabled = False
                 Me._variablesGridControl.Visible = False
