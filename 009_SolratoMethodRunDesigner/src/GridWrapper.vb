@@ -654,7 +654,8 @@ Public Class GridWrapper
             Dim contents As String = dob.GetData(DataFormats.Text)
 
             ' Splitting on LF alone leaves any CR at the end of each piece. Only the row and
-            ' column counts use these pieces; the cell text is the whole clipboard string.
+            ' column counts use these pieces; the cell text is the clipboard string without
+            ' its trailing line break.
             Dim rows() As String = contents.Split(ControlChars.Lf)
             Dim rowCount As Integer = rows.GetLength(0)
             ' A single value copied with a line break, such as "5" followed by LF, splits into
@@ -672,13 +673,14 @@ Public Class GridWrapper
 
             'do not handle multiple cell contents    
             If rowCount = 1 And colCount = 1 Then
-                ' RangeList only decides whether the paste goes ahead. The cells filled are
-                ' taken from _grid.Selections.
+                contents = contents.TrimEnd(ControlChars.Cr, ControlChars.Lf)
+                ' RangeList decides whether the paste goes ahead and also supplies the
+                ' cells filled.
                 If e.RangeList IsNot Nothing AndAlso e.RangeList.Count > 0 Then
                     _grid.BeginUpdate()
 
                     Dim rangeInfo As GridRangeInfo
-                    For Each rangeInfo In _grid.Selections
+                    For Each rangeInfo In e.RangeList
                         For y As Integer = rangeInfo.Top To rangeInfo.Bottom
                             For x As Integer = rangeInfo.Left To rangeInfo.Right
                                 _grid(y, x).Text = contents
