@@ -321,9 +321,9 @@ Partial Class MethodVariablesView
                     Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
         Me._methodVariableTable.ColumnOrder = Solrato.MethodRun.Model.CycleDataTableAdapter.FieldDataOrder.Group
         Me._methodVariableTable.CurrentGUIPurpose = Solrato.MethodRun.Designer.EnterVariablesViewPurpose.Development
-        Me._methodVariableTable.Location = New System.Drawing.Point(9, 19)
+        Me._methodVariableTable.Location = New System.Drawing.Point(9, 42)
         Me._methodVariableTable.Name = "_methodVariableTable"
-        Me._methodVariableTable.Size = New System.Drawing.Size(1507, 485)
+        Me._methodVariableTable.Size = New System.Drawing.Size(1507, 462)
         Me._methodVariableTable.TabIndex = 1
         '
         '_sortAlphabeticallyCheckBox
