@@ -768,14 +768,13 @@ Public Class MethodVariablesView
                 MessageManager.Instance.ShowDialog(Me.ParentForm, _MESSAGE_SECTION, _BLOCK_NOT_CONNECTED_MESSAGE)
             End If
 
+        Catch ex As Exception
+            ExceptionManager.Instance.ShowDialog(Me.ParentForm, ex)
+        Finally
             _middlePanel.ResumeLayout()
             _methodVariablesPanel.ResumeLayout()
             ' resume layouts on screen
             Me.ResumeLayout()
-
-        Catch ex As Exception
-            ExceptionManager.Instance.ShowDialog(Me.ParentForm, ex)
-        Finally
             Me.Cursor = Cursors.Default
 
         End Try
