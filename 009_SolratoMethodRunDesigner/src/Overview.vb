@@ -97,12 +97,12 @@ Public Class Overview
 
         ' Temperature settings
 
-        If MethodManager.Instance.useMethodSettingRackTemperature = True AndAlso _
-           MethodManager.Instance.useMethodSettingRackTemperatureVaries = True Then
+        If MethodManager.Instance.useMethodSettingRackTemperature = True Then
 
-            ' The rack temperature is shown only when both the temperature and the varies settings
-            ' are in use.
-            If MethodManager.Instance.MethodSettingsRackTemperatureVaries = True Then
+            ' The rack temperature is shown whenever the temperature setting is in use; it varies
+            ' only when the varies setting is also in use and set.
+            If MethodManager.Instance.useMethodSettingRackTemperatureVaries = True AndAlso _
+               MethodManager.Instance.MethodSettingsRackTemperatureVaries = True Then
 
                 ' Sample compartment vary with analysis temperature
                 s.Append("Sample compartment temperature vary with analysis temperature" & Environment.NewLine)
