@@ -498,7 +498,8 @@ Public Class ReportPointsInCycleDef
                 OrElse Not (beforeAfter = CType(-1, CycleAdapter.TypeBeforeAfter)) _
                 OrElse Not (startEnd = CType(-1, CycleAdapter.TypeStartEnd)) _
                 OrElse description IsNot Nothing _
-                OrElse Not (baseLine = CType(-1, CycleAdapter.TypeBaseLine)) Then
+                OrElse Not (baseLine = CType(-1, CycleAdapter.TypeBaseLine)) _
+                OrElse windows <> -1 Then
 
                     ' name may be Nothing here, in which case the message ends after the
                     ' colon.
