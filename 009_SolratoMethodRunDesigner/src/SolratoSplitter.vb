@@ -84,7 +84,7 @@ Public Class SolratoSplitter
         'Here different rectangles for creating the picture are created. 
         Dim widthAdjustment, heightAdjustment As Integer
 
-        If _border <> Border.None Or Not _border = Border.Raised Then
+        If _border <> Border.None AndAlso Not _border = Border.Raised Then
             If IsVertical Then
                 widthAdjustment = _ADJUSTMENT_WIDTH
             Else
@@ -93,7 +93,7 @@ Public Class SolratoSplitter
         End If
 
         ' Drawing also resizes the control to the handle size plus the adjustment; for a
-        ' horizontal bar without raised border the height becomes 4 + 2 = 6.
+        ' horizontal bar with a border other than none or raised the height becomes 4 + 2 = 6.
         MyBase.Height = height + heightAdjustment
         MyBase.Width = width + widthAdjustment
 
@@ -113,7 +113,7 @@ Public Class SolratoSplitter
                 If _border = Border.Solid Then
                     ControlPaint.DrawBorder3D(theGraphics, 0, 0, MyBase.Width, MyBase.Height, Border3DStyle.Flat, Border3DSide.Left Or Border3DSide.Right)
                 Else
-                    ControlPaint.DrawBorder(theGraphics, aRectangle, Color.Black, CType(_border, ButtonBorderStyle))
+                    ControlPaint.DrawBorder(theGraphics, aRectangle, Color.Black, If(_border = Border.Dashed, ButtonBorderStyle.Dashed, If(_border = Border.Dotted, ButtonBorderStyle.Dotted, CType(_border, ButtonBorderStyle))))
                 End If
             End If
         Else    'horizontal
@@ -125,7 +125,7 @@ Public Class SolratoSplitter
                 If _border = Border.Solid Then
                     ControlPaint.DrawBorder3D(theGraphics, 0, 0, MyBase.Width, MyBase.Height, Border3DStyle.Flat, Border3DSide.Top Or Border3DSide.Bottom)
                 Else
-                    ControlPaint.DrawBorder(theGraphics, aRectangle, Color.Black, CType(_border, ButtonBorderStyle))
+                    ControlPaint.DrawBorder(theGraphics, aRectangle, Color.Black, If(_border = Border.Dashed, ButtonBorderStyle.Dashed, If(_border = Border.Dotted, ButtonBorderStyle.Dotted, CType(_border, ButtonBorderStyle))))
                 End If
             End If
 
@@ -185,7 +185,7 @@ Public Class SolratoSplitter
                 ' Centres the handle on the bar; with height 300 and image height 41 this is 150 -
                 ' 20.5 = 129.5, which CInt rounds to even, giving 130.
                 newYCord = CInt(MyBase.Height / 2 - _image.Height / 2)
-                DrawHandle(g, _START_X_VALUE, newYCord, _image.Height + __ADJUSTMENT_WIDTH_FOR_RAISED_SPLITTER, MyBase.Height, True)
+                DrawHandle(g, _START_X_VALUE, newYCord, _image.Width + __ADJUSTMENT_WIDTH_FOR_RAISED_SPLITTER, MyBase.Height, True)
             Else
                 ' Same centring on the width; with width 200 this is 100 - 20.5 = 79.5, which
                 ' rounds to 80.
@@ -204,7 +204,6 @@ Public Class SolratoSplitter
             End If
         End If
 
-        paintEvent.Dispose()
     End Sub
 
 #Region " Events "
