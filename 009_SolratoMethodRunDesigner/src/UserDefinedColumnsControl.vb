@@ -180,6 +180,8 @@ Public Class UserDefinedColumnsControl
 
         Catch exception As System.Exception
             ExceptionManagement.ExceptionManager.Instance.ShowDialog(ParentForm, exception)
+        Finally
+            perDialog.Dispose()
         End Try
 
     End Sub
