@@ -508,7 +508,7 @@ Public Class VariableTable
 	End Function
 
 	Private Function RenderHeaderFieldCell(ByVal currentViewPurpose As EnterVariablesViewPurpose, ByVal tree As BTree, ByVal node As IBTreeNode, ByVal grid As GridControl, ByVal dataAdapter As CycleDataTableAdapter, ByVal colCount As Integer) As Integer
-		Dim newColumNumber As Integer
+		Dim newColumNumber As Integer = colCount
 		' A column is added only for variable fields: in development those that are not
 		' user-defined, in run setup those that are. And binds tighter than Or, so the two
 		' halves are separate cases.
