@@ -405,7 +405,9 @@ Public Class VariablesInCycleDef
 
     Private Sub _variablesGridControl_CurrentCellEditingComplete(ByVal sender As Object, ByVal e As System.EventArgs)
         Try
-            SetVariableUIText(_variablesGridControl.CurrentCell.RowIndex, _variablesGridControl.CurrentCell.ColIndex)
+            If _variablesGridControl.CurrentCell.ColIndex = 4 Then
+                SetVariableUIText(_variablesGridControl.CurrentCell.RowIndex, _variablesGridControl.CurrentCell.ColIndex)
+            End If
         Catch ex As Exception
             ExceptionManagement.ExceptionManager.Instance.ShowDialog(Me.ParentForm, ex)
         End Try
