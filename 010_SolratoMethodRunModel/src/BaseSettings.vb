@@ -55,6 +55,9 @@ Public Class BaseSettings
 
             Case "FloatValue"
                 itemValue = New FloatRangeValue
+                DirectCast(itemValue, FloatRangeValue).Max = CDbl(settings.ItemValue("max"))
+                DirectCast(itemValue, FloatRangeValue).Min = CDbl(settings.ItemValue("min"))
+                DirectCast(itemValue, FloatRangeValue).Value = CDbl(settings.ItemValue("defaultValue"))
             Case Else
                 Throw New ModelException("Invalid value type for the baseSettings.")
 
