@@ -487,6 +487,7 @@ Public Class BlockSettings
 		If _useBufferChange Then
 			Result = New System.Text.StringBuilder
 			If Not _bufferChange.Value.Verify(Result) Then
+				message.Append(_bufferChange.UiText & " " & Result.ToString & Environment.NewLine)
 				verifyStatus = False
 			End If
 		End If
