@@ -497,7 +497,7 @@ Friend Class Blocks
             End If
         Catch ex As Exception
             RemoveBlock(newId)
-            Throw ex.InnerException
+            Throw
         End Try
 
         Return newId
