@@ -23,8 +23,8 @@ Friend Class CodeGenerator
 
     ''' <summary>
     ''' Only cycles connected to a block get code. Throws MethodGenerationException when a block
-    ''' has no cycle, when it reoccurs in itself or in a missing block, or when its code cannot
-    ''' be stored.
+    ''' has no cycle, when it reoccurs in itself, in a missing block or in a reoccurring block,
+    ''' or when its code cannot be stored.
     ''' </summary>
     Friend Shared Function GenerateMethod(ByVal cycleCollection As Cycles, ByVal blockCollection As Blocks) As CycleRunList
         Dim cyclesDictionary As New KeyValueList
@@ -47,8 +47,8 @@ Friend Class CodeGenerator
                 _log.Error("GenerateMethod: The block " & currentBlock.Id & " " & currentBlock.Name & " is not connected to a cycle.")
                 Throw New MethodGenerationException(MethodGenerationExceptionType.connectionFailure, "Block: " & currentBlock.Name & " is not connected to a cycle.")
             End If
-            ' A reoccurring block must name another block that exists. A self-reference is
-            ' rejected before the existence check.
+            ' A reoccurring block must name another block that exists and is not reoccurring.
+            ' A self-reference is rejected before the existence check.
             If currentBlock.Reoccurring Then
                 'If the block reoccures in it self, we have a failure -> exception must be thrown
                 If currentBlock.BlockWhenStatement.ReoccurringInBlock = currentBlock.Id Then
@@ -58,6 +58,9 @@ Friend Class CodeGenerator
                 If blockCollection.GetBlock(currentBlock.BlockWhenStatement.ReoccurringInBlock) Is Nothing Then
                     _log.Error("GenerateMethod: The block " & currentBlock.Id & " " & currentBlock.Name & " reoccure in a non existing block.")
                     Throw New MethodGenerationException(MethodGenerationExceptionType.reoccuringFailure, "Block: " & currentBlock.Name & " reoccure in a non existing block.")
+                ElseIf blockCollection.GetBlock(currentBlock.BlockWhenStatement.ReoccurringInBlock).Reoccurring Then
+                    _log.Error("GenerateMethod: The block " & currentBlock.Id & " " & currentBlock.Name & " reoccure in a reoccurring block.")
+                    Throw New MethodGenerationException(MethodGenerationExceptionType.reoccuringFailure, "Block: " & currentBlock.Name & " reoccure in a reoccurring block.")
                 End If
             End If
             Dim currentCycle As Cycle = currentBlock.CycleReference
@@ -97,8 +100,8 @@ Friend Class CodeGenerator
         Dim rcr As CycleRunList
         For Each nonReoccuringBlock As Block In blockCollection.GetBlocks
             ' Only non-reoccurring blocks are appended; a reoccurring block appears only
-            ' inside the block it names. One that names another reoccurring block passes the
-            ' checks above but is inserted nowhere.
+            ' inside the block it names. One that names another reoccurring block is rejected
+            ' by the checks above.
             If Not nonReoccuringBlock.Reoccurring Then
                 cr = CType(blockGeneratedCodesDictionary.ItemValue(nonReoccuringBlock.Id), CycleRunList)
                 ' All reoccurring blocks that name this host are inserted, in blockCollection
@@ -214,6 +217,9 @@ Friend Class CodeGenerator
                 If blockCollection.GetBlock(currentBlock.BlockWhenStatement.ReoccurringInBlock) Is Nothing Then
                     _log.Error("GenerateMethod: The block " & currentBlock.Id & " " & currentBlock.Name & " reoccure in a non existing block.")
                     Throw New MethodGenerationException(MethodGenerationExceptionType.reoccuringFailure, "Assay step """ & currentBlock.Name & """ reoccur in a non existing assay step.")
+                ElseIf blockCollection.GetBlock(currentBlock.BlockWhenStatement.ReoccurringInBlock).Reoccurring Then
+                    _log.Error("GenerateMethod: The block " & currentBlock.Id & " " & currentBlock.Name & " reoccure in a reoccurring block.")
+                    Throw New MethodGenerationException(MethodGenerationExceptionType.reoccuringFailure, "Assay step """ & currentBlock.Name & """ reoccur in a reoccurring assay step.")
                 End If
             End If
             Dim currentCycle As Cycle = currentBlock.CycleReference
