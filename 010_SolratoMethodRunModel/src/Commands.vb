@@ -58,12 +58,14 @@ Friend Class Commands
                 Dim baseCommand As BaseCommand = CType(_commandList(i).Value, BaseCommand)
                 If String.Compare(baseCommand.Id, position) = 0 Then
                     If before = True Then
-                        _commandList.Insert(i, command.Id, command)
+                        inserted = _commandList.Insert(i, command.Id, command)
                     Else
-                        _commandList.Insert(i + 1, command.Id, command)
+                        inserted = _commandList.Insert(i + 1, command.Id, command)
                     End If
 
-                    inserted = True
+                    If inserted = False Then
+                        Exit Do
+                    End If
                 End If
             Else
                 _log.Error("Insert: There is a command in the list that not is a condition command, neither a baseCommand")
