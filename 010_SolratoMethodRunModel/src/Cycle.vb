@@ -1191,7 +1191,7 @@ Public Class Cycle
             Case VerificationType.verifyReportPoints
                 ' verify the reportPoints
                 reportPointMessage = New StringBuilder
-                If Not _reportPointList.Verify(message) Then
+                If Not _reportPointList.Verify(reportPointMessage) Then
                     message.Append(name & " " & reportPointMessage.ToString & Environment.NewLine)
                     returnValue = False
                 End If
