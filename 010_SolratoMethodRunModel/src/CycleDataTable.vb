@@ -260,7 +260,11 @@ Friend Class CycleDataTable
     End Sub
 
     Friend Sub SetFieldAsDeveloperDefined(ByVal fieldId As String)
-        SetFieldAsUserDefined(fieldId)
+        Dim index As Integer = _userDefinedFields.IndexOf(fieldId)
+
+        If index >= 0 Then
+            _userDefinedFields.RemoveAt(index)
+        End If
     End Sub
 
     Friend Function IsUserDefined(ByVal fieldId As String) As Boolean
@@ -367,6 +371,7 @@ Friend Class CycleDataTable
                         ' If the command lookup fails, the save continues without stopping. The
                         ' uiCommand attribute is built from whatever cmdUiText holds at that
                         ' point.
+                        cmdUiText = Nothing
                         cmdUiText = MethodManager.Instance.FetchCycleAdapter(CycleId).GetCommand(fieldData.DynamicDataDescriptor.OwnerId).NameIdentifier.ToString
                     Catch ex
                         ' In Method State the variable table is rebuild at each method save operation and therefore an exception due to renamed command is not considered an error
@@ -388,6 +393,7 @@ Friend Class CycleDataTable
                     workElement = method.CreateElement(_VARIABLE_VALUES_SECTION_NAME)
                     'Add the variable name
                     Try
+                        cmdUiText = Nothing
                         cmdUiText = MethodManager.Instance.FetchCycleAdapter(CycleId).GetCommand(fieldData.DynamicDataDescriptor.OwnerId).NameIdentifier.ToString
                     Catch ex
                         ' In Method State the variable table is rebuild at each method save operation and therefore an exception due to renamed command is not considered an error
@@ -529,11 +535,11 @@ Friend Class CycleDataTable
                         valString = varValueNode.InnerText
 
                         ConvertAndStoreVariableValue(valString, fieldData, varRow, varColumnIndex)
-                        varRow += 1
 
                     Catch ex As Exception
                         ExceptionManagement.ExceptionManager.Instance.WrapException(ex)
                     End Try
+                    varRow += 1
                 Next
 
             End If
