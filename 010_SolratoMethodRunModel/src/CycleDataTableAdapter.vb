@@ -127,7 +127,7 @@ Public Class CycleDataTableAdapter
         Dim field As DataClassifierBase = CType(CreateFields.ItemValue(fieldId), DataClassifierBase)
         Try
             Return CType(field, FieldData)
-        Catch ex As ModelException
+        Catch ex As InvalidCastException
             Throw New ModelException("Retrieved field is not of type FieldData object. FieldId=" & fieldId & " Type=" & field.GetType.ToString)
         End Try
     End Function
