@@ -191,7 +191,7 @@ Public Class DetectionAdapter
     ''' <returns>Error code.</returns>
     Public Function AddDetectionValue(ByVal key As String, _
                                    ByVal fieldItem As DataClassifierBase) As Integer
-        _detection.AddDetectionSetting(key, fieldItem)
+        Return _detection.AddDetectionSetting(key, fieldItem)
     End Function
 
     ''' <summary>
