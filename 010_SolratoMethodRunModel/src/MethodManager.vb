@@ -1272,7 +1272,7 @@ Public Class MethodManager
         Try
             ' SortedList orders by key, so the default is the value whose key sorts first.
             result = _modelConfiguration.blockTypes.GetByIndex(0)
-        Catch ex As IndexOutOfRangeException
+        Catch ex As ArgumentOutOfRangeException
             Throw New ModelException("No block types exists. Unable to provide a default block type.")
         End Try
 
@@ -1878,7 +1878,7 @@ Public Class MethodManager
                     ' The temp file path is passed as the only command-line text.
                     .UseShellExecute = True
                     .FileName = importApplicationWithPath
-                    .Arguments = tempFileToBeCreatedWithPath
+                    .Arguments = """" & tempFileToBeCreatedWithPath & """"
                     .WindowStyle = ProcessWindowStyle.Normal
                 End With
 
@@ -1911,6 +1911,7 @@ Public Class MethodManager
                 ' embedded in it. The first violation throws an XmlSchemaException, which the
                 ' handler below maps to importFileValidationFailed.
                 settings.ValidationType = System.Xml.ValidationType.DTD
+                settings.DtdProcessing = System.Xml.DtdProcessing.Parse
                 settings.XmlResolver = Nothing
 
                 reader = System.Xml.XmlReader.Create(tempFileToBeCreatedWithPath, settings)
@@ -2148,6 +2149,7 @@ Public Class MethodManager
 
 
         If templateElement Is Nothing Then
+            _cycles.Remove(id)
             Throw New ModelException("MethodManager.LoadCycleTemplate: Section does not exist: method")
         End If
 
@@ -2157,6 +2159,7 @@ Public Class MethodManager
         If cycleElement Is Nothing Then
             ' A template without a cycle element yields Nothing; CopyCycle turns that into an
             ' empty string.
+            _cycles.Remove(id)
             Return Nothing
         Else
             cycle.Load(cycleElement, version)
