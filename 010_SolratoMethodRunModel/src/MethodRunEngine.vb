@@ -395,18 +395,20 @@ Public Class MethodRunEngine
         Dim runCustComm As RunningCustomCommand
         Dim i As Integer
         Dim custCommandId As Integer
+        Dim found As Boolean = False
 
         ' Searches every running command in every cycle, not only the current cycle.
         For i = 0 To _runningCustomCommands.Count - 1 Step 1
             runCustComm = CType(_runningCustomCommands.Item(i).Value, RunningCustomCommand)
             If String.Compare(codeSectionId, runCustComm.customCommandFileName) = 0 Then
                 custCommandId = runCustComm.customCommandId
+                found = True
                 runCustComm.status = RunningCustomCommand.customCommandStatus.ended
                 Exit For
             End If
         Next
 
-        If errorMessage = SubSeqError.subSeqOk Then
+        If found AndAlso errorMessage = SubSeqError.subSeqOk Then
             MethodManager.Instance.ControlSoftwareAdapterReference.CustomCommandKill(custCommandId, 0, IControlSoftwareAdapter.ExitCode.exitCmd)
         End If
     End Sub
@@ -561,9 +563,8 @@ Public Class MethodRunEngine
 
         For Each str As String In subString
             If newString.Length = 0 Then
-                ' The counter starts at 0 for the first word rather than at that word's
-                ' length.
-                stringLength = 0
+                ' The counter starts at the first word's length.
+                stringLength = str.Length
                 newString.Append(str)
             ElseIf (stringLength + str.Length + 1) < 127 Then
                 newString.Append(" ")
