@@ -689,8 +689,11 @@ Public Class MethodSettings
         If _useSampleRackName Then
             _sampleRackName.Save(method, workParent)
         End If
+        If _useEvaluationPurpose Then
+            _evaluationPurpose.Save(method, workParent)
+        End If
         'US13838: Start
-        Dim settings As Util.KeyValueList = MethodManager.Instance.GenericMethodSettings
+        Dim settings As Util.KeyValueList = _genericSettings
         Dim setting As GenericSetting
         Dim settingName As String , nameValueEntry As DictionaryEntry
         If Not settings Is Nothing Then
@@ -772,16 +775,19 @@ Public Class MethodSettings
         If _useSampleRackName Then
             _sampleRackName.Load(workElement, version)
         End If
+        If _useEvaluationPurpose Then
+            _evaluationPurpose.Load(workElement, version)
+        End If
         If _useMoleculeWeightUnit Then
             _moleculeWeightUnit.Load(workElement, version)
         End If
 
         'US13838: Start
         Dim settingName As String , settingValue As String
-        ' Values read from the document go into the same shared MethodManager list. A key that
+        ' Values read from the document go into this method's own generic settings list. A key that
         ' list does not contain is skipped, so such entries in a file are dropped without error.
-        Dim settings As Util.KeyValueList = MethodManager.Instance.GenericMethodSettings
-        ' The genericSettings section is optional. When it is absent the shared list keeps its
+        Dim settings As Util.KeyValueList = _genericSettings
+        ' The genericSettings section is optional. When it is absent the list keeps its
         ' current values and nothing is thrown, unlike a missing methodSettings or dataItems
         ' section.
         workElement = parentNode.SelectSingleNode( _METHOD_SETTINGS_GENERIC_DATA_ELEMENT_NAME )
@@ -905,6 +911,20 @@ Public Class MethodSettings
                 message.Append( _
                     MessageManager.Instance.GetMessageText( "methodSettingsVerificationMessages", "invalidMoleculeweightUnit") + _
                     innerMessage.ToString + Environment.NewLine)
+                result = False
+            End If
+        End If
+        If _useSampleRackName Then
+            innerMessage = New Text.StringBuilder()
+            If Not _sampleRackName.Value.Verify(innerMessage) Then
+                message.Append(_sampleRackName.UiText + ": " + innerMessage.ToString + Environment.NewLine)
+                result = False
+            End If
+        End If
+        If _useEvaluationPurpose Then
+            innerMessage = New Text.StringBuilder()
+            If Not _evaluationPurpose.Value.Verify(innerMessage) Then
+                message.Append(_evaluationPurpose.UiText + ": " + innerMessage.ToString + Environment.NewLine)
                 result = False
             End If
         End If
