@@ -152,6 +152,7 @@ Public Class Positions
         'Check if the Runlist variables has positionvalues
         tmpContainer = method.methodVariableFields
         positionSolutionNamesList = method.PositionSolutionNamesList
+        tmpRunListVariables = method.methodVariableValues
         If Not tmpContainer Is Nothing Then
             modelFields = tmpContainer.CreateFieldList()
             For j As Integer = 0 To modelFields.Count - 1
