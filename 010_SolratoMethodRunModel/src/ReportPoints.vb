@@ -186,9 +186,22 @@ Friend Class ReportPoints
 		For i As Integer = 0 To (_reportPointsCollection.Count - 1)
 
 			currentReportPoint = CType(_reportPointsCollection.Item(i).Value, ReportPoint)
+			Dim insertIndex As Integer = -1
+			For j As Integer = 0 To (auxCollection.Count - 1)
+				If IsReportPointBefore(currentReportPoint, CType(auxCollection.Item(j).Value, ReportPoint)) Then
+					insertIndex = j
+					Exit For
+				End If
+			Next
+			Dim inserted As Boolean
+			If insertIndex >= 0 Then
+				inserted = auxCollection.Insert(insertIndex, currentReportPoint.id, currentReportPoint)
+			Else
+				inserted = (auxCollection.Add(currentReportPoint.id, currentReportPoint) <> -1)
+			End If
 			' A failed add throws instead of returning False, so the original list is kept
 			' because it is only replaced on success.
-			If auxCollection.Add(currentReportPoint.id, currentReportPoint) = -1 Then
+			If Not inserted Then
 				_log.Error("SortReportPointList: It is not possible to add the report point to the sorted collection")
 				Throw New CollectionException(CollectionExceptionType.insertFailed, "It is not possible to add current item")
 			End If
@@ -499,14 +512,15 @@ Friend Class ReportPoints
 		End If
 
 		seqIndex = 0
-		' Stops on reaching the command, or once it has been located after the first position
-		' inside a condition section.
+		currentIndex = -1
+		' Stops on reaching the command, or once it has been located inside a condition
+		' section.
 		While seqIndex < rpList.Count
 			commandInfo = CType(rpList(seqIndex), CommandInformation)
 
 			' Exit from the loop if the what we are looking for has been reached
 			If String.Compare(commandId, commandInfo.CommandId) = 0 _
-			Or currentIndex > 0 _
+			Or currentIndex >= 0 _
 			Then
 				Exit While
 			End If
