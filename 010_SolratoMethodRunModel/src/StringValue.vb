@@ -130,6 +130,8 @@ Public Class StringValue
                 Return False
             End If
         Catch ex As Exception
+            message.Append(ex.Message)
+            Return False
         End Try
     End Function
 
@@ -303,11 +305,13 @@ Public Class StringValue
     ''' <param name="value"></param>
     ''' <returns></returns>
     Private Function GetInvalidChars(ByVal value As String) As String
-        ' Tests each character alone against the whole pattern and lists each rejected
-        ' character once. For example, "a!b!" under the default pattern gives "!".
+        ' Tests each character alone against the pattern, with a trailing {min,max}$ bound
+        ' set to one character, and lists each rejected character once. For example, "a!b!"
+        ' under the default pattern gives "!".
         Dim retVal As New System.Text.StringBuilder
+        Dim charPattern As String = Regex.Replace(_regExPattern, "\{\d+,\d+\}\$", "{1,1}$$")
         For i As Integer = 0 To value.Length - 1
-            If Not Regex.IsMatch(CStr(value.Chars(i)), _regExPattern) AndAlso
+            If Not Regex.IsMatch(CStr(value.Chars(i)), charPattern) AndAlso
             retVal.ToString.IndexOf(value.Chars(i)) = -1 Then
                 retVal.Append(value.Chars(i))
             End If
