@@ -602,7 +602,7 @@ Friend Class AuditTrailDialogBox
             'Check all rows in last col. At least one needs to have a comment.
             For rowNumber As Integer = 1 To _unSavedAuditTrailGridControl.RowCount()
                 'Check if the current cell contains any text.
-                comment = CType(_unSavedAuditTrailGridControl.Item(rowNumber, _unSavedAuditTrailGridControl.ColCount()).CellValue, String).Trim
+                comment = Convert.ToString(_unSavedAuditTrailGridControl.Item(rowNumber, _unSavedAuditTrailGridControl.ColCount()).CellValue).Trim
                 ' Trim means a comment made only of spaces does not count. One non-empty comment
                 ' on any data row is enough, and the header row 0 is not checked.
                 If comment.Length > 0 Then
