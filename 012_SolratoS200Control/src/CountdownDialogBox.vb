@@ -21,7 +21,7 @@ Friend Class CountdownDialogBox
     Public Shared Function DoModal(ByVal parentForm As Form, _
                             ByVal countdownId As TimeLogIds, _
                             ByVal workerProcedure As WorkerProcedure) As Boolean
-        Dim dlg As CountdownDialogBox = New CountdownDialogBox()
+        Using dlg As CountdownDialogBox = New CountdownDialogBox()
 
         _lastException = Nothing
         dlg.InitializeDialog(countdownId, workerProcedure)
@@ -34,6 +34,7 @@ Friend Class CountdownDialogBox
         End If
 
         Return ret
+        End Using
     End Function
 
     Private Sub InitializeDialog(ByVal countdownId As TimeLogIds, _
