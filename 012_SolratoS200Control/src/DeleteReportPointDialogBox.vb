@@ -37,7 +37,7 @@ Partial Friend Class DeleteReportPointDialogBox
     ''' </returns>
     Public Shared Function DoModal(ByVal parent As Form, ByVal data As Data.ControlDataManagement.DataManager, _
                                    ByVal reportPoint As Data.ControlDataManagement.ReportPointItem) As DialogResult
-        Dim form As New DeleteReportPointDialogBox
+        Using form As New DeleteReportPointDialogBox
 
         form._headerLabel.Text = String.Format(form._headerLabel.Text, reportPoint.Name)
         form.StartPosition = FormStartPosition.CenterParent
@@ -71,6 +71,7 @@ Partial Friend Class DeleteReportPointDialogBox
         ' OK only from the OK button. Cancel, Escape or closing the window deletes nothing and
         ' returns Cancel.
         Return form.DialogResult
+        End Using
     End Function 'DoModal
 
 #End Region 'Public Methods
