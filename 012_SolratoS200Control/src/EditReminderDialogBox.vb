@@ -30,24 +30,26 @@ Partial Public Class EditReminderDialogBox
 	''' unchanged.
 	''' </summary>
 	Public Shared Function DoModal(ByVal parent As Form, ByVal item As ScheduleItem) As Boolean
-		Dim editDlgBox As New EditReminderDialogBox()
-		editDlgBox.InitializeDialog(item, False)
+		Using editDlgBox As New EditReminderDialogBox()
+			editDlgBox.InitializeDialog(item, False)
 
-		Return (editDlgBox.ShowDialog(parent) = DialogResult.OK)
+			Return (editDlgBox.ShowDialog(parent) = DialogResult.OK)
+		End Using
 	End Function
 
 	''' <summary>
 	''' Returns the new item on OK, or Nothing on Cancel.
 	''' </summary>
 	Public Shared Function DoModal(ByVal parent As Form) As ScheduleItem
-		Dim editDlgBox As New EditReminderDialogBox()
-		editDlgBox.InitializeDialog(New ScheduleItem(), True)
+		Using editDlgBox As New EditReminderDialogBox()
+			editDlgBox.InitializeDialog(New ScheduleItem(), True)
 
-		If editDlgBox.ShowDialog(parent) = DialogResult.OK Then
-			Return editDlgBox._item
-		Else
-			Return Nothing
-		End If
+			If editDlgBox.ShowDialog(parent) = DialogResult.OK Then
+				Return editDlgBox._item
+			Else
+				Return Nothing
+			End If
+		End Using
 
 
 	End Function
@@ -163,6 +165,11 @@ Partial Public Class EditReminderDialogBox
 		End If
 		newItem.RunInterval = CInt(interval)
 
+		If _intervalComboBox.SelectedItem Is Nothing Then
+			MyMessageBox.Show(TwoParameterMessageResourceId.InvalidReminderInterval, 1.0, 2000.0, MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+			_intervalComboBox.Focus()
+			Return False
+		End If
 		newItem.RunIntervalUnit = CType([Enum].Parse(GetType(ScheduleItem.IntervalUnit), _intervalComboBox.SelectedItem.ToString), ScheduleItem.IntervalUnit)
 
 		str = _promptTextBox.Text
