@@ -48,7 +48,7 @@ Public Class EjectRackTrayDialogBox
 		Do
 
 			' let operator put front plate and rack in 
-			Dim dialogBox As New EjectRackTrayDialogBox
+			Using dialogBox As New EjectRackTrayDialogBox
 
 			' The flag drives the auto-close timer, so only the first showing closes itself.
 			dialogBox.InitializeDialog(checkRackBase)
@@ -58,6 +58,8 @@ Public Class EjectRackTrayDialogBox
 				Return DialogResult.Abort
 
 			End If
+
+			End Using
 
 			Try
 
@@ -97,6 +99,10 @@ Public Class EjectRackTrayDialogBox
 								'This error cannot be handled in a different way than simply re-throwing it
 								Throw New InstrumentManagement.InstrumentManagerException(I.Type, I)
 						End Select
+
+					Else
+
+						Throw
 
 					End If
 
