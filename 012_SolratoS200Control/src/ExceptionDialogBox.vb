@@ -127,6 +127,8 @@ Public Class ExceptionDialogBox
 
         End If
 
+        dialog.Dispose()
+
     End Sub
 
     Public Overloads Shared Sub ShowDialog(ByVal ex As Exception)
@@ -421,7 +423,7 @@ Public Class ExceptionDialogBox
         End If
 
         builder.Append("Timestamp: ")
-        builder.Append(_timestamp.ToString("dd-MMM-yyyy  hh:mm:ss"))
+        builder.Append(_timestamp.ToString("dd-MMM-yyyy  HH:mm:ss"))
         builder.Append(ControlChars.CrLf)
         builder.Append("Computer Name: ")
         builder.Append(System.Environment.MachineName)
@@ -454,8 +456,6 @@ Public Class ExceptionDialogBox
 
         builder.Append(ControlChars.CrLf)
 
-        AddSolratoExceptionArguments(_exception, builder)
-
         Dim innerException As Exception = _exception.InnerException
         Dim innerNumber As Integer = 1
         Do While innerException IsNot Nothing
@@ -465,7 +465,6 @@ Public Class ExceptionDialogBox
             builder.Append(ControlChars.CrLf)
             builder.Append(GetExceptionDescription(innerException, True))
             builder.Append(ControlChars.CrLf)
-            AddSolratoExceptionArguments(innerException, builder)
 
             innerNumber += 1
             innerException = innerException.InnerException
@@ -544,12 +543,13 @@ Public Class ExceptionDialogBox
 
         Try
             ' CreateText replaces an existing file. OverwritePrompt has already asked about this.
-            Dim streamWriter As System.IO.StreamWriter = _
+            Using streamWriter As System.IO.StreamWriter = _
                 System.IO.File.CreateText(fileName)
 
-            streamWriter.Write(GetReport())
+                streamWriter.Write(GetReport())
 
-            streamWriter.Close()
+                streamWriter.Close()
+            End Using
 
         Catch excp As Exception
 
@@ -617,7 +617,7 @@ Public Class ExceptionDialogBox
                 ' The time part has no colons, because colons are not allowed in file names.
                 .FileName = _
                     "Exception " + _
-                    _timestamp.ToString("dd-MMM-yyyy hhmmss") & ".txt"
+                    _timestamp.ToString("dd-MMM-yyyy HHmmss") & ".txt"
 
 
                 .Filter = _
