@@ -34,6 +34,9 @@ Public Class ExitSoftwareDialogBox
         Dim theDialogBox As New ExitSoftwareDialogBox
         theDialogBox.InitializeDialog()
         theDialogBox.ShowDialog(parent)
+        theDialogBox._instrumentManager = Nothing
+        ' On OK the timer still has to run the chosen action, so the dialog is kept.
+        If theDialogBox.DialogResult <> DialogResult.OK Then theDialogBox.Dispose()
     End Sub
 
     Public Sub New()
