@@ -26,7 +26,8 @@ Friend Class FilePropertiesDialogBox
     Friend Shared Sub DoModal( _
             ByVal parent As System.Windows.Forms.Form, _
             ByVal data As DataManager)
-        With New FilePropertiesDialogBox
+        Using dialog As New FilePropertiesDialogBox
+        With dialog
             ._richTextBox.Rtf = GetPropertiesAsRTF(data)
             ._richTextBox.ReadOnly = True
             .StartPosition = FormStartPosition.CenterParent
@@ -34,6 +35,7 @@ Friend Class FilePropertiesDialogBox
             .Icon = parent.Icon
             .ShowDialog(parent)
         End With
+        End Using
     End Sub
 
     Friend Shared Function GetPropertiesAsRTF( _
@@ -109,7 +111,11 @@ Friend Class FilePropertiesDialogBox
             Next
         End With
 
-        Return propertiesText.Rtf
+        Dim rtf As String = propertiesText.Rtf
+        propertiesText.Dispose()
+        standardFont.Dispose()
+        boldFont.Dispose()
+        Return rtf
 
     End Function
 
@@ -311,7 +317,7 @@ Friend Class FilePropertiesDialogBox
                     If spot.LigandMolecularWeightIsDefined Then
                         ' The unit is dropped for export because "[Da]" would become part of
                         ' an XML element name, and brackets are not allowed in XML names.
-                        lines.Add(RichTextLine.NewLine(If(listWillBeExported, "Ligand MW", "Ligand MW [Da]"), spot.LigandMolecularWeight.ToString(CultureInfo.CurrentCulture)))
+                        lines.Add(RichTextLine.NewLine(If(listWillBeExported, "Ligand MW", "Ligand MW [Da]"), spot.LigandMolecularWeight.ToString(formatProvider)))
                     End If
 
                     If listWillBeExported Then
