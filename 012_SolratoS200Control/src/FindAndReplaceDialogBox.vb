@@ -234,7 +234,7 @@ Public Class FindAndReplaceDialogBox
     '----------------------------------------------------------------------------------------------------
     ' Modify SetupDialogBoxPosition
     ' - Removed the call to Parent.ScreenToClient()
-    ' - Added a call to Parent.RectangleToScreen()
+    ' - Uses the parent's bounds, which are already in screen coordinates
     '----------------------------------------------------------------------------------------------------
     Private Sub SetupDialogBoxPosition(ByVal parent As Form)
 
@@ -245,7 +245,7 @@ Public Class FindAndReplaceDialogBox
         ' the parent. Later openings reuse the position saved in OnClosing.
         If _lastDialogBoxPosition_st.X = -1 AndAlso _lastDialogBoxPosition_st.Y = -1 Then
 
-            screenRectangle = parent.RectangleToScreen(New Rectangle(parent.Location, parent.Size))
+            screenRectangle = New Rectangle(parent.Location, parent.Size)
 
             ' For example, a width of 800 and a dialog width of 476 give Left + (400 - 238) = Left
             ' + 162.
@@ -447,8 +447,8 @@ Public Class FindAndReplaceDialogBox
         _replacingText = False
 
         ' After SelectedText is set the caret sits just past the inserted text. Only matches from
-        ' there on move, and earlier positions stay valid.
-        AdjustMatchIndexes(_textEditor.SelectionStart, offset)
+        ' the end of the replaced term on move, and earlier positions stay valid.
+        AdjustMatchIndexes(_textEditor.SelectionStart - offset, offset)
 
     End Sub
 
@@ -646,6 +646,11 @@ Public Class FindAndReplaceDialogBox
         MyBase.OnClosing(e)
         ' Saves the position for the next opening of the dialog.
         _lastDialogBoxPosition_st = Location
+
+        If Not e.Cancel Then
+            RemoveHandler _textEditor.EnabledChanged, AddressOf _textEditor_EnabledChanged
+            RemoveHandler _textEditor.TextChanged, AddressOf _textEditor_TextChanged
+        End If
 
     End Sub
 
