@@ -60,7 +60,9 @@ Module [Global]
 			' The icon must be embedded in the form's assembly as "<form
 			' namespace>.Product.ico"; a missing resource ends in the exception dialog rather
 			' than stopping startup.
-			form.Icon = New Icon(form.GetType.Assembly.GetManifestResourceStream(form.GetType.Namespace & ".Product.ico"))
+			Using iconStream As Stream = form.GetType.Assembly.GetManifestResourceStream(form.GetType.Namespace & ".Product.ico")
+				form.Icon = New Icon(iconStream)
+			End Using
 		Catch ex As Exception
 			ExceptionDialogBox.ShowDialog(ex)
 		End Try
@@ -246,6 +248,10 @@ Module [Global]
 			Return DialogResult.OK
 		Catch ex As Exception
 			ExceptionDialogBox.ShowDialog(parentForm, ex)
+		Finally
+			If saveDialog IsNot Nothing Then
+				saveDialog.Dispose()
+			End If
 		End Try
 	End Function
 
@@ -359,7 +365,7 @@ Module [Global]
 				.UseShellExecute = True
 				' Blocking here also blocks the calling thread, normally the UI, until the
 				' program exits.
-				.WorkingDirectory = Path.GetFullPath(executable)
+				.WorkingDirectory = Path.GetDirectoryName(Path.GetFullPath(executable))
 				.FileName = executable
 				.Arguments = commandLineArguments
 				.WindowStyle = ProcessWindowStyle.Normal
