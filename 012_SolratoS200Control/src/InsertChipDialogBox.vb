@@ -149,9 +149,9 @@ Partial Public Class InsertChipDialogBox
 
     Private Shared Function MakeDefaultChipId() As String
         Dim sb As New StringBuilder
-        ' Pattern is two-digit year, month and day, a dash, then hour and minute. hh is the
-        ' 12-hour clock hour.
-        sb.Append(DateTime.Now.ToString("yyMMdd-hhmm"))
+        ' Pattern is two-digit year, month and day, a dash, then hour and minute. HH is the
+        ' 24-hour clock hour.
+        sb.Append(DateTime.Now.ToString("yyMMdd-HHmm"))
         sb.Append(":")
         sb.Append(InstrumentManager.Instance.InstrumentConfiguration.InstrumentId.ToString())
 
@@ -295,9 +295,9 @@ Partial Public Class InsertChipDialogBox
 				' It's OK to ignore Current here and just use configured GP-IFC, because we're not running
 				Dim targetIFC As Solrato.S200.Control.InstrumentManagement.IFC = InstrumentManager.Instance.InstrumentConfiguration.IFC
 
-				' Receives the id text as typed, not the trimmed value checked above.
+				' Receives the trimmed id value checked above.
 				_chipInformation = New ChipInformation(selectedChip.FileName, _
-													   _chipIdTextBox.Text, _
+													   selectedChipId, _
 													   _lotNrTextBox.Text, _
 													   targetIFC.Name, _
 													   targetIFC.IFCDescription, _
