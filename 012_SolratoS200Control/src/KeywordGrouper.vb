@@ -93,8 +93,8 @@ Public Class KeywordGrouper : Implements IEnumerable
 		'and we have collected all the possible values for them already. The remainder of hashedkeywords
 		'applies to all flowcells. 
 		For Each groupedItem As KeywordGrouperItem In hashedKeywords.Values
-               ' Only the flowcell text changes here; the reference-subtracted flag kept from the
-               ' representative's own curve still decides its sort position.
+               ' Only the flowcell text changes here; marking the item as applying to all curves
+               ' places it before the flowcell-specific rows of the same key.
                groupedItem.FlowCell = allFlowcellsDesignator
                groupedItem.AppliesToAllCurves = True
                flowcellSpecificKeywords.Add(groupedItem)
@@ -126,8 +126,16 @@ Public Class KeywordGrouper : Implements IEnumerable
 
 			Dim c As Integer = String.Compare(Key, other.Key, True)
                If c = 0 Then
-                   ' Within one key, entries that are not reference-subtracted always come before
-                   ' subtracted ones, whatever the flowcell text.
+                   ' Within one key, rows that apply to all curves come first; after them, entries
+                   ' that are not reference-subtracted come before subtracted ones, whatever the
+                   ' flowcell text.
+                   If _appliesToAllCurves <> other._appliesToAllCurves Then
+                       If _appliesToAllCurves Then
+                           Return -1
+                       Else
+                           Return 1
+                       End If
+                   End If
                    If _referenceSubtracted <> other._referenceSubtracted Then
                        If _referenceSubtracted Then
                            Return 1
