@@ -82,6 +82,7 @@ Partial Public Class MainForm
                For Each entry As DictionaryEntry In _loadedMenuTools
                    _toolsPopupToolStripMenuItem.DropDownItems.Remove(CType(entry.Key, ToolStripMenuItem))
                Next
+               _loadedMenuTools.Clear()
                _afterDynamicallyLoadedSeparator.Visible = False
 
                ' This list is rebuilt so that UpdateUserInterface walks only the current tools,
