@@ -116,6 +116,10 @@ Partial Public Class MainForm
                     End If
 
                 Catch
+                    If sr.BaseStream Is Nothing Then
+                        sr = New StreamReader(fileName, System.Text.Encoding.GetEncoding(1252))
+                        sr.ReadLine()
+                    End If
                 End Try
 
             End If
