@@ -200,21 +200,21 @@ Public Class MemorySnapshot
         CharSet:=CharSet.Ansi, _
         SetLastError:=True, _
         ExactSpelling:=True)> _
-    Protected Shared Function GetProcessHeap() As Integer
+    Protected Shared Function GetProcessHeap() As IntPtr
     End Function
 
     <DllImport("kernel32", _
         CharSet:=CharSet.Ansi, _
         SetLastError:=True, _
         ExactSpelling:=True)> _
-    Protected Shared Function GetProcessHeaps(ByVal NumberOfHeaps As Integer, ByVal ProcessHeaps() As Integer) As Integer
+    Protected Shared Function GetProcessHeaps(ByVal NumberOfHeaps As Integer, ByVal ProcessHeaps() As IntPtr) As Integer
     End Function
 
     <DllImport("kernel32", _
         CharSet:=CharSet.Ansi, _
         SetLastError:=True, _
         ExactSpelling:=True)> _
-    Protected Shared Function HeapWalk(ByVal hHeap As Integer, ByRef lpEntry As PROCESS_HEAP_ENTRY) As Integer
+    Protected Shared Function HeapWalk(ByVal hHeap As IntPtr, ByRef lpEntry As PROCESS_HEAP_ENTRY) As Integer
     End Function
 
     <DllImport("kernel32", _
@@ -303,7 +303,7 @@ Public Class MemorySnapshot
     ''' The per-heap totals are written, then added to the ByRef accumulators so a caller can sum
     ''' several heaps.
     ''' </summary>
-    Private Shared Sub InternalDumpHeapDetails(ByVal heapHandle As Integer, _
+    Private Shared Sub InternalDumpHeapDetails(ByVal heapHandle As IntPtr, _
                                             ByVal writer As StreamWriter, _
                                             ByRef accumulatedTotalSize As Long, _
                                             ByRef accumulatedObjects As Integer, _
@@ -365,7 +365,7 @@ Public Class MemorySnapshot
 
         ' The last error tells a normal end from a failed walk. It must be read right after the
         ' loop, before other calls can overwrite it.
-        Dim lastError As Integer = GetLastError()
+        Dim lastError As Integer = Marshal.GetLastWin32Error()
         If lastError <> ERROR_NO_MORE_ITEMS Then
             writer.Write("HeapWalk Failure, last error = ")
             writer.WriteLine(lastError)
@@ -396,8 +396,8 @@ Public Class MemorySnapshot
 #Region "Public heap snapshot things"
 
     Public Shared Sub DumpHeapDetails(ByVal walkAllHeaps As Boolean, ByVal fileName As String, ByVal append As Boolean)
-        ' New Integer(100) has upper bound 100, so it holds 101 heap handles.
-        Dim heapArray As Integer() = New Integer(100) {}
+        ' New IntPtr(100) has upper bound 100, so it holds 101 heap handles.
+        Dim heapArray As IntPtr() = New IntPtr(100) {}
         Dim writer As New StreamWriter(fileName, append)
         Try
             If walkAllHeaps Then
@@ -405,7 +405,7 @@ Public Class MemorySnapshot
             Else
                 writer.WriteLine("**Walk the process heap")
             End If
-            Dim processHeap As Integer
+            Dim processHeap As IntPtr
             Dim accumulatedTotalSize As Long
             Dim accumulatedUncommittedSize As Long
             Dim accumulatedObjects As Integer
@@ -483,7 +483,7 @@ Public Class MemorySnapshot
     ''' Groups entries by exact cbData. Busy entries go into summary and uncommitted ranges into
     ''' freeSummary, each key holding a HeapCounter of how many entries had that size.
     ''' </summary>
-    Private Shared Sub InternalGroupInformationFromHeap(ByVal heapHandle As Integer, _
+    Private Shared Sub InternalGroupInformationFromHeap(ByVal heapHandle As IntPtr, _
                                                     ByVal summary As Hashtable, _
                                                     ByVal freeSummary As Hashtable)
         Dim entry As New PROCESS_HEAP_ENTRY()
@@ -512,12 +512,12 @@ Public Class MemorySnapshot
     Private Shared Sub InternalGroupHeapInformation(ByVal walkAllHeaps As Boolean, _
                                                 ByRef summary As Hashtable, _
                                                 ByRef freeSummary As Hashtable)
-        Dim heapArray As Integer() = New Integer(100) {}
+        Dim heapArray As IntPtr() = New IntPtr(100) {}
         summary = New Hashtable()
         freeSummary = New Hashtable()
         If walkAllHeaps Then
             Dim numberOfHeaps As Integer = GetProcessHeaps(heapArray.Length, heapArray)
-            Dim processHeap As Integer = GetProcessHeap()
+            Dim processHeap As IntPtr = GetProcessHeap()
             Dim index As Integer = 0
             Do While index < numberOfHeaps
                 InternalGroupInformationFromHeap(heapArray(index), summary, freeSummary)
