@@ -26,6 +26,7 @@ Friend Class MethodAlertDialogBox
         'Hopefully, we only want to hide the message if the process works.
         'If we get an abort we probably still want to show the message.
 		MethodMessageDialogBox.HideMessage()
+		alertDialogBox._timer.Enabled = False
 
 		' Go and jump buttons both give OK. Go leaves the label id at the 0 set in Initialize. On
 		' abort or close, gotoLabelId is left unchanged.
@@ -35,7 +36,9 @@ Friend Class MethodAlertDialogBox
 		Else
             replyButton = TemplateBoxType.TemplateButtonAbort
 		End If
-        Return (alertDialogBox.DialogResult)
+        Dim result As DialogResult = alertDialogBox.DialogResult
+        alertDialogBox.Dispose()
+        Return (result)
     End Function
 
     Private Sub Initialize(ByVal template As String)
@@ -69,7 +72,7 @@ Friend Class MethodAlertDialogBox
                     textLabel.Parent = Me
                     _textLabels.Add(textLabel)
                     spacer = textLabel.Height
-                    textLabel.Top = textLabel.Top + spacer
+                    textLabel.Top = _textLabels.Count * spacer
                     textLabel.Visible = True
                     _goButton.Top = _goButton.Top + spacer
                     _stopButton.Top = _stopButton.Top + spacer
@@ -102,6 +105,7 @@ Friend Class MethodAlertDialogBox
                     hitAStop = True
                 Case "A"
 					_timerCommand = templateLine
+					_timer.Interval = 1000
 					_timer.Enabled = True
                 Case "B"
                     Dim firstComma As Integer = InStr(templateLine, ",")
