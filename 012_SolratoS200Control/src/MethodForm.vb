@@ -520,9 +520,10 @@ Public Class MethodForm
     ''' </summary>
     Private Sub MakeFullLineSelection()
         Dim start As Integer = _methodTextBox.SelectionStart
-        ' Leading white space, line breaks included, is skipped first. A selection that starts
-        ' on the line break of one line therefore begins with the next line.
-        While start < _methodTextBox.Text.Length AndAlso _
+        ' Leading white space of the selection, line breaks included, is skipped first, up to
+        ' its last character. A selection that starts on the line break of one line therefore
+        ' begins with the next line.
+        While start < _methodTextBox.SelectionStart + _methodTextBox.SelectionLength - 1 AndAlso _
             Char.IsWhiteSpace(_methodTextBox.Text.Chars(start))
             start += 1
         End While
@@ -777,6 +778,7 @@ Public Class MethodForm
             End Select
         Catch ex As Exception
             _runData = Nothing
+            _instrumentManager = Nothing
             [Global].mainForm_gb.StatusBar.HideStatus(StatusItem.Run)
             MessageBox.Show(ex.ToString())
             MessageBox.Show(ex.StackTrace.ToString())
