@@ -151,6 +151,10 @@ Public Class MethodMessageDialogBox
     Private Sub _countDownTimer_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles _countDownTimer.Tick
         Try
             Dim timeRemaining As TimeSpan = _readyTime.Subtract(Date.Now)
+            If timeRemaining < TimeSpan.Zero Then
+                timeRemaining = TimeSpan.Zero
+                _countDownTimer.Stop()
+            End If
             If _minuteMode Then
                 ' CInt rounds to the nearest integer, with halves going to even. Example: 90 s
                 ' gives 1.5, shown as "2"; 150 s gives 2.5, shown as "2".
@@ -181,7 +185,6 @@ Public Class MethodMessageDialogBox
             ' Clearing the shared reference here also covers closes that do not go through
             ' HideMessage.
             _instance_st = Nothing
-            MyBase.OnClosed(e)
         Catch ex As Exception
             ExceptionDialogBox.ShowDialog(ex)
         Finally
