@@ -34,8 +34,12 @@ Friend Class MyMessageBox
 
   ' Set button names at load time.
   Shared Sub New()
+    AbortRetryIgnoreString = ApplicationResources.GetString(Enum1.AbortRetryIgnore)
     OKString = ApplicationResources.GetString(Enum1.OK)
     OKCancelString = ApplicationResources.GetString(Enum1.OKCancel)
+    RetryCancelString = ApplicationResources.GetString(Enum1.RetryCancel)
+    YesNoCancelString = ApplicationResources.GetString(Enum1.YesNoCancel)
+    YesNoString = ApplicationResources.GetString(Enum1.YesNo)
     HelpString = ApplicationResources.GetString(Enum1.Help)
   End Sub
 
