@@ -10,7 +10,7 @@ Partial Public Class NotebookDialogBox
 	End Sub
 
 	Public Shared Function DoModal(ByVal parent As Form, ByRef notebookText As String) As DialogResult
-		Dim dialogBox As New NotebookDialogBox
+		Using dialogBox As New NotebookDialogBox
 		dialogBox._notebookTextBox.Text = notebookText
 		' Caret at start, no selection, so typing cannot overwrite the existing notes.
 		dialogBox._notebookTextBox.Select(0, 0)
@@ -23,6 +23,7 @@ Partial Public Class NotebookDialogBox
 		End If
 
 		Return dialogBox.DialogResult
+		End Using
 	End Function
 
 	Private Sub _helpButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles _helpButton.Click
