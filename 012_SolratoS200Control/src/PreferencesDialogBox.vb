@@ -51,16 +51,17 @@ Partial Public Class PreferencesDialogBox
     ''' return value is the form's final DialogResult.
     ''' </summary>
     Public Shared Function DoModal(ByVal parent As Form) As DialogResult
-        Dim dialog As New PreferencesDialogBox()
-        dialog.InitializeDialog()
-        dialog.StartPosition = FormStartPosition.CenterParent
-        dialog.ShowDialog(parent)
-        ' SaveChanges runs after the form has closed. Cancel and the close box skip it, so nothing
-        ' is stored.
-        If dialog.DialogResult = DialogResult.OK Then
-            dialog.SaveChanges()
-        End If
-        Return dialog.DialogResult
+        Using dialog As New PreferencesDialogBox()
+            dialog.InitializeDialog()
+            dialog.StartPosition = FormStartPosition.CenterParent
+            dialog.ShowDialog(parent)
+            ' SaveChanges runs after the form has closed. Cancel and the close box skip it, so nothing
+            ' is stored.
+            If dialog.DialogResult = DialogResult.OK Then
+                dialog.SaveChanges()
+            End If
+            Return dialog.DialogResult
+        End Using
     End Function
 
     Private Sub InitializeDialog()
