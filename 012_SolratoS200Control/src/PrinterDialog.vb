@@ -78,7 +78,9 @@ Partial Class PrinterDialog
         End If
 
 
-        Return dialog.DialogResult
+        Dim result As System.Windows.Forms.DialogResult = dialog.DialogResult
+        dialog.Dispose()
+        Return result
     End Function
 
     Private Sub InitializePrinters()
@@ -227,6 +229,8 @@ Partial Class PrinterDialog
                     ' Low-high, high-low
                     low = list(0).Trim
                     high = list(1).Trim
+                Else
+                    low = String.Empty
                 End If
                 Try
                     If high IsNot Nothing Then
