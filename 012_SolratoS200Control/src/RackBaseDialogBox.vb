@@ -7,9 +7,10 @@ Imports Solrato.S200.Control.InstrumentManagement
 Partial Public Class RackBaseDialogBox
 
     Public Shared Sub DoModal()
-        Dim dlg As New RackBaseDialogBox
-        dlg.InitializeDialog()
-        dlg.ShowDialog(mainForm_gb)
+        Using dlg As New RackBaseDialogBox
+            dlg.InitializeDialog()
+            dlg.ShowDialog(mainForm_gb)
+        End Using
     End Sub 'DoModal
 
     ''' <summary>
