@@ -37,7 +37,8 @@ Public Class ReferenceLineForm
   End Sub
 
   Public Shared Sub RestoreOriginalSize()
-    If _activeReferenceLine.Active Then
+    If _activeReferenceLine IsNot Nothing _
+        AndAlso _activeReferenceLine.Active Then
       Instance.Size = Instance._originalSize
     End If
   End Sub
