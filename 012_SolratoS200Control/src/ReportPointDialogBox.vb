@@ -66,7 +66,9 @@ Public Class ReportPointDialogBox
         'Show dialog
         reportPointDialogBox.ShowDialog(parent)
 
-        Return reportPointDialogBox.DialogResult
+        Dim result As DialogResult = reportPointDialogBox.DialogResult
+        reportPointDialogBox.Dispose()
+        Return result
 
     End Function
 
@@ -91,7 +93,9 @@ Public Class ReportPointDialogBox
         'Show dialog
         reportPointDialogBox.ShowDialog(parent)
 
-        Return reportPointDialogBox.DialogResult
+        Dim result As DialogResult = reportPointDialogBox.DialogResult
+        reportPointDialogBox.Dispose()
+        Return result
 
     End Function
 #End Region
@@ -171,6 +175,7 @@ Public Class ReportPointDialogBox
         Dim dataModifier As DataModifier
         Dim reportPoint As ReportPointItem
         Dim reportPointName As String
+        Dim auditBatchOpen As Boolean = False
         Try
 
             If Not Me.Verify() Then
@@ -188,6 +193,7 @@ Public Class ReportPointDialogBox
                 ' apply-checkbox is checked 
                 '======================================================================================
                 Me._dataManager.GetDataModifier().BeginAuditTrailBatchUpdate()
+                auditBatchOpen = True
                 If Me._applyToAllCurvesCheckBox.Checked Then
                     ' The name is read before any edit, so the lookup key and the audit message
                     ' use the name the point had when the dialog opened, even if this edit renames
@@ -214,6 +220,7 @@ Public Class ReportPointDialogBox
 
             ElseIf Not Me._curve Is Nothing Then
                 Me._dataManager.GetDataModifier().BeginAuditTrailBatchUpdate()
+                auditBatchOpen = True
                 If Me._applyToAllCurvesCheckBox.Checked Then
                     ' Adds a point to every curve in the window, including _curve itself.
                     For Each curve As CurveItem In Me._curve.Window.Curves
@@ -230,9 +237,13 @@ Public Class ReportPointDialogBox
 
             ' Setting DialogResult closes the modal dialog. On a failed check or an exception it
             ' stays unset, so the dialog stays open for correction.
+            auditBatchOpen = False
             Me.DialogResult = DialogResult.OK
 
         Catch ex As Exception
+            If auditBatchOpen Then
+                Me._dataManager.GetDataModifier().EndAuditTrailBatchUpdate("The report point change did not complete.")
+            End If
             ExceptionDialogBox.ShowDialog(Me, ex)
         End Try
     End Sub
