@@ -357,12 +357,13 @@ Public Module S200Settings
             Try
                 ' Value names are the given name plus "CollapsedGroups", e.g. "Tools" gives
                 ' "ToolsCollapsedGroups". A missing key or any error yields "".
-                Dim regkey As RegistryKey = Registry.CurrentUser.OpenSubKey(_userRegistryKeyName, False)
-                If Not regkey Is Nothing Then
-                    Return CType(regkey.GetValue(name + _COLLAPSED_GROUPS, ""), String)
-                Else
-                    Return ""
-                End If
+                Using regkey As RegistryKey = Registry.CurrentUser.OpenSubKey(_userRegistryKeyName, False)
+                    If Not regkey Is Nothing Then
+                        Return CType(regkey.GetValue(name + _COLLAPSED_GROUPS, ""), String)
+                    Else
+                        Return ""
+                    End If
+                End Using
             Catch ex As Exception
                 Return ""
             End Try
@@ -371,10 +372,11 @@ Public Module S200Settings
             Try
                 ' The key is not created here. If it does not exist yet, the value is silently
                 ' dropped.
-                Dim regkey As RegistryKey = Registry.CurrentUser.OpenSubKey(_userRegistryKeyName, True)
-                If Not regkey Is Nothing Then
-                    regkey.SetValue(name + _COLLAPSED_GROUPS, value)
-                End If
+                Using regkey As RegistryKey = Registry.CurrentUser.OpenSubKey(_userRegistryKeyName, True)
+                    If Not regkey Is Nothing Then
+                        regkey.SetValue(name + _COLLAPSED_GROUPS, value)
+                    End If
+                End Using
             Catch ex As Exception
             End Try
         End Set
@@ -385,12 +387,13 @@ Public Module S200Settings
             Try
                 ' Value names are the given name plus "SelectedItem". A missing key or any error
                 ' yields "".
-                Dim regkey As RegistryKey = Registry.CurrentUser.OpenSubKey(_userRegistryKeyName, False)
-                If Not regkey Is Nothing Then
-                    Return CType(regkey.GetValue(name + _SELECTED_ITEM, ""), String)
-                Else
-                    Return ""
-                End If
+                Using regkey As RegistryKey = Registry.CurrentUser.OpenSubKey(_userRegistryKeyName, False)
+                    If Not regkey Is Nothing Then
+                        Return CType(regkey.GetValue(name + _SELECTED_ITEM, ""), String)
+                    Else
+                        Return ""
+                    End If
+                End Using
             Catch ex As Exception
                 Return ""
             End Try
@@ -399,10 +402,11 @@ Public Module S200Settings
             Try
                 ' Same as the collapsed groups setter: nothing is written when the key is absent,
                 ' and errors are swallowed.
-                Dim regkey As RegistryKey = Registry.CurrentUser.OpenSubKey(_userRegistryKeyName, True)
-                If Not regkey Is Nothing Then
-                    regkey.SetValue(name + _SELECTED_ITEM, value)
-                End If
+                Using regkey As RegistryKey = Registry.CurrentUser.OpenSubKey(_userRegistryKeyName, True)
+                    If Not regkey Is Nothing Then
+                        regkey.SetValue(name + _SELECTED_ITEM, value)
+                    End If
+                End Using
             Catch ex As Exception
             End Try
         End Set
