@@ -286,6 +286,8 @@ Public Class S200StatusBar
         Else
             If Not _temperatureControlActive Then
                 Dim message As String = GetMessage(TemperatureStatusMessages.TemperatureInactive)
+                _flashingTemperature.Reset()
+                _temperatureLabel.ForeColor = _flashingTemperature.FirstColor
                 _temperatureLabel.Text = message
             Else
 
@@ -516,13 +518,15 @@ Public Class S200StatusBar
         bg.FillRectangle(brush, restBounds)
         brush.Dispose()
 
-        bg.Clip = New Region(restBounds)
+        Dim clipRegion As New Region(restBounds)
+        bg.Clip = clipRegion
         brush = New SolidBrush(foreColor)
         bg.DrawString(text, font, brush, progressTextBounds.X, progressTextBounds.Y)
         brush.Dispose()
 
         g.DrawImageUnscaled(b, bounds.X, bounds.Y)
 
+        clipRegion.Dispose()
         bg.Dispose()
         b.Dispose()
 
@@ -538,6 +542,7 @@ Public Class S200StatusBar
     End Sub
 
     Protected Overrides Sub OnEnabledChanged(ByVal e As System.EventArgs)
+        MyBase.OnEnabledChanged(e)
         Invalidate(True)
     End Sub
 
@@ -546,7 +551,13 @@ Public Class S200StatusBar
                                                                                                                         _mainStatusLabelNotconnected.Paint
         Try
             If _showProgress Then
-                DrawProgress(_progressPercent, e.Graphics, e.ClipRectangle, _mainStatusLabel.Font, _mainStatusLabel.ForeColor, _mainStatusLabel.BackColor)
+                Dim bounds As Rectangle
+                If TypeOf sender Is ToolStripItem Then
+                    bounds = New Rectangle(Point.Empty, CType(sender, ToolStripItem).Size)
+                Else
+                    bounds = CType(sender, System.Windows.Forms.Control).ClientRectangle
+                End If
+                DrawProgress(_progressPercent, e.Graphics, bounds, _mainStatusLabel.Font, _mainStatusLabel.ForeColor, _mainStatusLabel.BackColor)
             End If
         Catch ex As Exception
             Static recursing As Boolean = False
