@@ -35,7 +35,7 @@ Public Class ScaleAxisSettingsUserControl
 	''' seconds. Anything left over lands in "junk", and TryParseTime rejects the input if junk
 	''' is not empty.
 	''' </summary>
-	Private Shared _timeParserRegex As New Regex("(?<neg>-*)(?(\d+:\d\d:\d\d)(?<hh>\d+):(?<mm>\d\d):(?<ss>\d\d)|(?(\d+:\d\d)(?<mm>\d+):(?<ss>\d\d)|(?<ss>\d+)))(?<junk>.*)")
+	Private Shared _timeParserRegex As New Regex("^(?<neg>-*)(?(\d+:\d\d:\d\d)(?<hh>\d+):(?<mm>\d\d):(?<ss>\d\d)|(?(\d+:\d\d)(?<mm>\d+):(?<ss>\d\d)|(?<ss>\d+)))(?<junk>.*)")
 
 
 	Public Sub New()
