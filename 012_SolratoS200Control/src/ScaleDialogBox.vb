@@ -72,7 +72,7 @@ Public Class ScaleDialogBox
 ScaleSearchDone:
 
             ' Display method scale settings if scales are defined in method.
-            If scale_defined Then
+            If scale_defined AndAlso currentWindow IsNot Nothing Then
                 _xScaleAxisSettings.MethodScaleAxisSettings = currentWindow.AxisArray(BChartLib.AxisIds.XBottom)
                 _yScaleAxisSettings.MethodScaleAxisSettings = currentWindow.AxisArray(BChartLib.AxisIds.YLeft)
                 If displayRightScale Then
