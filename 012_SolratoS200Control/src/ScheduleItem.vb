@@ -101,12 +101,12 @@ Public Class ScheduleItem
     Public ReadOnly Property RunIntervalUnitString() As String
         Get
             Select Case _intervalUnit
-                ' Every defined unit returns Nothing; the N/A text appears only for a value
+                ' Every defined unit returns its localized name; the N/A text appears only for a value
                 ' outside the enum.
                 Case IntervalUnit.Days, _
                          IntervalUnit.Weeks, _
                          IntervalUnit.Months
-                    Return Nothing
+                    Return GetIntervalUnitString()
                 Case Else
                     Return StringTable.GetString(StringTable.StringResourceId.NA)
             End Select
