@@ -11,12 +11,13 @@ Friend Class ScheduleRemindersDialogBox
 
     Public Shared Sub DoModal(ByVal parent As Form)
 
-        Dim dialogBox As New ScheduleRemindersDialogBox()
+        Using dialogBox As New ScheduleRemindersDialogBox()
 
-        ' Reminders must be loaded and the list filled before ShowDialog, because ShowDialog
-        ' blocks until the dialog closes.
-        dialogBox.InitializeDialog()
-        dialogBox.ShowDialog(parent)
+            ' Reminders must be loaded and the list filled before ShowDialog, because ShowDialog
+            ' blocks until the dialog closes.
+            dialogBox.InitializeDialog()
+            dialogBox.ShowDialog(parent)
+        End Using
 
     End Sub
 
@@ -165,6 +166,9 @@ Friend Class ScheduleRemindersDialogBox
 
             'Update UI
             UpdateListView()
+
+            ' Now save the reminders
+            Schedule.SaveServiceReminders()
         Catch ex As Exception
             ExceptionDialogBox.ShowDialog(Me, ex)
         End Try
