@@ -46,7 +46,7 @@ Partial Public Class SensorgramForm
                     .ErrorDialogParentHandle = ControlSoftware.MainForm.Handle
                     .UseShellExecute = True
                     .FileName = Path.Combine(Application.StartupPath, "DipCheck.exe")
-                    .Arguments = "/FILE=" & tempFileName & " /RUNNAME=" & fileName
+                    .Arguments = "/FILE=""" & tempFileName & """ /RUNNAME=""" & fileName & """"
                     .WindowStyle = ProcessWindowStyle.Normal
                 End With
                 newProcess.Start()
