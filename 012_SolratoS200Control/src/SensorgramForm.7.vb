@@ -194,12 +194,12 @@ Partial Public Class SensorgramForm
         Next axisId
 
         Try
+            _updatingUserInterface = True
             If Not enableLockScale Then
                 _lockScaleCheckBox.CheckState = CheckState.Indeterminate
             Else
                 _lockScaleCheckBox.Checked = lockScale
             End If
-            _updatingUserInterface = True
         Finally
             _updatingUserInterface = False
         End Try
