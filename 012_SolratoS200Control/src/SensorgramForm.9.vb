@@ -558,9 +558,9 @@ Partial Public Class SensorgramForm
         txt.Replace(vbLf, vbCrLf)
 
         Try
-          Dim sw As StreamWriter = File.CreateText(path)
-          sw.Write(txt.ToString)
-          sw.Close()
+          Using sw As StreamWriter = File.CreateText(path)
+            sw.Write(txt.ToString)
+          End Using
         Catch
           ' A write failure shows a plain message and stops, instead of showing the exception
           ' dialog.
