@@ -11,7 +11,7 @@ Partial Public Class SensorgramMarkersDialogBox
     Public Shared Function ShowDialog( _
         ByVal parentForm As Form) As DialogResult
 
-        Dim dialogBox As New SensorgramMarkersDialogBox
+        Using dialogBox As New SensorgramMarkersDialogBox
         dialogBox.Icon = parentForm.Icon
 
         dialogBox.InitializeControlValues()
@@ -23,6 +23,7 @@ Partial Public Class SensorgramMarkersDialogBox
             mainForm_gb.UpdateAllSensorgramForms()
         End If
         Return result
+        End Using
     End Function
 
     Public Sub New()  ' needed for designer
