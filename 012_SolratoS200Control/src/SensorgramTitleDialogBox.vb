@@ -34,6 +34,7 @@ Friend Class SensorgramTitleDialogBox
                 ByVal parentForm As Form, ByRef title As String) As Boolean
 
         Dim dlgBox As New SensorgramTitleDialogBox
+        Try
 
         dlgBox._title = title
         dlgBox._titleTextBox.Text = title
@@ -50,9 +51,13 @@ Friend Class SensorgramTitleDialogBox
                 Return True
             End If
         Else
+            dlgBox.Dispose()
             dlgBox = Nothing
             Return False
         End If
+        Finally
+            If dlgBox IsNot Nothing Then dlgBox.Dispose()
+        End Try
     End Function
 
     ' ------------------------------------------------------------------------
