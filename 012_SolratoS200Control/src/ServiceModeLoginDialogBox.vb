@@ -18,6 +18,7 @@ Public Class ServiceModeLoginDialogBox
         Else
             box.ShowDialog(mainForm_gb)
         End If
+        box.Dispose()
     End Sub
     Public Shared Function ServiceModeLogin(password As String) As Boolean
         Dim hash As String = GetHashForString(password)
@@ -53,6 +54,7 @@ Public Class ServiceModeLoginDialogBox
         textBytes = Encoding.UTF8.GetBytes(text)
         ' Compute the hash. 
         hash = BitConverter.ToString(md5Provider.ComputeHash(textBytes))
+        md5Provider.Dispose()
         Console.WriteLine("bytes lenght = " + CStr(textBytes.Length) + ",       hash = " + hash)
         hash = hash.Replace("-", "")
         Return (hash)
@@ -72,9 +74,11 @@ Public Class ServiceModeLoginDialogBox
         Try
             If ServiceModeLogin(_passwordTextBox.Text) Then
                 StateManager.Instance.UpdateUserInterface()
-                For Each form As SensorgramForm In mainForm_gb.GetSensorgramForms()
-                    form.UpdateAll()
-                Next
+                If mainForm_gb IsNot Nothing Then
+                    For Each form As SensorgramForm In mainForm_gb.GetSensorgramForms()
+                        form.UpdateAll()
+                    Next
+                End If
             Else
                 _log_st.Fatal("Service mode login with incorrect password")
                 MyMessageBox.Show(Me, MessageResourceId.InvalidPassword, MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
