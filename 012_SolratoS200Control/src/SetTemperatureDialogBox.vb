@@ -24,9 +24,11 @@ Public Class SetTemperatureDialogBox
 					' Integer to Single here.
 					Dim worker As New SetTemperatureWorker(d._analysisTemperature, d._rackTemperature)
 					d.Close()
+					d.Dispose()
 					If Not CountdownDialogBox.DoModal(parentForm, TimeLogIds.SettingTemperature, AddressOf worker.SetTemperatureWorkerProcedure) Then
 						Return DialogResult.Abort
 					End If
+					Return DialogResult.OK
 
 				Catch ex As ControlSoftwareException
 
@@ -50,6 +52,7 @@ Public Class SetTemperatureDialogBox
 				End Try
 			Else
 				d.Close()
+				d.Dispose()
 				Return dlgResult
 			End If
 
