@@ -40,13 +40,15 @@ Public Class ToolsDialogBox : Inherits CloseableBaseForm
 
 		' Setting DialogResult raises OnClosing before ShowDialog returns. Settings and tool
 		' timing are therefore saved before the tool starts.
-		If dlg.ShowDialog(mainForm_gb) = DialogResult.OK Then
-			' _startWizard is set only by _startButton_Click, which is the only place that
-			' sets OK.
-			dlg._startWizard.StartTool()
-		End If
-
-		dlg.Close()
+		Try
+			If dlg.ShowDialog(mainForm_gb) = DialogResult.OK Then
+				' _startWizard is set only by _startButton_Click, which is the only place that
+				' sets OK.
+				dlg._startWizard.StartTool()
+			End If
+		Finally
+			dlg.Close()
+		End Try
 	End Sub
 
 	''' <summary>
