@@ -279,12 +279,12 @@ Public Class TraceForm
                 ' An untimed line replaces the text of the row the latest timed line went to
                 ' and keeps that row's time. Example: last row "12: heat", incoming "wait"
                 ' gives "12:  wait".
-                sp = New StringParser(_mainMethodGrid.Item(_mainMethodGrid.RowCount - 1, 1).Text, NumberFormatInfo.InvariantInfo)
+                sp = New StringParser(_mainMethodGrid.Item(_mainMethodGrid.RowCount, 1).Text, NumberFormatInfo.InvariantInfo)
                 If sp.TryGetDouble(time) Then
                     line = String.Format("{0:0}:  {1}", time, line)
                 End If
             End If
-            _mainMethodGrid.Item(_mainMethodGrid.RowCount - 1, 1).Text = line
+            _mainMethodGrid.Item(_mainMethodGrid.RowCount, 1).Text = line
 
             _mainMethodGrid.ReadOnly = True
             _mainMethodGrid.EndUpdate()
