@@ -51,6 +51,8 @@ Partial Friend Class selectTemplateDialogBoxControl
 
     Public Declare Auto Function SHGetFileInfo Lib "shell32.dll" (ByVal pszPath As String, ByVal dwFileAttributes As Integer, ByRef psfi As SHFILEINFO, ByVal cbFileInfo As Integer, ByVal uFlags As Integer) As IntPtr
 
+    Private Declare Function DestroyIcon Lib "user32.dll" (ByVal hIcon As IntPtr) As Boolean
+
 #End Region
 
 #Region " Enumerations "
@@ -185,10 +187,16 @@ Partial Friend Class selectTemplateDialogBoxControl
             Dim hImg As IntPtr = SHGetFileInfo(argPath, 0, shinfo, Marshal.SizeOf(shinfo), SHGFI_ICON Or SHGFI_SMALLICON)
             ' A zero handle makes Icon.FromHandle throw, and a system without shell32 fails the
             ' call, so a blank 16x16 bitmap is returned and callers always get an image.
-            Return System.Drawing.Icon.FromHandle(shinfo.hIcon).ToBitmap
+            Using shellIcon As System.Drawing.Icon = System.Drawing.Icon.FromHandle(shinfo.hIcon)
+                Return shellIcon.ToBitmap
+            End Using
         Catch ex As Exception
             Dim bitmap16X16 As New Bitmap(16, 16)
             Return bitmap16X16
+        Finally
+            If shinfo.hIcon <> IntPtr.Zero Then
+                DestroyIcon(shinfo.hIcon)
+            End If
         End Try
 
     End Function
@@ -322,10 +330,10 @@ Partial Friend Class selectTemplateDialogBoxControl
         Dim bSuccess As Boolean = True
 
         ' Initialize class members
-        _currentFolderOffset = New Stack
+        If _currentFolderOffset Is Nothing Then _currentFolderOffset = New Stack
 
         ' The full setup runs only while the map is Nothing. ForceEmptyAndReset clears it to force
-        ' a rebuild; otherwise a call only resets the folder stack and refreshes the Up button.
+        ' a rebuild; otherwise a call only refreshes the Up button.
         If _fileExtensionAndWizardNameMap Is Nothing Then
             _useWizards = ApplicationManager.Wizards
 
@@ -401,6 +409,7 @@ Partial Friend Class selectTemplateDialogBoxControl
 
                 For Each currentWizardGroup In ApplicationManager.Wizards.GetGroupsAtServiceModeLevel(StateManager.Instance.ServiceModeLevel)
                     rootNode = New TreeNode(currentWizardGroup.Name, 0, 1)
+                    rootNode.Name = currentWizardGroup.Name
                     For Each foundWizard In currentWizardGroup.GetWizardsAtServiceModeLevel(StateManager.Instance.ServiceModeLevel)
                         currentNode = New TreeNode(foundWizard.Name, foundWizard.PictureId, foundWizard.PictureId)
                         currentNode.Tag = foundWizard.Id
@@ -417,7 +426,7 @@ Partial Friend Class selectTemplateDialogBoxControl
                     Else
                         rootNode.Expand()
                     End If
-                    If _solratoTemplatesTreeView.Nodes.Find(rootNode.Name, True) Is Nothing Then
+                    If Not _solratoTemplatesTreeView.Nodes.ContainsKey(rootNode.Name) Then
                         _solratoTemplatesTreeView.Nodes.Add(rootNode)
                     End If
                 Next
@@ -779,9 +788,6 @@ Partial Friend Class selectTemplateDialogBoxControl
                 ' The stack enumerates the deepest folder first. After pushes of "A" then "B",
                 ' this builds "B" and then "A\B", giving GetTemplateFolder()\A\B.
                 stackPath = Path.Combine(pathPart, stackPath)
-                ' As a side effect this also inserts each path part into _pathComboBox, whenever
-                ' the method is called.
-                _pathComboBox.Items.Insert(0, pathPart)
             Next pathPart
             directory = Path.Combine(GetTemplateFolder(), stackPath)
         End If
@@ -951,10 +957,13 @@ Partial Friend Class selectTemplateDialogBoxControl
                 If (Not e.Item.Selected) Or (e.Item.Tag Is Nothing) Then
                     _myTemplatesOpenButton.Enabled = False
                 Else
-                    ' Every selection defaults to the method run wizard. For mouse selection the
-                    ' Click handler runs afterwards and picks the immobilization wizard for
-                    ' .bwImmob files.
-                    _currentWizard = _useWizards.GetWizard("methodRunWizard")
+                    ' The wizard follows the file type, by the same rule the Click handler uses,
+                    ' so keyboard selection picks the immobilization wizard for .bwImmob files.
+                    If e.Item.Tag.ToString.Contains(".bwImmob") Then
+                        _currentWizard = _useWizards.GetWizard("immobilizationWizard")
+                    Else
+                        _currentWizard = _useWizards.GetWizard("methodRunWizard")
+                    End If
                     _myTemplatesOpenButton.Enabled = True
                 End If
             Catch ex As Exception
@@ -1112,7 +1121,7 @@ Partial Friend Class selectTemplateDialogBoxControl
     End Sub
 
     Private Sub _myTemplatesListView_Enter(ByVal sender As Object, ByVal e As System.EventArgs) Handles _myTemplatesListView.Enter
-        ' Entering the list switches to My Templates mode and resets folder navigation through
+        ' Entering the list switches to My Templates mode and refreshes the dialog through
         ' InitializeDialog.
         _inSolratoMethodsDirectory = False
         _solratoTemplatesTreeView.SelectedNode = Nothing
@@ -1240,6 +1249,7 @@ Partial Friend Class selectTemplateDialogBoxControl
 
                 e.Graphics.SmoothingMode = SmoothingMode.AntiAlias
                 e.Graphics.DrawCurve(linePen, LinePoints)
+                linePen.Dispose()
                 imageToDraw = _templatesImageList.Images.Item(2)
             End If
 
@@ -1251,6 +1261,7 @@ Partial Friend Class selectTemplateDialogBoxControl
             Else
                 ForeBrush = SystemBrushes.WindowText
             End If
+            e.Graphics.DrawString(_pathComboBox.Items(e.Index).ToString, _pathComboBox.Font, ForeBrush, newRectangle.Right, e.Bounds.Y)
 
             If (e.State And DrawItemState.Focus) = DrawItemState.Focus Then e.DrawFocusRectangle()
 
@@ -1341,9 +1352,9 @@ Partial Friend Class selectTemplateDialogBoxControl
             oFileDialog = Nothing
 
             Dim parentDirectory = System.IO.Directory.GetParent(_installDirectory).FullName
-            ' ReadXML appends to the tree without clearing it, so it runs only while _firstTime is
-            ' set. Later passes keep the nodes already loaded.
-            If _firstTime Then
+            ' ReadXML appends to the tree without clearing it, so it runs while _firstTime is set,
+            ' and again in the styles whose rebuild clears the tree.
+            If _firstTime OrElse _dialogStyle <> SelectTemplateDialogStyle.EditMethod Then
                 ReadXML(_METHOD_DEFINITION_FILE_PATH)
             End If
 
