@@ -444,7 +444,7 @@ Public Class Chip
 		_regenerationUseExtraWash = CBool(method)
 
 		'_regenerationExtraWashSolution
-		method = GetKey(chipSections, _CONFIG_SECTION, _REGENERATION_EXTRA_WASH_SOLUTION, "False")
+		method = GetKey(chipSections, _CONFIG_SECTION, _REGENERATION_EXTRA_WASH_SOLUTION, "")
 		_regenerationExtraWashSolution = method
 
 		'_captureUseExtraWash
@@ -583,7 +583,7 @@ Public Class Chip
 		' the first line wins.
 		Dim m As System.Text.RegularExpressions.Match = _
 			System.Text.RegularExpressions.Regex.Match(CStr(sectionCollection(sectionName)), _
-				"^\s*" & System.Text.RegularExpressions.Regex.Escape(key) & "\s*=\s*(?<value>.*)", _
+				"^\s*" & System.Text.RegularExpressions.Regex.Escape(key) & "\s*=[ \t]*(?<value>.*)", _
 				System.Text.RegularExpressions.RegexOptions.IgnoreCase Or _
 				System.Text.RegularExpressions.RegexOptions.Multiline)
 
