@@ -26,7 +26,7 @@ Friend Class ClearPositionsDialogBox
         ByVal rackTray As RackTray, _
         ByRef clearReagentRack As Boolean, ByRef clearMicroplate As Boolean) As Boolean
 
-    Dim dialog As New ClearPositionsDialogBox
+    Using dialog As New ClearPositionsDialogBox
     dialog.InitializeDialog(rackTray)
 
     ' Must run after InitializeDialog so the OK button reflects the availability-based check
@@ -37,6 +37,7 @@ Friend Class ClearPositionsDialogBox
       clearMicroplate = dialog._clearMicroplate
       Return True
     End If
+    End Using
 
     Return False
   End Function
