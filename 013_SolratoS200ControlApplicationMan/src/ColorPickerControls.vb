@@ -134,14 +134,13 @@ End Class
 Friend Class ColorDropDownCellRenderer
 	Inherits GridStaticCellRenderer
 
-	Private _dropDownColorListBox As New ColorListBox
+	Private _dropDownColorListBox As ColorListBox
 
 	Public Sub New(ByVal grid As GridControlBase, ByVal cellModel As GridCellModelBase)
 
 		MyBase.New(grid, cellModel)
 
-		' Every renderer made by this model uses the model's list box, which replaces the
-		' field initializer's instance.
+		' Every renderer made by this model uses the model's list box.
 		_dropDownColorListBox = CType(MyBase.Model, ColorDropDownCellModel)._dropDownColorListBox
 		_dropDownColorListBox.Visible = False
 		MyBase.DropDownPart = New GridDropDownCellImp(Me)
