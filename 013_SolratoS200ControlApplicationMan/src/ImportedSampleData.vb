@@ -78,6 +78,8 @@ Public Class ImportedSampleData
                    If Not _sampleData.ContainsKey(currentAssayStep.AssayStepName) Then
                        currentCommandsADS = New Dictionary(Of String, String)
                        _sampleData.Add(currentAssayStep.AssayStepName, currentCommandsADS)
+                   Else
+                       currentCommandsADS = _sampleData(currentAssayStep.AssayStepName)
                    End If
 
 				' Enum commands for this analysis
