@@ -509,12 +509,16 @@ Namespace Mdl
             If direction = BagIODirection.ToBag Then
                 ' to bag
                 Dim usedKeys As New Hashtable
-                ' The count written here is the sum of the method-level list and all region lists.
-                ' The read branch computes the same sum, so both sides are counted the same way.
+                ' The count written here is the method-level list plus the region entries that are not
+                ' method-level positions. The read branch computes the same sum, so both sides are counted the same way.
                 Dim positionCount As Integer = _positions.Count
 
                 For Each region As MDLMethodPositionRegion In _regions
-                    positionCount += region.PositionVariables.Count
+                    For Each position As MDLMethodPositionVariable In region.PositionVariables
+                        If Not IsMethodLevelPosition(position) Then
+                            positionCount += 1
+                        End If
+                    Next
                 Next
                 bag.SetInteger("_Count", positionCount)
                 usedKeys.Add("_Count", True)
@@ -527,7 +531,9 @@ Namespace Mdl
 
                 For Each region As MDLMethodPositionRegion In _regions
                     For Each position As MDLMethodPositionVariable In region.PositionVariables
-                        SavePositionVariable(bag, usedKeys, position)
+                        If Not IsMethodLevelPosition(position) Then
+                            SavePositionVariable(bag, usedKeys, position)
+                        End If
                     Next
                 Next
 
@@ -550,7 +556,11 @@ Namespace Mdl
                 Dim savedPositionCount As Integer
 
                 For Each region As MDLMethodPositionRegion In _regions
-                    positionCount += region.PositionVariables.Count
+                    For Each position As MDLMethodPositionVariable In region.PositionVariables
+                        If Not IsMethodLevelPosition(position) Then
+                            positionCount += 1
+                        End If
+                    Next
                 Next
 
                 If setDefaults Then
@@ -664,6 +674,16 @@ Namespace Mdl
 
             bag.SetBoolean(key & "_Locked", positionVariable.Locked)
             usedKeys.Add(key & "_Locked", True)
+        End Function
+
+
+        Private Function IsMethodLevelPosition(ByVal positionVariable As MDLMethodPositionVariable) As Boolean
+            For Each position As MDLMethodPositionVariable In _positions
+                If position Is positionVariable Then
+                    Return True
+                End If
+            Next
+            Return False
         End Function
 
 
