@@ -395,7 +395,7 @@ Namespace Mdl
             htmlBuilder.Append("</tr>")
 
             htmlBuilder.Append("<tr>")
-            htmlBuilder.AppendFormat("<td><span style='background:#{0}'>&#160;&#160;&#160;&#160;&#160;</span>&#160;{1}&#160;&#160;&#160;</td>", _color.ToArgb().ToString("X"), _color.ToKnownColor().ToString())
+            htmlBuilder.AppendFormat("<td><span style='background:#{0}'>&#160;&#160;&#160;&#160;&#160;</span>&#160;{1}&#160;&#160;&#160;</td>", (_color.ToArgb() And &HFFFFFF).ToString("X6"), _color.ToKnownColor().ToString())
             htmlBuilder.AppendFormat("<td>{0}&#160;&#160;&#160;</td>", fillOrderMap.GetStringFromEnumValue(CInt(_fillOrder)))
             htmlBuilder.AppendFormat("<td>{0}&#160;&#160;&#160;</td>", anchorMap.GetStringFromEnumValue(CInt(_anchor)))
             htmlBuilder.AppendFormat("<td>{0}</td>", rackMap.GetStringFromEnumValue(CInt(_rack)))
