@@ -171,8 +171,11 @@ Public Class MDLMethodPositionRegionList
             _updatedByClient = False
             If loadUndefinedRegionsForPrint Then
                 For Each regionName In regionNames
-                    Add(New MDLMethodPositionRegion(regionName, Color.Green))
+                    If Not Me.ContainsKey(regionName) Then
+                        Add(New MDLMethodPositionRegion(regionName, Color.Green))
+                    End If
                 Next
+                _updatedByClient = False
             End If
         Else
             bag.SetString("RegionList", regionList)
