@@ -216,6 +216,7 @@ Public Class MDLMethodPositionVariable
         _pool = False
         _full = False
         _locked = locked
+        _exact = exact
     End Sub
 
     Friend Sub New(ByVal usedInSubMethod As String, ByVal mdlSectionPosition As MDLSectionPositionVariable)
