@@ -252,10 +252,11 @@ Namespace Mdl
                     End If
                 End If
 
-                ' Only the sign of index is used here. A positive value re-applies the variable's
-                ' own current default index after the position is read.
-                If index > 0 Then
+                ' A non-negative index reads the default position at that index and then re-applies
+                ' the variable's own current default index.
+                If index >= 0 Then
                     Dim ind As Integer = variable.GetDefaultPositionIndex
+                    variable.UseDefaultPosition(index)
                     defaultPosition = variable.DefaultPosition
                     variable.UseDefaultPosition(ind)
                 Else
@@ -446,28 +447,29 @@ Namespace Mdl
                 Throw New MDLException(MDLExceptionType.VariableSubstititionFailedRecursion, New String() {variable.Value})
             End If
             recursion += 1
+            Try
+                Dim value As String = variable.Value
 
-            Dim value As String = variable.Value
-
-            ' A "$" not followed by "(" or "[" is ordinary text and needs no substitution.
-            If InStr(value, "$") > 0 AndAlso (InStr(value, "$(") > 0 Or InStr(value, "$[") > 0) Then
-                If SubstituteQuotedVariables(value) Then
-                    ' The substituted text replaces the stored value, so once evaluated the
-                    ' variable no longer holds its references.
-                    variable.Value = value
-                Else
-                    ' On failure the value keeps its original text, so a later call can retry once
-                    ' the missing variables exist.
-                    variable.NeedsEvaluation = True
-                    recursion -= 1
-                    Return False
+                ' A "$" not followed by "(" or "[" is ordinary text and needs no substitution.
+                If InStr(value, "$") > 0 AndAlso (InStr(value, "$(") > 0 Or InStr(value, "$[") > 0) Then
+                    If SubstituteQuotedVariables(value) Then
+                        ' The substituted text replaces the stored value, so once evaluated the
+                        ' variable no longer holds its references.
+                        variable.Value = value
+                    Else
+                        ' On failure the value keeps its original text, so a later call can retry once
+                        ' the missing variables exist.
+                        variable.NeedsEvaluation = True
+                        Return False
+                    End If
                 End If
-            End If
 
-            variable.NeedsEvaluation = False
-            recursion -= 1
+                variable.NeedsEvaluation = False
 
-            Return True
+                Return True
+            Finally
+                recursion -= 1
+            End Try
         End Function
 
 
