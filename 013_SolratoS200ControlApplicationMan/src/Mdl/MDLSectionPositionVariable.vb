@@ -353,7 +353,11 @@ Namespace Mdl
         End Property
 
         Public Sub AddToPosition(ByVal volume As Integer)
-            Me._volume = volume + volume
+            If Me._volume < 0 Then
+                Me._volume = volume
+            Else
+                Me._volume = Me._volume + volume
+            End If
         End Sub
 
         Friend Sub AddPosition(ByVal position As String)
@@ -471,7 +475,7 @@ Namespace Mdl
                         Dim commandName As String = part(0)
                         ' This is an implicit conversion, and a non-numeric n throws here.
                         Dim numVol As Integer = part(1)
-                        If numVol = -1 Then
+                        If Me._volumeIndex = -1 Then
                             Me._volumeIndex = numVol
                             Me._commandName = commandName
                         End If
@@ -498,7 +502,7 @@ Namespace Mdl
                         ElseIf volumeValue IsNot Nothing AndAlso volumeValue.Trim.ToUpper.StartsWith("CALC") Then
                             'processing a calculated volume value
                             If Me._volume < 0 Then
-                                Me._volume = CInt(volumeValue)
+                                Me._volume = 0
                             End If
                             ' The VolN value names another setting of the same command, and that
                             ' setting holds the formula.
