@@ -57,7 +57,7 @@ Namespace Mdl
             Get
                 Dim lines As String = ""
                 ' Positions and variables are registered once, before the first read.
-                ' ClearVariables does not reset this flag.
+                ' ClearVariables resets this flag.
                 If Not _substituted Then
                     SubstituteVariables()
                 End If
@@ -250,7 +250,7 @@ Namespace Mdl
         Public Function AddPositionVariable(ByVal mdlSectionPosition As MDLSectionPositionVariable) As MDLMethodPositionVariable
             ' UsedVolume is -1 only when the section position never got a volume.
             If (mdlSectionPosition.UsedVolume < 0) Then
-                Throw New MDLException(MDLExceptionType.InvalidVolumeDefinition, New String() {Name})
+                Throw New MDLException(MDLExceptionType.InvalidVolumeDefinition, New String() {mdlSectionPosition.Name})
             End If
 
             Dim pos As MDLMethodPositionVariable
@@ -299,6 +299,7 @@ Namespace Mdl
             ' are kept.
             Me._variables = New MDLMethodVariableList
             Me._positions = New MDLMethodPositionVariableList
+            Me._substituted = False
         End Sub
 
         Public Sub SubstituteVariables()
