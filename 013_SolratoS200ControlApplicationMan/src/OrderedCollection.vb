@@ -20,6 +20,8 @@ Public Class OrderedCollection : Inherits NameObjectCollectionBase : Implements 
 
   Private Shared _log As log4net.ILog = LogManager.GetLogger(System.Reflection.MethodBase.GetCurrentMethod().DeclaringType)
 
+  Private _keyComparer As IEqualityComparer
+
   '--- properties
 
   ''' <summary>All values in the order they were added.</summary>
@@ -58,6 +60,7 @@ Public Class OrderedCollection : Inherits NameObjectCollectionBase : Implements 
   ''' </summary>
   Public Sub New(ByVal equalityComparer As IEqualityComparer)
     MyBase.New(equalityComparer)
+    _keyComparer = equalityComparer
   End Sub
 
   '--- methods
@@ -65,10 +68,17 @@ Public Class OrderedCollection : Inherits NameObjectCollectionBase : Implements 
   ''' <summary>Checks if a value is stored for the given key.</summary>
   Public Function ContainsKey(ByVal key As Object) As Boolean
     ' Keys are stored as key.ToString, so distinct objects with equal text collide. A key whose
-    ' stored value is Nothing counts as absent.
+    ' stored value is Nothing is found by comparing the stored keys.
     If BaseGet(key.ToString) IsNot Nothing Then
       Return True
     End If
+    For Each storedKey As String In BaseGetAllKeys()
+      If _keyComparer Is Nothing Then
+        If CaseInsensitiveComparer.DefaultInvariant.Compare(storedKey, key.ToString) = 0 Then Return True
+      ElseIf _keyComparer.Equals(storedKey, key.ToString) Then
+        Return True
+      End If
+    Next
     Return False
   End Function
 
@@ -181,10 +191,10 @@ Public Class OrderedCollection : Inherits NameObjectCollectionBase : Implements 
     If MyBase.Count > 0 Then
       Dim j As Integer
       For j = 0 To MyBase.Count - 2
-        builder.Append(BaseGet(j).ToString)
+        builder.Append(Convert.ToString(BaseGet(j)))
         builder.Append(",")
       Next
-      builder.Append(BaseGet(j).ToString)
+      builder.Append(Convert.ToString(BaseGet(j)))
     End If
     builder.Append("]")
     Return builder.ToString
@@ -198,7 +208,19 @@ Public Class OrderedCollection : Inherits NameObjectCollectionBase : Implements 
 
   ''' <summary>Shallow copy.</summary>
   Public Function Clone() As Object Implements ICloneable.Clone
-    Return Me.MemberwiseClone()
+    ' The copy keeps this collection's type, so a derived list stays that list.
+    Dim copy As OrderedCollection
+    If Me.GetType() Is GetType(OrderedCollection) Then
+      copy = New OrderedCollection(_keyComparer)
+    Else
+      copy = CType(Activator.CreateInstance(Me.GetType(), True), OrderedCollection)
+    End If
+    Dim allKeys As String() = BaseGetAllKeys()
+    Dim allValues As Object() = BaseGetAllValues()
+    For i As Integer = 0 To allKeys.Length - 1
+      copy.BaseAdd(allKeys(i), allValues(i))
+    Next
+    Return copy
   End Function
 
 End Class
