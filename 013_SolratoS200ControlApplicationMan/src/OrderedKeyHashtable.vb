@@ -120,9 +120,16 @@ Public Class OrderedKeyHashtable : Implements IEnumerable
 
   ''' <summary>Removes given key value and value from collections</summary>
   Public Sub Remove(ByVal key As Object)
-    _hashtable.Remove(key)
     ' A missing key is ignored by both collections.
-    _keyArrayList.Remove(key)
+    If _hashtable.ContainsKey(key) Then
+      _hashtable.Remove(key)
+      For i As Integer = _keyArrayList.Count - 1 To 0 Step -1
+        If Not _hashtable.ContainsKey(_keyArrayList.Item(i)) Then
+          _keyArrayList.RemoveAt(i)
+          Exit For
+        End If
+      Next
+    End If
   End Sub
 
   ''' <summary>Clears all data from collections</summary>
