@@ -63,7 +63,7 @@ Friend Class PositionImporter
             End If
         Next
         ' Fetch the header text of the position column (the position value to be found and replaced in the grid)
-        headerText = grid(0, posColumn).Text
+        headerText = grid(0, posColumn).Text.Replace(vbCrLf, " ").Replace(vbLf, " ")
 
         ' Setup the lookup index in the table to be searched
         _importFile.InitiateLookupIndex(lookupKeys, headerText)
@@ -445,7 +445,7 @@ Friend Class PositionImporter
                 retString = reader.ReadLine
                 ' Trimming only while looking for the header lets indented or padded headers
                 ' still be found.
-                If scanningForHeader Then retString = retString.Trim(ControlChars.Tab, " "c)
+                If scanningForHeader Then retString = retString.TrimStart(" "c).TrimEnd(ControlChars.Tab, " "c)
 
                 If retString.IndexOf(ControlChars.Tab) >= 0 Then
                     Return retString
