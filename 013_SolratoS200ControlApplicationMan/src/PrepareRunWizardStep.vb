@@ -81,9 +81,9 @@ Friend Class PrepareRunWizardStep
     Private _estimatedBufferDVolume As Integer
 
     ''' <summary>
-    ''' This starts True and only InitializeBuffers clears it, when the limits pass or no rate
-    ''' is given. While it is True, the Start button stays disabled. If there is no time and
-    ''' buffer parser, the flag is never cleared.
+    ''' This starts True and only InitializeBuffers clears it, when the limits pass, no rate
+    ''' is given or there is no time and buffer parser. While it is True, the Start button
+    ''' stays disabled.
     ''' </summary>
     Private _tooMuchDataInEachCycle As Boolean = True
 
@@ -117,7 +117,7 @@ Friend Class PrepareRunWizardStep
         If Not _updatingSelection Then
 
             Dim fontName As String = "Times New Roman"
-            Dim fontSize As Integer = 10
+            Dim fontSize As Single = 10
             Dim style As FontStyle = FontStyle.Regular
 
             If _fontsToolStripComboBox.SelectedItem IsNot Nothing Then
@@ -231,6 +231,7 @@ Friend Class PrepareRunWizardStep
             End If
         Else
             _estimatedRuntimeLabel.Text = "Time and buffer consumption not estimated."
+            _tooMuchDataInEachCycle = False
         End If
 
         _bufferANameLabel.Text = _runSettings.GetBufferNameForDisplay(BufferPosition.A) & System.Environment.NewLine
