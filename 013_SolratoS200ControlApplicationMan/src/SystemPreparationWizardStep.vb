@@ -397,8 +397,10 @@ Friend Class SystemPreparationWizardStep
 			Dim returnedError As String = Nothing
 			Dim offendingControl As System.Windows.Forms.Control = Nothing
 			If Not Me.VerifyAndBuild(returnedError, offendingControl) Then
-				ControlSoftware.MessageBox(Me, returnedError, MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
-				offendingControl.Focus()
+				If Not offendingControl Is Nothing Then
+					ControlSoftware.MessageBox(Me, returnedError, MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+					offendingControl.Focus()
+				End If
 			Else
 				' VerifyAndBuild has already stored the checked values. Writing to the bag
 				' then persists them before the dialog returns OK.
