@@ -544,7 +544,7 @@ Public Class WizardService
 
             Dim requiredChip As String = Nothing
             ' Nothing here means no chip type is required, and any docked chip is accepted below.
-            If Not Me.TryGetRequiredChip(requiredChip) Then
+            If Not Me.TryGetRequiredChip(requiredChip, runSettings) Then
                 requiredChip = Nothing
             End If
 
@@ -603,7 +603,8 @@ Public Class WizardService
                         Else
                             Return True
                         End If
-
+                    Case Else 'Cancel
+                        Return False
                 End Select
             Else
                 ' With no chip docked, button 1 cancels the run; any other answer goes on to
@@ -722,7 +723,7 @@ Public Class WizardService
                 Me._formBottomRightLocation.Y = r.Top + r.Height \ 2 + wizardDialog.Height \ 2
 
                 If Me._formBottomRightLocation.X < (currentScreen.WorkingArea.Left + Me._maxFormSize.Width) Then
-                    Me._formBottomRightLocation.X = currentScreen.WorkingArea.Right - Me._maxFormSize.Width
+                    Me._formBottomRightLocation.X = currentScreen.WorkingArea.Left + Me._maxFormSize.Width
                 End If
 
                 If Me._formBottomRightLocation.Y > (currentScreen.WorkingArea.Bottom + Me._maxFormSize.Height) Then
