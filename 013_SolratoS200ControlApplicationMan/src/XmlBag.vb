@@ -100,12 +100,10 @@ Public Class XmlBag
 			Return _dirty
 		End Get
 		Set(ByVal value As Boolean)
-			' A read-only bag keeps its flag and its nested bags are not reached, so Save
-			' leaves them dirty.
-			If _readOnly Then
-				Exit Property
+			' A read-only bag keeps its own flag, but its nested bags are still reached.
+			If Not _readOnly Then
+				_dirty = value
 			End If
-			_dirty = value
 			' Setting True marks only this bag. Setting False also clears nested bags, but a
 			' read-only nested bag ignores the setter and keeps its flag, so the parent still
 			' reports Dirty afterwards.
@@ -463,7 +461,7 @@ Public Class XmlBag
 			Return defaultValue
 		End If
 		' key not yet defined - add it and set default value
-		_hashtable.Add(key, defaultValue)
+		_hashtable.Add(key, If(defaultValue, ""))
 		Return defaultValue
 	End Function
 
@@ -491,7 +489,7 @@ Public Class XmlBag
 		End If
 		keyExisted = False
 		' key not yet defined - add it and set default value
-		_hashtable.Add(key, defaultValue)
+		_hashtable.Add(key, If(defaultValue, ""))
 		Return defaultValue
 	End Function
 
