@@ -416,93 +416,91 @@ Friend Class AimForTargetLevel
                 ' can leave it at 0 or 1.
                 StartNextPulse(_firstVolume, rp)
             Else
-                If _pulseCount > _maxPulseCount Then
+                ' This report point was produced by the subsequence that StartNextPulse
+                ' named with the same count.
+                rp = GetReportPoint("Pulse" & _pulseCount.ToString)
+                ' The accepted difference lets a response slightly below target count as
+                ' reached. With baseline 20000, response 20950, difference 50 and target
+                ' 1000: 950 + 50 = 1000, so it is ready.
+                If rp.AbsResp - _baselineResponse + _acceptedTargetLevelDifference >= _targetLevel Then
                     ' ----------------------------------
-                    ' Have done Max number of pulses -> Ready
+                    ' Got target level -> Ready
                     ' ----------------------------------
-                    Log("MaxPulseCount=" & _maxPulseCount.ToString)
-                    Log("Maximum number of pulses reached, Ready")
-                    LogCycleEvent(EV_AIMFOR_MAXNOPULSES, "")
-                    _cycle.Results(0).AimForReadyReason = AimForReadyReasons.MaxNoPulses
+                    Log("rp.AbsResp=" & rp.AbsResp & "  Baseline=" & _baselineResponse)
+                    Log("AcceptedTargetLevelDiff=" & _acceptedTargetLevelDifference & "   TargetLevel=" & _targetLevel)
+                    Log("Reached target level, Ready")
+                    LogCycleEvent(EV_AIMFOR_REACHED, "")
+                    _cycle.Results(0).AimForReadyReason = AimForReadyReasons.TargetLevelReached
                     customCommand.Terminate(CustomCommandExitAction.ExitCommand)
                 Else
-                    ' This report point was produced by the subsequence that StartNextPulse
-                    ' named with the same count.
-                    rp = GetReportPoint("Pulse" & _pulseCount.ToString)
-                    ' The accepted difference lets a response slightly below target count as
-                    ' reached. With baseline 20000, response 20950, difference 50 and target
-                    ' 1000: 950 + 50 = 1000, so it is ready.
-                    If rp.AbsResp - _baselineResponse + _acceptedTargetLevelDifference >= _targetLevel Then
-                        ' ----------------------------------
-                        ' Got target level -> Ready
-                        ' ----------------------------------
-                        Log("rp.AbsResp=" & rp.AbsResp & "  Baseline=" & _baselineResponse)
-                        Log("AcceptedTargetLevelDiff=" & _acceptedTargetLevelDifference & "   TargetLevel=" & _targetLevel)
-                        Log("Reached target level, Ready")
-                        LogCycleEvent(EV_AIMFOR_REACHED, "")
-                        _cycle.Results(0).AimForReadyReason = AimForReadyReasons.TargetLevelReached
+                    ' The check is skipped when PulseCount is 1, so the first pulse may
+                    ' lower the response and still continue.
+                    If (rp.AbsResp - _lastResponse < 0) AndAlso (_pulseCount > 1) Then
+                        ' -------------------------------------------------
+                        ' Last pulse gave a response decrease -> Ready
+                        ' First pulse can always decrease, use another strategy
+                        ' -------------------------------------------------
+                        Log("rp.AbsResp=" & rp.AbsResp & "  LastResponse=" & _lastResponse)
+                        Log("Last pulse gave a response decrease, Ready")
+                        LogCycleEvent(EV_AIMFOR_RESPONSEDECREASE, "")
+                        _cycle.Results(0).AimForReadyReason = AimForReadyReasons.ResponseDecrease
                         customCommand.Terminate(CustomCommandExitAction.ExitCommand)
                     Else
-                        ' The check is skipped when PulseCount is 1, so the first pulse may
-                        ' lower the response and still continue.
-                        If (rp.AbsResp - _lastResponse < 0) AndAlso (_pulseCount > 1) Then
-                            ' -------------------------------------------------
-                            ' Last pulse gave a response decrease -> Ready
-                            ' First pulse can always decrease, use another strategy
-                            ' -------------------------------------------------
-                            Log("rp.AbsResp=" & rp.AbsResp & "  LastResponse=" & _lastResponse)
-                            Log("Last pulse gave a response decrease, Ready")
-                            LogCycleEvent(EV_AIMFOR_RESPONSEDECREASE, "")
-                            _cycle.Results(0).AimForReadyReason = AimForReadyReasons.ResponseDecrease
+                        If _pulseCount >= _maxPulseCount Then
+                            ' ----------------------------------
+                            ' Have done Max number of pulses -> Ready
+                            ' ----------------------------------
+                            Log("MaxPulseCount=" & _maxPulseCount.ToString)
+                            Log("Maximum number of pulses reached, Ready")
+                            LogCycleEvent(EV_AIMFOR_MAXNOPULSES, "")
+                            _cycle.Results(0).AimForReadyReason = AimForReadyReasons.MaxNoPulses
+                            customCommand.Terminate(CustomCommandExitAction.ExitCommand)
+                        ' Every pulse consumes its volume plus PulseOverfillVolume, so
+                        ' continuing needs room for at least one minimum pulse plus the
+                        ' overfill.
+                        ElseIf (_remainingLigandVolume < LigandInjectCommand.MinPulseVolume + LigandInjectCommand.PulseOverfillVolume) Then
+                            ' ----------------------------------
+                            ' Not enough ligand remaining -> Ready
+                            ' ----------------------------------
+                            Log("RemainingLigandVol=" & _remainingLigandVolume)
+                            Log("Dispenser syringe is empty, Ready")
+                            LogCycleEvent(EV_AIMFOR_OUTOFLIGAND, "")
+                            _cycle.Results(0).AimForReadyReason = AimForReadyReasons.OutOfLigand
                             customCommand.Terminate(CustomCommandExitAction.ExitCommand)
                         Else
-                            ' Every pulse consumes its volume plus PulseOverfillVolume, so
-                            ' continuing needs room for at least one minimum pulse plus the
-                            ' overfill.
-                            If (_remainingLigandVolume < LigandInjectCommand.MinPulseVolume + LigandInjectCommand.PulseOverfillVolume) Then
-                                ' ----------------------------------
-                                ' Not enough ligand remaining -> Ready
-                                ' ----------------------------------
-                                Log("RemainingLigandVol=" & _remainingLigandVolume)
-                                Log("Dispenser syringe is empty, Ready")
-                                LogCycleEvent(EV_AIMFOR_OUTOFLIGAND, "")
-                                _cycle.Results(0).AimForReadyReason = AimForReadyReasons.OutOfLigand
-                                customCommand.Terminate(CustomCommandExitAction.ExitCommand)
-                            Else
-                                ' ----------------------------------
-                                ' Start next pulse with calculated volume
-                                ' ----------------------------------
-                                Log("rp.AbsResp=" & rp.AbsResp & "   LastResponse=" & _lastResponse & "   Baseline=" & _baselineResponse)
-                                ' The next volume scales the last volume by the remaining
-                                ' response divided by the response gained per last pulse. With
-                                ' last volume 10, target 1000, current response 600, increase
-                                ' 200 and safety 0.8, it is 10 × 2 × 0.8 = 16. It is rounded
-                                ' into an Integer.
-                                Dim lastResponseIncrease As Double = rp.AbsResp - _lastResponse
-                                ' A zero or negative increase is replaced by 1 to avoid
-                                ' dividing by zero or getting a negative volume. After the
-                                ' first pulse, only a zero increase reaches this line, because
-                                ' decreases exit above. The resulting large volume is then
-                                ' capped by MaxPulseVolIncFactor.
-                                If lastResponseIncrease <= 0 Then lastResponseIncrease = 1
-                                Dim currentResponse As Double = rp.AbsResp - _baselineResponse
-                                Log("LastResponseIncrease=" & lastResponseIncrease & "   CurrentResponse=" & currentResponse & "   TargetLevel=" & _targetLevel & "   LastVolume=" & _lastVolume & "  SafetyFactor=" & _safetyFactor)
-                                ' Calculate new volume
-                                nextVolume = _lastVolume * ((_targetLevel - currentResponse) / lastResponseIncrease) * _safetyFactor
-                                Log("NextVolume=" & nextVolume)
-                                ' Look to max pulse volume 
-                                If nextVolume > _lastVolume * _maxPulseVolumeIncreaseFactor Then
-                                    ' Don't increase last volume more than MaxPulseVolumeIncreaseFactor
-                                    Log("NextVol too high, adjusted with MaxPulseVolIncFactor")
-                                    ' With last volume 10 and factor 1.5, the cap is 15, so
-                                    ' the 16 above becomes 15. The product is rounded when
-                                    ' assigned to the Integer.
-                                    nextVolume = _lastVolume * _maxPulseVolumeIncreaseFactor
-                                    Log("NextVolume adjusted=" & nextVolume)
-                                End If
-
-                                StartNextPulse(nextVolume, rp)
+                            ' ----------------------------------
+                            ' Start next pulse with calculated volume
+                            ' ----------------------------------
+                            Log("rp.AbsResp=" & rp.AbsResp & "   LastResponse=" & _lastResponse & "   Baseline=" & _baselineResponse)
+                            ' The next volume scales the last volume by the remaining
+                            ' response divided by the response gained per last pulse. With
+                            ' last volume 10, target 1000, current response 600, increase
+                            ' 200 and safety 0.8, it is 10 × 2 × 0.8 = 16. It is rounded
+                            ' into an Integer.
+                            Dim lastResponseIncrease As Double = rp.AbsResp - _lastResponse
+                            ' A zero or negative increase is replaced by 1 to avoid
+                            ' dividing by zero or getting a negative volume. After the
+                            ' first pulse, only a zero increase reaches this line, because
+                            ' decreases exit above. The resulting large volume is then
+                            ' capped by MaxPulseVolIncFactor.
+                            If lastResponseIncrease <= 0 Then lastResponseIncrease = 1
+                            Dim currentResponse As Double = rp.AbsResp - _baselineResponse
+                            Log("LastResponseIncrease=" & lastResponseIncrease & "   CurrentResponse=" & currentResponse & "   TargetLevel=" & _targetLevel & "   LastVolume=" & _lastVolume & "  SafetyFactor=" & _safetyFactor)
+                            ' Calculate new volume
+                            nextVolume = _lastVolume * ((_targetLevel - currentResponse) / lastResponseIncrease) * _safetyFactor
+                            Log("NextVolume=" & nextVolume)
+                            ' Look to max pulse volume 
+                            If nextVolume > _lastVolume * _maxPulseVolumeIncreaseFactor Then
+                                ' Don't increase last volume more than MaxPulseVolumeIncreaseFactor
+                                Log("NextVol too high, adjusted with MaxPulseVolIncFactor")
+                                ' With last volume 10 and factor 1.5, the cap is 15, so
+                                ' the 16 above becomes 15. The product is rounded when
+                                ' assigned to the Integer.
+                                nextVolume = _lastVolume * _maxPulseVolumeIncreaseFactor
+                                Log("NextVolume adjusted=" & nextVolume)
                             End If
+
+                            StartNextPulse(nextVolume, rp)
                         End If
                     End If
                 End If
