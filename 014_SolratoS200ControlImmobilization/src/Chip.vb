@@ -271,10 +271,8 @@ Friend Class Chip
                     lineBuffer = New StringBuilder
 
                 Else
-                    If line.StartsWith(";") Then
-                        If line.StartsWith("!") Then
-                            Continue Do
-                        End If
+                    If line.StartsWith(";") OrElse line.StartsWith("!") Then
+                        Continue Do
                     End If
 
                     If currentSection Is Nothing Then
