@@ -224,7 +224,7 @@ Friend Class CustomMethodsDialogBox
         Me.FillMethodListView(currentMethod, updateColumns)
 
         '' Reset the selection
-        If isSelectCommand Then
+        If isSelectCommand AndAlso _methodListView.Items.Count > 0 Then
             ' Clamps the remembered row when the list got shorter. For example, deleting the
             ' last of 4 commands turns index 3 into 2.
             If index >= _methodListView.Items.Count Then
