@@ -201,6 +201,6 @@ Class Cycle
             RegionRackType.Reagent, UseVialSize.AnySize, FillOrder.Column, _
             _defaultColors_st(Me._cycleNumber - 1), AnchorPosition.BottomLeft)
         r.PositioningSortOrder(0).PropertyName = ""
-        Return Nothing
+        Return subMethod
     End Function
 End Class
