@@ -73,6 +73,7 @@ Class FlowcellOption
         Dim pictureBounds As Rectangle = New Rectangle(location.X, location.Y, _PICTURE_WIDTH, _PICTURE_HEIGHT)
         Dim b As SolidBrush = New SolidBrush(Color.FromArgb(234, 155, 153))
         g.FillRectangle(b, location.X + 1, location.Y + 1, _PICTURE_WIDTH - 2, _PICTURE_HEIGHT - 2)
+        b.Dispose()
         ' The four border lines stop one pixel short of each corner, leaving the corners open.
         g.DrawLine(Pens.Black, location.X + 1, location.Y, location.X + _PICTURE_WIDTH - 2, location.Y)
         g.DrawLine(Pens.Black, location.X, location.Y + 1, location.X, location.Y + _PICTURE_HEIGHT - 2)
