@@ -29,6 +29,12 @@ Friend Class ImmobilizeFlowcellUserControl
         ' one whose radio button is checked.
         Me._specifyPanel.Location = Me._aimPanel.Location
 
+        ' _location1 is the slot right below the ligand panel, and each later slot is one
+        ' panel height lower. With the designer values (228, 51) and height 25, the slots are
+        ' (228, 76), (228, 101) and (228, 126).
+        Me._panelHeigth = Me._ligandPanel.Size.Height
+        Me._location1 = New Point(Me._ligandPanel.Location.X, Me._ligandPanel.Location.Y + Me._panelHeigth)
+
         ' Layout updates are skipped until here, so CheckedChanged events raised while
         ' InitializeComponent sets designer values do nothing.
         Me._initializing = False
@@ -40,12 +46,6 @@ Friend Class ImmobilizeFlowcellUserControl
         Me.FlowCell = Me._flowcell
 
         Me._methodComboBox.ItemHeight = 18
-
-        ' _location1 is the slot right below the ligand panel, and each later slot is one
-        ' panel height lower. With the designer values (228, 51) and height 25, the slots are
-        ' (228, 76), (228, 101) and (228, 126).
-        Me._panelHeigth = Me._ligandPanel.Size.Height
-        Me._location1 = New Point(Me._ligandPanel.Location.X, Me._ligandPanel.Location.Y + Me._panelHeigth)
 
     End Sub
 
