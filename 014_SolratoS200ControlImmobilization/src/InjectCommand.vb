@@ -70,20 +70,22 @@ Friend Class InjectCommand
 	End Property
 
 	Public Overrides Function ShowAddCommandDialogBox(ByVal parent As System.Windows.Forms.Form) As Boolean
-		Dim dialog As InjectDialogBox = New InjectDialogBox
-		dialog.InitializeDialog(Me, False)
-		If dialog.ShowDialog(parent) = DialogResult.OK Then
-			Return True
-		End If
+		Using dialog As InjectDialogBox = New InjectDialogBox
+			dialog.InitializeDialog(Me, False)
+			If dialog.ShowDialog(parent) = DialogResult.OK Then
+				Return True
+			End If
+		End Using
 		Return False
 	End Function
 
 	Public Overrides Function ShowEditCommandDialogBox(ByVal parent As System.Windows.Forms.Form) As Boolean
-		Dim dialog As InjectDialogBox = New InjectDialogBox
-		dialog.InitializeDialog(Me, True)
-		If dialog.ShowDialog(parent) = DialogResult.OK Then
-			Return True
-		End If
+		Using dialog As InjectDialogBox = New InjectDialogBox
+			dialog.InitializeDialog(Me, True)
+			If dialog.ShowDialog(parent) = DialogResult.OK Then
+				Return True
+			End If
+		End Using
 		Return False
 	End Function
 
