@@ -236,7 +236,9 @@ Friend Class Method
 			If enabled Then
 				g.DrawIcon(_solratoIcon_st, xPos, yPos)
 			Else
-				ControlPaint.DrawImageDisabled(g, _solratoIcon_st.ToBitmap(), xPos, yPos, SystemColors.Window)
+				Using iconBitmap As Bitmap = _solratoIcon_st.ToBitmap()
+					ControlPaint.DrawImageDisabled(g, iconBitmap, xPos, yPos, SystemColors.Window)
+				End Using
 			End If
 		End If
 		If Not _custom Then xPos += _solratoIcon_st.Width + _ITEM_X_MARGINAL
