@@ -43,22 +43,24 @@ Friend Class WashCommand
     End Sub
 
     Public Overrides Function ShowAddCommandDialogBox(ByVal parent As System.Windows.Forms.Form) As Boolean
-        Dim dialog As New WashDialogBox
-        dialog.InitializeDialog(Me, False)
-        ' True only when the dialog closes with OK. The flag passed to InitializeDialog is
-        ' False when adding and True when editing.
-        If dialog.ShowDialog(parent) = DialogResult.OK Then
-            Return True
-        End If
+        Using dialog As New WashDialogBox
+            dialog.InitializeDialog(Me, False)
+            ' True only when the dialog closes with OK. The flag passed to InitializeDialog is
+            ' False when adding and True when editing.
+            If dialog.ShowDialog(parent) = DialogResult.OK Then
+                Return True
+            End If
+        End Using
         Return False
     End Function
 
     Public Overrides Function ShowEditCommandDialogBox(ByVal parent As System.Windows.Forms.Form) As Boolean
-        Dim dialog As New WashDialogBox
-        dialog.InitializeDialog(Me, True)
-        If dialog.ShowDialog(parent) = DialogResult.OK Then
-            Return True
-        End If
+        Using dialog As New WashDialogBox
+            dialog.InitializeDialog(Me, True)
+            If dialog.ShowDialog(parent) = DialogResult.OK Then
+                Return True
+            End If
+        End Using
         Return False
     End Function
 
