@@ -205,11 +205,12 @@ Public Class WizardMain
                 End Try
                 For Each flowcell As FlowcellResults In Run.Cycle(cycleCounter).Results
                     ' Each flowcell maps to spot 1 of that flowcell on the chip.
-                    Dim ssInfo As SpotInformationItem = instrumentChip.SpotInformations(flowcell.Flowcell, 1)
+                    Dim ssInfo As SpotInformationItem = Nothing
 
                     ' Without result data no spot is touched, and the chip keeps its previous
                     ' ligand information.
-                    If (Not data Is Nothing) Then
+                    If (Not data Is Nothing) AndAlso (Not instrumentChip Is Nothing) Then
+                        ssInfo = instrumentChip.SpotInformations(flowcell.Flowcell, 1)
                         If Not invalidComputation Then
                             If (flowcell.Procedure = ImmobilizationProcedure.Blank) Then
                                 ssInfo.SetLigandName("[Blank]")
@@ -265,7 +266,9 @@ Public Class WizardMain
             ControlSoftware.FinalSaveAfterRun()
 
             'Update changes in database
-            ControlSoftware.UpdateChipInInstrument(instrumentChip)
+            If Not instrumentChip Is Nothing Then
+                ControlSoftware.UpdateChipInInstrument(instrumentChip)
+            End If
 
             'if the run was not aborted or an error occured we show the 
             'result form
