@@ -97,7 +97,7 @@ Public Class BCommunicationLink
             Return BComLnk.Priority
         End Get
         Set(ByVal Value As Boolean)
-            BComLnk.Priority = False
+            BComLnk.Priority = Value
         End Set
     End Property
 
