@@ -18,6 +18,7 @@ Public Class Bioconf
 #Region "Fields"
     Friend WithEvents _bioconfCommunicationLink As New BCommunicationLink
     Private _bioconfValues As Dictionary(Of String, BioconfValue)
+    Private _lastExitcode As Integer
 #End Region
 
 #Region "Public Member Functions"
@@ -39,10 +40,12 @@ Public Class Bioconf
                 LoadAllValuesFromInstrument()
             Else
                 Dim valueFromInstrument As String = GetValueFromInstrument(key)
-                ' Nothing means the instrument no longer reports the key. The key is then
-                ' dropped from the cache and the getter returns Nothing.
+                ' Nothing from a finished command means the instrument no longer reports the
+                ' key. The key is then dropped from the cache and the getter returns Nothing.
                 If valueFromInstrument Is Nothing Then
-                    _bioconfValues.Remove(key)
+                    If Not InstrumentManager.IsBusy(_bioconfCommunicationLink) Then
+                        _bioconfValues.Remove(key)
+                    End If
                 Else
                     _bioconfValues(key) = New BioconfValue(key, valueFromInstrument)
                 End If
@@ -245,6 +248,7 @@ Public Class Bioconf
             Throw New InstrumentManagerException(InstrumentManagerExceptionType.InstrumentNotReady)
         End If
 
+        _lastExitcode = 0
         With _bioconfCommunicationLink
             .QueueSpawn = "config " & key & "=" & value
         End With
@@ -253,6 +257,9 @@ Public Class Bioconf
             System.Windows.Forms.Application.DoEvents()
             System.Threading.Thread.Sleep(50)
         Loop
+        If InstrumentManager.IsBusy(_bioconfCommunicationLink) OrElse (_lastExitcode <> 0 AndAlso _lastExitcode <> 2) Then
+            Throw New InstrumentManagerException(InstrumentManagerExceptionType.InstrumentNotReady)
+        End If
     End Sub
 
     ''' <summary>Parses the bioconfig output from instrument.</summary>
@@ -325,6 +332,7 @@ Public Class Bioconf
     ''' loads.
     ''' </summary>
     Private Sub _bioconfCommunicationLink_ExitcodeEvent(ByVal Exitcode As Integer, ByVal Shutdown As Boolean) Handles _bioconfCommunicationLink.ExitcodeEvent
+        _lastExitcode = Exitcode
         ' Exceptions from raising the event are swallowed, so this handler never throws back
         ' into the link.
         Try
