@@ -392,7 +392,9 @@ Public Class CommandConfiguration
         If (nEqual > 0) And ((nEqual < nSpace) Or (nSpace <= 0)) Then
           theToken = evaluator.Evaluate(Trim(Mid(strVarAr(nIndx), nEqual + 1)))
           If Err.Number <> 0 Then
-            Throw New CommandConfigurationException(CommandConfigurationExceptionType.FailedToCalculateCommandSequenceVariableValue, New String() {"[" & szSection & "]", strVarAr(nIndx), Err.Number.ToString, Err.Description})
+            Dim calcError As New CommandConfigurationException(CommandConfigurationExceptionType.FailedToCalculateCommandSequenceVariableValue, New String() {"[" & szSection & "]", strVarAr(nIndx), Err.Number.ToString, Err.Description})
+            On Error GoTo 0
+            Throw calcError
             Exit Function
           End If
 
@@ -400,7 +402,9 @@ Public Class CommandConfiguration
           szVarName = Left(strVarAr(nIndx), nEqual - 1)
           evaluator.Variables.SetVariableValue(szVarName, theToken)
           If Err.Number <> 0 Then
-            Throw New CommandConfigurationException(CommandConfigurationExceptionType.FailedToSetCommandSequenceVariableValue, New String() {"[" & szSection & "]", strVarAr(nIndx), Err.Number.ToString, Err.Description})
+            Dim setError As New CommandConfigurationException(CommandConfigurationExceptionType.FailedToSetCommandSequenceVariableValue, New String() {"[" & szSection & "]", strVarAr(nIndx), Err.Number.ToString, Err.Description})
+            On Error GoTo 0
+            Throw setError
           End If
         ElseIf Trim(strVarAr(nIndx)) <> "" Then
           ' Only variables assigned on earlier lines are substituted. Matching of "$(name)"
