@@ -64,13 +64,14 @@ Public Class CompressorMonitor
             SyncLock _lockObject
                 _numberOfCompressorStartsFromTimerStart += 1
                 ' The first start opens the window. A later start, while the count is still
-                ' below the threshold and the window has elapsed, clears all state. That start
-                ' is then not counted, and the next start opens a new window. Once the count
+                ' below the threshold and the window has elapsed, opens a new window and is
+                ' counted as its first start. Once the count
                 ' reaches the threshold, the window is no longer reset.
                 If _numberOfCompressorStartsFromTimerStart = 1 Then
                     _firstCompressorStartTime = DateTime.Now
                 ElseIf _numberOfCompressorStartsFromTimerStart < _configuration.StartCountErrorThreshold And Now.Subtract(_firstCompressorStartTime) > _configuration.StartCountTimespan Then
-                    ResetCompressorProblems()
+                    _numberOfCompressorStartsFromTimerStart = 1
+                    _firstCompressorStartTime = DateTime.Now
                 End If
             End SyncLock
         End If
@@ -132,8 +133,7 @@ Public Class CompressorMonitor
     End Property
 
     ''' <summary>
-    ''' Clears the state of both checks. CompressorStarted also calls this while holding the
-    ''' lock, when the start window expires.
+    ''' Clears the state of both checks.
     ''' </summary>
     Public Sub ResetCompressorProblems()
         _firstCompressorStartTime = DateTime.MinValue
