@@ -42,6 +42,7 @@ Friend Class CustomCommandManager
 
     Private WithEvents _customCommandTimer As New System.Windows.Forms.Timer()
     Private _newCustomCommand As CustomCommand
+    Private _pendingCustomCommands As New Queue()
 
     Private WithEvents _temperatureCommunicationLink As New BCommunicationLink()
     Private WithEvents _wait4TempCommand As Wait4TempCommand
@@ -237,6 +238,7 @@ Friend Class CustomCommandManager
     Friend Sub OnCustomCommandStart(ByVal id As Integer, ByVal commandLine As String)
         _newCustomCommand = New CustomCommand(id, commandLine)
         _runningCustomCommands.Add(_newCustomCommand.Id, _newCustomCommand)
+        _pendingCustomCommands.Enqueue(_newCustomCommand)
         '
         ' Start polling for the custom command
         '
@@ -275,7 +277,8 @@ Friend Class CustomCommandManager
         Try
             ' Stopped first so the tick runs once per start and does not repeat every 10 ms.
             _customCommandTimer.Stop()
-            Dim customCommand As CustomCommand = _newCustomCommand
+            Dim customCommand As CustomCommand = CType(_pendingCustomCommands.Dequeue(), CustomCommand)
+            If _pendingCustomCommands.Count > 0 Then _customCommandTimer.Start()
             _newCustomCommand = Nothing
             Dim procedure As CustomCommand.StartCustomCommand
 
