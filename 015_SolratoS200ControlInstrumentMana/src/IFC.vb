@@ -200,7 +200,7 @@ Public Class IFC
         _ifcType = type.ToUpper()
         _multiDetection = False
         If type.ToUpper().Equals("TYPE104") Then
-            _multiDetection = False
+            _multiDetection = True
         End If
     End Sub
 
