@@ -75,7 +75,7 @@ Public Class InstrumentManager
 
     Friend WithEvents systemInitiation As Solrato.S200.Control.InstrumentManagement.SystemInitation
     ''' <summary>
-    ''' -1 until the first connect request. 0 after DisconnectFromInstrument, which is also the
+    ''' -1 until the first connect request and after a failed connect. 0 after DisconnectFromInstrument, which is also the
     ''' simulation port.
     ''' </summary>
     Private _communicationPort As Integer = -1
@@ -251,7 +251,7 @@ Public Class InstrumentManager
     End Property
 
     ''' <summary>
-    ''' Returns the port last requested, not whether the connection succeeded.
+    ''' Returns the port last requested, or -1 after a failed connect attempt.
     ''' </summary>
     Public ReadOnly Property comPort() As Integer
         Get
@@ -466,10 +466,11 @@ Public Class InstrumentManager
         ' A repeat call for the current port is a no-op that reports success. The initial -1
         ' means any first call, including 0 for simulation, goes on to connect.
         If communicationPort = _communicationPort Then Return True
-        ' The port is stored before the connect attempt. A later call with the same port
-        ' returns True without connecting again, whatever this attempt returned.
+        ' The port is stored before the connect attempt. It is cleared again if the attempt
+        ' fails, so a later call with the same port connects again.
         _communicationPort = communicationPort
         Dim connected As Boolean = Me.systemInitiation.ConnectToInstrument(communicationPort)
+        If Not connected Then _communicationPort = -1
         ' log for the record
         If connected Then
             _log.Info("Connected to instrument on port:" & communicationPort)
