@@ -791,7 +791,7 @@ Public Class InstrumentState
                 _log.Debug("RestartVacuumUnitDevState: " + Line)
             End If
 
-            If Line.Length < 1 Then
+            If Trim(Line).Length < 2 Then
                 Return
             End If
 
