@@ -347,12 +347,14 @@ Public Class MethodControl
         ' under the application data folder.
         Me._dumpFileName = System.IO.Path.Combine(InstrumentManager.Instance.PathToApplicationData, _
                 "Dump" & InstrumentManager.Instance.comPort.ToString & ".dmp")
-        ' A failed delete is swallowed and the run still starts. An existing file would then
-        ' be read as the dump when the run ends.
+        ' A failed delete stops the start, so an existing file is never read as the dump of
+        ' this run when it ends.
         If (File.Exists(Me._dumpFileName)) Then
             Try
                 File.Delete(Me._dumpFileName)
-            Catch
+            Catch ex As SystemException
+                ExceptionManagement.ExceptionManager.Instance.LogException(ex)
+                Throw New InstrumentManagerException(InstrumentManagerExceptionType.UnableToAccessTempFile, ex)
             End Try
         End If
         methodClient.ResultFile = Me._dumpFileName
@@ -361,10 +363,10 @@ Public Class MethodControl
         Me.methodClient.MethodFile = methodTempFile.TempFileName
 
         ' test before trying to run
-        Me.methodClient.Test()
-        ' The ready flag is cleared only after Test is called. methodClient_TestReadyEvent
+        ' The ready flag is cleared before Test is called. methodClient_TestReadyEvent
         ' sets it and copies the error result.
         Me._testReady = False
+        Me.methodClient.Test()
         Do
             Application.DoEvents()
             System.Threading.Thread.Sleep(100)
@@ -477,7 +479,7 @@ Public Class MethodControl
         ' finished method, even when RunSubSeq fails.
         Dim file As New TempFile("IM~")
         ' Save sub-sequences in the sub-sequence log
-        _subSequenceLog.AppendFormat("! Cycle={0}, Timestamp={1}", _currentCycle, Now.ToString("dd-MMM-yy hh:mm:ss"))
+        _subSequenceLog.AppendFormat("! Cycle={0}, Timestamp={1}", _currentCycle, Now.ToString("dd-MMM-yy HH:mm:ss"))
         _subSequenceLog.Append(Environment.NewLine)
         _subSequenceLog.Append(sequence)
         _subSequenceLog.Append(Environment.NewLine)
