@@ -334,14 +334,14 @@ Namespace MethodParsing
             ' Throws if the other object is not a MethodCommand.
             Dim cmp2 As MethodCommand = DirectCast(command, MethodCommand)
             ' A command named END is never placed before this one.
-            If cmp2.CommandName.Equals("END") Then
+            If cmp2 IsNot Me AndAlso cmp2.CommandName.Equals("END") Then
                 comparison = -1
             Else
                 ' Example: this at 120 and the other at 100 gives 20, so this one sorts after the
                 ' other.
                 comparison = _executeTime - cmp2.ExecuteTime
                 If comparison = 0 Then
-                    comparison = -1
+                    comparison = 0
                 Else
                     comparison = comparison
                 End If
