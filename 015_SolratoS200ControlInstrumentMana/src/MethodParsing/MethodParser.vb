@@ -157,6 +157,25 @@ Namespace MethodParsing
 
             _mainEvaluator = New Solrato.Math.ExpressionEvaluator.ExpressionEvaluator()
 
+            If _log Is Nothing Then
+                _log = Solrato.LogManagement.LogManager.GetLogger(MethodBase.GetCurrentMethod().DeclaringType)
+            End If
+            If _debugInfolog Is Nothing Then
+                _debugInfolog = Solrato.LogManagement.LogManager.GetLogger("DebugInformationLogFileAppender")
+            End If
+
+            _aprogList.Clear()
+            _runList.Clear()
+            _timeConsumption = 0
+            _maxEstimatedSensorgramRunTime = 0
+            _s3Consumption = 0
+            _waterConsumption = 0
+            _immobilizationBufferConsumption = 0
+            _bufferConsumption("A") = 0
+            _bufferConsumption("B") = 0
+            _bufferConsumption("C") = 0
+            _bufferConsumption("D") = 0
+
             Try
 
                 Me.ParseMethod()
@@ -258,6 +277,7 @@ Namespace MethodParsing
                     _maxEstimatedSensorgramRunTime = 0
                     _s3Consumption = 0
                     _waterConsumption = 0
+                    _immobilizationBufferConsumption = 0
 
                     _bufferConsumption = New Dictionary(Of String, Integer)
                     _bufferConsumption.Add("A", 0)
