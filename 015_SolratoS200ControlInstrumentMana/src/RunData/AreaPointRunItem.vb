@@ -95,7 +95,7 @@ Namespace RunData
           result = 1
         End If
       Else
-        result = CType(NeededTime - areaPointRunItem.NeededTime, Integer)
+        result = NeededTime.CompareTo(areaPointRunItem.NeededTime)
       End If
       Return result
     End Function
