@@ -281,7 +281,7 @@ Namespace RunData
             _diodeRow = CType(value, Integer)
           Case "S" ' DeltaX.
             _deltaX = CType(value, Integer)
-            If Not FilterRequested Then
+            If Not FilterRequested AndAlso _deltaX <> 0 Then
               _samplingRate = CType(1 / (_deltaX / 1000), Integer)
             End If
           Case "T"
