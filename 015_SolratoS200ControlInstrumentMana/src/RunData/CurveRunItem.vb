@@ -513,6 +513,7 @@ Namespace RunData
 
                     runAreaPoint.Handled = True
                     unhandledPoints.Add(runAreaPoint)
+                    handledPoints.Add(runAreaPoint)
 
                 Next runAreaPoint
 
