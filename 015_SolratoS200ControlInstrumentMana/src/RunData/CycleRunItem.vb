@@ -158,7 +158,7 @@ Namespace RunData
             If _currentFlowpath = "" Then
                 Return
             End If
-            If _currentFlow < -1 Then Return
+            If _currentFlow < 0 Then Return
             Dim timeCorrectionItem As New DeadVolumeTimeCorrectionItem(eventTime, _currentFlow, _currentFlowpath)
             _deadVolumeTimeCorrectionList.Add(timeCorrectionItem)
             RaiseEvent UpdateTimeCorrection(timeCorrectionItem)
@@ -462,6 +462,7 @@ Namespace RunData
                 Return AddEvent(id, time, param)
 
             Catch ex As Exception
+                ExceptionManagement.ExceptionManager.Instance.LogException(ex)
             End Try
 
             ' Any parse or conversion failure ends here and reaches the caller only as Nothing.
