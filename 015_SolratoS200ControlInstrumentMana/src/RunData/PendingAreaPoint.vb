@@ -78,9 +78,12 @@ Class PendingAreaPoint
     End Sub
 
     Public Function CloneAndAddAsRunAreaPoint() As AreaPointRunItem
-        ' The copy does not get the current reference time. It receives one only through a later
-        ' ReferensPointTime set.
+        ' The copy gets the current reference time if one is known, and any later
+        ' ReferensPointTime set while it is pending.
         Dim ap As New RunData.AreaPointRunItem(_id, _referencePointId, _curveCommandId, _referencePointOffset, _xWidth, _interceptWindow, _yOffset)
+        If _refencePointTime <> -1.0! Then
+            ap.ReferensPointTime = _refencePointTime
+        End If
         _unhandledAreaPointCopies.Add(ap)
         Return ap
     End Function
