@@ -27,7 +27,7 @@ Friend Class RunDataLink
   Private _data As DataManager
   Private _currentCycle As CycleRunItem
   ''' <summary>
-  ''' Taken when a new file is set up; FinalizeRun subtracts these from the final readings to get
+  ''' Taken when a run is initiated; FinalizeRun subtracts these from the final readings to get
   ''' this run's share.
   ''' </summary>
   Private _degasserSnapshot As DegasserMonitor
@@ -68,7 +68,7 @@ Friend Class RunDataLink
 
   ''' <summary>
   ''' A file that already has InstrumentType continues an earlier run: only AppendNewRun is
-  ''' called, and the instrument details, chip and start snapshots are not written again.
+  ''' called, and the instrument details and chip are not written again; start snapshots are retaken.
   ''' </summary>
   Public Sub InitiateNewRun(ByVal data As DataManager)
     Dim dataModifier As DataModifier
@@ -100,6 +100,8 @@ Friend Class RunDataLink
 
       _data.SaveResultFile()
     Else
+      _degasserSnapshot = InstrumentManager.Instance.InstrumentState.GetDegasserLogSnapshot()
+      _vacuumUnitSnapshot = InstrumentManager.Instance.InstrumentState.GetVacuumUnitLogSnapshot()
       _data.AppendNewRun()
     End If
   End Sub
@@ -189,13 +191,13 @@ Friend Class RunDataLink
       If Not Me.Data.Method.IsAvailable Then dataModifier.AddAppDataStream(AppDataStreams.Method, method)
       If Not dumpData Is Nothing AndAlso dumpData <> "" Then dataModifier.AddAppDataStream(AppDataStreams.Dump, dumpData)
 
-      ' A failed save is ignored; the fields below are cleared either way, so the next run
+      ' A failed save is reported; the fields below are cleared either way, so the next run
       ' starts fresh.
       Try
         'Finalize and save data of the current run on disk
         _data.SaveAfterRun(False)
-      Catch
-        ' swallow and ignore 
+      Catch ex As Exception
+        InstrumentManager.Instance.RaiseUnhandledExceptionsEvent(ex)
       End Try
 
     End If
