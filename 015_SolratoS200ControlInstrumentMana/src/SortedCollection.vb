@@ -10,8 +10,8 @@ Public Class SortedCollection
     Implements ICollection
     ''' <summary>
     ''' Items are held three ways: by key here, as key and item wrappers in _sortedList, and as bare
-    ''' items in _foreachList. Index removal relies on both lists being sorted after every change,
-    ''' so that position i refers to the same item in each.
+    ''' items in _foreachList. Both lists are sorted after every change, and removal takes the same
+    ''' item instance out of each.
     ''' </summary>
     Private _keyList As New Hashtable
     Private Shared _log As log4net.ILog
@@ -162,10 +162,10 @@ Public Class SortedCollection
             Dim i As Integer
             For i = 0 To _sortedList.Count - 1
                 If CType(_sortedList.Item(i), SortWrapper).Key.Equals(key) Then
+                    ' The same item instance is removed from _foreachList, as equal items may
+                    ' not share one order in both lists.
+                    RemoveItem(CType(_sortedList.Item(i), SortWrapper).Item)
                     _sortedList.RemoveAt(i)
-                    ' The same position is removed from _foreachList, relying on both lists
-                    ' sharing one order.
-                    _foreachList.RemoveAt(i)
                     Exit For
                 End If
             Next
@@ -191,7 +191,7 @@ Public Class SortedCollection
             ' removed afterwards.
             Dim o As SortWrapper = CType(_sortedList.Item(index), SortWrapper)
             _sortedList.RemoveAt(index)
-            _foreachList.RemoveAt(index)
+            RemoveItem(o.Item)
             _keyList.Remove(o.Key)
 
             If _log.IsDebugEnabled Then _log.Debug("Remove: after remove index=" & index & ControlChars.NewLine & _
@@ -212,6 +212,15 @@ Public Class SortedCollection
     Public Sub EndUpdate()
         _updating = False
         Sort()
+    End Sub
+    Private Sub RemoveItem(ByVal item As IComparable)
+        Dim j As Integer
+        For j = 0 To _foreachList.Count - 1
+            If Object.ReferenceEquals(_foreachList.Item(j), item) Then
+                _foreachList.RemoveAt(j)
+                Exit Sub
+            End If
+        Next
     End Sub
     ''' <summary>
     ''' do not sort much more often that _sortedList is cloned
