@@ -396,12 +396,12 @@ Public Class UsageLog
 
             If returnString <> "" AndAlso String.Compare(applicationVersion, returnString, True) <> 0 Then
                 'Different version than the current. Change name of the old Usage.log file AND start a new one
-                returnString.Replace("*", "")
-                returnString.Replace("?", "")
-                returnString.Replace("\", "")
-                returnString.Replace("/", "")
-                returnString.Replace(".", "")
-                returnString.Replace(":", "")
+                returnString = returnString.Replace("*", "")
+                returnString = returnString.Replace("?", "")
+                returnString = returnString.Replace("\", "")
+                returnString = returnString.Replace("/", "")
+                returnString = returnString.Replace(".", "")
+                returnString = returnString.Replace(":", "")
 
                 Try
                     Dim oFile As New System.IO.FileInfo(_logFile)
@@ -429,17 +429,17 @@ Public Class UsageLog
             'Log Computername and master version data
             Dim regKey As Microsoft.Win32.RegistryKey
             regKey = Microsoft.Win32.Registry.LocalMachine.OpenSubKey(_RKEY_SOLRATO, False)
-            returnString = CType(regKey.GetValue("Computer"), String)
+            If regKey IsNot Nothing Then returnString = CType(regKey.GetValue("Computer"), String) Else returnString = Nothing
             If returnString Is Nothing Then
                 returnString = "N/A"
             End If
             WritePrivateProfileString(SECT_CONFIG, "Computer", returnString, _logFile)
-            returnString = CType(regKey.GetValue("MasterVer"), String)
+            If regKey IsNot Nothing Then returnString = CType(regKey.GetValue("MasterVer"), String) Else returnString = Nothing
             If returnString Is Nothing Then
                 returnString = "N/A"
             End If
             WritePrivateProfileString(SECT_CONFIG, "MasterVersion", returnString, _logFile)
-            regKey.Close()
+            If regKey IsNot Nothing Then regKey.Close()
 
             'Log OS Version and OS
             Dim strOsVersion As String
