@@ -9,13 +9,14 @@ Public Class FlowDialogBox
     ''' cancels.
     ''' </summary>
     Public Shared Function CreateNewCommand(ByVal parent As Form) As FlowCommand
-        Dim dlg As New FlowDialogBox()
+        Using dlg As New FlowDialogBox()
         dlg.InitializeDialog(True, 0)
         If dlg.ShowDialog(parent) = DialogResult.OK Then
             Return New FlowCommand(dlg._flow)
         Else
             Return Nothing
         End If
+        End Using
     End Function
 
     ''' <summary>
@@ -23,12 +24,13 @@ Public Class FlowDialogBox
     ''' left unchanged.
     ''' </summary>
     Public Shared Function EditCommand(ByVal parent As Form, ByRef flow As Integer) As Boolean
-        Dim dlg As New FlowDialogBox()
+        Using dlg As New FlowDialogBox()
         dlg.InitializeDialog(False, flow)
         If dlg.ShowDialog(parent) = DialogResult.OK Then
             flow = dlg._flow
             Return True
         End If
+        End Using
         Return False
     End Function
 
