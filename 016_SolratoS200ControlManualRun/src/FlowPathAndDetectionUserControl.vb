@@ -107,9 +107,9 @@ Public Class FlowpathAndDetectionUserControl
         End Get
         Set(ByVal value As String)
             ' this property is misnomer and should be called DetectionFlowCells!!!
-            _fc12ReferenceComboBox.SelectedItem = value
-            _fc34ReferenceComboBox.SelectedItem = value
-            _fc1234ReferenceComboBox.SelectedItem = value
+            _fc12ReferenceComboBox.SelectedIndex = System.Math.Max(0, _fc12ReferenceComboBox.Items.IndexOf(value))
+            _fc34ReferenceComboBox.SelectedIndex = System.Math.Max(0, _fc34ReferenceComboBox.Items.IndexOf(value))
+            _fc1234ReferenceComboBox.SelectedIndex = System.Math.Max(0, _fc1234ReferenceComboBox.Items.IndexOf(value))
 
             Dim inputDetectionMode As String = FlowpathAndDetectionUserControl.DecodeDetectionMode(value)
 
