@@ -122,9 +122,9 @@ Public Class FlowpathCommand
     ''' Nothing and errorMessage says why. False means the text is not a Flowpath command.
     ''' </summary>
     Public Overrides Function TryParseCommandText(ByVal text As String, ByRef command As CommandBase, ByRef errorMessage As String) As Boolean
+        'get rid of any leading or trailing spaces
+        text = text.Trim
         If text.ToUpper.StartsWith(_FLOWPATH_COMMAND.ToUpper) Then
-            'get rid of any leading or trailing spaces
-            text = text.Trim
             command = Nothing
             ' split on a space. I must have exactly 2
             Dim splitArray As String() = text.Split(New Char() {" "c})
