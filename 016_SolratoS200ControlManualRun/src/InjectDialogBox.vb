@@ -80,7 +80,7 @@ Partial Public Class InjectDialogBox
 #Region "Public Functions"
 
     Public Shared Function CreateNewCommand(ByVal parent As System.Windows.Forms.Form, ByVal index As Integer) As InjectCommand
-        Dim dlg As New InjectDialogBox()
+        Using dlg As New InjectDialogBox()
         Dim flow As Integer = ManualRunControl.Instance.GetFlowForCommand(index)
         ' The position and time passed here are ignored, because createNew loads the stored
         ' defaults.
@@ -91,10 +91,11 @@ Partial Public Class InjectDialogBox
         Else
             Return Nothing
         End If
+        End Using
     End Function
 
     Public Shared Function EditCommand(ByVal parent As System.Windows.Forms.Form, ByVal command As InjectCommand, ByRef returnedVialPosition As String, ByRef returnedContactTime As Integer) As Boolean
-        Dim dlg As New InjectDialogBox()
+        Using dlg As New InjectDialogBox()
         Dim flow As Integer = ManualRunControl.Instance.GetFlowForCommand(command)
         dlg.InitializeDialog(False, flow, command.VialPosition, command.ContactTime)
         If (dlg.ShowDialog(parent) = DialogResult.OK) Then
@@ -104,6 +105,7 @@ Partial Public Class InjectDialogBox
         Else
             Return False
         End If
+        End Using
     End Function
 
 #End Region
