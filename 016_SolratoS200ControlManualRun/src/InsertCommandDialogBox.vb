@@ -19,14 +19,15 @@ Public Class InsertCommandDialogBox
     ''' Returns None when the dialog is cancelled or closed.
     ''' </summary>
     Public Shared Function [DoModal](ByVal parent As Form) As CommandTypes
-        Dim dialog As New InsertCommandDialogBox
+        Using dialog As New InsertCommandDialogBox
 
-        dialog.InitializeDialog()
-        If dialog.ShowDialog(parent) = DialogResult.OK Then
-            Return dialog._selectedCommandType
-        Else
-            Return CommandTypes.None
-        End If
+            dialog.InitializeDialog()
+            If dialog.ShowDialog(parent) = DialogResult.OK Then
+                Return dialog._selectedCommandType
+            Else
+                Return CommandTypes.None
+            End If
+        End Using
     End Function
 
 #End Region
@@ -36,9 +37,10 @@ Public Class InsertCommandDialogBox
     Private Sub InitializeDialog()
         ' The height is measured once from the flow placeholder, because OwnerDrawFixed gives
         ' every item the same height.
-        Dim g As Graphics = _insertCommandComboBox.CreateGraphics
         Dim c As FlowCommand = FlowCommand.CreatePlaceholderObject
-        _insertCommandComboBox.ItemHeight = c.MeasureItem(g).Height
+        Using g As Graphics = _insertCommandComboBox.CreateGraphics
+            _insertCommandComboBox.ItemHeight = c.MeasureItem(g).Height
+        End Using
         With _insertCommandComboBox.Items
             .Clear()
             .Add(c)
