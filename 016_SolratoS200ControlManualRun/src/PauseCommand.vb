@@ -48,7 +48,8 @@ Public Class PauseCommand
   End Sub
 
   Public Overrides Sub Start()
-    State = CommandStates.Bomb
+    State = CommandStates.Stopped
+    UpdateCommandText()
   End Sub
 
   Public Overrides Sub UpdateCommandText()
