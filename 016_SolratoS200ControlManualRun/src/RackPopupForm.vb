@@ -388,7 +388,7 @@ Partial Public Class RackPopupForm
 				Case Keys.Tab
 
                     ' Moves focus in the owner forward, or backward with Shift, before hiding.
-                    Me.Owner.SelectNextControl(Me.Owner, Not e.Shift, True, True, True)
+                    Me.Owner.SelectNextControl(Me.Owner.ActiveControl, Not e.Shift, True, True, True)
                     Visible = False
 
             End Select
