@@ -27,7 +27,7 @@ Partial Public Class RegenerationDialogBox
        ''' Cancel.
        ''' </summary>
        Public Shared Function CreateNewCommand(ByVal parent As System.Windows.Forms.Form, ByVal index As Integer) As Solrato.S200.Control.ManualRun.RegenerationCommand
-           Dim dialog As RegenerationDialogBox = New RegenerationDialogBox
+           Using dialog As RegenerationDialogBox = New RegenerationDialogBox
 
            Dim flow As Integer = ManualRunControl.Instance.GetFlowForCommand(index)
            dialog.InitializeDialog(True, flow, "", 0, False)
@@ -37,13 +37,14 @@ Partial Public Class RegenerationDialogBox
            Else
                Return Nothing
            End If
+           End Using
        End Function
 
        ''' <summary>
        ''' The ByRef outputs are assigned only when OK is chosen. Otherwise they keep their values.
        ''' </summary>
        Public Shared Function EditCommand(ByVal parent As System.Windows.Forms.Form, ByVal command As Solrato.S200.Control.ManualRun.RegenerationCommand, ByRef returnedVialPosition As String, ByRef returnedContactTime As Integer, ByRef returnedHighViscousity As Boolean) As Boolean
-           Dim dialog As RegenerationDialogBox = New RegenerationDialogBox
+           Using dialog As RegenerationDialogBox = New RegenerationDialogBox
 
            Dim flow As Integer = ManualRunControl.Instance.GetFlowForCommand(command)
            dialog.InitializeDialog(False, flow, command.VialPosition, command.ContactTime, command.HighViscousSolution)
@@ -55,6 +56,7 @@ Partial Public Class RegenerationDialogBox
 
                Return True
            End If
+           End Using
 
            Return False
        End Function
