@@ -51,10 +51,13 @@ Public Class StartRunWizardStep
         Dim result As WizardReturnValue
 
         dialog = New StartRunWizardStep
+        Try
+            dialog.InitializeDialog()
 
-        dialog.InitializeDialog()
-
-        r = dialog.ShowDialog(ControlSoftware.MainForm)
+            r = dialog.ShowDialog(ControlSoftware.MainForm)
+        Finally
+            dialog.Dispose()
+        End Try
 
         Select Case r
             Case DialogResult.OK
