@@ -10,24 +10,26 @@ Partial Public Class WaitDialogBox
     ''' a new command starts from DefaultValues.WaitTime.
     ''' </summary>
     Public Shared Function CreateNewCommand(ByVal parent As Form) As WaitCommand
-        Dim dialog As New WaitDialogBox()
-        dialog.InitializeDialog(True, 0)
-        If (dialog.ShowDialog(parent) = DialogResult.OK) Then
-            Return New WaitCommand(dialog._waitTime)
-        Else
-            Return Nothing
-        End If
+        Using dialog As New WaitDialogBox()
+            dialog.InitializeDialog(True, 0)
+            If (dialog.ShowDialog(parent) = DialogResult.OK) Then
+                Return New WaitCommand(dialog._waitTime)
+            Else
+                Return Nothing
+            End If
+        End Using
     End Function
     ''' <summary>
     ''' waitTime is overwritten only on OK. On cancel it keeps its value and False is returned.
     ''' </summary>
     Public Shared Function EditCommand(ByVal parent As Form, ByRef waitTime As Integer) As Boolean
-        Dim dialog As New WaitDialogBox()
-        dialog.InitializeDialog(False, waitTime)
-        If (dialog.ShowDialog(parent) = DialogResult.OK) Then
-            waitTime = dialog._waitTime
-            Return True
-        End If
+        Using dialog As New WaitDialogBox()
+            dialog.InitializeDialog(False, waitTime)
+            If (dialog.ShowDialog(parent) = DialogResult.OK) Then
+                waitTime = dialog._waitTime
+                Return True
+            End If
+        End Using
         Return False
     End Function
 
