@@ -2220,16 +2220,16 @@ Public Class Capture
 				success = False
 			End If
 		Else
-			' With no user-defined list, IsFieldUserDefined is False for every field. The
-			' unconditional pass and the conditional pass below then cover the same fields,
-			' and each can append its own messages.
+			' With no user-defined list, IsFieldUserDefined is False for every field, so the
+			' unconditional pass alone covers them all. Otherwise the conditional pass runs.
 			If userDefinedVariables Is Nothing Then
 				If Not VerifyMethodVariables(True, fieldList, methodValues, userDefinedVariables, message) Then
 					success = False
 				End If
-			End If
-			If Not VerifyMethodVariables(False, fieldList, methodValues, userDefinedVariables, message) Then
-				success = False
+			Else
+				If Not VerifyMethodVariables(False, fieldList, methodValues, userDefinedVariables, message) Then
+					success = False
+				End If
 			End If
 		End If
 
@@ -2292,9 +2292,12 @@ Public Class Capture
 					useExtraWash = False
 				End If 
 			ElseIf CStr(defaultValuesList(i).Key).Equals("extraWashSolution") Then
-				' The extra wash solution object exists only while useExtraWash is True. This
-				' key must therefore come after "includeExtraWash" in the list.
-				extraWash = CType(defaultValuesList(i).Value, String)
+				' The extra wash solution object exists only while useExtraWash is True, so the
+				' value is ignored otherwise. It takes effect only if "includeExtraWash" = YES
+				' comes earlier in the list.
+				If useExtraWash Then
+					extraWash = CType(defaultValuesList(i).Value, String)
+				End If
 			ElseIf CStr(defaultValuesList(i).Key).Equals("includeStabilizationTime") Then
 				If CType(defaultValuesList(i).Value, String).ToUpper.Equals("YES") Then
 					useStabilizationPeriod = True
