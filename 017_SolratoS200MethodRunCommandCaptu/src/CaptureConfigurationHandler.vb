@@ -104,6 +104,9 @@ Public Class CaptureConfigurationHandler
     Private Sub ReadSettings(ByVal section As XmlNode)
         'get Settings Node
         Dim settingsNode As XmlNode = section.SelectSingleNode("settings")
+        If settingsNode Is Nothing Then
+            Throw New Configuration.ConfigurationErrorsException("Settings do not exist.")
+        End If
 
         'create settings list
         Dim settingsList As KeyValueList = New KeyValueList
@@ -111,6 +114,10 @@ Public Class CaptureConfigurationHandler
         Dim key As String
         Dim value As String
         For Each node As XmlNode In settingsNode
+            If node.NodeType = XmlNodeType.Comment Then Continue For
+            If node.Attributes Is Nothing OrElse node.Attributes("key") Is Nothing OrElse node.Attributes("value") Is Nothing Then
+                Throw New Configuration.ConfigurationErrorsException("Each setting must have key and value attributes.")
+            End If
             'get key attribute
             key = node.Attributes("key").Value
             'get value attribute
