@@ -37,7 +37,7 @@ Public Class CaptureControl
         InitializeComponent()
 
         'Add any initialization after the InitializeComponent() call
-        Initialize()
+        If Me._captureReference IsNot Nothing Then Initialize()
 
     End Sub
 
