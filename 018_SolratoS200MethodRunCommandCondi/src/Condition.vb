@@ -201,7 +201,7 @@ Public Class Condition
             Return _responseType1
         End Get
         Set(ByVal Value As ResponseType)
-            If _responseType1 <> Value AndAlso _responseType1 <> ResponseType.constant Then
+            If _responseType1 <> Value AndAlso Value <> ResponseType.constant Then
                 _responseType1 = Value
                 RaiseEvent responseType1Changed()
             End If
@@ -348,7 +348,7 @@ Public Class Condition
             Return _additionalResponseType1
         End Get
         Set(ByVal Value As ResponseType)
-            If _additionalResponseType1 <> Value AndAlso _additionalResponseType1 <> ResponseType.constant Then
+            If _additionalResponseType1 <> Value AndAlso Value <> ResponseType.constant Then
                 _additionalResponseType1 = Value
                 RaiseEvent additionalResponseType1Changed()
             End If
