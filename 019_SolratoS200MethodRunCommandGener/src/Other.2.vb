@@ -154,9 +154,8 @@ Partial Public Class Other
             Dim dc As DataClassifierBase = GetDataClassifierObject(_DYN_DATA_CONTACT_TIME2)
             If dc IsNot Nothing Then
                 CType(CType(dc, FieldData).Value, IntegerRangeValue).Value = Value
-                ' A second contact time change is reported through the same event as the first
-                ' contact time.
-                RaiseEvent ContactTimeChanged()
+                ' A second contact time change is reported through its own event.
+                RaiseEvent ContactTime2Changed()
             End If
         End Set
     End Property
