@@ -154,9 +154,7 @@ Public Class ReportPointRunItem
             If Me.ReferencePointAvailable Then Return -1
             Return 1
         Else 'Both has or not have referencepoint,shall be equals if both not has RP yet 
-            ' CType rounds the difference to an Integer, so times less than half a unit apart
-            ' compare as equal. For example, 152.5 and 152.1 give 0.
-            Return CType((Me.NeededTime - rp.NeededTime), Integer)
+            Return Me.NeededTime.CompareTo(rp.NeededTime)
         End If
     End Function
 
