@@ -98,4 +98,19 @@ Public Class MendsF
         Assert.Equal(70, subMethod.GetPositionVariable("sample").Volume)
     End Sub
 
+    <Fact>
+    Public Sub PositionsMappedToRegionsAreSavedAndReadBack()
+        Dim method As New MDLMethod(Nothing, New RunSettings(Nothing), Nothing)
+        method.AddPosition("buffer", "Reagent", "Buffer", 100)
+        method.CreateSubMethod("kinetics", "POS:sample=VOL=40;CONTENT=Sample 1;REGION=Sample" & vbLf & "INJECT $(sample) 30 30").SubstituteVariables()
+        ' The rack positions step maps the positions to their regions, then saves them with the template.
+        Dim flags As Reflection.BindingFlags = Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance
+        GetType(MDLMethod).GetMethod("MapPositionsToRegions", flags).Invoke(method, Nothing)
+        Dim bagIOPositions As Reflection.MethodInfo = GetType(MDLMethod).GetMethod("BagIOPositions", flags)
+        Dim template As New XmlBagCollection()
+        bagIOPositions.Invoke(method, New Object() {template, BagIODirection.ToBag, False, False})
+        Assert.Equal(2, template("_Positions").GetInteger("_Count", 0))
+        Assert.Equal(MDLMethod.ReadBagIOPositionsResult.PositionsReadCorrectly, bagIOPositions.Invoke(method, New Object() {template, BagIODirection.FromBag, False, False}))
+    End Sub
+
 End Class
