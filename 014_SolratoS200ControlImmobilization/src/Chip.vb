@@ -315,7 +315,7 @@ Friend Class Chip
         If Not sectionCollection.ContainsKey(sectionName) Then
             Return defaultValue
         Else
-            Dim m As Match = System.Text.RegularExpressions.Regex.Match(CStr(sectionCollection(sectionName)), "^\s*" & System.Text.RegularExpressions.Regex.Escape(key) & "\s*=\s*(?<value>.*)", RegexOptions.Multiline Or RegexOptions.IgnoreCase)
+            Dim m As Match = System.Text.RegularExpressions.Regex.Match(CStr(sectionCollection(sectionName)), "^\s*" & System.Text.RegularExpressions.Regex.Escape(key) & "\s*=[ \t]*(?<value>.*)", RegexOptions.Multiline Or RegexOptions.IgnoreCase)
             If m.Success Then
                 Return m.Groups("value").ToString()
             Else
