@@ -124,7 +124,7 @@ Partial Public Class SolratoSplitter
 
         Dim moveForSplitter, moveForImage As Integer
 
-        If _border <> SolratoSplitter.Border.None Or _border <> SolratoSplitter.Border.Raised Then
+        If _border <> SolratoSplitter.Border.None AndAlso _border <> SolratoSplitter.Border.Raised Then
             If IsVertical Then
                 moveForSplitter = _START_X_VALUE
             Else
@@ -132,8 +132,8 @@ Partial Public Class SolratoSplitter
             End If
         End If
 
-        ' Painting resizes the control itself: a vertical splitter gets Width = width + 2 and a
-        ' horizontal one Height = height + 2.
+        ' Painting resizes the control itself: with a border other than none or raised, a
+        ' vertical splitter gets Width = width + 2 and a horizontal one Height = height + 2.
         Me.Height = height + moveForImage
         Me.Width = width + moveForSplitter
 
@@ -307,9 +307,6 @@ Partial Public Class SolratoSplitter
                             , False)
             End If
         End If
-
-        'this is a bug on .NET framework: it doesn't call Dispose on the paint event
-        paintEvent.Dispose()
     End Sub
 
     Private Sub SolratoSplitter_MouseEnter(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.MouseEnter
