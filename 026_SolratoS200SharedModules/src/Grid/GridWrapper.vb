@@ -1113,9 +1113,9 @@ Namespace Grid
 					'begin grid update
 					_grid.BeginUpdate()
 					Dim range As GridRangeInfo
-					' This fills every range in the current selection. e.RangeList is only checked
-					' to be non-empty.
-					For Each range In _grid.Selections
+					' This fills every range of e.RangeList with the value less its line break.
+					dataStr = dataStr.TrimEnd(ControlChars.Cr, ControlChars.Lf)
+					For Each range In e.RangeList
 						Dim i As Integer = range.Top
 						While i <= range.Bottom
 							Dim j As Integer = range.Left
