@@ -140,6 +140,16 @@ Public Module Jobs
         Return True
     End Function
 
+    ''' <summary>
+    ''' A new method's variables are entered in the method (the configured default mode); the editor's
+    ''' run mode makes them run setup variables, as the samples here are.
+    ''' </summary>
+    Private Sub EnterVariablesAtRunSetup(ByVal table As CycleDataTableAdapter)
+        For Each field As DictionaryEntry In table.CreateFields()
+            If TypeOf field.Value Is FieldData AndAlso CType(field.Value, FieldData).IsVariable Then table.SetFieldAsUserDefined(CStr(field.Key))
+        Next
+    End Sub
+
     ''' <summary>The new method's editor: a sample cycle with two samples, then Run.</summary>
     Private Function RunSampleMethod(ByVal form As Form) As Boolean
         Dim manager As MethodManager = MethodManager.Instance
@@ -149,6 +159,7 @@ Public Module Jobs
         manager.FetchBlockAdapter(sampleStep).BlockType = "Sample"
         manager.ConnectBlockToCycle(sampleStep, cycle.CycleId, New System.Text.StringBuilder)
         Dim table As CycleDataTableAdapter = manager.FetchBlockAdapter(sampleStep).GetCycleDataTableAdapter()
+        EnterVariablesAtRunSetup(table)
         For row As Integer = 0 To 1
             table.AddRow()
             table.UpdateVariableValue(row, CStr(table.CreateFields().Cast(Of DictionaryEntry)().First(Function(field) table.IsUserDefined(CStr(field.Key))).Key), "Sample " & (row + 1))
@@ -207,6 +218,7 @@ Public Module Jobs
         Dim sampleStep As String = CStr(manager.FetchAllBlocks().Item(0).Key)
         manager.FetchBlockAdapter(sampleStep).BlockType = "Sample"
         manager.ConnectBlockToCycle(sampleStep, sampleCycle.CycleId, message)
+        EnterVariablesAtRunSetup(manager.FetchBlockAdapter(sampleStep).GetCycleDataTableAdapter())
 
         Dim regenerationCycle As CycleAdapter = manager.FetchCycleAdapter(manager.InsertCycle())
         regenerationCycle.Name = "Regenerate"
