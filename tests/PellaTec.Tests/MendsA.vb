@@ -45,4 +45,26 @@ Partial Public Class PellaTecTests
         End Try
     End Sub
 
+    ''' <summary>
+    ''' One cell copied from a spreadsheet, whose text ends with a line break, is pasted into one
+    ''' cell only.
+    ''' </summary>
+    <Fact>
+    Public Sub ACellCopiedFromASpreadsheetIsPastedIntoOneCell()
+        Using form As GridMainForm = OpenSampleFile()
+            Dim grid As DataGridView = form._dataGridView
+            Dim column As DataGridViewColumn = grid.Columns.Cast(Of DataGridViewColumn)().First(Function(c) c.DataPropertyName = "Sample 1Sample solution")
+            grid.CurrentCell = grid(column.Index, 0)
+            Clipboard.SetText("Serum C" & ControlChars.CrLf)
+
+            form.PasteToolStripMenuItem.PerformClick()
+
+            Dim flat As DataSet = CType(grid.DataSource, DataSet)
+            Assert.Equal("Serum C", flat.Tables(0).Rows(0)("Sample 1Sample solution"))
+            Assert.Equal("Serum B", flat.Tables(0).Rows(1)("Sample 1Sample solution"))
+            form.Close()
+        End Using
+        File.Delete(ProgramSettings.ArgumentFilePath)
+    End Sub
+
 End Class
