@@ -2,7 +2,7 @@ Imports System.IO
 Imports Solrato.Data.ControlDataManagement
 Imports Solrato.Data.DataManagementBase
 
-Public Class ResultFileTests
+Partial Public Class ResultFileTests
     Implements IDisposable
 
     Private ReadOnly _folder As String = Path.Combine(Path.GetTempPath(), "DataTests_" & Guid.NewGuid().ToString("N"))

@@ -4,7 +4,7 @@ Imports Solrato.S200.Control.ManualRun
 ''' Command lines typed in the control panel with leading spaces, e.g. an indented line pasted from a script:
 ''' each is read as its command, as without the spaces.
 ''' </summary>
-Public Class MendsG
+Public Class CommandTextTests
 
     <Theory>
     <InlineData("  Flowpath 1,2", "Flowpath 1,2")>

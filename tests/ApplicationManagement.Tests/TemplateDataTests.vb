@@ -6,10 +6,10 @@ Imports Solrato.S200.Control.ApplicationManagement.Mdl
 ''' <summary>
 ''' Chip files, template bags, imported sample data and MDL positions as a run reads and keeps them.
 ''' </summary>
-Public Class MendsF
+Public Class TemplateDataTests
 
     Private Shared Function TempFile(ByVal extension As String) As String
-        Return Path.Combine(Path.GetTempPath(), "MendsF_" & Guid.NewGuid().ToString("N") & extension)
+        Return Path.Combine(Path.GetTempPath(), "TemplateDataTests_" & Guid.NewGuid().ToString("N") & extension)
     End Function
 
     <Fact>

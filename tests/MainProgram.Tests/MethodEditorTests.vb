@@ -6,7 +6,7 @@ Imports System.Reflection
 ''' a method's template. A timer closes the message or exception dialog that a command opens, and
 ''' keeps which it was.
 ''' </summary>
-Public Class MendsD1Tests
+Public Class MethodEditorTests
 
     Private Const Hidden As BindingFlags = BindingFlags.NonPublic Or BindingFlags.Public Or BindingFlags.Instance Or BindingFlags.Static
 

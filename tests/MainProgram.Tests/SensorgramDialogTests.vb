@@ -2,7 +2,7 @@ Imports AxBchartLib
 Imports Solrato.Data.ControlDataManagement
 Imports Solrato.S200.Control
 
-Public Class MendsD2
+Public Class SensorgramDialogTests
 
     <Fact>
     Public Sub AReferenceLineShownBeforeAnyOtherGetsItsCursor()

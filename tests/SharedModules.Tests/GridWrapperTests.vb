@@ -1,7 +1,7 @@
 Imports Solrato.S200.SharedModules
 Imports Syncfusion.Windows.Forms.Grid
 
-Public Class MendsB
+Public Class GridWrapperTests
 
     <Fact>
     Public Sub GridWrapper_PastingOneCopiedValueFillsTheCurrentCellWithThePlainValue()

@@ -4,7 +4,7 @@ Imports Solrato.S200.Control.InstrumentManagement.MethodParsing
 ''' The time and buffer estimate of a method, as the Method Builder and the method window ask it of
 ''' the instrument manager's parser (the method server adjusts the method first, offline).
 ''' </summary>
-Public Class MendsH
+Public Class MethodEstimateTests
 
     <Fact>
     Public Sub EstimateOfAnAprogWithManyCommandsAtOneTimeSumsThem()

@@ -2,18 +2,7 @@ Imports System.IO
 Imports Solrato.Data.ControlDataManagement
 Imports Solrato.Data.DataManagementBase
 
-Public Class MendsB
-    Implements IDisposable
-
-    Private ReadOnly _folder As String = Path.Combine(Path.GetTempPath(), "DataTests_" & Guid.NewGuid().ToString("N"))
-
-    Public Sub New()
-        Directory.CreateDirectory(_folder)
-    End Sub
-
-    Public Sub Dispose() Implements IDisposable.Dispose
-        Directory.Delete(_folder, True)
-    End Sub
+Partial Public Class ResultFileTests
 
     Private Function SavedRun(ByVal data As DataManager) As String
         Dim fileName As String = Path.Combine(_folder, "run.blr")
@@ -53,9 +42,7 @@ Public Class MendsB
         data.OpenResultFile(fileName)
         Try
             Assert.False(data.IsDirty)
-            Dim chipType As String = Path.Combine(_folder, "cm5.ini")
-            File.WriteAllText(chipType, "[Config]" & vbCrLf & "DisplayName=Series S CM5" & vbCrLf)
-            data.GetDataModifier().SetChipInformation(New ChipInformation(chipType, "10283", "L-7", "IFC 1", "Standard IFC", 2, 1))
+            data.GetDataModifier().SetChipInformation(NewChip())
             Assert.True(data.IsDirty)
         Finally
             data.CloseFile()
