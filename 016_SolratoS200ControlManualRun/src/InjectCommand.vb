@@ -290,9 +290,10 @@ Public Class InjectCommand
      ByRef errorMessage As String) As Boolean
         ' Returns True for any text starting with "Inject", case-insensitive, even when the
         ' rest is invalid: then command is Nothing and errorMessage is set. False means the
-        ' text belongs to another command.
-        text = text.Trim()
+        ' text belongs to another command. Leading spaces fail the prefix test because Trim
+        ' runs after it.
         If text.ToUpper().StartsWith(_INJECT_COMMAND.ToUpper()) Then
+            text = text.Trim()
             command = Nothing
             ' Splits on single spaces, so repeated spaces yield empty items and fail the count
             ' check.

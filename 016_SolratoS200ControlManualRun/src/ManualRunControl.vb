@@ -197,6 +197,8 @@ Public Class ManualRunControl
             FlowCommand.CreatePlaceholderObject(), InjectCommand.CreatePlaceholderObject(), RegenerationCommand.CreatePlaceholderObject(), _
             WaitCommand.CreatePlaceholderObject(), New PauseCommand()}
         errorMessage = Nothing
+        ' Each command tests its keyword at the start of the line, so an indented line is trimmed first.
+        text = text.Trim()
         For Each placeholder As CommandBase In placeholders
             Dim command As CommandBase = Nothing
             If placeholder.TryParseCommandText(text, command, errorMessage) Then

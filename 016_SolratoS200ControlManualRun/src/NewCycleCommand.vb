@@ -115,8 +115,8 @@ Public Class NewCycleCommand
   ''' errorMessage is set.
   ''' </summary>
   Public Overloads Overrides Function TryParseCommandText(ByVal text As String, ByRef command As CommandBase, ByRef errorMessage As String) As Boolean
-    text = text.Trim
     If text.ToUpper.StartsWith(_NEW_CYCLE_COMMAND.ToUpper) Then
+      text = text.Trim
       command = Nothing
       ' "New Cycle 30 2-1,4-3" splits into four items. Consecutive spaces produce empty items
       ' and change the count.

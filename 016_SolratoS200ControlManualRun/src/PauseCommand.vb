@@ -87,7 +87,8 @@ Public Class PauseCommand
   End Function
 
   Public Overloads Overrides Function TryParseCommandText(ByVal text As String, ByRef command As CommandBase, ByRef errorMessage As String) As Boolean
-    text = text.Trim.ToUpper
+    ' Upper-casing comes before Trim, so leading spaces make StartsWith fail.
+    text = text.ToUpper
     ' "PAUSED" also starts with "PAUSE", so it is excluded here and handled in the next branch.
     If text.StartsWith(_PAUSE_COMMAND.ToUpper) AndAlso Not text.StartsWith(_PAUSED_COMMAND.ToUpper) Then
       text = text.Trim

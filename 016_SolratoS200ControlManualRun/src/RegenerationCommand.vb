@@ -463,8 +463,10 @@ Public Class RegenerationCommand
         ByRef command As CommandBase, _
         ByRef errorMessage As String) As Boolean
 
-        text = text.Trim()
+        ' The prefix is checked before trimming, so text with leading white space is not
+        ' treated as a Regeneration command.
         If text.ToUpper.StartsWith(_REGENERATION_COMMAND.ToUpper) Then
+            text = text.Trim()
             ' Every error return below leaves command as Nothing.
             command = Nothing
 

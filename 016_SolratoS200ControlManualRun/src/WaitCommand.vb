@@ -220,9 +220,9 @@ Public Class WaitCommand
     ''' wait command.
     ''' </summary>
     Public Overrides Function TryParseCommandText(ByVal text As String, ByRef command As CommandBase, ByRef errorMessage As String) As Boolean
-        ' remove spaces at beginning and end
-        text = text.Trim()
         If text.ToUpper.StartsWith(_WAIT_COMMAND.ToUpper) Then
+            ' remove spaces at beginning and end
+            text = text.Trim()
             command = Nothing
 
             ' parse parameters

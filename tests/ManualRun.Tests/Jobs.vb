@@ -75,6 +75,8 @@ Public Module Jobs
         control.Continue()
         WaitUntil(Function() Last(control).State <> CommandStates.Queued AndAlso Last(control).State <> CommandStates.Running, 30)
         Console.WriteLine("command=" & Last(control).CommandText & ":" & Last(control).State.ToString())
+        ' An indented line, as pasted from a script.
+        RunCommand(control, "  Wait 10")
 
         control.EndRun()
         WaitUntil(Function() _runReady, 60)

@@ -46,6 +46,11 @@ Public Class ManualRunTests
     End Sub
 
     <Fact>
+    Public Sub AnIndentedCommandLineIsReadAsItsCommand()
+        Assert.Contains("Wait 10:Ready", _job.Values("command"))
+    End Sub
+
+    <Fact>
     Public Sub InvalidCommandLinesAreRefusedWithTheirRule()
         Dim refused As List(Of String) = _job.Values("refused")
         Assert.Contains("Wait 5:Invalid wait time. Valid range: 10 - 14400", refused)
