@@ -179,20 +179,20 @@ Partial Public Class Other
         '  Hashtable for reading the purpose as configured in the 
         '  configuration file 
         Dim hash As New SortedList
-        hash.Add(_PURPOSE_QUALITY, OtherConfiguration.Instance.QualityPurposePosition)
-        hash.Add(_PURPOSE_SPEED, OtherConfiguration.Instance.SpeedPurposePosition)
-        hash.Add(_PURPOSE_COINJECT, OtherConfiguration.Instance.CoInjectPurposePosition)
+        hash.Add(OtherConfiguration.Instance.QualityPurposePosition, _PURPOSE_QUALITY)
+        hash.Add(OtherConfiguration.Instance.SpeedPurposePosition, _PURPOSE_SPEED)
+        hash.Add(OtherConfiguration.Instance.CoInjectPurposePosition, _PURPOSE_COINJECT)
 
         ' make a purposeList to return and add in the correct order as stated in
         ' the config file
         For i As Integer = 0 To hash.Count - 1
             ' The purpose constant becomes the key of the returned list, and the configured
             ' name becomes its display text.
-            If CStr(hash.GetKey(i)).Equals(_PURPOSE_QUALITY) Then
+            If CStr(hash.GetByIndex(i)).Equals(_PURPOSE_QUALITY) Then
                 ret.Add(_PURPOSE_QUALITY, OtherConfiguration.Instance.QualityPurposeName)
-            ElseIf CStr(hash.GetKey(i)).Equals(_PURPOSE_SPEED) Then
+            ElseIf CStr(hash.GetByIndex(i)).Equals(_PURPOSE_SPEED) Then
                 ret.Add(_PURPOSE_SPEED, OtherConfiguration.Instance.SpeedPurposeName)
-            ElseIf CStr(hash.GetKey(i)).Equals(_PURPOSE_COINJECT) Then
+            ElseIf CStr(hash.GetByIndex(i)).Equals(_PURPOSE_COINJECT) Then
                 ret.Add(_PURPOSE_COINJECT, OtherConfiguration.Instance.CoinjectPurposeName)
             End If
         Next
