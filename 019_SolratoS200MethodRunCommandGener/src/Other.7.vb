@@ -187,6 +187,7 @@ Partial Public Class Other
             Me.RemoveDataClassifierObject(_DYN_DATA_MIX_SOLUTION)
             Me.RemoveDataClassifierObject(_DYN_DATA_MIX_POS)
             Me.RemoveDataClassifierObject(_DYN_DATA_MIX_VOL)
+            Me.RemoveDataClassifierObject(_DYN_DATA_TOTAL_MIX_VOL)
             Me.RemoveDataClassifierObject(_DYN_DATA_MIX_OVERFILL)
             Me.RemoveDataClassifierObject(_DYN_DATA_MIX_VIAL_OVERFILL)
             ' Predip fields are refreshed in both branches, after the mix fields have been
@@ -416,7 +417,7 @@ Partial Public Class Other
                                                     False, Nothing, 1, String.Empty, True, solutionSysFieldId2, SolutionType.NotASolution)
 
 
-            dynDataVal = New IntegerRangeValue(CType(currentConstraints.ItemValue(_SETTINGS_VOLUME), Integer), _
+            dynDataVal = New IntegerRangeValue(CType(currentSettings.ItemValue(_SETTINGS_VOLUME), Integer), _
                                                CType(currentConstraints.ItemValue(_CONSTRAINT_MIN_VOLUME2), Integer), _
                                                CType(currentConstraints.ItemValue(_CONSTRAINT_MAX_VOLUME2), Integer))
             Me.CreateSystemData(dynDataDesc, dynDataVal, True)
