@@ -228,6 +228,7 @@ Partial Public Class Other
                 If Me.DataClassifierObjectExists(_DYN_DATA_MIX_WITH_PREDIP_SOLUTION) Then
                     Me.RemoveDataClassifierObject(_DYN_DATA_MIX_WITH_PREDIP_SOLUTION)
                     Me.RemoveDataClassifierObject(_DYN_DATA_MIX_WITH_PREDIP_POSITION)
+                    Me.RemoveDataClassifierObject(_DYN_DATA_MIX_WITH_PREDIP_VOLUME)
                 End If
                 ' Without mix, the plain predip set uses SolutionType.PreDip. It is created
                 ' only when no plain predip solution exists yet, so repeated calls do not add
