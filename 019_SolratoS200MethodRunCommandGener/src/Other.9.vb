@@ -234,7 +234,7 @@ Partial Public Class Other
             End If
 
             ' The total mix volume is checked only when the mix volume passed, so one call
-            ' appends at most one message. Both failures use mixMessageKey.
+            ' appends at most one message. The total mix volume failure uses mixWithMessageKey.
             If successfulVerification Then
                 fieldItem = CType(GetDataClassifierObject(_DYN_DATA_MIX_WITH_FRACTION), FieldData)
                 If fieldItem.IsVariable Then
@@ -263,7 +263,7 @@ Partial Public Class Other
 
                 If Not verifyCalculatedValue Then
                     successfulVerification = False
-                    verifyMessage = MessageManager.Instance.GetMessageText(messageSection, mixMessageKey, GuiName, CStr(calculatedVol))
+                    verifyMessage = MessageManager.Instance.GetMessageText(messageSection, mixWithMessageKey, GuiName, CStr(calculatedVol), CStr(mixWith))
                     message.Append(verifyMessage & " " _
                                    & buffer.ToString & Environment.NewLine)
                 End If
