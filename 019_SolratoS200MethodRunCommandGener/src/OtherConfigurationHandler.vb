@@ -207,9 +207,10 @@ Public Class OtherConfigurationHandler
             End If
         Next
         OtherConfiguration.Instance.SetGeneralReportPoints(ReportPointsList)
+        ReportPointsList = New ArrayList
 
-        ' ReportPointsList is not reset before this pass. Without a coInjectReportPoints element,
-        ' the general list is therefore stored as the co-inject list too.
+        ' ReportPointsList is reset before this pass. Without a coInjectReportPoints element,
+        ' an empty list is stored as the co-inject list.
         For Each ReportPointsNode In section
             If ReportPointsNode.Name.Equals("coInjectReportPoints") Then
                 ReportPointsList = New ArrayList
