@@ -609,6 +609,8 @@ Public Class OtherControl
             _mixWithFractionVariableLabel.Visible = False
 
             'Stabilization period after mix controls
+            _mixWithStabilizationPeriodTextBox.Visible = True
+            _mixWithStabilizationPeriodUnitLabel.Visible = True
             _mixWithStabilizationPeriodTextBox.Enabled = False
             _mixWithStabilizationPeriodVariableLabel.Visible = False
 
@@ -935,9 +937,10 @@ Public Class OtherControl
             ' to follow it.
             ListFlowPathValues()
             EnterFlowPath()
-            _uiUpdateInProgress = False
         Catch ex As Exception
             ExceptionManagement.ExceptionManager.Instance.ShowDialog(Me.ParentForm, ex)
+        Finally
+            _uiUpdateInProgress = False
         End Try
     End Sub
 
