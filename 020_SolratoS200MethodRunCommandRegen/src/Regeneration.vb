@@ -106,8 +106,7 @@ Public Class Regeneration
     ' File name constants
     Private Const REGENERATION_CONFIGURATION_SECTION_NAME As String = "commandRegeneration/regenerationConfiguration"
     ''' <summary>
-    ''' Compared without regard to case in most places, but the constraint choice in
-    ''' CreateDynamicData compares it exactly.
+    ''' Compared without regard to case wherever it is read from settings or value lists.
     ''' </summary>
     Private Const _USED_YES As String = "Yes"
     Private Const _USED_NO As String = "No"
@@ -177,7 +176,7 @@ Public Class Regeneration
         Set(ByVal value As Integer)
             Dim rangeValue As IntegerRangeValue = CType(CType(GetDataClassifierObject(_DYN_DATA_FLOW_RATE), FieldData).Value, IntegerRangeValue)
             rangeValue.Value = value
-            RaiseEvent ContactTimeChanged()
+            RaiseEvent FlowRateChanged()
         End Set
     End Property
 
@@ -927,7 +926,7 @@ Public Class Regeneration
             If userDefinedVariables Is Nothing AndAlso Not VerifyMethodVariables(True, fieldList, methodValues, userDefinedVariables, message) Then
                 ok = False
             End If
-            If Not VerifyMethodVariables(False, fieldList, methodValues, userDefinedVariables, message) Then
+            If userDefinedVariables IsNot Nothing AndAlso Not VerifyMethodVariables(False, fieldList, methodValues, userDefinedVariables, message) Then
                 ok = False
             End If
         End If
@@ -1484,10 +1483,10 @@ Public Class Regeneration
         Dim regenerationConstraints As KeyValueList
         Dim settings As KeyValueList = RegenerationConfiguration.Instance.Settings
 
-        ' This choice is case sensitive, while the high viscosity flag set below ignores case.
+        ' This choice ignores case, like the high viscosity flag set below.
         ' The final UpdateConstraintValues call reapplies the contact time, stabilization and
         ' volume limits for the flag that is actually set.
-        If CStr(settings.ItemValue(_SETTINGS_HIGH_VISCOSITY_SOLUTION)).Equals(_USED_YES) Then
+        If String.Compare(CStr(settings.ItemValue(_SETTINGS_HIGH_VISCOSITY_SOLUTION)), _USED_YES, True) = 0 Then
             regenerationConstraints = RegenerationConfiguration.Instance.ConstraintsUseHighViscosity
         Else
             regenerationConstraints = RegenerationConfiguration.Instance.ConstraintsNoHighViscosity
