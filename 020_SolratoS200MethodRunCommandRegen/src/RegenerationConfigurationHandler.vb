@@ -152,11 +152,14 @@ Public Class RegenerationConfigurationHandler
         Dim constraintsNode As XmlNode = section.SelectSingleNode("constraints")
         Dim constraints As KeyValueList = New KeyValueList
         Dim key, value As String
-        For Each cNode As XmlNode In constraintsNode
-            key = cNode.Attributes("key").Value
-            value = cNode.Attributes("value").Value
-            constraints.Add(key, value)
-        Next
+        If constraintsNode IsNot Nothing Then
+            For Each cNode As XmlNode In constraintsNode
+                If cNode.NodeType = XmlNodeType.Comment Then Continue For
+                key = cNode.Attributes("key").Value
+                value = cNode.Attributes("value").Value
+                constraints.Add(key, value)
+            Next
+        End If
 
         ' Each "constraints" element builds a fresh list. Its "key" attribute picks the
         ' target, matched case-sensitively; keys other than NoHighViscosity and
@@ -166,6 +169,7 @@ Public Class RegenerationConfigurationHandler
             If (constraintsNode.Name.Equals("constraints")) Then
                 constraints = New KeyValueList
                 For Each cBiasNode As XmlNode In constraintsNode
+                    If cBiasNode.NodeType = XmlNodeType.Comment Then Continue For
                     key = cBiasNode.Attributes("key").Value
                     value = cBiasNode.Attributes("value").Value
                     constraints.Add(key, value)
@@ -188,9 +192,10 @@ Public Class RegenerationConfigurationHandler
         Dim settingsNode As XmlNode = section.SelectSingleNode("settings")
         Dim settings As KeyValueList = New KeyValueList
         Dim key, value As String
-        ' Every child of "settings" must carry "key" and "value" attributes, or the read
-        ' fails.
+        ' Every child of "settings" but a comment must carry "key" and "value" attributes, or
+        ' the read fails.
         For Each cNode As XmlNode In settingsNode
+            If cNode.NodeType = XmlNodeType.Comment Then Continue For
             key = cNode.Attributes("key").Value
             value = cNode.Attributes("value").Value
             settings.Add(key, value)
