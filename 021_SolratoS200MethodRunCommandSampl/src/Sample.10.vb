@@ -27,7 +27,7 @@ Partial Public Class Sample
             commandSummaryBuilder = SampleName & _TEXT_SUMMARY_SEPARATOR
         End If
 
-        If System.String.Equals(_PURPOSE_SCK, CultureInfo.InvariantCulture) Then
+        If System.String.Equals(Purpose, _PURPOSE_SCK) Then
             commandSummaryBuilder = commandSummaryBuilder & CStr(NumberOfKinjectSettings().ItemValue(NumberOfKinjects.ToString(CultureInfo.CurrentCulture))) & " conc, "
         End If
         ' For buffer injections, the pre-sample contact time comes before the main contact
