@@ -357,9 +357,8 @@ Partial Public Class Sample
    ExtraWashPosition = sampleVol.ParameterIdentifier
    ' The extra wash after a mix uses the mix volume.
    Dim washVol As String = exMixVol
-   ' In the mixed path, the wash and wait lines end with a line break instead of starting with
-   ' one.
-   builder.Append(String.Concat("Washpos ", ExtraWashPosition, " ", washVol, Environment.NewLine))
+   ' In the mixed path, the wash and wait lines start with a line break, as in the plain path.
+   builder.Append(String.Concat(Environment.NewLine, "Washpos ", ExtraWashPosition, " ", washVol))
   End If
 
   'wait command (included only if stabilization period is to be used)
@@ -370,7 +369,7 @@ Partial Public Class Sample
    Else
     variableStabPeriod = CStr(StabilizationPeriod)
    End If
-   builder.Append(String.Concat("Wait -b ", variableStabPeriod, Environment.NewLine))
+   builder.Append(String.Concat(Environment.NewLine, "Wait -b ", variableStabPeriod))
   End If
   Return builder.ToString
  End Function
