@@ -26,6 +26,7 @@ Partial Public Class Sample
             If DataClassifierObjectExists(Sample._DYN_DATA_PREDIP_SOLUTION) Then
                 RemoveDataClassifierObject(Sample._DYN_DATA_PREDIP_SOLUTION)
                 RemoveDataClassifierObject(Sample._DYN_DATA_PREDIP_POSITION)
+                RemovePredipStepPositions()
                 RemoveDataClassifierObject(Sample._DYN_DATA_PREDIP_VOLUME)
             End If
         Else
@@ -36,6 +37,7 @@ Partial Public Class Sample
                 If DataClassifierObjectExists(Sample._DYN_DATA_PREDIP_SOLUTION) Then
                     RemoveDataClassifierObject(Sample._DYN_DATA_PREDIP_SOLUTION)
                     RemoveDataClassifierObject(Sample._DYN_DATA_PREDIP_POSITION)
+                    RemovePredipStepPositions()
                     RemoveDataClassifierObject(Sample._DYN_DATA_PREDIP_VOLUME)
                 End If
 
@@ -100,12 +102,13 @@ Partial Public Class Sample
 
                 If UseSingleCycleKinetics Then
 
-                    ' This branch has no existence guard. Any solution, volume and unsuffixed
-                    ' position are removed, then the solution and volume are recreated on every
+                    ' This branch has no existence guard. Any solution, volume and positions,
+                    ' unsuffixed or per step, are removed, then the solution and volume are recreated on every
                     ' call, so values already entered for them are discarded.
                     If DataClassifierObjectExists(Sample._DYN_DATA_PREDIP_SOLUTION) Then
                         RemoveDataClassifierObject(Sample._DYN_DATA_PREDIP_SOLUTION)
                         RemoveDataClassifierObject(Sample._DYN_DATA_PREDIP_POSITION)
+                        RemovePredipStepPositions()
                         RemoveDataClassifierObject(Sample._DYN_DATA_PREDIP_VOLUME)
                     End If
 
@@ -303,6 +306,17 @@ Partial Public Class Sample
         If Not dcObject Is Nothing Then
             CType(dcObject, FieldData).IsVariable = variable
         End If
+    End Sub
+
+    ''' <summary>
+    ''' Removes the per contact time predip positions, numbered from 1 until the first missing key.
+    ''' </summary>
+    Private Sub RemovePredipStepPositions()
+        Dim i As Integer = 1
+        While DataClassifierObjectExists(_DYN_DATA_PREDIP_POSITION & "_#" & CStr(i))
+            RemoveDataClassifierObject(_DYN_DATA_PREDIP_POSITION & "_#" & CStr(i))
+            i += 1
+        End While
     End Sub
 
 End Class
