@@ -81,7 +81,7 @@ Partial Public Class Sample
             Dim timeToCheck As Integer = solutionAFirstContactTime + contactTime + solutionASecondContactTime
             ' This is the longest run time the buffer injection volume allows, for example 100
             ' * 60 / 30 = 200. The three contact times added together must not exceed it.
-            Dim maxTime As Integer = CInt((maxVolume * 60) / Me.FlowRate)
+            Dim maxTime As Integer = CInt((maxVolume * 60) / theFlowRate)
             If timeToCheck > maxTime Then
                 originalErrorString = MessageManager.Instance.GetMessageText(messageSection, messageKey, _
                                                       timeToCheck.ToString(), maxTime.ToString())
@@ -122,7 +122,7 @@ Partial Public Class Sample
             Dim maxVolume As Integer = Me.BufferInjectionMaxVolume
             ' The volume stays a Double, so a fractional result such as 62.5 is compared and
             ' reported without rounding.
-            Dim volume As Double = (solutionAFirstContactTime + contactTime + solutionASecondContactTime) * FlowRate / 60
+            Dim volume As Double = (solutionAFirstContactTime + contactTime + solutionASecondContactTime) * theFlowRate / 60
             If volume > maxVolume Then
                 ok = False
                 originalErrorString = MessageManager.Instance.GetMessageText(messageSection, messageKey, GuiName, _
