@@ -123,7 +123,6 @@ Partial Public Class Sample
         If (kinject_max_vol < intHi) Then
             intHi = kinject_max_vol
         End If
-        Solrato.MethodRun.Model.MethodManager.Instance.CmdIfcReader.GetVolRange("Inject", intLo, intHi, 2)
         If CInt(klCfg.ItemValue(_CONSTRAINT_MIN_VOLUME)) < intLo Then
             klCfg.ItemValue(_CONSTRAINT_MIN_VOLUME) = intLo
         End If
