@@ -143,17 +143,17 @@ Partial Public Class Sample
                 ' record that they must be rebuilt once the new settings are in place.
                 If _purpose.Equals(_PURPOSE_BINDING_LEVEL_SCREEN) OrElse _
                     value.Equals(_PURPOSE_BINDING_LEVEL_SCREEN) Then
-                    MethodManager.Instance.FetchCycleAdapter(CycleReference.Id).RemoveAllReportPointsForCommand(Id)
+                    If Not MethodManager.Instance.FetchCycleAdapter(CycleReference.Id) Is Nothing Then MethodManager.Instance.FetchCycleAdapter(CycleReference.Id).RemoveAllReportPointsForCommand(Id)
                     ableToCreateAutomaticReportPoints = True
                 End If
                 If _purpose.Equals(_PURPOSE_SCREENING) OrElse _
                       value.Equals(_PURPOSE_SCREENING) Then
-                    MethodManager.Instance.FetchCycleAdapter(CycleReference.Id).RemoveAllReportPointsForCommand(Id)
+                    If Not MethodManager.Instance.FetchCycleAdapter(CycleReference.Id) Is Nothing Then MethodManager.Instance.FetchCycleAdapter(CycleReference.Id).RemoveAllReportPointsForCommand(Id)
                     removeUserDefinedReportPoints = True
                 End If
                 If _purpose.Equals(_PURPOSE_BUFFER_INJECTION) OrElse _
                     value.Equals(_PURPOSE_BUFFER_INJECTION) Then
-                    MethodManager.Instance.FetchCycleAdapter(CycleReference.Id).RemoveAllReportPointsForCommand(Id)
+                    If Not MethodManager.Instance.FetchCycleAdapter(CycleReference.Id) Is Nothing Then MethodManager.Instance.FetchCycleAdapter(CycleReference.Id).RemoveAllReportPointsForCommand(Id)
                     bufferInjectionPurposeInvolved = True
                 End If
                 ' Only the old purpose is checked here. A new purpose equal to the old one has
