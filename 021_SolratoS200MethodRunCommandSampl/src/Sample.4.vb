@@ -726,13 +726,12 @@ Partial Public Class Sample
                 strMessage = _
                              MessageManager.Instance.GetMessageText(_VERIFY_MESSAGE_SECTION, _
                                                                     _VERIFY_MESSAGE_CONTACT_TIME, _
-                                                                    New String() {minCt.ToString( _
+                                                                    New String() {Me.GuiName, _
+                                                                                  contactTime.ToString( _
                                                                                       System.Globalization. _
                                                                                           CultureInfo. _
-                                                                                          CurrentCulture), maxCt. _
-                                                                                      ToString(System.Globalization. _
-                                                                                                   CultureInfo. _
-                                                                                                   CurrentCulture)})
+                                                                                          CurrentCulture)})
+                strMessage &= " It must be in the range " & minCt & "-" & maxCt
                 message.Append(strMessage)
                 Return False
             End If
