@@ -74,7 +74,7 @@ Partial Public Class Sample
 
                 Dim msg_params(1) As String
                 msg_params(0) = GuiName
-                msg_params(1) = CStr(0)
+                msg_params(1) = CStr(VolumeTotalMixVial)
                 errorMessage = MessageManager.Instance.GetMessageText(_VERIFY_MESSAGE_SECTION, _VERIFY_MESSAGE_MIX_VOLUME, msg_params)
                 message.Append(errorMessage + " ")
                 message.Append(message_contents.ToString())
