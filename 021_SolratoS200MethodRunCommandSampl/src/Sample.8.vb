@@ -494,7 +494,7 @@ Partial Public Class Sample
             returnValue = returnValue And VerifySolutionName(SampleName, message)
         End If
 
-        If IsDissociationTimeVariable Then
+        If Not IsDissociationTimeVariable Then
             ' Invariant culture gives a "." decimal separator whatever the user's locale, so the
             ' check sees the same text on every machine.
             returnValue = returnValue And VerifyDissociationTime(DissociationTime.ToString(System.Globalization.CultureInfo.InvariantCulture), message)
