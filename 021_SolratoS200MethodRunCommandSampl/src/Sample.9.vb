@@ -65,7 +65,7 @@ Partial Public Class Sample
                     Else
                         neededSckOverfill += MethodManager.Instance.CmdIfcReader.GetOverfill("SeqKInject", 1)
                     End If
-                    overfill = neededSckOverfill + +MethodManager.Instance.CmdIfcReader.GetOverfill("TTMIX", 5)
+                    overfill = sckOverfill + neededSckOverfill + MethodManager.Instance.CmdIfcReader.GetOverfill("TTMIX", 5)
                 Case _PURPOSE_QUALITY
                     Dim kinjectOverfill As Integer = MethodManager.Instance.CmdIfcReader.GetOverfill("Kinject", 2)
                     Dim neededKinjectOverfill As Integer
