@@ -491,6 +491,8 @@ Partial Public Class SampleControl
 
             _mixWithStabilizationPeriodCheckBox.Enabled = False
             _mixWithStabilizationPeriodTextBox.Enabled = False
+            _mixWithStabilizationPeriodTextBox.Visible = True
+            _mixWithStabilizationPeriodUnitLabel.Visible = True
             _mixWithStabilizationPeriodVariableLabel.Visible = False
         End If
 
