@@ -114,18 +114,20 @@ Partial Public Class SampleControl
         Try
             _uiUpdateInProgress = True
             GetContactTimeValue()
-            _uiUpdateInProgress = False
         Catch exc As Exception
             Solrato.ExceptionManagement.ExceptionManager.Instance.ShowDialog(ParentForm, exc)
+        Finally
+            _uiUpdateInProgress = False
         End Try
     End Sub
     Private Sub _sampleReference_DissociationTimeChanged() Handles _sampleReference.DissociationTimeChanged
         Try
             _uiUpdateInProgress = True
             GetDissociationTimeValue()
-            _uiUpdateInProgress = False
         Catch exc As Exception
             Solrato.ExceptionManagement.ExceptionManager.Instance.ShowDialog(ParentForm, exc)
+        Finally
+            _uiUpdateInProgress = False
         End Try
 
     End Sub
@@ -133,9 +135,10 @@ Partial Public Class SampleControl
         Try
             _uiUpdateInProgress = True
             GetExtraWashValue()
-            _uiUpdateInProgress = False
         Catch exc As Exception
             Solrato.ExceptionManagement.ExceptionManager.Instance.ShowDialog(ParentForm, exc)
+        Finally
+            _uiUpdateInProgress = False
         End Try
     End Sub
     ''' <summary>
@@ -147,18 +150,20 @@ Partial Public Class SampleControl
             _uiUpdateInProgress = True
             EnterFlowRateValue()
             UpdateABAInformationLabels()
-            _uiUpdateInProgress = False
         Catch exc As Exception
             Solrato.ExceptionManagement.ExceptionManager.Instance.ShowDialog(ParentForm, exc)
+        Finally
+            _uiUpdateInProgress = False
         End Try
     End Sub
     Private Sub _sampleReference_FlowPathChanged() Handles _sampleReference.FlowPathChanged
         Try
             _uiUpdateInProgress = True
             EnterFlowPathValue()
-            _uiUpdateInProgress = False
         Catch exc As Exception
             Solrato.ExceptionManagement.ExceptionManager.Instance.ShowDialog(ParentForm, exc)
+        Finally
+            _uiUpdateInProgress = False
         End Try
     End Sub
 
@@ -174,19 +179,21 @@ Partial Public Class SampleControl
 
             _commandsVariableList.Initialize(_sampleReference.GetCommandOriginalVariables)
             _sampleReference_EvaluationPurposeChanged()
-            _uiUpdateInProgress = False
 
         Catch exc As Exception
             Solrato.ExceptionManagement.ExceptionManager.Instance.ShowDialog(ParentForm, exc)
+        Finally
+            _uiUpdateInProgress = False
         End Try
     End Sub
     Private Sub _sampleReference_StabilizationPeriodChanged() Handles _sampleReference.StabilizationPeriodChanged
         Try
             _uiUpdateInProgress = True
             GetStabilizationPeriodValue()
-            _uiUpdateInProgress = False
         Catch exc As Exception
             Solrato.ExceptionManagement.ExceptionManager.Instance.ShowDialog(ParentForm, exc)
+        Finally
+            _uiUpdateInProgress = False
         End Try
     End Sub
     ''' <summary>
@@ -199,18 +206,20 @@ Partial Public Class SampleControl
             GetExtraWashOption()
             GetExtraWashValue()
             _commandsVariableList.Initialize(_sampleReference.GetCommandOriginalVariables)
-            _uiUpdateInProgress = False
         Catch exc As Exception
             Solrato.ExceptionManagement.ExceptionManager.Instance.ShowDialog(ParentForm, exc)
+        Finally
+            _uiUpdateInProgress = False
         End Try
     End Sub
     Private Sub _sampleReference_MixStabiliationPeriodChanged() Handles _sampleReference.MixStabiliationPeriodChanged
         Try
             _uiUpdateInProgress = True
             GetMixStabilizationPeriodValue()
-            _uiUpdateInProgress = False
         Catch exc As Exception
             Solrato.ExceptionManagement.ExceptionManager.Instance.ShowDialog(ParentForm, exc)
+        Finally
+            _uiUpdateInProgress = False
         End Try
     End Sub
     Private Sub _sampleReference_UseMixStabilizationPeriodChanged() Handles _sampleReference.UseMixStabilizationPeriodChanged
@@ -219,9 +228,10 @@ Partial Public Class SampleControl
             GetMixStabilizationPeriodOption()
             GetMixStabilizationPeriodValue()
             _commandsVariableList.Initialize(_sampleReference.GetCommandOriginalVariables)
-            _uiUpdateInProgress = False
         Catch exc As Exception
             Solrato.ExceptionManagement.ExceptionManager.Instance.ShowDialog(ParentForm, exc)
+        Finally
+            _uiUpdateInProgress = False
         End Try
     End Sub
     Private Sub _sampleReference_UseStabilizationPeriodChanged() Handles _sampleReference.UseStabilizationPeriodChanged
@@ -230,9 +240,10 @@ Partial Public Class SampleControl
             GetStabilizationPeriodOption()
             GetStabilizationPeriodValue()
             _commandsVariableList.Initialize(_sampleReference.GetCommandOriginalVariables)
-            _uiUpdateInProgress = False
         Catch exc As Exception
             Solrato.ExceptionManagement.ExceptionManager.Instance.ShowDialog(ParentForm, exc)
+        Finally
+            _uiUpdateInProgress = False
         End Try
     End Sub
 
@@ -241,9 +252,10 @@ Partial Public Class SampleControl
         Try
             _uiUpdateInProgress = True
             GetMixWithFraction()
-            _uiUpdateInProgress = False
         Catch exc As Exception
             Solrato.ExceptionManagement.ExceptionManager.Instance.ShowDialog(ParentForm, exc)
+        Finally
+            _uiUpdateInProgress = False
         End Try
     End Sub
 
@@ -251,9 +263,10 @@ Partial Public Class SampleControl
         Try
             _uiUpdateInProgress = True
             GetMixWithSolution()
-            _uiUpdateInProgress = False
         Catch exc As Exception
             Solrato.ExceptionManagement.ExceptionManager.Instance.ShowDialog(ParentForm, exc)
+        Finally
+            _uiUpdateInProgress = False
         End Try
     End Sub
 
@@ -261,9 +274,10 @@ Partial Public Class SampleControl
         Try
             _uiUpdateInProgress = True
             EnterPredip()
-            _uiUpdateInProgress = False
         Catch exc As Exception
             Solrato.ExceptionManagement.ExceptionManager.Instance.ShowDialog(ParentForm, exc)
+        Finally
+            _uiUpdateInProgress = False
         End Try
     End Sub
 
@@ -280,9 +294,10 @@ Partial Public Class SampleControl
             GetMixStabilizationPeriodOption()
             GetMixStabilizationPeriodValue()
             _commandsVariableList.Initialize(_sampleReference.GetCommandOriginalVariables)
-            _uiUpdateInProgress = False
         Catch exc As Exception
             Solrato.ExceptionManagement.ExceptionManager.Instance.ShowDialog(ParentForm, exc)
+        Finally
+            _uiUpdateInProgress = False
         End Try
     End Sub
     ''' <summary>
@@ -296,9 +311,10 @@ Partial Public Class SampleControl
             GetAdaptiveWashSoultuion()
             GetAdaptiveWashValue()
             _commandsVariableList.Initialize(_sampleReference.GetCommandOriginalVariables)
-            _uiUpdateInProgress = False
         Catch exc As Exception
             Solrato.ExceptionManagement.ExceptionManager.Instance.ShowDialog(ParentForm, exc)
+        Finally
+            _uiUpdateInProgress = False
         End Try
     End Sub
 
@@ -306,9 +322,10 @@ Partial Public Class SampleControl
         Try
             _uiUpdateInProgress = True
             EnterSampleName()
-            _uiUpdateInProgress = False
         Catch exc As Exception
             Solrato.ExceptionManagement.ExceptionManager.Instance.ShowDialog(ParentForm, exc)
+        Finally
+            _uiUpdateInProgress = False
         End Try
     End Sub
 
@@ -316,9 +333,10 @@ Partial Public Class SampleControl
         Try
             _uiUpdateInProgress = True
             EnterAcidSolutionName()
-            _uiUpdateInProgress = False
         Catch exc As Exception
             Solrato.ExceptionManagement.ExceptionManager.Instance.ShowDialog(ParentForm, exc)
+        Finally
+            _uiUpdateInProgress = False
         End Try
     End Sub
 
@@ -326,9 +344,10 @@ Partial Public Class SampleControl
         Try
             _uiUpdateInProgress = True
             EnterNeutralizationSolutionName()
-            _uiUpdateInProgress = False
         Catch exc As Exception
             Solrato.ExceptionManagement.ExceptionManager.Instance.ShowDialog(ParentForm, exc)
+        Finally
+            _uiUpdateInProgress = False
         End Try
     End Sub
 #End Region
