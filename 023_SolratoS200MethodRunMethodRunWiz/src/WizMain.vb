@@ -398,7 +398,7 @@ Public Class WizMain
         ' The entry is removed whether the command was terminated, kept running or not running
         ' at all. A second kill for the same id therefore finds nothing in the list.
         _custcommandList.Remove(id)
-        Return False
+        Return True
     End Function
 
     Private Function GetSubSeqFileName() As String
@@ -438,9 +438,10 @@ Public Class WizMain
                 item.position = subMethod.GetPositionValue(item.positionField)
             Next
         Catch ex As Exception
-            ' A missing sub method stops the loop at that item. The error is shown, True is
-            ' still returned and later items are not filled.
+            ' A missing sub method stops the loop at that item. The error is shown, False is
+            ' returned and later items are not filled.
             ExceptionManager.Instance.ShowDialog(ControlSoftware.MainForm, ex)
+            Return False
         End Try
         Return True
     End Function
@@ -893,6 +894,7 @@ RunMethod:
             End If
             _wizardService.RunSettings.SpecifyBufferInUse(BufferPosition.A, bufferString)
             If (usingBufferB = True) Then
+                bufferString = ""
                 If (MethodManager.Instance.GenericMethodSettings.Contains("BufferPos2")) Then
                     bufferString = CType(MethodManager.Instance.GenericMethodSettings.ItemValue("BufferPos2"), GenericSetting).Value
                 End If
@@ -904,6 +906,7 @@ RunMethod:
                 _wizardService.RunSettings.SpecifyBufferInUse(BufferPosition.B, "")
             End If
             If (usingBufferC = True) Then
+                bufferString = ""
                 If (MethodManager.Instance.GenericMethodSettings.Contains("BufferPos3")) Then
                     bufferString = CType(MethodManager.Instance.GenericMethodSettings.ItemValue("BufferPos3"), GenericSetting).Value
                 End If
@@ -915,6 +918,7 @@ RunMethod:
                 _wizardService.RunSettings.SpecifyBufferInUse(BufferPosition.C, "")
             End If
             If (usingBufferD = True) Then
+                bufferString = ""
                 If (MethodManager.Instance.GenericMethodSettings.Contains("BufferPos4")) Then
                     bufferString = CType(MethodManager.Instance.GenericMethodSettings.ItemValue("BufferPos4"), GenericSetting).Value
                 End If
@@ -1107,12 +1111,11 @@ RunMethod:
             Dim detsett As New DetectionSettings()
             detsett.AddMethodRunDetectionSettings()
 
-            ' An existing template is always loaded with its run setup (LoadBag False),
-            ' including in published mode.
+            ' An existing template is loaded with its run setup, except in published mode.
             If wizardService.IsTemplateAvailabe() = False Then
                 MethodManager.Instance.PrepareRunInformation = "Enter text for prepare run protocol"
             Else
-                LoadBag(False)
+                LoadBag(publishedMode)
             End If
 
             ' This runs for both new and loaded methods and writes MethodManager's current
