@@ -610,7 +610,7 @@ Public Class MethodCreator
                     Throw New Exception("It was not possible to set block as reoccurring.")
                 End If
             Else
-                blockItem.reocurredInBlock = GetBlockAdapter(blockSection).BlockId
+                blockItem.reocurredInBlock = GetBlockAdapter(reoccurringInBlockSection).BlockId
             End If
             blockItem.First = reoccurringFirst
             blockItem.Last = reoccurringLast
