@@ -80,7 +80,7 @@ Friend Class AdministratePublishedProceduresDialogBox
 
         Try
 
-            Dim dialogBox As New AdministratePublishedProceduresDialogBox()
+            Using dialogBox As New AdministratePublishedProceduresDialogBox()
 
             'Stores the dialogStyle so that it can be used when
             'the help button is clicked.
@@ -112,6 +112,7 @@ Friend Class AdministratePublishedProceduresDialogBox
             ' runProcedure stays Nothing unless Start accepted a procedure.
             runProcedure = dialogBox._runProcedure
             Return dialogBox.DialogResult
+            End Using
         Catch ex As Exception
             ExceptionManager.Instance.ShowDialog(parent, ex)
         End Try
@@ -624,7 +625,8 @@ Friend Class AdministratePublishedProceduresDialogBox
                         Select Case ex.Type
                             Case PublishedProcedureManagementExceptionType.HashKeyDoNoMatch
                                 MessageBox.Show("The file """ & fileName & """ is corrupt and cannot be opened as a published procedure file", "Solrato", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
-
+                            Case Else
+                                ExceptionManager.Instance.ShowDialog(Me, ex)
                         End Select
 
                     Catch ex As Exception
