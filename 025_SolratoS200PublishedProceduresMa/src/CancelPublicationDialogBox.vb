@@ -10,7 +10,7 @@ Friend Class CancelPublicationDialogBox
                                       ByRef comment As String, _
                                       ByRef userName As String) As DialogResult
         Try
-            Dim dlg As New CancelPublicationDialogBox
+            Using dlg As New CancelPublicationDialogBox
             dlg._userTextBox.Text = Environment.UserName
             dlg.StartPosition = FormStartPosition.CenterParent
             dlg.ShowDialog(parent)
@@ -19,6 +19,7 @@ Friend Class CancelPublicationDialogBox
                 userName = dlg._userTextBox.Text
             End If
             Return dlg.DialogResult
+            End Using
         Catch e As Exception
             ExceptionManagement.ExceptionManager.Instance.ShowDialog(parent, e)
         End Try
