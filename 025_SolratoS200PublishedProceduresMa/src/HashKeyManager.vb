@@ -17,6 +17,9 @@ Friend Class HashKeyManager
                    ByVal verifyHash As Boolean) As String
 
         Dim firstLFPosition As Integer = stringToVerify.IndexOf(ControlChars.Lf)
+        If firstLFPosition < 0 Then
+            Throw New PublishedProcedureManagementException(PublishedProcedureManagementExceptionType.HashKeyDoNoMatch)
+        End If
         Dim hash As String = stringToVerify.Substring(0, firstLFPosition)
         Dim stringWithoutHash As String = stringToVerify.Substring(firstLFPosition + 1)
 
