@@ -160,12 +160,17 @@ Friend Class NewPublishedProcedureDialogBox
                 pp.SetEvaluationTemplate(CType(_evaluationTemplateComboBox.SelectedItem, Template))
             End If
             _publishedProcedure.PublishedProcedureVersions.Add(pp)
-            ' A new procedure had no lock taken when the dialog opened, so it is taken here
-            ' with the final file name.
-            If Not _publishedProcedure.HasExclusiveAccess Then
-                _publishedProcedure.GetExclusiveWriteAccess(fileName)
-            End If
-            _publishedProcedure.Save(fileName)
+            Try
+                ' A new procedure had no lock taken when the dialog opened, so it is taken here
+                ' with the final file name.
+                If Not _publishedProcedure.HasExclusiveAccess Then
+                    _publishedProcedure.GetExclusiveWriteAccess(fileName)
+                End If
+                _publishedProcedure.Save(fileName)
+            Catch
+                _publishedProcedure.PublishedProcedureVersions.Remove(pp)
+                Throw
+            End Try
 
             'Set the results
             Me.DialogResult = System.Windows.Forms.DialogResult.OK

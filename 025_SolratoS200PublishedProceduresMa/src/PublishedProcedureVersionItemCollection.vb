@@ -12,6 +12,11 @@ Public NotInheritable Class PublishedProcedureVersionItemCollection
     ''' newer.
     ''' </summary>
     Private _publishedProcedureVersions As New ArrayList
+    ''' <summary>
+    ''' The status each version had before the last Add changed them, so that Remove can undo
+    ''' that Add.
+    ''' </summary>
+    Private _statusesBeforeLastAdd As New Hashtable
 
 #End Region
 
@@ -35,6 +40,11 @@ Public NotInheritable Class PublishedProcedureVersionItemCollection
     ''' <param name="procedureVersion"></param>
     ''' <remarks></remarks>
     Friend Sub Add(ByVal procedureVersion As PublishedProcedureVersionItem)
+
+        _statusesBeforeLastAdd.Clear()
+        For Each version As PublishedProcedureVersionItem In _publishedProcedureVersions
+            _statusesBeforeLastAdd(version) = version.Status
+        Next
 
         'Always tell we have to update the status
         UpdateItemStatus()
@@ -124,6 +134,17 @@ Public NotInheritable Class PublishedProcedureVersionItemCollection
             Return _publishedProcedureVersions.Count
         End Get
     End Property
+
+    ''' <summary>
+    ''' Takes the version last added out of the internal list again, as when saving the procedure
+    ''' with it failed, and gives the other versions back the statuses they had before that Add.
+    ''' </summary>
+    Friend Sub Remove(ByVal procedureVersion As PublishedProcedureVersionItem)
+        _publishedProcedureVersions.Remove(procedureVersion)
+        For Each version As PublishedProcedureVersionItem In _statusesBeforeLastAdd.Keys
+            version.SetStatus(CType(_statusesBeforeLastAdd(version), PublishedProcedureVersionStatus))
+        Next
+    End Sub
 
     ''' <summary>
     ''' Gets an enumerator for the versions in the collection.
