@@ -261,8 +261,8 @@ Public NotInheritable Class PublishedProcedureVersionItem
         Dim textProperty As New StringBuilder
 
         ' The record is key=value pairs joined by tabs, in any order. Nothing is escaped: Open
-        ' splits on every tab and drops any field holding a second '=', so values must contain
-        ' neither.
+        ' splits on every tab and on the first '=' of each field, so values must not contain
+        ' a tab.
         textProperty.Append("Version=")
         textProperty.Append(_version.ToString)
         textProperty.Append(CChar(vbTab))
@@ -351,9 +351,9 @@ Public NotInheritable Class PublishedProcedureVersionItem
         Dim item As String
         For Each item In keys
 
-            ' A field whose value contains '=' splits into more than two parts and is skipped,
+            ' Only the first '=' separates key and value; a field without '=' is skipped,
             ' leaving its member unchanged.
-            Dim itemKeys() As String = item.Split("=".ToCharArray)
+            Dim itemKeys() As String = item.Split("=".ToCharArray, 2)
             If itemKeys.Length = 2 Then
 
                 Dim key As String = itemKeys(0)
