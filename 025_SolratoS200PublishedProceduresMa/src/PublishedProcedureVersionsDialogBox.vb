@@ -35,6 +35,8 @@ Private _templatesDirectory As String
         ' Create dialog box
         Dim dlg As New PublishedProcedureVersionsDialogBox
 
+        Try
+
         dlg._publishedProcedure = publishedProcedure
         dlg._gridWrapper = New SharedModules.Grid.GridWrapper(dlg._versionsGridControl, Nothing)
     dlg._saveAsDirectory = saveAsDirectory
@@ -56,6 +58,10 @@ Private _templatesDirectory As String
         dlg.ShowDialog(parent)
 
         Return dlg.DialogResult
+
+        Finally
+            dlg.Dispose()
+        End Try
 
     End Function
 
@@ -213,9 +219,15 @@ Private _templatesDirectory As String
                 proc.SetPublishedBy(username)
                 proc.SetPublishedDate(Now)
                 ' The entry is added before Save so that the saved list includes it. If Save
-                ' throws, the error is shown and the grid and buttons are not refreshed.
+                ' throws, the entry is taken out again, the error is shown and the grid and
+                ' buttons are not refreshed.
                 _publishedProcedure.PublishedProcedureVersions.Add(proc)
-                _publishedProcedure.Save(Nothing)
+                Try
+                    _publishedProcedure.Save(Nothing)
+                Catch
+                    _publishedProcedure.PublishedProcedureVersions.Remove(proc)
+                    Throw
+                End Try
                 UpdateVersionsGrid()
 
                 UpdateUserInterface()
