@@ -226,8 +226,8 @@ Public NotInheritable Class Template
         For Each item As String In keys
 
             ' Every metadata line must contain '='. A line without one makes aItem(1) throw,
-            ' and a value holding '=' keeps only the part before the second '='.
-            Dim aItem() As String = item.Split(CChar("="))
+            ' and a value may itself hold '=' since only the first '=' splits the line.
+            Dim aItem() As String = item.Split(New Char() {CChar("=")}, 2)
             Dim key As String = aItem(0)
             Dim data As String = aItem(1)
 
@@ -281,8 +281,8 @@ Public NotInheritable Class Template
             End If
         End Try
 
-        ParseTemplateInformation()
         _originalFileName = templateFileName
+        ParseTemplateInformation()
 
     End Sub
     ''' <summary>
