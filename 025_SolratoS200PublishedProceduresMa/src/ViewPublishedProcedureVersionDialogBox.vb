@@ -44,6 +44,7 @@ Friend Class  ViewPublishedProcedureVersionDialogBox
         ppvd.StartPosition = FormStartPosition.CenterParent
         ppvd.Icon = parent.Icon
         ppvd.ShowDialog(parent)
+        ppvd.Dispose()
     End Sub
 
     ' Fill in the fields in the dialog from the given structs.
