@@ -369,7 +369,7 @@ Public Class CycleEventFormatter
                 If (injectId <> "") Then
                     If _settings.IsInternalServiceModeActive OrElse _settings.EvaluationSoftware Then
                         Dim act As String = GetResourceString("InternalInjectId")
-                        s += System.String.Format(act, rackPosition)
+                        s += System.String.Format(act, injectId)
                     End If
                 End If
                 Return s
@@ -379,7 +379,7 @@ Public Class CycleEventFormatter
                 If (injectId <> "") Then
                     If _settings.IsInternalServiceModeActive OrElse _settings.EvaluationSoftware Then
                         Dim act As String = GetResourceString("InternalInjectId")
-                        s += System.String.Format(act, rackPosition)
+                        s += System.String.Format(act, injectId)
                     End If
                 End If
                 Return s
