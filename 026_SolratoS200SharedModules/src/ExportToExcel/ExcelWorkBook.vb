@@ -46,7 +46,13 @@ Namespace ExportToExcel
             _keepAliveDuringSaveList.Add(_myWorkBook)
             ' Subscribed before SaveAs so the event cannot fire unobserved.
             AddHandler _myWorkBook.OnFileSaved, AddressOf OnFileSavedHandler
-            _myWorkBook.SaveAs(fileName, ExcelSaveType.SaveAsXLS)
+            Try
+                _myWorkBook.SaveAs(fileName, ExcelSaveType.SaveAsXLS)
+            Catch
+                RemoveHandler _myWorkBook.OnFileSaved, AddressOf OnFileSavedHandler
+                _keepAliveDuringSaveList.Remove(_myWorkBook)
+                Throw
+            End Try
         End Sub
 
         Private Sub OnFileSavedHandler(sender As Object, e As EventArgs)
