@@ -666,6 +666,7 @@ Namespace Grid
         ''' <remarks></remarks>		
         Public Sub CreateBaseStyle(ByVal baseStyleName As String)
             Dim setBaseStyle As New GridBaseStyle(baseStyleName, False)
+            _grid.BaseStylesMap.Add(setBaseStyle)
         End Sub
 
         ''' <summary>		
@@ -1275,8 +1276,10 @@ Namespace Grid
             theHashtable = DirectCast(_grid(rowIndexOfHashTable, colIndexOfHashTable).Tag, Hashtable)
             If Not theHashtable Is Nothing AndAlso theHashtable.Count <> 0 Then
                 iOrdinal = _grid.Binder.ColIndexToField(columnIndex)
-                mappingName = _grid.Binder.InternalColumns(iOrdinal).MappingName
-                cellTag = CStr(theHashtable(mappingName))
+                If iOrdinal >= 0 Then
+                    mappingName = _grid.Binder.InternalColumns(iOrdinal).MappingName
+                    cellTag = CStr(theHashtable(mappingName))
+                End If
             End If
             Return cellTag
         End Function
@@ -1594,11 +1597,10 @@ Namespace Grid
                     If currentDataTable.Columns(current.ColIndex - 1).DataType Is Type.GetType(SYSTEM_TYPE_DOUBLE) Then
                         enableCopy = False
                     End If
-                    ' Items 1 and 2 are addressed by position in the menu given to
-                    ' AddCopyPasteMenu. A different order or count of items there changes which
-                    ' items get hidden.
-                    _theGridContextMenu.MenuItems(1).Visible = enableCopy
-                    _theGridContextMenu.MenuItems(2).Visible = enablePaste
+                    ' The Copy and Paste items added by AddCopyPasteMenu are addressed directly,
+                    ' so their position in the menu does not matter.
+                    _copyMenuItem.Visible = enableCopy
+                    _pasteMenuItem.Visible = enablePaste
                 End If
                 ' show the popup menu		
                 _theGridContextMenu.Show(control_ctrl, mouse)
@@ -1702,14 +1704,18 @@ Namespace Grid
                                 ' from 1 on are overwritten in order, and once they run out new
                                 ' rows are appended.
                                 filterDataTable.Rows(iFilterRowOrientation).Item(0) = round
-                                iFilterRowOrientation = iFilterRowOrientation + 1
                             Else
                                 newRow = filterDataTable.NewRow
                                 newRow.Item(0) = round
                                 filterDataTable.Rows.Add(newRow)
                             End If
+                            iFilterRowOrientation = iFilterRowOrientation + 1
                         End If
                     Next
+                    ' Rows left over from an earlier, longer list are removed.
+                    While filterDataTable.Rows.Count > iFilterRowOrientation
+                        filterDataTable.Rows.RemoveAt(filterDataTable.Rows.Count - 1)
+                    End While
                 End If
             End If
             _grid.Refresh()
@@ -2281,7 +2287,8 @@ PasteFinished:
             If Not _filterIsUpdating Then
                 ' Merge rule: if nothing is saved or the current filter is empty, the saved string
                 ' becomes the current filter, so an empty current filter clears it. If both are
-                ' non-empty and different, the current one is appended with " and ". For example,
+                ' non-empty and different, the saved conditions on the columns of the current one
+                ' are dropped and the current one is appended with " and ". For example,
                 ' saved "A" and current "B" give "A and B". SetFilteringSelection then reapplies
                 ' the merged string.
                 If _selectedFilterString Is Nothing Then
@@ -2290,7 +2297,14 @@ PasteFinished:
                     If _selectedFilterString.Trim = "" Or _theFilterBar.RowFilter.Trim = "" Then
                         _selectedFilterString = _theFilterBar.RowFilter
                     ElseIf _theFilterBar.RowFilter.Trim <> "" And _theFilterBar.RowFilter <> _selectedFilterString Then
-                        _selectedFilterString = _selectedFilterString & " and " & _theFilterBar.RowFilter
+                        For Each nameValue As KeyValuePair(Of String, String) In GridFilterParser.ParseRowFilter(_theFilterBar.RowFilter)
+                            RemoveTagFromFilterString(_selectedFilterString, nameValue.Key)
+                        Next
+                        If _selectedFilterString.Trim = "" Then
+                            _selectedFilterString = _theFilterBar.RowFilter
+                        Else
+                            _selectedFilterString = _selectedFilterString & " and " & _theFilterBar.RowFilter
+                        End If
                     End If
                 End If
                 SetFilteringSelection(False)
@@ -2652,9 +2666,10 @@ PasteFinished:
         ''' <remarks></remarks>		
         Public Function FitRowsToPage(ByVal startOnRow As Integer, ByVal maxHeight As Integer) As GridRangeInfo
             Dim newTotal As Integer
-            ' The header rows' height is added on every page, matching the header band that
-            ' CreateMetafile adds (correctedYOrgHeaders) when a range starts below row 0.
+            ' The header rows' height is added on every page starting below row 0, matching the
+            ' header band that CreateMetafile adds (correctedYOrgHeaders) when a range starts below row 0.
             Dim headerHeight As Integer = _grid.Model.RowHeights.GetTotal(0, _grid.Model.Rows.HeaderCount - 1)
+            If startOnRow = 0 Then headerHeight = 0
             Dim stopAtRow As Integer
             Dim newStartOnRow As Integer = 1
             If startOnRow > newStartOnRow Then
