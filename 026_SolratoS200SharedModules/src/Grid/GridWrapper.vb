@@ -521,7 +521,7 @@ Namespace Grid
 				Dim rowIndex As Integer
 				Dim columnIndex As Integer
 
-				Dim clickedGrid As GridControlBase = CType(sender, GridControlBase)
+				Dim clickedGrid As GridControlBase = TryCast(sender, GridControlBase)
 
 				' When the sender is not a grid, the menu is shown on the current cell's control.
 				If clickedGrid Is Nothing Then
