@@ -98,6 +98,7 @@ Public Class MenuButton
     End Sub
 
     Protected Overrides Sub OnEnabledChanged(ByVal e As System.EventArgs)
+        MyBase.OnEnabledChanged(e)
         Me._radioButton.Enabled = Me.Enabled
         Me._radioButton.Invalidate()
     End Sub
