@@ -47,7 +47,7 @@ Public Class NewFolderDialogBox
     ''' </summary>
     Public Shared Function DoModal(ByVal parent As Form, ByVal workingFolder As String, ByRef newFolderName As String) As DialogResult
 
-        Dim form As NewFolderDialogBox = New NewFolderDialogBox()
+        Using form As NewFolderDialogBox = New NewFolderDialogBox()
 
         form._workingFolder = workingFolder
 
@@ -58,6 +58,7 @@ Public Class NewFolderDialogBox
         If result = DialogResult.OK Then newFolderName = form._nameTextBox.Text.Trim()
 
         Return result
+        End Using
 
     End Function
 
