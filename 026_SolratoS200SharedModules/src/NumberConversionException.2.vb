@@ -98,7 +98,7 @@ Public Class NumberConverter
         ' letter. Letters are case-sensitive: "m" is milli and "M" is mega. Micro is the ASCII "u"
         ' only. Any other non-digit is put back unchanged, so CDbl judges the original text.
         Dim oneChar As String = Right(value, 1)
-        If Not IsNumeric(oneChar) Then 'handle exponents and add missing exponent if possible
+        If oneChar <> "" AndAlso Not IsNumeric(oneChar) Then 'handle exponents and add missing exponent if possible
             value = Left(value, Len(value) - 1)
             Select Case oneChar
                 Case "a" 'atto
@@ -384,7 +384,7 @@ Public Class NumberFormatter
             ' The mantissa's integer digit count: 12.3 gives 2, so at 4 digits the format is
             ' "00.00" and the result is "12.30". Zero never reaches here because it takes the
             ' fixed-point branch.
-            Dim numberMantissaLength As Integer = CInt(Math.Ceiling(Math.Log10(Math.Abs(numberMantissa))))
+            Dim numberMantissaLength As Integer = CInt(Int(Math.Log10(Math.Abs(numberMantissa)))) + 1
             formatString = New String("0"c, Math.Max(1, numberMantissaLength)) & _
                            "." & New String("0"c, Math.Max(0, numberOfDigits - numberMantissaLength))
             numberString = numberMantissa.ToString(formatString, numberFormatInfo)
