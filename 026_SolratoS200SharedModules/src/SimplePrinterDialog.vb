@@ -26,7 +26,7 @@ Partial Public Class SimplePrinterDialog
             Return DialogResult.Cancel
         End If
 
-        Dim dlg As New SimplePrinterDialog
+        Using dlg As New SimplePrinterDialog
 
         dlg.InitializePrinters()
         dlg.Icon = parent.Icon
@@ -38,6 +38,7 @@ Partial Public Class SimplePrinterDialog
             printerName = dlg._printersComboBox.Text
         End If
         Return dlg.DialogResult
+        End Using
     End Function
 
     Private Sub InitializePrinters()
