@@ -25,9 +25,9 @@ Partial Public Class SolratoSplitter
     ''' </summary>
     Public Enum Border
         Raised = 3
-        Dashed = 1
+        Dashed = 2
         Solid = 4
-        Dotted = 2
+        Dotted = 1
         None = 0
     End Enum
 
@@ -264,7 +264,7 @@ Partial Public Class SolratoSplitter
                 DrawHandle(theGraphics _
                             , 2 _
                             , position _
-                            , _image.Height + __ADJUSTMENT_WIDTH_FOR_RAISED_SPLITTER _
+                            , _image.Width + __ADJUSTMENT_WIDTH_FOR_RAISED_SPLITTER _
                             , Me.Height _
                             , True)
 
