@@ -25,6 +25,7 @@ Public Class Table2ExportXML
         ' skipped entirely, so the text holds only what the user sees. Both bounds are
         ' inclusive.
         Dim temp As String = ""
+        Dim firstCol As Boolean = True
         Dim record As String = ""
         For i As Integer = startRow To endRow
             If Not grid.Model.Rows.Hidden(i) Then
@@ -34,7 +35,7 @@ Public Class Table2ExportXML
                         ' Double, whatever the cell currently holds.
                         If grid(i, j).CellValueType Is GetType(Double) Then
                             If grid(i, j).Text.Length > 0 Then
-                                If temp.Length = 0 Then
+                                If firstCol Then
                                     ' Invariant formatting always writes a decimal point
                                     ' whatever the user's locale, so 1.5 becomes "1.5" and
                                     ' never "1,5".
@@ -45,10 +46,10 @@ Public Class Table2ExportXML
                             Else
                                 ' An empty numeric cell still adds its tab, so the values
                                 ' after it stay in their columns.
-                                temp = temp & vbTab
+                                If Not firstCol Then temp = temp & vbTab
                             End If
                         Else
-                            If temp.Length = 0 Then
+                            If firstCol Then
                                 ' Non-numeric cells use the displayed text, so their format
                                 ' follows the grid's cell style and the current culture.
                                 temp = grid(i, j).FormattedText
@@ -56,6 +57,7 @@ Public Class Table2ExportXML
                                 temp = temp & vbTab & grid(i, j).FormattedText
                             End If
                         End If
+                        firstCol = False
                     End If
                 Next j
                 If record.Length = 0 Then
@@ -68,6 +70,7 @@ Public Class Table2ExportXML
                 ' The line buffer is cleared only after a visible row, so hidden rows leave
                 ' nothing behind.
                 temp = ""
+                firstCol = True
             End If
         Next i
 
@@ -82,6 +85,7 @@ Public Class Table2ExportXML
             ByVal endColumn As Integer) As String
 
         Dim temp As String = ""
+        Dim firstCol As Boolean = True
         Dim record As String = ""
         For i As Integer = startRow To endRow
             If Not grid.Model.Rows.Hidden(i) Then
@@ -91,21 +95,22 @@ Public Class Table2ExportXML
                         ' Double. A number held as text goes through FormattedText instead.
                         If TypeOf (grid(i, j).CellValue) Is Double Then
                             If grid(i, j).Text.Length > 0 Then
-                                If temp.Length = 0 Then
+                                If firstCol Then
                                     temp = (CType(grid(i, j).CellValue, Double).ToString(System.Globalization.NumberFormatInfo.InvariantInfo))
                                 Else
                                     temp = temp & vbTab & (CType(grid(i, j).CellValue, Double).ToString(System.Globalization.NumberFormatInfo.InvariantInfo))
                                 End If
                             Else
-                                temp = temp & vbTab
+                                If Not firstCol Then temp = temp & vbTab
                             End If
                         Else
-                            If temp.Length = 0 Then
+                            If firstCol Then
                                 temp = grid(i, j).FormattedText
                             Else
                                 temp = temp & vbTab & grid(i, j).FormattedText
                             End If
                         End If
+                        firstCol = False
                     End If
                 Next j
                 If record.Length = 0 Then
@@ -114,6 +119,7 @@ Public Class Table2ExportXML
                     record = record & vbLf & temp
                 End If
                 temp = ""
+                firstCol = True
             End If
         Next i
 
