@@ -48,7 +48,7 @@ Public Class BufferHandler
 
             End With
         Catch ex As Exception
-
+            ExceptionManagement.ExceptionManager.Instance.LogException(ex)
         End Try
     End Sub
 
