@@ -35,7 +35,9 @@ Public Class CmdIfcReader
     ''' </summary>
     Public Function GetCmdIniString(ByVal section As String, ByVal key As String, _
      ByVal defaultValue As String) As String Implements Solrato.MethodRun.Model.ICmdIfcReader.GetCmdIniString
-        Return InstrumentManager.Instance.CommandConfiguration.GetSetting(section, key, True)
+        Dim value As String = InstrumentManager.Instance.CommandConfiguration.GetSetting(section, key, True)
+        If String.IsNullOrEmpty(value) Then Return defaultValue
+        Return value
     End Function
 
     Public Function GetDissTimeRange(ByVal commandName As String, ByRef min As Integer, ByRef max As Integer) As Boolean Implements Solrato.MethodRun.Model.ICmdIfcReader.GetDissTimeRange
