@@ -418,9 +418,8 @@ Public Class ConditioningControl
                     End If
                     'Get command settings
                     Me._contactTimeTextBox.Text = CStr(Me._conditioningHandler.SelectedContactTime())
-                    ' The solution is reset to the chip's default name, not to a previously
-                    ' selected one.
-                    Me._solutionTextBox.Text = Me._conditioningHandler.ChipConditioningSolutionName()
+                    ' The solution is taken from the command settings, like the contact time.
+                    Me._solutionTextBox.Text = Me._conditioningHandler.SelectedSolutionName
 
                 Else
                     If Me._conditioningHandler.UseConditioning Then
