@@ -672,10 +672,9 @@ Friend Class ConditioningHandler
                 ' applied only after verification passes.
                 .FlowRate = CInt(flowRate)
             End If
-            ' Extra wash is only ever switched on here. When useExtraWash is False the command
-            ' keeps whatever it had.
+            ' Extra wash is copied both ways here, so earlier injects have it cleared.
+            .useExtraWash = useExtraWash
             If useExtraWash = True Then
-                .useExtraWash = True
                 .extraWash = extraWashSolution
             End If
         End With
@@ -700,8 +699,8 @@ Friend Class ConditioningHandler
             If flowRate.Length > 0 AndAlso .VerifyFlowRate(flowRate, errors) Then
                 .flowRate = CInt(flowRate)
             End If
+            .useExtraWash = useExtraWash
             If useExtraWash = True Then
-                .useExtraWash = True
                 .ExtraWash = extraWashSolution
             End If
         End With
@@ -726,8 +725,7 @@ Friend Class ConditioningHandler
             If flowRate.Length > 0 AndAlso .VerifyFlowRate(flowRate, errors) Then
                 .FlowRate = CInt(flowRate)
             End If
-            ' Unlike the other command types, regeneration copies useExtraWash both ways, so
-            ' earlier injects have it cleared.
+            ' useExtraWash is copied both ways, so earlier injects have it cleared.
             .UseExtraWash = useExtraWash
             If .UseExtraWash = True Then
                 .ExtraWash = extraWashSolution
@@ -754,10 +752,8 @@ Friend Class ConditioningHandler
             If flowRate.Length > 0 AndAlso .VerifyFlowRate(flowRate, errors) Then
                 .FlowRate = CInt(flowRate)
             End If
-            ' This only ever switches the buffer wash on.
-            If useExtraWash = True Then
-                .UseExtraWashWithBuffer = True
-            End If
+            ' The buffer wash is copied both ways, so earlier injects have it cleared.
+            .UseExtraWashWithBuffer = useExtraWash
         End With
 
     End Sub
