@@ -4,6 +4,14 @@ Partial Friend Class DebugHelpForm
     Private Const BLOCK_TEXT As String = "Blocks"
     Private Const CYCLE_TYPES_TEXT As String = "Cycle Types"
     Public Delegate Function StringFunction() As String
+    Private _infoFont As System.Drawing.Font
+
+    Private Sub DebugHelpForm_Disposed(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Disposed
+        If _infoFont IsNot Nothing Then
+            _infoFont.Dispose()
+            _infoFont = Nothing
+        End If
+    End Sub
 
     Private Sub _closeButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles _closeButton.Click
         Try
@@ -52,9 +60,17 @@ Partial Friend Class DebugHelpForm
         Dim infoText As System.Windows.Forms.TextBox
         Dim text As String = ""
         _infoTabControl.SuspendLayout()
+        For i As Integer = _infoTabControl.TabPages.Count - 1 To 0 Step -1
+            Dim oldTab As System.Windows.Forms.TabPage = _infoTabControl.TabPages(i)
+            _infoTabControl.TabPages.RemoveAt(i)
+            oldTab.Dispose()
+        Next i
         _infoTabControl.TabPages.Clear()
-        ' One font is shared by every text box built in this pass.
-        Dim fnt As New System.Drawing.Font("Lucida Console", 10, System.Drawing.FontStyle.Regular)
+        ' One font is shared by every text box this form builds.
+        If _infoFont Is Nothing Then
+            _infoFont = New System.Drawing.Font("Lucida Console", 10, System.Drawing.FontStyle.Regular)
+        End If
+        Dim fnt As System.Drawing.Font = _infoFont
         If _blocksRadioButton.Checked Then
 
             For Each item As DictionaryEntry In Solrato.MethodRun.Model.MethodManager.Instance.FetchAllBlocks()
