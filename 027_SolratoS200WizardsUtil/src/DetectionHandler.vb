@@ -193,8 +193,11 @@ Public NotInheritable Class DetectionHandler
     ''' <param name="selectedFlowCell">Flow cell value to set.</param>
     ''' <remarks>Also sets specified detection's flow cell field.</remarks>
     Public Shared Sub SetFlowCellForCurrentDetection(ByVal selectedFlowCell As String)
-        ' With no detection selected this passes None; see SetFlowCellForDetection.
-        SetFlowCellForDetection(GetSelectedDetection(), selectedFlowCell)
+        ' With no detection selected there is no flow cell entry, so nothing is set.
+        Dim currentDetection As Detection = GetSelectedDetection()
+        If currentDetection <> Detection.None Then
+            SetFlowCellForDetection(currentDetection, selectedFlowCell)
+        End If
     End Sub
 
     ''' <summary>
