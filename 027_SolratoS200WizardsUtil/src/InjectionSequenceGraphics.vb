@@ -422,11 +422,11 @@ Public Class InjectionSequenceGraphics
         End If
 
         If containsFirstInject AndAlso containsSecondInject Then
-            _gridWrapper.SetCoveredCell(rowIndex, 3, rowIndex, 4, "")
+            _gridWrapper.SetCoveredCell(rowIndex, 2, rowIndex, 3, "")
             If result.Contains(InjectPosition.Third) Then
                 result.Remove(InjectPosition.Third)
             End If
-            result.Add(InjectPosition.Second)
+            result.Add(InjectPosition.First)
         ElseIf containsSecondInject And Not containsThirdInject Then
             result.Add(InjectPosition.Second)
         End If
@@ -566,9 +566,9 @@ Public Class InjectionSequenceGraphics
     Private Sub DrawTextBox(ByVal text As String, ByVal rowIndex As Integer, ByVal pictureColumn As List(Of InjectPosition))
         Dim borderForText As New GridBorder(GridBorderStyle.Standard, Color.Red, GridBorderWeight.Thick)
         For Each column As InjectPosition In pictureColumn
-            ' The grid column is the flag value plus one: First goes to column 2, Second to column
-            ' 3.
-            With Me._dialogSequenceGrid(rowIndex, column + 1)
+            ' The grid column comes from GetGridColumn: First goes to column 2, Second to column
+            ' 3, Third to column 4, Fourth to column 5.
+            With Me._dialogSequenceGrid(rowIndex, GetGridColumn(column))
                 .Font.Bold = True
                 .Font.Size = 10
                 .VerticalAlignment = GridVerticalAlignment.Middle
@@ -584,6 +584,20 @@ Public Class InjectionSequenceGraphics
         Next
         borderForText = Nothing
     End Sub
+
+    Private Shared Function GetGridColumn(ByVal position As InjectPosition) As Integer
+        Select Case position
+            Case InjectPosition.First
+                Return FC1_COLUMN
+            Case InjectPosition.Second
+                Return FC2_COLUMN
+            Case InjectPosition.Third
+                Return FC3_COLUMN
+            Case InjectPosition.Fourth
+                Return FC4_COLUMN
+        End Select
+        Return CInt(position) + 1
+    End Function
 #End Region
 
 #Region "ResizeControl"
