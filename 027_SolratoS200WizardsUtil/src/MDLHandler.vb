@@ -20,7 +20,8 @@ Public Class MDLHandler
     ''' <summary>
     ''' Each ($APROG_START_FLOW) marker is replaced by the text from the next "Flow" after it to
     ''' the end of that line. The Flow line itself stays. For example, "($APROG_START_FLOW) X"
-    ''' followed by "Flow 1.5" becomes "Flow 1.5 X", with "Flow 1.5" still below.
+    ''' followed by "Flow 1.5" becomes "Flow 1.5 X", with "Flow 1.5" still below. A marker with
+    ''' no "Flow" after it is removed.
     ''' </summary>
     Private Shared Function ReplaceMDLAPROGFlowCode(ByVal mdlcode As StringBuilder) As StringBuilder
         Dim position As Integer
@@ -29,8 +30,16 @@ Public Class MDLHandler
         position = MDLCodeStr.IndexOf(APROG_START_FLOW)
         While position > -1
             Dim posFLOW As Integer = MDLCodeStr.IndexOf(FLOW, position + APROG_START_FLOW.Length)
+            If posFLOW = -1 Then
+                ' No Flow follows, so the markers left are removed.
+                mdlcode.Replace(APROG_START_FLOW, "")
+                Exit While
+            End If
             If posFLOW > -1 Then
                 Dim lineEndSeq As Integer = MDLCodeStr.IndexOf(Environment.NewLine, posFLOW)
+                If lineEndSeq = -1 Then
+                    lineEndSeq = MDLCodeStr.Length
+                End If
                 Dim flowCode As String = MDLCodeStr.Substring(posFLOW, lineEndSeq - posFLOW)
                 ' Replace APROG_START_FLOW with flow command
                 mdlcode.Remove(position, APROG_START_FLOW.Length)
