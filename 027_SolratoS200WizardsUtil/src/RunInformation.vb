@@ -648,6 +648,7 @@ Public NotInheritable Class RunInformation
                                     .Append("     Verification failed reason  = " & verifyHintUpdate.ToString & Environment.NewLine)
                                 End If
                                 Dim fieldText As New StringBuilder()
+                                LoopOverFields(general.GetFields().OrderedFieldList, fieldText)
                                 If Not general.GetPredefinedVariableColumns() Is Nothing AndAlso general.GetPredefinedVariableColumns().Count > 0 Then
                                     .Append("%%%%%%%%%%%%%%%%%%%%%%%%%%%%%%%%%%%%%%%%%%" & Environment.NewLine)
                                     .Append("     Predefined Variable Columns " & Environment.NewLine)
