@@ -218,10 +218,15 @@ Public Class ApplicationDataItem
                         Else
                            ' post version 1.0
                            key = line.Substring(0, pos)
-                           ' In a typed bag an entry ending in '=' has no prefix letter, which
-                           ' makes Substring throw and fails the whole load.
-                           prefix = line.Substring(pos + 1, 1).ToUpper()
-                           valueString = line.Substring(pos + 2)
+                           ' In a typed bag an entry ending in '=' has no prefix letter and is
+                           ' stored as an empty value.
+                           If pos + 1 < line.Length Then
+                              prefix = line.Substring(pos + 1, 1).ToUpper()
+                              valueString = line.Substring(pos + 2)
+                           Else
+                              prefix = ""
+                              valueString = ""
+                           End If
                            Select Case prefix ' follow System.Data.DbType (sans DataTime)
                               Case "B" ' Boolean
                                  ' Only "0" gives False; any other text, including "False",
