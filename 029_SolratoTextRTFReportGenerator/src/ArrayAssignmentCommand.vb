@@ -45,7 +45,7 @@ Friend Class ArrayAssignmentCommand
       End If
       _arrayNameExpression = commandDefinitionLine.Substring(0, index)
       _expression = commandDefinitionLine.Substring(index).Trim
-      If (_expression.Chars(0) <> "="c) Then
+      If (_expression.Length = 0 OrElse _expression.Chars(0) <> "="c) Then
          _errorDescription = "Expected '=' character in array assignment"
          Return
       End If
