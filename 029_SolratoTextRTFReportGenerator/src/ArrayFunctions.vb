@@ -284,9 +284,13 @@ Module ArrayFunctions
 
                     destinationArray(index) = sourceArray(oldIndex)
 
+                    ' Moved under a temporary key first; Pack gives it the final key once
+                    ' every value has been moved, so no text is overwritten on the way. The
+                    ' prefix is a visible character that starts no name: the table's
+                    ' culture-aware key comparison ignores a null character.
                     batchEvaluator.FormattedVariableValues.Rename( _
                                     AssembleArrayVariableName(sourceArray, oldIndex), _
-                                    AssembleArrayVariableName(destinationArray, index))
+                                    "~" & AssembleArrayVariableName(destinationArray, index))
                 End If
             Next
 
@@ -332,6 +336,13 @@ Module ArrayFunctions
 
             ' Starts at the outermost dimension with empty prefixes.
             CompactDimension(be, av, newArray, 0, "", "")
+
+            ' Give the formatted text its final key now that all of it has been moved.
+            For Each ent As DictionaryEntry In newArray
+                be.FormattedVariableValues.Rename( _
+                                "~" & AssembleArrayVariableName(newArray, ent.Key), _
+                                AssembleArrayVariableName(newArray, ent.Key))
+            Next
 
             be.SetArrayVariable(newArray)
 
