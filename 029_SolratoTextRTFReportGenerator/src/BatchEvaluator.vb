@@ -167,7 +167,7 @@ Public Class BatchEvaluator
             End If
         Next
         For Each subDirectory As String In System.IO.Directory.GetDirectories(searchDirectory)
-            Dim evaluator As BatchEvaluator = CreateMatchingBatchEvaluator(resultFile, System.IO.Path.Combine(searchDirectory, subDirectory))
+            Dim evaluator As BatchEvaluator = CreateMatchingBatchEvaluator(resultFile, subDirectory)
             If evaluator IsNot Nothing Then
                 Return evaluator
             End If
