@@ -195,7 +195,7 @@ Public Class CycleEventLog
       For Each parameter In arrParameters
          ' Parameters are matched by their first letter regardless of case, and the rest is
          ' returned, so "a3" gives "3" for 'A'.
-         If Char.ToLower(parameter(0)) = parameterId Then
+         If parameter.Length > 0 AndAlso Char.ToLower(parameter(0)) = parameterId Then
             ' found it
             Return parameter.Substring(1)
          End If
@@ -220,7 +220,11 @@ Public Class CycleEventLog
          For Each p In param
             sb.Append(","c)
             Try
-               sb.Append(System.Enum.GetName(GetType(CycleEventParameters), Asc(p(0))))
+               Dim name As String = System.Enum.GetName(GetType(CycleEventParameters), Asc(p(0)))
+               If name Is Nothing Then
+                  name = p.Substring(0, 1)
+               End If
+               sb.Append(name)
 
             Catch ex As Exception
                sb.Append(p(0))
@@ -280,7 +284,7 @@ Public Class CycleEventLog
          eventIndex -= 1
       Loop While eventIndex > 0
       ' The F marker is searched for only within the 9 characters before the ';'.
-      pos = System.Math.Min(posTime - 1, 9)
+      pos = System.Math.Min(posTime, 9)
       lastIndexOfF = System.Math.Max(_eventLogData.LastIndexOf("F"c, posTime - 1, pos), _eventLogData.LastIndexOf("f", posTime - 1, pos))
       If lastIndexOfF = -1 Then
          Throw New RTFReportException(RTFReportExceptionType.CycleEventTimestampSyntax)
