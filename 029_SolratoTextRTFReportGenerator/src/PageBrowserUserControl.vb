@@ -95,6 +95,9 @@ Partial Public Class PageBrowserUserControl
         ' The number is centred in the left 12 by 16 pixels of the 16 by 16 image.
         graphics.DrawString(pageNumber.ToString, font, System.Drawing.SystemBrushes.ControlText, New System.Drawing.RectangleF(0, 0, 12, 16), stringFormat)
         font.Dispose()
+        stringFormat.Dispose()
+        graphics.Dispose()
+        bitmap.Dispose()
 
         Return image
     End Function
@@ -221,6 +224,7 @@ Partial Public Class PageBrowserUserControl
                 RaiseEvent NewPageButtonClick(Me, newPageButtonClickEventArgs)
 
                 If newPageButtonClickEventArgs.Cancel Then
+                    e.Button.Pushed = False
                     Return
                 End If
 
