@@ -19,11 +19,10 @@ Friend Class SetResultPathCommand
 
         Me._setRootCommand = setRootCommand
 
-        ' Everything after the first space is the argument. With no space, IndexOf gives -1
-        ' and Substring(0) keeps the whole line, keyword included, so the missing-argument
-        ' check below does not see an empty string.
+        ' Everything after the first space is the argument. With no space, the argument is
+        ' empty, so the missing-argument check below reports it.
         Dim separatorIndex As Integer = commandDefinitionLine.IndexOf(" "C)
-        Me._resultPath = commandDefinitionLine.Substring(separatorIndex + 1).Trim
+        Me._resultPath = If(separatorIndex < 0, "", commandDefinitionLine.Substring(separatorIndex + 1).Trim)
 
         ' A quoted path is used literally and never evaluated. For example, "a b" becomes a b.
         If _resultPath.StartsWith("""") AndAlso _resultPath.EndsWith("""") Then
