@@ -107,6 +107,8 @@ Partial Public Class RTFReportUserControl
         Catch ex As Exception
             ' Any failure while saving is shown in a dialog instead of propagating.
             ExceptionManager.Instance.ShowDialog(Me.ParentForm, ex)
+        Finally
+            saveFileDialog.Dispose()
         End Try
     End Sub
 
