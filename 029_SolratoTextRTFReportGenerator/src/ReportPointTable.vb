@@ -316,9 +316,14 @@ Public Class ReportPointTable
 
         Next lookupPairIndex
 
-        ' If no match column were found yet (either because data is not
-        ' indexed in any of the columns, or because there are no lookup
-        ' columns), then we must choose the fist column anyway.
+        ' With no lookup columns there is nothing to match against.
+        If lookupColumns.Count = 0 Then
+            Return Math.ExpressionEvaluator.Token.CreateNA("#NA")
+        End If
+
+        ' If no match column were found yet (because data is not
+        ' indexed in any of the columns), then we must choose the
+        ' fist column anyway.
         If matchColumn Is Nothing Then
             matchColumn = DirectCast(lookupColumns(0), ColumnData)
         End If
@@ -503,8 +508,11 @@ CheckForNextMatch:
 
         Me.InitializeTable(text.Substring(0, index))
         text = text.Substring(index + 1)
-        ' A trailing line feed leaves a final empty element, which becomes a row of empty
-        ' cells.
+        ' A trailing line feed ends the last row rather than starting a new one.
+        If text.Length = 0 Then Return
+        If text(text.Length - 1) = ControlChars.Lf Then
+            text = text.Substring(0, text.Length - 1)
+        End If
         For Each rowText As String In text.Split(ControlChars.Lf)
             Me.AddTableRow(rowText)
         Next
