@@ -150,6 +150,7 @@ Public Class ResultItem
             If childNode.Name = _RESULT_NODE Then
                 'Recursive.
                 childItem = New ResultItem(childNode)
+                childItem._parent = Me
                 ' A second sibling with the same name, ignoring case, makes Hashtable.Add throw
                 ' ArgumentException.
                 _subItemHashtable.Add(childItem.Name, childItem)
