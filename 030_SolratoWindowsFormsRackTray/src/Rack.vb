@@ -872,10 +872,12 @@ Public Class Rack
 
     ''' <summary>
     ''' Needles sit at multiples of NeedleSpacing from relativeVial along the fork orientation.
-    ''' Every needle must land on a vial, or VialMissedByNeedle is thrown and nothing is
+    ''' Every needle must land on a vial or in its enlarged zone (half a diameter around a
+    ''' circular vial, 1 mm around another), or VialMissedByNeedle is thrown and nothing is
     ''' returned. Example: 3 horizontal needles, spacing 900, relativeVial at (1000, 2000) test
     ''' (1900, 2000) and (2800, 2000). NumberOfNeedles must be at least 1, since retVal(0) is
-    ''' always written. The first vial in list order containing a point is taken.
+    ''' always written. The first vial in list order containing a point is taken, else the
+    ''' first whose enlarged zone contains it.
     ''' </summary>
     Public Function GetVialsAffectedByNeedles(ByVal relativeVial As Vial, ByVal needles As NeedlesConfiguration) As Vial()
         'returns an array of vials that will be affected by the given set of needles
@@ -904,19 +906,22 @@ Public Class Rack
             'test for a vial here
             Dim newAffectedVial As Vial = Nothing
             For Each vial In myVialArray
-                If vial.GetCentiMillimeterRectangle.Contains(needlePos) Then
-                    'vial detected - enlarge the detection zone of the vial
-                    vialRectangle = vial.GetCentiMillimeterRectangle
-                    If vial.IsCircular Then
-                        vialRectangle.Inflate(vialRectangle.Width \ 2, vialRectangle.Height \ 2)
-                    Else
-                        vialRectangle.Inflate(100, 100)
-                    End If
+                vialRectangle = vial.GetCentiMillimeterRectangle
+                If vialRectangle.Contains(needlePos) Then
+                    'vial hit
+                    newAffectedVial = vial
+                    Exit For
+                End If
 
-                    If vialRectangle.Contains(needlePos) Then
-                        newAffectedVial = vial
-                        Exit For
-                    End If
+                'enlarge the detection zone of the vial
+                If vial.IsCircular Then
+                    vialRectangle.Inflate(vialRectangle.Width \ 2, vialRectangle.Height \ 2)
+                Else
+                    vialRectangle.Inflate(100, 100)
+                End If
+
+                If newAffectedVial Is Nothing AndAlso vialRectangle.Contains(needlePos) Then
+                    newAffectedVial = vial
                 End If
             Next
 
@@ -1255,6 +1260,9 @@ Public Class Rack
             End If
             rack = New Rack
             rack.LoadRackFile(rackFileName, strictSyntaxChecking)
+            If myRackType <> RackType.Unknown And myRackType <> rack.myRackType Then
+                Throw New RackTrayException(RackTrayExceptionType.RackTypeMismatch)
+            End If
             Clear()
             rack.CopyContentTo(Me)
             Return
