@@ -55,6 +55,8 @@ Friend Class RackLabel
             path.Transform(matrix)
             scale.g.FillPath(SystemBrushes.ControlText, path)
             path.Dispose()
+            format.Dispose()
+            matrix.Dispose()
         Else
             ' This centres the text on its position. A 20x10 label at (100,50) is drawn from
             ' (90,45).
