@@ -1236,13 +1236,16 @@ Partial Public Class RackTray : Inherits System.Windows.Forms.Control
     ''' </summary>
     Protected Overrides Sub OnPaint(ByVal e As System.Windows.Forms.PaintEventArgs)
         If myRedrawDisabled Then Return
+        Dim myBuffer As Bitmap = Nothing
+        Dim myBufferGraphic As Graphics = Nothing
+        Dim handlerbrush As SolidBrush = Nothing
         Try
             ' Everything is drawn into an off-screen bitmap and copied once at the end.
             ' Together with the empty OnPaintBackground this avoids flicker.
-            Dim myBuffer As New Bitmap(Width, Height, e.Graphics)
+            myBuffer = New Bitmap(Width, Height, e.Graphics)
 
             'Establish Graphics object for temp media      
-            Dim myBufferGraphic As Graphics = Graphics.FromImage(myBuffer)
+            myBufferGraphic = Graphics.FromImage(myBuffer)
             If myRackTrayType = RackTrayTypes.CircularRackTray Then myBufferGraphic.SmoothingMode = SmoothingMode.AntiAlias
 
             Dim myScale As Scale = GetMyScale(myBufferGraphic)
@@ -1257,7 +1260,7 @@ Partial Public Class RackTray : Inherits System.Windows.Forms.Control
             myRectangle.Height += _reservedSampleRackTitleHeight
 
             'Background
-            Dim handlerbrush As New SolidBrush(BackColor)
+            handlerbrush = New SolidBrush(BackColor)
             myBufferGraphic.FillRectangle(handlerbrush, New Rectangle(0, 0, Width, Height))
 
             'Rackborer in case of a circular rack as there is no rackborder for rectangeled objects
@@ -1338,6 +1341,10 @@ Partial Public Class RackTray : Inherits System.Windows.Forms.Control
             End If
             myExceptionOnLastPaint = True
             RaiseEvent Exception(Me, New ExceptionEventArgs(New RackTrayException(RackTrayExceptionType.DrawControlFailure, exp)))
+        Finally
+            If Not handlerbrush Is Nothing Then handlerbrush.Dispose()
+            If Not myBufferGraphic Is Nothing Then myBufferGraphic.Dispose()
+            If Not myBuffer Is Nothing Then myBuffer.Dispose()
         End Try
     End Sub
 
