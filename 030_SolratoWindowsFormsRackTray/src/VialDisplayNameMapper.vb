@@ -53,7 +53,7 @@ Friend Class VialDisplayNameMapper
          For Each text In _removeTextCollection
             ' Replace removes every occurrence of that one text. For example, REMOVE=-A turns
             ' "X-A1-A" into "X1".
-            If [name].IndexOf(text) >= 0 Then
+            If text.Length > 0 AndAlso [name].IndexOf(text) >= 0 Then
                [name] = [name].Replace(text, "")
                Exit For
             End If
