@@ -200,6 +200,7 @@ Public Class VialMarker
          g.DrawString(_text, fnt, b, useBounds, sf)
          b.Dispose()
          fnt.Dispose()
+         sf.Dispose()
       End If
 
    End Sub
