@@ -408,6 +408,7 @@ Friend Class DlgCls
 
         Catch ex As Exception
             ControlSoftware.ShowExceptionMessage(ex)
+            Return False
         End Try
 
         Return True
@@ -482,6 +483,7 @@ Friend Class DlgCls
 
         Catch ex As Exception
             ControlSoftware.ShowExceptionMessage(ex)
+            Return False
         End Try
         Return True
 
