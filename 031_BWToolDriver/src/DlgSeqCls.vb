@@ -60,9 +60,11 @@ Friend Class DlgSeqCls
 
             While (Not (szKey = ""))
                 ' CreateDialog returns Nothing for an eNone type or a rejected result dialog, and
-                ' that entry is still added, so positions keep matching lN.
-                Dim dialog As DlgCls = CreateDialog(szKey, lN, bRunDlg)
-                colDlgs_lc.Add(dialog)
+                ' that entry is not added, so the position passed is the next free one.
+                Dim dialog As DlgCls = CreateDialog(szKey, colDlgs_lc.Count + 1, bRunDlg)
+                If Not dialog Is Nothing Then
+                    colDlgs_lc.Add(dialog)
+                End If
                 ' Get next dialog.
                 lN = lN + 1
                 szKey = [Global].wizardDefinition_gb.IniFile.GetString(szSectName, lN, "")
