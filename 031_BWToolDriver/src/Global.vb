@@ -241,6 +241,7 @@ Friend Module [Global]
 
         ' Release previously allocated graphics from memory.
         graphics.Dispose()
+        stringFormat.Dispose()
 
         ' AutoSize must be off first, or the label sizes itself and the Size set below does not
         ' hold. Width is the rounded-up measured width plus margins. Height is the rounded-up
