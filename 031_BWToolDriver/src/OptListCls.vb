@@ -64,8 +64,8 @@ Friend Class OptListCls : Implements IEnumerable
          Dim bag As XmlBag = wizardService_gb.PropertyBags.GetOrCreateXmlBag("Option list Class Bag: " & szSectName_lc)
 
          If direction = BagIODirection.FromBag Then
-            ' A new bag has no "Selected" entry, so this gives 0, which means no selection.
-            lSelected = bag.GetInteger("Selected", 0)
+            ' A new bag has no "Selected" entry, so the selection set by Init is kept.
+            lSelected = bag.GetInteger("Selected", lSelected)
          Else
             bag.SetInteger("Selected", lSelected)
          End If
