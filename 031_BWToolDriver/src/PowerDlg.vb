@@ -263,10 +263,11 @@ Friend Class PowerDlg
                     End While
                 End If
             End If
-            bDisableClose_lc = False
-            ControlSoftware.DisableConnectionLostMessage = False
         Catch ex As Exception
             ControlSoftware.ShowExceptionMessage(Me, ex)
+        Finally
+            bDisableClose_lc = False
+            ControlSoftware.DisableConnectionLostMessage = False
         End Try
     End Sub
 
@@ -580,7 +581,7 @@ Friend Class PowerDlg
             BackBtn.Height = 23
             BackBtn.Width = 75
             BackBtn.Top = HelpBtn.Top
-            BackBtn.Left = NextBtn.Left - BackBtn.Width + 1
+            BackBtn.Left = NextBtn.Left - BackBtn.Width
         Catch ex As Exception
             ControlSoftware.ShowExceptionMessage(Me, ex)
         End Try
