@@ -146,7 +146,7 @@ Friend Class RTFScrollCls
                     ' SB_THUMBPOSITION takes the position in the high word of wParam. Example:
                     ' lMax 900 gives 4 + 900 * 65536.
                     nRet = SendMessage(ResRTEd.Handle, WM_VSCROLL, _
-                        SB_THUMBPOSITION + 65536 * rScrollInfo.lMax, 0)
+                        SB_THUMBPOSITION Or (rScrollInfo.lMax << 16), 0)
                 End If
             End If
         Catch ex As Exception
