@@ -244,8 +244,8 @@ Friend Class TextDlg
             BackBtn.Width = 75
             BackBtn.Top = HelpBtn.Top
             ' Buttons are laid out from the right. With a 400 px panel, Close is at 317, Next at
-            ' 235 and Back at 161, overlapping Next by 1 px.
-            BackBtn.Left = NextBtn.Left - BackBtn.Width + 1
+            ' 235 and Back at 160, right against Next.
+            BackBtn.Left = NextBtn.Left - BackBtn.Width
         Catch e As Exception
             ControlSoftware.ShowExceptionMessage(Me, e)
         End Try
