@@ -323,7 +323,7 @@ Public Class WizMain
 
             ' The prefix tests are case-insensitive, but the command and the TIMESTAMP name are
             ' read from the original e.Tag, so "Start" and "Stop" must match in case.
-            sTagValue = IIf(String.IsNullOrEmpty(e.Tag), String.Empty, e.Tag.ToUpper)
+            sTagValue = If(String.IsNullOrEmpty(e.Tag), String.Empty, e.Tag.ToUpper)
 
             If (sTagValue.StartsWith("CMD=")) Then
 
@@ -593,8 +593,8 @@ Public Class WizMain
     End Sub
     ''' <summary>
     ''' Goto-driven dialog loop. Again shows the current dialog, DoRunDlg builds and starts the
-    ''' method, and EndOfWizard leaves with False. The function returns True after the start step is
-    ''' reached, and False if an exception is caught.
+    ''' method, and EndOfWizard leaves with True. The function returns True after the start step is
+    ''' reached, and False if the method cannot be started or an exception is caught.
     ''' </summary>
     Private Function Run() As Boolean
         Dim dlgResult As WizardReturnValue
@@ -613,8 +613,9 @@ Again:
                 Throw New ToolDriverException(ToolDriverExceptionType.UnknownDialog)
             End If
 
-            ' The run dialog never gets a view. A download dialog skips its view only when the
-            ' preceding result dialog set bDownloadVars.
+            ' The run dialog never gets a view. A download dialog goes to the run step only when
+            ' the preceding result dialog set bDownloadVars; otherwise it is built silently (its
+            ' form has no modal view) and the wizard goes on to the next dialog.
             If CurrentDlg.eType = DlgCls.eDlgType.eRun Then
                 'No need to show a view, load vars and wait for run to finish
                 GoTo DoRunDlg
@@ -622,6 +623,8 @@ Again:
                 If bWasDownload Then
                     'No need to show a view, load vars and wait for run to finish
                     GoTo DoRunDlg
+                Else
+                    dlgResult = wizardService_gb.EditOrBuild(WizardMode.Edit, MyTool_gb.GetFrm())
                 End If
             ElseIf CurrentDlg.eType = DlgCls.eDlgType.eResult Then
                 dlgResult = ShowResults()
@@ -751,8 +754,7 @@ DoRunDlg:
                     wizardService_gb.RunSettings.AppendRunToExistingResultFile = True
                 End If
                 ' If the start fails, the run form is closed and handlers are detached. With a
-                ' rack the prepare step is offered again; without one, execution continues to Run
-                ' = True.
+                ' rack the prepare step is offered again; without one, Run returns False.
                 If Not wizardService_gb.StartMDLMethod(szMethFile, CurrentDlg.bAllowStartWithoutChip) Then
                     'Unable to start run
                     frmRun_lc.Close()
@@ -761,6 +763,7 @@ DoRunDlg:
                     If CurrentDlg.bRackUsed Then ' Skip if Uses a Rack
                         GoTo DoRunDlg
                     End If
+                    Exit Function
                 End If
             Else
                 'This Tool doesn't need to close the files on start of method therefore just start the method
@@ -772,6 +775,7 @@ DoRunDlg:
                     If CurrentDlg.bRackUsed Then ' Skip if the Tool uses a Rack
                         GoTo DoRunDlg
                     End If
+                    Exit Function
                 End If
 
             End If
@@ -801,6 +805,7 @@ NextDlg:
             GoTo DoRunDlg
 
 EndOfWizard:
+            Run = True
             Exit Function
 
         Catch ex As Exception
