@@ -232,7 +232,7 @@ Friend Class ComboDlg
             BackBtn.Height = 23
             BackBtn.Width = 75
             BackBtn.Top = HelpBtn.Top
-            BackBtn.Left = NextBtn.Left - BackBtn.Width + 1
+            BackBtn.Left = NextBtn.Left - BackBtn.Width
          Catch exc As Exception
             ControlSoftware.ShowExceptionMessage(Me, exc)
         End Try
