@@ -593,13 +593,18 @@ Public MustInherit Class BChartCurveBase
             ' marker, enabled, X axis 0 and Y axis 2. Line style, width and color were already
             ' passed to the create call.
             e = BChart5.cCrvShow(Me._chartId, Me._curveId, 0)
+            If e <> 0 Then
+                Throw New ChartException(e)
+            End If
         End If
 
         If Not Me._showInLegend Then
-            ' e is used only to skip the legend and marker calls after an earlier failure. The
-            ' enable call runs regardless, and none of these codes is thrown.
+            ' A nonzero code from any of these calls is thrown, as in the property setters.
             If e = 0 Then
                 e = BChart5.cCrvShowInLegend(Me._chartId, Me._curveId, 0)
+            End If
+            If e <> 0 Then
+                Throw New ChartException(e)
             End If
         End If
 
@@ -607,10 +612,16 @@ Public MustInherit Class BChartCurveBase
             If e = 0 Then
                 e = BChart5.cCrvSetMarker(Me._chartId, Me._CurveId, Me._markerStyle, Me._markerSize, ColorTranslator.ToWin32(Me._markerColor))
             End If
+            If e <> 0 Then
+                Throw New ChartException(e)
+            End If
         End If
 
         If Not Me._enabled Then
             e = BChart5.cCrvEnable(Me._chartId, Me._CurveId, Me._enabled)
+            If e <> 0 Then
+                Throw New ChartException(e)
+            End If
         End If
 
 
