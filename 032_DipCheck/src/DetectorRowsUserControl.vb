@@ -384,6 +384,7 @@ Public Class DetectorRowsUserControl
         ' read back from it after OK.
         Dim renameDialog As New RenameUserDefinedDialog(_userDefinedRowSelections)
         Dim result As DialogResult = renameDialog.ShowDialog
+        renameDialog.Dispose()
 
         ' The user choose to cancel, so let us do nothing!
         If DialogResult.OK <> result Then Return
