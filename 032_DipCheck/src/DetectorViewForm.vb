@@ -224,64 +224,67 @@ Partial Class DetectorViewForm
         If Not iniConf.ContainsSection("DETECTOR VIEWER") Then Exit Sub
 
 
-        Me._openSettings = New DipSettings( _
+        ' The settings are built in a local and stored only once complete, so a value that fails
+        ' to convert leaves the earlier settings in place for Save As.
+        Dim openSettings As DipSettings = New DipSettings( _
             Me._spotMapLink, _
             Me._detectorTypeComLink, _
             Me, _
             InitMode.DetectorMode)
-        Me._openSettings.DetectorRowMin = CInt(iniConf.GetSetting("DETECTOR VIEWER/FirstRow"))
-        Me._openSettings.DetectorRowMax = CInt(iniConf.GetSetting("DETECTOR VIEWER/LastRow"))
-        Me._openSettings.Pixels = CInt(iniConf.GetSetting("DETECTOR VIEWER/Pixels"))
+        openSettings.DetectorRowMin = CInt(iniConf.GetSetting("DETECTOR VIEWER/FirstRow"))
+        openSettings.DetectorRowMax = CInt(iniConf.GetSetting("DETECTOR VIEWER/LastRow"))
+        openSettings.Pixels = CInt(iniConf.GetSetting("DETECTOR VIEWER/Pixels"))
         ' An opened file has no separate logical range; the logical rows equal the detector rows.
-        Me._openSettings.LogicalRowMin = Me._openSettings.DetectorRowMin
-        Me._openSettings.LogicalRowMax = Me._openSettings.DetectorRowMax
+        openSettings.LogicalRowMin = openSettings.DetectorRowMin
+        openSettings.LogicalRowMax = openSettings.DetectorRowMax
 
         Dim rowString As String
         rowString = iniConf.GetSetting("DETECTOR VIEWER/Rows")
         Dim rowarray() As String = rowString.Split(",".ToCharArray)
-        Me._openSettings.AddBobSpotMapRows(rowarray, Me._openSettings.DetectorRowMin, Me._openSettings.DetectorRowMax)
+        openSettings.AddBobSpotMapRows(rowarray, openSettings.DetectorRowMin, openSettings.DetectorRowMax)
 
         ' The key names here must match the ones SaveToFile writes. AdCount feeds AdConverters and
         ' SampleAndHoldDisable feeds SampleAndHold.
         If iniConf.GetSetting("DETECTOR VIEWER/AdScans") <> Nothing Then
-            Me._openSettings.AdScans = CInt(iniConf.GetSetting("DETECTOR VIEWER/AdScans"))
+            openSettings.AdScans = CInt(iniConf.GetSetting("DETECTOR VIEWER/AdScans"))
         End If
         If iniConf.GetSetting("DETECTOR VIEWER/AdRowWidth") <> Nothing Then
-            Me._openSettings.AdRowWidth = CInt(iniConf.GetSetting("DETECTOR VIEWER/AdRowWidth"))
+            openSettings.AdRowWidth = CInt(iniConf.GetSetting("DETECTOR VIEWER/AdRowWidth"))
         End If
         If iniConf.GetSetting("DETECTOR VIEWER/AdCount") <> Nothing Then
-            Me._openSettings.AdConverters = CInt(iniConf.GetSetting("DETECTOR VIEWER/AdCount"))
+            openSettings.AdConverters = CInt(iniConf.GetSetting("DETECTOR VIEWER/AdCount"))
         End If
 
         If iniConf.GetSetting("DETECTOR VIEWER/AdCycle") <> Nothing Then
-            Me._openSettings.AdCycle = CInt(iniConf.GetSetting("DETECTOR VIEWER/AdCycle"))
+            openSettings.AdCycle = CInt(iniConf.GetSetting("DETECTOR VIEWER/AdCycle"))
         End If
 
         If iniConf.GetSetting("DETECTOR VIEWER/AdCutLimit") <> Nothing Then
-            Me._openSettings.AdCutLimit = CInt(iniConf.GetSetting("DETECTOR VIEWER/AdCutLimit"))
+            openSettings.AdCutLimit = CInt(iniConf.GetSetting("DETECTOR VIEWER/AdCutLimit"))
         End If
 
         If iniConf.GetSetting("DETECTOR VIEWER/LedLastCurrent") <> Nothing Then
-            Me._openSettings.LedLastCurrent = CInt(iniConf.GetSetting("DETECTOR VIEWER/LedLastCurrent"))
+            openSettings.LedLastCurrent = CInt(iniConf.GetSetting("DETECTOR VIEWER/LedLastCurrent"))
         End If
         If iniConf.GetSetting("DETECTOR VIEWER/DefaultLedLastCurrent") <> Nothing Then
-            Me._openSettings.DefaultLedLastCurrent = CInt(iniConf.GetSetting("DETECTOR VIEWER/DefaultLedLastCurrent"))
+            openSettings.DefaultLedLastCurrent = CInt(iniConf.GetSetting("DETECTOR VIEWER/DefaultLedLastCurrent"))
         End If
         If iniConf.GetSetting("DETECTOR VIEWER/AdExpTime") <> Nothing Then
-            Me._openSettings.AdExpTime = CInt(iniConf.GetSetting("DETECTOR VIEWER/AdExpTime"))
+            openSettings.AdExpTime = CInt(iniConf.GetSetting("DETECTOR VIEWER/AdExpTime"))
         End If
         If iniConf.GetSetting("DETECTOR VIEWER/GainSelect") <> Nothing Then
-            Me._openSettings.GainSelect = CInt(iniConf.GetSetting("DETECTOR VIEWER/GainSelect"))
+            openSettings.GainSelect = CInt(iniConf.GetSetting("DETECTOR VIEWER/GainSelect"))
         End If
         If iniConf.GetSetting("DETECTOR VIEWER/SampleAndHoldDisable") <> Nothing Then
-            Me._openSettings.SampleAndHold = CInt(iniConf.GetSetting("DETECTOR VIEWER/SampleAndHoldDisable"))
+            openSettings.SampleAndHold = CInt(iniConf.GetSetting("DETECTOR VIEWER/SampleAndHoldDisable"))
         End If
         If iniConf.GetSetting("DETECTOR VIEWER/SubRows") <> Nothing Then
-            Me._openSettings.SubRows = iniConf.GetSetting("DETECTOR VIEWER/SubRows")
+            openSettings.SubRows = iniConf.GetSetting("DETECTOR VIEWER/SubRows")
         End If
         If iniConf.GetSetting("DETECTOR VIEWER/SetFpga") <> Nothing Then
-            Me._openSettings.SetFPGA = CInt(iniConf.GetSetting("DETECTOR VIEWER/SetFpga"))
+            openSettings.SetFPGA = CInt(iniConf.GetSetting("DETECTOR VIEWER/SetFpga"))
         End If
+        Me._openSettings = openSettings
         Me.InitDetector(Me._openSettings)
         Me.detectorViewControl.RemoveGraphMarks()
         ' Rows in the file are tab-separated. The grid goes back to ";" afterwards because the
@@ -290,6 +293,7 @@ Partial Class DetectorViewForm
         Dim st As System.IO.StreamReader = New System.IO.StreamReader(filePath)
         Dim i As Integer = 0
         Dim content As String
+        Try
         ' The file is read a second time for the data. Lines holding "=" or a section header are
         ' skipped, and every other non-empty line becomes the next grid row, starting at 0. Data
         ' rows must therefore never contain "=".
@@ -304,8 +308,10 @@ Partial Class DetectorViewForm
                 i = i + 1
             End If
         End While
+        Finally
         Me.detectorViewControl.Separator = ";"
         st.Close()
+        End Try
     End Sub
     Private Sub SaveToFile(ByVal filePath As String)
         Dim sw As New System.IO.StreamWriter(filePath)
