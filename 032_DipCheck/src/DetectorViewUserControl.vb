@@ -18,7 +18,7 @@ Public Class DetectorViewUserControl
         Set(ByVal value As Short)
             _noRows = value
             ' VB upper bounds are inclusive, so the array holds one spare row and column. The
-            ' mouse handlers clamp an index to _noRows or _noPixels, and that index stays inside
+            ' tooltip handler clamps an index to _noRows or _noPixels, and that index stays inside
             ' the array.
             ReDim _Data(_noRows, _noPixels)
             ResizeToGetSameSpotSizes(Me.Width, Me.Height)
@@ -204,11 +204,11 @@ Public Class DetectorViewUserControl
     End Sub
 
     ''' <summary>
-    ''' When either count is zero, the previous spot size is kept. A result below 1 is raised to 1,
+    ''' When either count is zero or less, the previous spot size is kept. A result below 1 is raised to 1,
     ''' so the mouse handlers never divide by zero.
     ''' </summary>
     Private Sub UpdateSpotSize(ByVal maxWidth As Integer, ByVal maxHeight As Integer)
-        If _noPixels = 0 Or _noRows = 0 Then
+        If _noPixels <= 0 Or _noRows <= 0 Then
             Return
         End If
 
@@ -330,8 +330,8 @@ Public Class DetectorViewUserControl
         Try
             ' Pixel to index by truncation. For example, y = 37 with 4-pixel spots is row 9.
             _currentRow = CType(Math.Truncate(e.Y / _spotHeight), Short)
-            If (_currentRow > _noRows) Then
-                _currentRow = _noRows
+            If (_currentRow >= _noRows) Then
+                _currentRow = CType(_noRows - 1, Short)
             End If
             RaiseEvent RightBarClick(Me, New BarClickEventArgs(_currentRow, -1))
             Me.Refresh()
@@ -344,8 +344,8 @@ Public Class DetectorViewUserControl
     Private Sub bottomBar_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles bottomBar.MouseUp
         Try
             _currentPixel = CType(Math.Truncate(e.X / _spotWidth), Short)
-            If (_currentPixel > _noPixels) Then
-                _currentPixel = _noPixels
+            If (_currentPixel >= _noPixels) Then
+                _currentPixel = CType(_noPixels - 1, Short)
             End If
             RaiseEvent BottomBarClick(Me, New BarClickEventArgs(-1, _currentPixel))
             Me.Refresh()
@@ -357,13 +357,13 @@ Public Class DetectorViewUserControl
     Private Sub gridPanel_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles gridPanel.MouseUp
         Try
             _currentRow = CType(Math.Truncate(e.Y / _spotHeight), Short)
-            If (_currentRow > _noRows) Then
-                _currentRow = _noRows
+            If (_currentRow >= _noRows) Then
+                _currentRow = CType(_noRows - 1, Short)
             End If
 
             _currentPixel = CType(Math.Truncate(e.X / _spotWidth), Short)
-            If (_currentPixel > _noPixels) Then
-                _currentPixel = _noPixels
+            If (_currentPixel >= _noPixels) Then
+                _currentPixel = CType(_noPixels - 1, Short)
             End If
             RaiseEvent CellClick(Me, New BarClickEventArgs(_currentRow, _currentPixel))
             Me.Refresh()
@@ -400,6 +400,7 @@ Public Class DetectorViewUserControl
             G = gridPanel.CreateGraphics()
             ' Marks are painted straight onto the bars on every grid repaint, after the bitmap.
             G.DrawImageUnscaled(_gridBitmap, 0, 0)
+            G.Dispose()
 
             If (_currentPixel >= 0) Then
                 G = bottomBar.CreateGraphics()
