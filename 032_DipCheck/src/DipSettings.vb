@@ -717,8 +717,9 @@ Imports AxBCOMLNKLib
     Private Sub AddSpracSpotMapRows(ByVal detectorRowMin As Integer, ByVal detectorRowMax As Integer)
         Dim row As RowData
 
-        ' Appends to the existing table. UpdateSpracSpotMapRow finds rows by position, so
+        ' Rebuilds the table from empty. UpdateSpracSpotMapRow finds rows by position, so
         ' positions line up only when the table starts empty.
+        Me._spotMapTable.Clear()
         For detectorRow As Integer = detectorRowMin To detectorRowMax
             row = New RowData()
             row.Row = detectorRow
@@ -857,6 +858,7 @@ Imports AxBCOMLNKLib
                     RaiseEvent StateChanged(FetchState.InitiatingFailed)
             End Select
         Catch systemException As Exception
+            MessageBox.Show(systemException.Message, "Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
     End Sub
     ''' <summary>
