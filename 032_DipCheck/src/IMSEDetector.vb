@@ -139,9 +139,9 @@ Public Class IMSEDetector
             Return -1
         End If
 
-        ' Math.Round rounds halves to even. Example: w=2 and detector row 2 gives Round(0.5)+1 =
+        ' Math.Floor keeps each detector row in its own block. Example: w=2 and detector row 2 gives Floor(0.5)+1 =
         ' 1.
-        Return CInt((Math.Round((detectorRow - 1) / adRowWidth) + 1))
+        Return CInt((Math.Floor((detectorRow - 1) / adRowWidth) + 1))
     End Function
 
     <CLSCompliant(False)> _
