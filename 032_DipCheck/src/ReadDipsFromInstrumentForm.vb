@@ -175,8 +175,8 @@ Public Class ReadDipsFromInstrumentForm
     ' "Curve id 1 is for row 1 and spot 2"
     '
     Private Sub ParseDipsResult(ByVal result As String)
-        ' A line containing "=" starts a new curve and flushes the previous one. Other lines are
-        ' appended with ";". "END_OF_DATA" flushes without starting a new curve.
+        ' A line containing "=" starts a new curve and flushes the previous one. Other non-empty lines
+        ' are appended with ";". "END_OF_DATA" flushes without starting a new curve.
         Dim dataString As String = ""
         ' Splitting is on line feed only.
         Dim lines() As String = result.Split(Microsoft.VisualBasic.ChrW(10))
@@ -191,7 +191,7 @@ Public Class ReadDipsFromInstrumentForm
                     AddCurve(dataString)
                 End If
                 dataString = line
-            Else
+            ElseIf line.Length > 0 Then
                 dataString = dataString & ";" & line
             End If
         Next
@@ -502,6 +502,7 @@ Public Class ReadDipsFromInstrumentForm
             Else
                 Dim SD As DetectorRowDialog = New DetectorRowDialog(_dipSettings)
                 SD.ShowDialog()
+                SD.Dispose()
             End If
         Catch ex As Exception
             ExceptionManager.Instance.ShowDialog(Me, ex)
@@ -516,7 +517,7 @@ Public Class ReadDipsFromInstrumentForm
             If _dipSettings.SpotMapLink Is Nothing OrElse _dipSettings.SpotMapLink.ConnectionState <> 3 Then
                 MessageManager.Instance.ShowDialog(Me, "DipCheckMessages", "NoConnectionWithInstrument")
             Else
-                If _lightForm Is Nothing Then
+                If _lightForm Is Nothing OrElse _lightForm.IsDisposed Then
                     _lightForm = New LightIntensityDialog(_dipSettings.ProcessingUnit)
                     ' As an owned form, the dialog stays above this form and is minimized and
                     ' closed with it.
@@ -542,6 +543,7 @@ Public Class ReadDipsFromInstrumentForm
                 f1.ShowDialog()
                 ' This takes the value after the dialog closes, whatever button closed it.
                 _dipSettings.TemporaryLedLastCurrent = f1.GetLedLastCurrent()
+                f1.Dispose()
             End If
         Catch ex As Exception
             ExceptionManager.Instance.ShowDialog(Me, ex)
@@ -650,6 +652,7 @@ Public Class ReadDipsFromInstrumentForm
         Try
             Dim about As New AboutForm()
             about.ShowDialog()
+            about.Dispose()
         Catch ex As Exception
             ExceptionManager.Instance.ShowDialog(Me, ex)
         End Try
