@@ -19,8 +19,9 @@ Public Class ViewFromFileForm
       ' Dump curve names carry no RAW, NORM, Fc= or Spot= text, so these filters would hide every
       ' curve.
       _filterGroupBox.Enabled = False
-      Dim reader As System.IO.StreamReader = f.OpenText
-      ReadDMPfile(reader.ReadToEnd)
+      Using reader As System.IO.StreamReader = f.OpenText
+        ReadDMPfile(reader.ReadToEnd)
+      End Using
       Me.Text &= " - " & filePath
     Else
       config = New Configuration.IniConfiguration("Foo", filePath, True)
@@ -256,7 +257,7 @@ Public Class ViewFromFileForm
 
     tempStr = dataString.Split("=")
     arrayString = tempStr(0).Split(",")
-    dipsString = tempStr(1).Split(";")
+    dipsString = tempStr(1).Split(New Char() {";"c}, StringSplitOptions.RemoveEmptyEntries)
 
     Dim index As Integer = _curveHashtable.Count + 1
 
@@ -310,6 +311,9 @@ Public Class ViewFromFileForm
 
     Try
       ' clean up
+      If Not _currentCurve Is Nothing Then
+        _currentCurve.MarkerStyle = BChartMarkerStyles.None
+      End If
       _currentCurve = Nothing
       _dipComboBox.Items.Clear()
       Dim showCurve As Boolean
