@@ -118,7 +118,9 @@ Public Class XYCurve
     Public Sub AddXYArrays(ByVal xArray() As Double, ByVal yArray() As Double)
         Dim xPtr As IntPtr
         Dim yPtr As IntPtr
+        Dim e As Int32
 
+        Try
         ' An empty xArray throws IndexOutOfRangeException at xArray(0). The buffer size is element
         ' size times length; for example, 100 Doubles need 800 bytes.
         xPtr = Marshal.AllocCoTaskMem(Marshal.SizeOf(xArray(0)) * xArray.Length)
@@ -128,7 +130,6 @@ Public Class XYCurve
 		
 		Marshal.Copy(yArray, 0, yPtr, yArray.Length)
 
-		Dim e As Int32
 		' Only the shorter length is sent, so 5 X values with 3 Y values give 3 points. The
 		' addresses are passed as pointers.
 		e = BChart5.cCrvXYSetArrays(
@@ -140,9 +141,11 @@ Public Class XYCurve
 		yPtr
 		)
 
+		Finally
 		' The buffers are freed right after the call, before its result is checked.
 		Marshal.FreeCoTaskMem(xPtr)
 		Marshal.FreeCoTaskMem(yPtr)
+		End Try
 
 		' Only negative results are treated as errors here.
 		If e < 0 Then
@@ -153,7 +156,9 @@ Public Class XYCurve
     Public Sub AddXYArrays(ByVal xArray() As Single, ByVal yArray() As Single)
         Dim xPtr As IntPtr
         Dim yPtr As IntPtr
+        Dim e As Int32
 
+        Try
         ' Same steps as the Double overload with 4-byte elements; for example, 100 Singles need
         ' 400 bytes.
         xPtr = Marshal.AllocCoTaskMem(Marshal.SizeOf(xArray(0)) * xArray.Length)
@@ -163,7 +168,6 @@ Public Class XYCurve
 		
 		Marshal.Copy(yArray, 0, yPtr, yArray.Length)
 
-		Dim e As Int32
 		e = BChart5.cCrvXYSetArrays(
 										Me._chartId,
 		Me._curveId,
@@ -173,8 +177,10 @@ Public Class XYCurve
 		yPtr
 		)
 
+		Finally
 		Marshal.FreeCoTaskMem(xPtr)
 		Marshal.FreeCoTaskMem(yPtr)
+		End Try
 
 		If e < 0 Then
 			Throw New ChartException(e)
