@@ -229,7 +229,7 @@ Friend Class CalibChFrm
         BComLnk1.ComPort = 0
 
         bConnection_gb = False
-        StatusBar1.Items(0).Image = ImageList1.Images(2)
+        StatusBar1.Items(0).Image = ImageList1.Images(1)
         StatusBar1.Items(0).Text = "Not Connected"
         MsgBox("Connection lost!" & vbNewLine & "Closing down application.", MsgBoxStyle.Exclamation + _
                MsgBoxStyle.OkOnly, "Chip Insertion Band Calibration ")
@@ -390,8 +390,8 @@ Friend Class CalibChFrm
         If lCurrentPosition <= lDeliverPosition Then
             'Disable buttons until configFlag is finished
             call EnableUI(false)
-            ' "1" & Str(4620) becomes "1 4620" through the same leading space.
-            BComLnk1.QueueSpawn = "wr chipa  0x0003 1" & Str(lSteps) & " 65000"
+            ' "1 " & Trim(Str(4620)) becomes "1 4620", and a negative count keeps its separating space.
+            BComLnk1.QueueSpawn = "wr chipa  0x0003 1 " & Trim(Str(lSteps)) & " 65000"
             'Calibrate
             lCurrentPosition = lSteps + lCurrentPosition
             Text2.Text = ""
