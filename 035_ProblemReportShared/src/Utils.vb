@@ -174,7 +174,7 @@ Public NotInheritable Class Utils
             _pageNo = _pageNo + 1
             e.HasMorePages = True 'We are still printing
             textToPrintStartlineNo = (_pageNo - 1) * maxNoOfLinesPerPage
-            textToPrintEndlineNo = (_pageNo * maxNoOfLinesPerPage) - 1
+            textToPrintEndlineNo = _pageNo * maxNoOfLinesPerPage
 
             e.Graphics.DrawString(GetFromLineToLine(_textToPrint, textToPrintStartlineNo, textToPrintEndlineNo, maxNoOfCharsPerLine), theFont, printingArea, bounds)
             ' The page number goes at the top of the printable area, 60 units in from its width.
@@ -219,7 +219,9 @@ Public NotInheritable Class Utils
         While theWord <> keyWord And theStream.Peek >= 0
             theWord = theWord & CChar(ChrW(theStream.Read))
             ' theWord stays a prefix of keyWord, so the Substring never exceeds keyWord's length.
-            If theWord <> keyWord.Substring(0, theWord.Length) Then theWord = ""
+            While theWord.Length > 0 AndAlso theWord <> keyWord.Substring(0, theWord.Length)
+                theWord = theWord.Substring(1)
+            End While
         End While
     End Sub
 
@@ -270,7 +272,7 @@ Public NotInheritable Class Utils
                     If line.Trim.ToUpper.StartsWith(key) Then
                         ' The key must be followed by = after trimming, so searching for Port
                         ' skips Port2=5. Example: logDir = C:\Temp returns C:\Temp.
-                        line = line.Substring(key.Length).Trim
+                        line = line.Trim.Substring(key.Length).Trim
                         If line.StartsWith("=") Then Exit Do 'Match
                     End If
                 Loop
