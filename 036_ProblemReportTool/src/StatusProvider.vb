@@ -25,6 +25,10 @@ Public Class StatusProvider
 	''' </summary>
 	Public Sub AddSubProgress(ByVal percentOfTotal As Integer, Optional ByVal subProgressMax As Integer = 100)
 		_totalProgressOffset += _subProgressPercentOfTotal
+		_lastProgressValue = _totalProgressOffset
+		If Not _worker Is Nothing Then
+			_worker.ReportProgress(_totalProgressOffset)
+		End If
 		RaiseEvent OnShowProgress(_totalProgressOffset)
 		' Lets the UI repaint while the work runs on the UI thread.
 		Application.DoEvents()
