@@ -285,7 +285,7 @@ Public Class SystemInfoProvider
       Dim regkeys As New Collections.Specialized.StringCollection
 
       For Each productName As String In regKeyfbi.GetSubKeyNames
-
+        Try
         Dim regKeyfbi2 As RegistryKey = regKeyfbi.OpenSubKey(productName)
         Dim regVersion As String = CStr(regKeyfbi2.GetValue("Version"))
         Dim regPath As String = CStr(regKeyfbi2.GetValue("Path"))
@@ -306,6 +306,9 @@ Public Class SystemInfoProvider
           regkeys.Add(regName & " v:" & regVersion)
         End If
         regKeyfbi2.Close()
+        Catch exKey As Exception
+          regkeys.Add("#Reg exception: " & productName)
+        End Try
       Next
 
       regKeyfbi.Close()
@@ -328,7 +331,7 @@ Public Class SystemInfoProvider
   Friend Overloads Shared Function GetInstalledSolratoSwPaths() As String()
     'Collects paths where the log shall bee searched from
     Dim productPath As String
-    Dim regKeyfbi As RegistryKey = Registry.LocalMachine.OpenSubKey("SOFTWARE").OpenSubKey("Solrato")
+    Dim regKeyfbi As RegistryKey = Registry.LocalMachine.OpenSubKey("SOFTWARE\Solrato")
     If regKeyfbi IsNot Nothing Then
 
       Dim regPathList As New ArrayList
@@ -341,8 +344,10 @@ Public Class SystemInfoProvider
           regPathList.Add(productPath)
 
         End If
+        regKeyfbi2.Close()
 
       Next
+      regKeyfbi.Close()
 
       ' With no Path values, this declares regPaths(-1), which is a zero-length array, so callers
       ' loop zero times.
@@ -421,8 +426,12 @@ Public Class SystemInfoProvider
     reportDs.InformationItem.AddInformationItemRow("Decimal separator", _separatorDecimal, infoType)
     reportDs.InformationItem.AddInformationItemRow("Digit group separator", _separatorDigitGroup, infoType)
     reportDs.InformationItem.AddInformationItemRow("List separator", _separatorList, infoType)
-    ' TickCount is in milliseconds. For example, 5,400,000 ms / 1000 / 3600 = 1.5 h.
-    reportDs.InformationItem.AddInformationItemRow("Time since boot", (Environment.TickCount / 1000 / 3600).ToString("0.0") & " h", infoType)
+    ' LastBootUpTime is a WMI datetime, converted to local time. For example, 90 minutes after boot gives 1.5 h.
+    Try
+      reportDs.InformationItem.AddInformationItemRow("Time since boot", (Now - ManagementDateTimeConverter.ToDateTime(GetWMIInfo(GetManagementObjectCollection("Win32_OperatingSystem"), "LastBootUpTime"))).TotalHours.ToString("0.0") & " h", infoType)
+    Catch ex As Exception
+      reportDs.InformationItem.AddInformationItemRow("Time since boot", "No info: " & ex.Message, infoType)
+    End Try
     reportDs.InformationItem.AddInformationItemRow("Temp folder", System.IO.Path.GetTempPath, infoType)
 
     Dim theCollection As ManagementObjectCollection
@@ -590,8 +599,8 @@ Public Class SystemInfoProvider
     Me._drives = New String(physicalDriveObjectCollection.Count - 1) {}
     Me._driveInfo = New String(physicalDriveObjectCollection.Count - 1) {}
     Dim driveName, driveInfo, driveType, freeSpaceGB, driveCapacity As String
-    Try
-      For i As Integer = 0 To physicalDriveObjectCollection.Count - 1
+    For i As Integer = 0 To physicalDriveObjectCollection.Count - 1
+      Try
 
         'Find drive
         freeSpaceGB = ""
@@ -602,8 +611,8 @@ Public Class SystemInfoProvider
         Dim mediaType As String = GetWMIInfo(physicalDriveObjectCollection, "MediaType", i)
         ' Drives that are not fixed disks keep only the drive type text.
         driveInfo = driveType
-        Dim freeSpaceBytes As Double
-        Dim capacityBytes As Double
+        Dim freeSpaceBytes As Double = 0
+        Dim capacityBytes As Double = 0
         ' Do not consider cd-drives.
         If mediaType = "12" Then
           'mediaType 12 means Fixed hard disk that is most probably local
@@ -628,10 +637,9 @@ Public Class SystemInfoProvider
 
           'Drive information from diskdrive collection
           Try
-            ' driveCount counts only the fixed disks met so far, so the Nth fixed logical disk is
-            ' paired with the Nth Win32_DiskDrive instance by position. Nothing else ties a
-            ' logical drive to a physical disk here.
-            capacityBytes = CDbl(GetWMIInfo(diskDriveObjectCollection, "Size", driveCount))
+            ' The logical disk is traced through its partition to the Win32_DiskDrive instance
+            ' it lies on.
+            capacityBytes = GetPhysicalDiskSize(physicalDriveObjectCollection, i)
           Catch ex As Exception
             'Do not report error
           End Try
@@ -645,10 +653,11 @@ Public Class SystemInfoProvider
         'This info will be added outside this index
         Me._drives(i) = driveName
         Me._driveInfo(i) = driveInfo
-      Next
-    Catch ex As Exception
-      'Do not report error
-    End Try
+      Catch ex As Exception
+        Me._drives(i) = "# " & CStr(i)
+        Me._driveInfo(i) = "No info: " & ex.Message
+      End Try
+    Next
 
     status.ShowSubProgress(90)
   End Sub
@@ -707,6 +716,22 @@ Public Class SystemInfoProvider
       Return ""
     End If
 
+  End Function
+
+  'Returns the size in bytes of the physical disk holding the logical disk at the given index, or 0
+  Private Shared Function GetPhysicalDiskSize(ByVal theCollection As ManagementObjectCollection, ByVal targetIndexBaseZero As Integer) As Double
+    Dim currentIndex As Integer = 0
+    For Each logicalDisk As ManagementObject In theCollection
+      If currentIndex = targetIndexBaseZero Then
+        For Each partition As ManagementObject In logicalDisk.GetRelated("Win32_DiskPartition")
+          For Each disk As ManagementObject In partition.GetRelated("Win32_DiskDrive")
+            Return CDbl(disk("Size"))
+          Next
+        Next
+      End If
+      currentIndex += 1
+    Next
+    Return 0
   End Function
 
   ''' <summary>
