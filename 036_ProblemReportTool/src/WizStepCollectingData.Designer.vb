@@ -7,6 +7,15 @@ Partial Class WizStepCollectingData
     Friend WithEvents _mainGroupBox As System.Windows.Forms.GroupBox
     'Required by the Windows Form Designer
     Private components As System.ComponentModel.IContainer
+    Protected Overrides Sub Dispose(ByVal disposing As Boolean)
+        Try
+            If disposing AndAlso components IsNot Nothing Then
+                components.Dispose()
+            End If
+        Finally
+            MyBase.Dispose(disposing)
+        End Try
+    End Sub
     'NOTE: The following procedure is required by the Windows Form Designer
     'It can be modified using the Windows Form Designer.  
     'Do not modify it using the code editor.
