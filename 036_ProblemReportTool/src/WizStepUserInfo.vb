@@ -40,7 +40,7 @@ Friend Class WizStepUserInfo
     End Sub
 
     Friend Overrides Sub TestAllControlsValid()
-        Dim regexEMailPattern As String = "[\w-\.]+@([\w-]+\.)+[\w-]"
+        Dim regexEMailPattern As String = "^[^@\s]+@([\w-]+\.)+[\w-]+$"
         ' Lower-casing and trimming apply only to this check; SendLocalInfo sends the untrimmed
         ' text.
         Dim EmailString As String = _tbxEmail.Text.ToLower.Trim
