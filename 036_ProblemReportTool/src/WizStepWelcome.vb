@@ -187,7 +187,6 @@ Friend Class WizStepWelcome
             ErrorOccured(ex)
         Finally
             If g IsNot Nothing Then
-                g.Dispose()
                 g = Nothing
             End If
         End Try
