@@ -278,7 +278,11 @@ Partial Public Class WizardContext
         End If
 
         Cursor.Current = Cursors.Default
-        MessageBox.Show(errorMessage, ProblemReportShared.Utils.ConfigurationItems.FormHeaderText, MessageBoxButtons.OK, errorIcon)
+        Dim caption As String = String.Empty
+        If ProblemReportShared.Utils.ConfigurationItems IsNot Nothing Then
+            caption = ProblemReportShared.Utils.ConfigurationItems.FormHeaderText
+        End If
+        MessageBox.Show(errorMessage, caption, MessageBoxButtons.OK, errorIcon)
         If forceClose Then
             Dim wizEventArgs As New WizCloseEventArgs(WizCloseEventType.FORCE_CLOSE)
             RaiseEvent WizardCloseEvent(Me, wizEventArgs)
@@ -473,12 +477,13 @@ Partial Public Class WizardContext
             Application.DoEvents()
             Application.DoEvents()
             Me.Cursor = Cursors.WaitCursor
-            For Each wizStep As WizStepBase In Me._myWizardSteps
-                wizStep.WizardInfoChanged = False
-            Next
 
             ' The whole report data set, including every collected class, is written as XML.
             Me._myInfo.WriteXml(e.FileName)
+
+            For Each wizStep As WizStepBase In Me._myWizardSteps
+                wizStep.WizardInfoChanged = False
+            Next
 
         Catch ex As Exception
             Me.HandleException(New ProblemReportException("Error occurred while attempting to save file " & e.FileName, False, ex))
