@@ -6,9 +6,13 @@ Imports System.Threading
 Friend Class DelayTimer
 
     Private _active As Boolean
+    Private _pending As Integer
 
     Friend Sub StartTimer()
-        _active = True
+        SyncLock Me
+            _pending += 1
+            _active = True
+        End SyncLock
 
         Dim delayTimerThreadDelegate As New System.Threading.ThreadStart(AddressOf RunTimer)
         Dim delayTimerThread As New Thread(delayTimerThreadDelegate)
@@ -19,7 +23,10 @@ Friend Class DelayTimer
     Private Sub RunTimer()
         Thread.Sleep(100)
         SyncLock Me
-            _active = False
+            _pending -= 1
+            If _pending = 0 Then
+                _active = False
+            End If
         End SyncLock
     End Sub
 
