@@ -82,6 +82,9 @@ Public Class WizardNavigatorUserControl
             ' also switches to SHOW_PROBLEM_MESSAGE through the property, so the change event
             ' fires.
             If Value = False And Me.CanNotProceedBehaviour = BehaviourOnCanNotProceed.NO_ACTION Then
+                Me._mnuDisableNext.Checked = False
+                Me._mnuShowExpectedInput.Checked = True
+                Me._mnuNoValidation.Checked = False
                 CanNotProceedBehaviour = BehaviourOnCanNotProceed.SHOW_PROBLEM_MESSAGE
                 Invalidate()
             End If
@@ -264,7 +267,7 @@ Public Class WizardNavigatorUserControl
                             End If
                         Next
                     End If
-                Loop Until increase
+                Loop Until increase Or _currentWizardStep <= 1
             End If
 
             wasFirstStep = (Me.CurrentWizardStepBaseOne = 1)
@@ -353,10 +356,14 @@ Public Class WizardNavigatorUserControl
             Dim xStepStart As Integer = (_currentWizardStep - 1) * stepTotalWidth
 
             ' setup the "current step"
-            g.FillRectangle(New SolidBrush(_markerColor), New Rectangle(xStepStart, 0, stepTotalWidth, _wizardProgressPanel.Height))
+            Using markerBrush As New SolidBrush(_markerColor)
+                g.FillRectangle(markerBrush, New Rectangle(xStepStart, 0, stepTotalWidth, _wizardProgressPanel.Height))
+            End Using
 
             ' setup previous steps
-            g.FillRectangle(New SolidBrush(_backgroundColor), New Rectangle(0, 0, xStepStart, _wizardProgressPanel.Height))
+            Using backBrush As New SolidBrush(_backgroundColor)
+                g.FillRectangle(backBrush, New Rectangle(0, 0, xStepStart, _wizardProgressPanel.Height))
+            End Using
 
             ' Setup Next (should be disabled if next least comes false)
             Dim c As Color = _backgroundColor
@@ -366,7 +373,9 @@ Public Class WizardNavigatorUserControl
             If Me.CanProceed = False And Me.CanNotProceedBehaviour = BehaviourOnCanNotProceed.DISABLE_NEXT Then
                 c = Me.BackColor
             End If
-            g.FillRectangle(New SolidBrush(c), New Rectangle(xStepStart + stepTotalWidth, 0, _wizardProgressPanel.Width - (xStepStart + stepTotalWidth), _wizardProgressPanel.Height))
+            Using nextBrush As New SolidBrush(c)
+                g.FillRectangle(nextBrush, New Rectangle(xStepStart + stepTotalWidth, 0, _wizardProgressPanel.Width - (xStepStart + stepTotalWidth), _wizardProgressPanel.Height))
+            End Using
 
             Dim newBrightness As Double
             Dim newBrightness2 As Double
@@ -410,6 +419,8 @@ Public Class WizardNavigatorUserControl
                 newBrightness = brightness + (1 - brightness) * 0.125F
                 newBrightness2 = brightness * 0.75F
                 col = ColorByHSLProvider.GetColorByHSLProgramatic(_markerColor.GetHue, _markerColor.GetSaturation / 2, newBrightness, True)
+                If pen IsNot Nothing Then pen.Dispose()
+                If pen2 IsNot Nothing Then pen2.Dispose()
                 col2 = ColorByHSLProvider.GetColorByHSLProgramatic(_markerColor.GetHue, _markerColor.GetSaturation, newBrightness2, True)
                 pen = New Drawing.Pen(col, delimiterWidth)
                 pen2 = New Drawing.Pen(col2, delimiterWidth)
@@ -613,7 +624,7 @@ Public Class WizardNavigatorUserControl
                         End If
                     End If
 
-                    If e.X > (xStepStart + stepTotalWidth) And (Not CanProceed Or CanNotProceedBehaviour = BehaviourOnCanNotProceed.NO_ACTION) Then
+                    If e.X > (xStepStart + stepTotalWidth) And (Not CanProceed And CanNotProceedBehaviour <> BehaviourOnCanNotProceed.NO_ACTION) Then
                         Me.Cursor = Cursors.No
                     ElseIf e.X > xStepStart And e.X < (xStepStart + stepTotalWidth) Then
                         Me.Cursor = Cursors.Hand
