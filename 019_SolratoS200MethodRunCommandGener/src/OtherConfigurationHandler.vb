@@ -222,6 +222,7 @@ Public Class OtherConfigurationHandler
             End If
         Next
         OtherConfiguration.Instance.SetCoInjectReportPoints(ReportPointsList)
+        ReportPointsList = New ArrayList
 
         For Each ReportPointsNode In section
             If ReportPointsNode.Name.Equals("mixInjectReportPoints") Then
