@@ -138,12 +138,13 @@ Public Class OtherConfigurationHandler
         Dim key As String
         Dim value As String
         ' Each constraints element builds a new list. A purpose appearing twice keeps the last
-        ' list, and an unknown purpose is dropped. Every child must carry key and value
-        ' attributes, so an XML comment inside the element throws.
+        ' list, and an unknown purpose is dropped. Every child but an XML comment must carry key
+        ' and value attributes.
         For Each constraintsNode In section
             If constraintsNode.Name.Equals("constraints") Then
                 constraintsList = New KeyValueList
                 For Each constraintNode In constraintsNode
+                    If constraintNode.NodeType = XmlNodeType.Comment Then Continue For
                     key = constraintNode.Attributes("key").Value
                     value = constraintNode.Attributes("value").Value
                     constraintsList.Add(key, value)
@@ -173,6 +174,7 @@ Public Class OtherConfigurationHandler
             If settingsNode.Name.Equals("settings") Then
                 settingsList = New KeyValueList
                 For Each settingNode In settingsNode
+                    If settingNode.NodeType = XmlNodeType.Comment Then Continue For
                     key = settingNode.Attributes("key").Value
                     value = settingNode.Attributes("value").Value
                     settingsList.Add(key, value)
@@ -200,6 +202,7 @@ Public Class OtherConfigurationHandler
             If ReportPointsNode.Name.Equals("generalReportPoints") Then
                 ReportPointsList = New ArrayList
                 For Each reportPointNode In ReportPointsNode
+                    If reportPointNode.NodeType = XmlNodeType.Comment Then Continue For
                     ReportPointsList.Add(reportPointNode)
 
                 Next
@@ -215,6 +218,7 @@ Public Class OtherConfigurationHandler
             If ReportPointsNode.Name.Equals("coInjectReportPoints") Then
                 ReportPointsList = New ArrayList
                 For Each reportPointNode In ReportPointsNode
+                    If reportPointNode.NodeType = XmlNodeType.Comment Then Continue For
                     ReportPointsList.Add(reportPointNode)
 
                 Next
@@ -228,6 +232,7 @@ Public Class OtherConfigurationHandler
             If ReportPointsNode.Name.Equals("mixInjectReportPoints") Then
                 ReportPointsList = New ArrayList
                 For Each reportPointNode In ReportPointsNode
+                    If reportPointNode.NodeType = XmlNodeType.Comment Then Continue For
                     ReportPointsList.Add(reportPointNode)
 
                 Next
@@ -251,6 +256,7 @@ Public Class OtherConfigurationHandler
             If predefinedColumnsNode.Name.Equals("predefinedColumns") Then
                 columnList = New KeyValueList
                 For Each columNode In predefinedColumnsNode
+                    If columNode.NodeType = XmlNodeType.Comment Then Continue For
                     key = columNode.Attributes("key").Value
                     value = columNode.Attributes("name").Value
                     columnList.Add(key, value)

@@ -212,6 +212,7 @@ Public Class RegenerationConfigurationHandler
             If (cNode.Name.Equals("reportPoints")) Then
                 reportPointsList = New ArrayList
                 For Each cbNode As XmlNode In cNode
+                    If cbNode.NodeType = XmlNodeType.Comment Then Continue For
 
                     ' Children are stored as raw XmlNode objects, unparsed, so consumers read
                     ' their attributes themselves.
