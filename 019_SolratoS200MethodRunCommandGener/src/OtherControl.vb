@@ -1368,9 +1368,10 @@ Public Class OtherControl
         Try
             _uiUpdateInProgress = True
             EnterFlowPath()
-            _uiUpdateInProgress = False
         Catch ex As Exception
             ExceptionManager.Instance.ShowDialog(Me.ParentForm, ex)
+        Finally
+            _uiUpdateInProgress = False
         End Try
     End Sub
 
