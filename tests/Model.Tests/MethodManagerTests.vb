@@ -109,6 +109,23 @@ Public Class MethodManagerTests
         Assert.True(carryOver.Verify(message))
     End Sub
 
+    ''' <summary>
+    ''' The Regeneration command, loaded from bin/ (late bound), checked as a cycle checks it when
+    ''' its assay step has no variable columns (no user-defined list), reports a wrong flow rate
+    ''' once.
+    ''' </summary>
+    <Fact>
+    Public Sub VerificationReportsARegenerationFlowRateOnce()
+        Dim classes = NewMethod()
+        Dim cycle As CycleAdapter = AddCycleInAssayStep("Regenerate")
+        Dim regeneration As Object = cycle.GetCommand(cycle.InsertCommand(classes("Regeneration")))
+        Dim message As New StringBuilder
+
+        regeneration.FlowRate = 500
+        Assert.False(regeneration.Verify(Nothing, New KeyValueList, Nothing, message, BaseCommand.verificationMode.templateMode))
+        Assert.Equal(2, message.ToString().Split(New String() {"the flow rate is not valid"}, StringSplitOptions.None).Length)
+    End Sub
+
     <Fact>
     Public Sub VerificationFlagsAReportPointWithoutAName()
         Dim classes = NewMethod()
