@@ -409,11 +409,12 @@ Partial Public Class SampleControl
         '(Comment for him who checks the correctness of this code)
         UpdateSampleColumnsControl()
 
-        ' The flag is cleared only when both updates completed without an exception.
         _uiUpdateInProgress = False
       End If
 
     Catch exp As Exception
+      ' The flag is cleared after an error too, so later edits still reach the sample.
+      _uiUpdateInProgress = False
       ExceptionManagement.ExceptionManager.Instance.ShowDialog(Me.ParentForm, exp)
     End Try
 
