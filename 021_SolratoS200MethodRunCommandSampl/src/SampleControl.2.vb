@@ -487,6 +487,7 @@ Partial Public Class SampleControl
 
             _mixWithFractionTextBox.Enabled = False
             _mixWithFractionTextBox.Visible = True
+            _mixWithFractionUnitLabel.Visible = True
             _mixWithFractionVariableLabel.Visible = False
 
             _mixWithStabilizationPeriodCheckBox.Enabled = False
