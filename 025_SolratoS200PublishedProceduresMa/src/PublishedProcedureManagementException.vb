@@ -195,7 +195,7 @@ End Class
                End If
                ' The General stream is "Version=1", "Name=..." and "GUID=..." separated by line
                ' feeds, with a hash appended. Open parses this layout. A name containing a line
-               ' feed or "=" would be split or cut on reload.
+               ' feed would be split on reload.
                stringHash.Append("Version=1")
                stringHash.Append(Chr(10))
                stringHash.Append("Name=")
@@ -318,9 +318,9 @@ End Class
                Dim saParamPair As String()
                Dim i As Integer = 0
                While i < saLines.Length
-                   ' Every line must contain "=". Only the text between the first and second "="
-                   ' is kept as the value.
-                   saParamPair = saLines(i).Split("="c)
+                   ' Every line must contain "=". Only the first "=" splits the line, so the
+                   ' value may itself hold "=".
+                   saParamPair = saLines(i).Split(New Char() {"="c}, 2)
                    sParamName = saParamPair(0)
                    sParamValue = saParamPair(1)
                    ' Keys match case-insensitively. Unknown keys such as Version are ignored.
