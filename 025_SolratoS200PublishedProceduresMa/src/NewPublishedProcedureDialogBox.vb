@@ -28,7 +28,7 @@ Friend Class NewPublishedProcedureDialogBox
                                    ByVal templatesDirectory As String, _
                                    ByVal publishedProcedure As PublishedProcedureItem) As DialogResult
         Try
-            Dim instance As New NewPublishedProcedureDialogBox()
+            Using instance As New NewPublishedProcedureDialogBox()
             instance._publishedProcedure = publishedProcedure
             instance._templatesDirectory = templatesDirectory
             instance._saveAsDirectory = saveAsDirectory
@@ -39,6 +39,7 @@ Friend Class NewPublishedProcedureDialogBox
             ' On an exception the function ends without a Return, so the caller gets
             ' DialogResult.None.
             Return instance.DialogResult
+            End Using
         Catch ex As Exception
             Solrato.ExceptionManagement.ExceptionManager.Instance.ShowDialog(parent, ex)
         End Try
