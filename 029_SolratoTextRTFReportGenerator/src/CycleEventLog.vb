@@ -218,6 +218,7 @@ Public Class CycleEventLog
       If eventData.Length > 0 Then
          param = eventData.Split(New Char() {";"c})
          For Each p In param
+            If p.Length = 0 Then Continue For
             sb.Append(","c)
             Try
                Dim name As String = System.Enum.GetName(GetType(CycleEventParameters), Asc(p(0)))
