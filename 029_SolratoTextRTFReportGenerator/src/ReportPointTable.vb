@@ -429,9 +429,14 @@ CheckForNextMatch:
 
         Next lookupPairIndex
 
-        ' If no match column were found yet (either because data is not
-        ' indexed in any of the columns, or because there are no lookup
-        ' columns), then we must choose the fist column anyway.
+        ' With no lookup columns there is nothing to match against.
+        If lookupColumns.Count = 0 Then
+            Throw New RTFReportException(RTFReportExceptionType.CannotFindAMatch)
+        End If
+
+        ' If no match column were found yet (because data is not
+        ' indexed in any of the columns), then we must choose the
+        ' fist column anyway.
         If initialLookupColumn Is Nothing Then
             initialLookupColumn = DirectCast(lookupColumns(0), ColumnData)
         End If
