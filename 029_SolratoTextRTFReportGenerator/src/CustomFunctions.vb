@@ -291,10 +291,12 @@ Module CustomFunctions
                     ' which is remembered for the next dialog. A cancel returns #NA and
                     ' nothing is saved.
                     guiInitialPath = Environment.CurrentDirectory
+                    dlg.Dispose()
                     Return Token.CreateNA("#NA")
                 Else
                     guiInitialPath = Environment.CurrentDirectory
                     fileName = dlg.FileName
+                    dlg.Dispose()
                 End If
             Else
                 ' A name with no slash goes to My Documents. Any slash keeps the path as
