@@ -256,7 +256,7 @@ Partial Friend Class OptionDlg
          BackBtn.Height = 23
          BackBtn.Width = 75
          BackBtn.Top = HelpBtn.Top
-         BackBtn.Left = NextBtn.Left - BackBtn.Width + 1
+         BackBtn.Left = NextBtn.Left - BackBtn.Width
 
       Catch ex As Exception
          ControlSoftware.ShowExceptionMessage(Me, ex)

@@ -249,7 +249,7 @@ Friend Class ResultDlg
 			BackBtn.Height = 23
 			BackBtn.Width = 75
 			BackBtn.Top = HelpBtn.Top
-			BackBtn.Left = NextBtn.Left - BackBtn.Width + 1
+			BackBtn.Left = NextBtn.Left - BackBtn.Width
 			
 		Catch ex As System.Exception
 			ControlSoftware.ShowExceptionMessage(Me, ex)
