@@ -318,10 +318,10 @@ Friend Class PowerDlg
                 End If
             End If
 
-            bDisableClose_lc = False
-
         Catch ex As Exception
             ControlSoftware.ShowExceptionMessage(Me, ex)
+        Finally
+            bDisableClose_lc = False
         End Try
     End Function
 
