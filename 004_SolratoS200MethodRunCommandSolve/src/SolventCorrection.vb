@@ -377,13 +377,12 @@ Public Class SolventCorrection
 				eResult = False
 			End If
 		Else
-               ' When userDefinedVariables is Nothing, IsFieldUserDefined returns False for every
-               ' field. The second pass below then also checks every field, so any failing field
-               ' appends its message in both passes.
+               ' When userDefinedVariables is Nothing, only the first pass checks the fields, so a
+               ' failing field appends its message once.
                If userDefinedVariables Is Nothing AndAlso Not VerifyMethodVariables(True, fieldList, methodValues, userDefinedVariables, message) Then
                    eResult = False
                End If
-               If Not VerifyMethodVariables(False, fieldList, methodValues, userDefinedVariables, message) Then    'sk
+               If userDefinedVariables IsNot Nothing AndAlso Not VerifyMethodVariables(False, fieldList, methodValues, userDefinedVariables, message) Then    'sk
                    eResult = False
                End If
 
