@@ -670,6 +670,7 @@ Partial Class DetectorViewForm
             Dim result As DialogResult
             rowForm = New ReadOptionsDialog(Me._settingsOrginal)
             result = rowForm.ShowDialog()
+            rowForm.Dispose()
             If result = DialogResult.OK Then
                 Me.detectorViewControl.RemoveGraphMarks()
                 ' With single selection the charts are cleared and wait for a click. With multiple
@@ -712,8 +713,8 @@ Partial Class DetectorViewForm
                 Exit Sub
             End If
             ' One instance is created and kept. It is owned by this form, and later clicks show
-            ' the same instance again.
-            If Me._lightForm Is Nothing Then
+            ' the same instance again until it is closed.
+            If Me._lightForm Is Nothing OrElse Me._lightForm.IsDisposed Then
                 Me._lightForm = New LightIntensityDialog(Me._settingsOrginal.ProcessingUnit)
                 Me.AddOwnedForm(Me._lightForm)
                 Me._lightForm.Show()
@@ -741,6 +742,7 @@ Partial Class DetectorViewForm
             ledLastCurrentForm.ShowDialog()
             ' The value is only stored as temporary and takes effect at the next read.
             Me._settingsOrginal.TemporaryLedLastCurrent = ledLastCurrentForm.GetLedLastCurrent()
+            ledLastCurrentForm.Dispose()
         Catch ex As Exception
             Solrato.ExceptionManagement.ExceptionManager.Instance.ShowDialog(Me, ex)
         Finally
@@ -825,6 +827,7 @@ Partial Class DetectorViewForm
             Dim aboutFrom As AboutForm
             aboutFrom = New AboutForm()
             aboutFrom.ShowDialog()
+            aboutFrom.Dispose()
         Catch ex As Exception
             Solrato.ExceptionManagement.ExceptionManager.Instance.ShowDialog(Me, ex)
         End Try
