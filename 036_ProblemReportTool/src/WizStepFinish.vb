@@ -74,7 +74,6 @@ Friend Class WizStepFinish
             oConf = Nothing
         Finally
             If Not g Is Nothing Then
-                g.Dispose()
                 g = Nothing
             End If
         End Try
