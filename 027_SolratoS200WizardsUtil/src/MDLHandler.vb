@@ -30,11 +30,6 @@ Public Class MDLHandler
         position = MDLCodeStr.IndexOf(APROG_START_FLOW)
         While position > -1
             Dim posFLOW As Integer = MDLCodeStr.IndexOf(FLOW, position + APROG_START_FLOW.Length)
-            If posFLOW = -1 Then
-                ' No Flow follows, so the markers left are removed.
-                mdlcode.Replace(APROG_START_FLOW, "")
-                Exit While
-            End If
             If posFLOW > -1 Then
                 Dim lineEndSeq As Integer = MDLCodeStr.IndexOf(Environment.NewLine, posFLOW)
                 If lineEndSeq = -1 Then
@@ -47,6 +42,10 @@ Public Class MDLHandler
                 ' Inserting text shifts positions, so the search copy is rebuilt and the scan
                 ' restarts from the top. The inserted text never holds the marker.
                 MDLCodeStr = mdlcode.ToString
+            Else
+                ' No Flow follows, so the markers left are removed.
+                mdlcode.Replace(APROG_START_FLOW, "")
+                Exit While
             End If
             position = MDLCodeStr.IndexOf(APROG_START_FLOW)
         End While
