@@ -600,18 +600,14 @@ Public MustInherit Class BChartCurveBase
 
         If Not Me._showInLegend Then
             ' A nonzero code from any of these calls is thrown, as in the property setters.
-            If e = 0 Then
-                e = BChart5.cCrvShowInLegend(Me._chartId, Me._curveId, 0)
-            End If
+            e = BChart5.cCrvShowInLegend(Me._chartId, Me._curveId, 0)
             If e <> 0 Then
                 Throw New ChartException(e)
             End If
         End If
 
         If Me._markerStyle <> BChartMarkerStyles.None Then
-            If e = 0 Then
-                e = BChart5.cCrvSetMarker(Me._chartId, Me._CurveId, Me._markerStyle, Me._markerSize, ColorTranslator.ToWin32(Me._markerColor))
-            End If
+            e = BChart5.cCrvSetMarker(Me._chartId, Me._CurveId, Me._markerStyle, Me._markerSize, ColorTranslator.ToWin32(Me._markerColor))
             If e <> 0 Then
                 Throw New ChartException(e)
             End If
