@@ -2,18 +2,7 @@ Imports System.IO
 Imports Solrato.S200.PublishedProceduresManagement
 
 ''' <summary>A new version whose save fails, as the New Version dialog takes it out again for a retry.</summary>
-Public Class FailedSaveTests
-    Implements IDisposable
-
-    Private ReadOnly _folder As String = Path.Combine(Path.GetTempPath(), "PublishedProceduresTests_" & Guid.NewGuid().ToString("N"))
-
-    Public Sub New()
-        Directory.CreateDirectory(_folder)
-    End Sub
-
-    Public Sub Dispose() Implements IDisposable.Dispose
-        Directory.Delete(_folder, True)
-    End Sub
+Partial Public Class PublishedProcedureTests
 
     <Fact>
     Public Sub RetryAfterAFailedSaveKeepsTheOtherVersionsAsTheyWere()

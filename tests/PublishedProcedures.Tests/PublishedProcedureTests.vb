@@ -1,7 +1,7 @@
 Imports System.IO
 Imports Solrato.S200.PublishedProceduresManagement
 
-Public Class PublishedProcedureTests
+Partial Public Class PublishedProcedureTests
     Implements IDisposable
 
     Private Const RUN_TEMPLATE As String = "<xmlBagCollection><Properties><AllowPublish>True</AllowPublish>" & _
@@ -18,15 +18,15 @@ Public Class PublishedProcedureTests
     End Sub
 
     ''' <summary>Publishes a run template as a new procedure, the way the New Procedure dialog saves it.</summary>
-    Private Function PublishNewProcedure(ByVal name As String) As String
-        Dim templateFile As String = Path.Combine(_folder, "kinetics.method")
+    Private Function PublishNewProcedure(ByVal name As String, Optional ByVal templateName As String = "kinetics.method", Optional ByVal comment As String = "Original version") As String
+        Dim templateFile As String = Path.Combine(_folder, templateName)
         File.WriteAllText(templateFile, RUN_TEMPLATE)
         Dim template As New Template
         template.LoadFromFile(templateFile)
 
         Dim procedure As New PublishedProcedureItem
         procedure.SetName(name)
-        Dim version As New PublishedProcedureVersionItem(procedure.GetNextProcedureVersionNumber, PublishedProcedureVersionType.Publish, Now.Date, "Original version")
+        Dim version As New PublishedProcedureVersionItem(procedure.GetNextProcedureVersionNumber, PublishedProcedureVersionType.Publish, Now.Date, comment)
         version.SetPublishedBy("tester")
         version.SetPublishedDate(Now.Date)
         version.SetRunTemplate(template)
