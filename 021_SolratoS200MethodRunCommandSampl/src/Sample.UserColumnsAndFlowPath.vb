@@ -168,13 +168,13 @@ Partial Public Class Sample
                 dataType = dynData.DynamicDataDescriptor.TypeOfData
                 Select Case dataType
                     ' Sample name and comment fields are never offered as variables.
-                    Case DynamicDataType.Solution, DynamicDataType.Solution
+                    Case DynamicDataType.Solution
                         Continue For
                 End Select
                 Select Case dataType
-                    ' Columns made by AddUsersDefinedColumn use SetTextNumeric, so they never
+                    ' Columns made by AddUsersDefinedColumn are typed UserDefinedColumn, so they never
                     ' appear among the original variables.
-                    Case DynamicDataType.UserDefinedColumn, DynamicDataType.UserDefinedColumn 'userdefined columns
+                    Case DynamicDataType.UserDefinedColumn 'userdefined columns
                         Continue For
                 End Select
                 variables.Add(dynData)
