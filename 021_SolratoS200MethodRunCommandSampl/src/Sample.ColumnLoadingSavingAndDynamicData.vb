@@ -520,7 +520,7 @@ Partial Public Class Sample
                           DynamicDataType.Volume, False, Nothing, 1, "", True, dataClass, SolutionType.Sample)
         ' Overfill gets only the fixed default _DEFAULT_OVER_FILL and no limits from the
         ' constraints.
-        valueFile = New IntegerRangeValue(CType(_DEFAULT_OVER_FILL, Integer))
+        valueFile = New IntegerRangeValue(_DEFAULT_OVER_FILL)
 
         CreateSystemData(dynamicDataDescriptor, valueFile, True)
 

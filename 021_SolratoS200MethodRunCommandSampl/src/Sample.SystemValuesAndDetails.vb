@@ -474,7 +474,7 @@ Partial Public Class Sample
         If currentField.IsVariable Then
             details.Add(currentField.UiText & ": varies by cycle")
         Else
-            details.Add(currentField.UiText & ": " & CStr(Me.FlowPath))
+            details.Add(currentField.UiText & ": " & Me.FlowPath)
         End If
 
         ' Single cycle kinetics lists neither the predip line nor "Mix: No".

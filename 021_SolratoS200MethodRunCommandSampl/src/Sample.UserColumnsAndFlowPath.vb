@@ -384,7 +384,7 @@ Partial Public Class Sample
         If dataField.IsVariable Then
             ' A variable sample name is written as its parameter identifier, with "#" removed and
             ' no quotes. A fixed name is written as a quoted literal.
-            str.Append((keyWordText & "_Sample" & Chr(34) & " " & CType(dataField, DataClassifierBase).ParameterIdentifier.Replace("#", "")).Trim())
+            str.Append((keyWordText & "_Sample" & Chr(34) & " " & dataField.ParameterIdentifier.Replace("#", "")).Trim())
         Else
             str.Append(keyWordText & "_Sample" & Chr(34) & " " & Chr(34) & SampleName & Chr(34))
         End If
@@ -443,7 +443,7 @@ Partial Public Class Sample
         If Me.UseMix Then
             dataField = CType(GetDataClassifierObject(_DYN_DATA_MIX_WITH_SOLUTION), FieldData)
             If dataField.IsVariable Then
-                str.Append(Environment.NewLine & keyWordText & "_MixSolution" & Chr(34) & " " & CType(dataField, DataClassifierBase).ParameterIdentifier.Replace("#", "").Trim())
+                str.Append(Environment.NewLine & keyWordText & "_MixSolution" & Chr(34) & " " & dataField.ParameterIdentifier.Replace("#", "").Trim())
             Else
                 str.Append(Environment.NewLine & keyWordText & "_MixSolution" & Chr(34) & " " & QuoteIfNeeded(MixWithSolution))
             End If
@@ -456,10 +456,10 @@ Partial Public Class Sample
             infix = dataField.DynamicDataDescriptor.KeywordPattern
             ' Numeric columns, which hold a FloatRangeValue, get "#" added to the keyword name.
             ' Text columns do not.
-            If TypeOf CType(dataField, DataClassifierBase).Value Is FloatRangeValue Then
-                str.Append(Environment.NewLine & (keyWordText & "_" & infix & "#" & Chr(34) & " " & CType(dataField, DataClassifierBase).ParameterIdentifier.Replace("#", "")).Trim())
+            If TypeOf dataField.Value Is FloatRangeValue Then
+                str.Append(Environment.NewLine & (keyWordText & "_" & infix & "#" & Chr(34) & " " & dataField.ParameterIdentifier.Replace("#", "")).Trim())
             Else
-                str.Append(Environment.NewLine & (keyWordText & "_" & infix & Chr(34) & " " & CType(dataField, DataClassifierBase).ParameterIdentifier.Replace("#", "")).Trim())
+                str.Append(Environment.NewLine & (keyWordText & "_" & infix & Chr(34) & " " & dataField.ParameterIdentifier.Replace("#", "")).Trim())
             End If
         Next
 
