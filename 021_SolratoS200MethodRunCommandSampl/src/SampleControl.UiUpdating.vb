@@ -184,7 +184,7 @@ Partial Public Class SampleControl
                 ' minus two. For example, 5 kinjects selects index 3. An entry must exist at that
                 ' index or the assignment throws.
                 If _numberOfKinjectsComboBox.SelectedIndex <> _sampleReference.NumberOfKinjects - 2 Then
-                    _numberOfKinjectsComboBox.SelectedIndex = CInt(_sampleReference.NumberOfKinjects) - 2
+                    _numberOfKinjectsComboBox.SelectedIndex = _sampleReference.NumberOfKinjects - 2
                 End If
             Else
                 ' A count of one or less is not offered, so the configured default is shown
@@ -626,7 +626,7 @@ Partial Public Class SampleControl
 
         ' A purpose not listed below leaves every panel as the previous call left it; only the
         ' label text above changes.
-        Select Case CStr(_sampleReference.Purpose)
+        Select Case _sampleReference.Purpose
             Case Sample.GetSpeedPurpose, Sample.GetQualityPurpose
                 _quickSceenPanel.Visible = False
                 _numberOfKinjectsComboBox.Visible = False
