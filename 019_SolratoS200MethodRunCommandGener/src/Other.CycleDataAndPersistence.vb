@@ -387,7 +387,7 @@ Partial Public Class Other
         'purpose
         Dim propertyNode As System.Xml.XmlNode = node.SelectSingleNode(_COMMAND_PURPOSE_ATTRIBUTE_NAME)
         ' Purpose is taken as raw text without checking it against the known purposes.
-        Purpose = CStr(propertyNode.InnerText)
+        Purpose = propertyNode.InnerText
 
         propertyNode = node.SelectSingleNode(_COMMAND_USE_PREDIP_ATTRIBUTE_NAME)
         If propertyNode.InnerText.Equals("True") Then
