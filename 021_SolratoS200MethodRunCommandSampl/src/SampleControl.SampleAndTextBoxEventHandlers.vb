@@ -473,7 +473,7 @@ Partial Public Class SampleControl
                 newText = e.KeyChar
             Else
                 ' Concatenate the key char to the end of the content that shall remain
-                newText = CType(lTextBox.Text, String) & e.KeyChar
+                newText = lTextBox.Text & e.KeyChar
             End If
 
             ' A rejected candidate cancels the keystroke by setting Handled. The reason written
@@ -557,7 +557,7 @@ Partial Public Class SampleControl
                 newText = e.KeyChar
             Else
                 ' Concatenate the key char to the end of the content that shall remain
-                newText = CType(lTextBox.Text, String) & e.KeyChar
+                newText = lTextBox.Text & e.KeyChar
             End If
 
             If _sampleReference.VerifySolutionName(newText, errorMessage) = False Then
@@ -588,7 +588,7 @@ Partial Public Class SampleControl
                 newText = e.KeyChar
             Else
                 ' Concatenate the key char to the end of the content that shall remain
-                newText = CType(lTextBox.Text, String) & e.KeyChar
+                newText = lTextBox.Text & e.KeyChar
             End If
 
             If _sampleReference.VerifySolutionName(newText, errorMessage) = False Then
