@@ -251,7 +251,7 @@ Partial Public Class Sample
   ''' Returns 0 or 1 so callers can sum the results into an error count.
   ''' </summary>
   Private Function VerifyFieldData(ByVal unconditionalVerification As Boolean, ByVal dynamicData As String, ByVal optionalMessageArgument As String, ByVal messageSection As String, ByVal messageKey As String, ByVal fieldList As KeyValueList, ByVal methodValues As KeyValueList, ByVal userDefinedVariables As Collections.Specialized.StringCollection, ByRef message As Text.StringBuilder) As Integer
-    Dim valueIsKnown As Boolean = True
+    Dim verified As Boolean = True
     ' it is only tested if at verification of Run Method the column it is shown
     If Not IsFieldUserDefined(userDefinedVariables, dynamicData) Or unconditionalVerification Then
       Dim field As FieldData = CType(GetDataClassifierObject(dynamicData), FieldData)
@@ -261,20 +261,20 @@ Partial Public Class Sample
         'Is variable
         If Not fieldList Is Nothing Then
           If Not VerifyValue(field, optionalMessageArgument, CType(fieldList.ItemValue(field.Id), String), messageSection, messageKey, message) Then
-            valueIsKnown = False
+            verified = False
           End If
         Else
           If Not VerifyValue(field, optionalMessageArgument, Nothing, messageSection, messageKey, message) Then
-            valueIsKnown = False
+            verified = False
           End If
         End If
       Else
         If Not VerifyValue(field, optionalMessageArgument, messageSection, messageKey, message) Then
-          valueIsKnown = False
+          verified = False
         End If
       End If
     End If
-    If valueIsKnown Then
+    If verified Then
       Return 0
     Else
       Return 1
