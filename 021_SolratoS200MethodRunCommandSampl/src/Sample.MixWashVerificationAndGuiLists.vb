@@ -26,8 +26,8 @@ Partial Public Class Sample
     ByVal message As StringBuilder) As Boolean
         Dim message_contents As New StringBuilder
         Dim VolumeTotalMixVial As Integer
-        Dim eoInFraction As Integer
-        Dim sopInKinjectDvs As Integer
+        Dim secondStepOverfill As Integer
+        Dim firstStepOverfill As Integer
         Dim errorMessage As String
         Dim volume As Integer
 
@@ -59,16 +59,16 @@ Partial Public Class Sample
             Select Case Purpose
 
                 Case _PURPOSE_QUALITY, _PURPOSE_SCK
-                    eoInFraction = MethodManager.Instance.CmdIfcReader.GetOverfill("Kinject", 2)
-                    sopInKinjectDvs = MethodManager.Instance.CmdIfcReader.GetOverfill("Kinject", 1)
+                    secondStepOverfill = MethodManager.Instance.CmdIfcReader.GetOverfill("Kinject", 2)
+                    firstStepOverfill = MethodManager.Instance.CmdIfcReader.GetOverfill("Kinject", 1)
                 Case _PURPOSE_SPEED
-                    eoInFraction = MethodManager.Instance.CmdIfcReader.GetOverfill("Inject", 2)
-                    sopInKinjectDvs = MethodManager.Instance.CmdIfcReader.GetOverfill("Inject", 1)
+                    secondStepOverfill = MethodManager.Instance.CmdIfcReader.GetOverfill("Inject", 2)
+                    firstStepOverfill = MethodManager.Instance.CmdIfcReader.GetOverfill("Inject", 1)
             End Select
             ' The total mix-vial volume is the mix volume plus both overfills plus the fixed
             ' dead volume. For example, a volume of 60 with overfills of 10 and 5 gives 60 +
             ' 10 + 5 + 20 = 95.
-            VolumeTotalMixVial = volume + eoInFraction + sopInKinjectDvs + _GUESSED_DEADVOLUME_IN_MIX_VIAL
+            VolumeTotalMixVial = volume + secondStepOverfill + firstStepOverfill + _GUESSED_DEADVOLUME_IN_MIX_VIAL
             ' A failure here returns False even though the mix volume itself passed.
             If GetDataClassifierObject(_DYN_DATA_TOTAL_MIX_VOL).Value.Verify(VolumeTotalMixVial, message_contents) = False Then
 
