@@ -647,7 +647,7 @@ Partial Public Class Other
         ' Verify wrote into extText. For fixed fields, a further sentence built from GuiName
         ' and CycleReference.name is added before the newline.
         If Not field.Value.Verify(value, extText) Then
-            Dim ord As String
+            Dim valueInCommandText As String
 
             text = Solrato.MessageManagement.MessageManager.Instance.GetMessageText(messageSection, messageKey, args)
             message.Append(text)
@@ -657,8 +657,8 @@ Partial Public Class Other
             ' False.
             If Not field.IsVariable And TypeOf field Is FieldData Then
                 args = New String() {Me.GuiName, Me.CycleReference.name}
-                ord = " " & Solrato.MessageManagement.MessageManager.Instance.GetMessageText(messageSection, _VERIFY_MESSAGE_VALUE_IN_CMD, args)
-                message.Append(ord)
+                valueInCommandText = " " & Solrato.MessageManagement.MessageManager.Instance.GetMessageText(messageSection, _VERIFY_MESSAGE_VALUE_IN_CMD, args)
+                message.Append(valueInCommandText)
             End If
 
             message.Append(Environment.NewLine)
@@ -682,15 +682,15 @@ Partial Public Class Other
 
         args = New String() {Me.GuiName, field.Value.ToString, optionalMessageArgument}
         If Not field.Value.Verify(extText) Then
-            Dim ord As String
+            Dim valueInCommandText As String
 
             text = Solrato.MessageManagement.MessageManager.Instance.GetMessageText(messageSection, messageKey, args)
             message.Append(text)
             message.Append(" " & extText.ToString)
             If Not field.IsVariable And TypeOf field Is FieldData Then
                 args = New String() {Me.GuiName, Me.CycleReference.name}
-                ord = " " & Solrato.MessageManagement.MessageManager.Instance.GetMessageText(messageSection, _VERIFY_MESSAGE_VALUE_IN_CMD, args)
-                message.Append(ord)
+                valueInCommandText = " " & Solrato.MessageManagement.MessageManager.Instance.GetMessageText(messageSection, _VERIFY_MESSAGE_VALUE_IN_CMD, args)
+                message.Append(valueInCommandText)
             End If
             message.Append(Environment.NewLine)
 
