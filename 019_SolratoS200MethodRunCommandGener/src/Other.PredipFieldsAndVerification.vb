@@ -402,16 +402,15 @@ Partial Public Class Other
             _VERIFY_MESSAGE_SECTION, _
             _VERIFY_MESSAGE_CONTACT_TIME, _
             fieldList, methodValues, userDefinedVariables, message)
-        Dim verified1 As Boolean
+        Dim contactTimeHasInvalidValues As Boolean
 
-        ' verified1 is set only when the contact time check added an error, so despite its
-        ' name True here means contact time failed. The volume check further down reads it
-        ' that way.
+        ' contactTimeHasInvalidValues is set only when the contact time check added an error.
+        ' The volume check further down reads it.
         If count1 <> invalidCount Then
-            verified1 = True
+            contactTimeHasInvalidValues = True
         End If
 
-        Dim verified2 As Boolean
+        Dim contactTime2HasInvalidValues As Boolean
 
         If Me.Purpose.Equals(_PURPOSE_COINJECT) Then
             Dim count2 As Integer = invalidCount
@@ -421,10 +420,11 @@ Partial Public Class Other
                 _VERIFY_MESSAGE_SECTION, _
                 _VERIFY_MESSAGE_CONTACT_TIME2, _
                 fieldList, methodValues, userDefinedVariables, message)
-            ' verified2, like verified1, becomes True only when the second contact time check
-            ' added an error. It is read only in the coinject branch further down.
+            ' contactTime2HasInvalidValues, like contactTimeHasInvalidValues, becomes True only
+            ' when the second contact time check added an error. It is read only in the coinject
+            ' branch further down.
             If count2 <> invalidCount Then
-                verified2 = True
+                contactTime2HasInvalidValues = True
             End If
         End If
 
@@ -435,10 +435,10 @@ Partial Public Class Other
             _VERIFY_MESSAGE_SECTION, _
             _VERIFY_MESSAGE_FLOW_RATE, _
             fieldList, methodValues, userDefinedVariables, message)
-        Dim verified3 As Boolean
+        Dim flowRateHasInvalidValues As Boolean
 
         If count3 <> invalidCount Then
-            verified3 = True
+            flowRateHasInvalidValues = True
         End If
 
         invalidCount += Me.VerifyFieldData(runMode, _
@@ -480,7 +480,7 @@ Partial Public Class Other
         ' Volume checks run only when neither the contact time check nor the flow rate check
         ' added an error. Without mix, solution 1's volume is checked; with mix, the solution,
         ' mix and mix-with volumes are checked instead.
-        If Not verified1 And Not verified3 Then
+        If Not contactTimeHasInvalidValues And Not flowRateHasInvalidValues Then
             If Not Me.UseMix Then
                 invalidCount += Me.VerifySolution1Volume(runMode, _
                     _VERIFY_MESSAGE_SECTION, _
@@ -499,7 +499,7 @@ Partial Public Class Other
         If Me.Purpose.Equals(_PURPOSE_COINJECT) Then
             ' The second solution's volume is checked only when both its contact time and the
             ' flow rate passed. This mirrors the rule for solution 1.
-            If Not verified2 And Not verified3 Then
+            If Not contactTime2HasInvalidValues And Not flowRateHasInvalidValues Then
                 invalidCount += Me.VerifySolution2Volume(runMode, _
                     _VERIFY_MESSAGE_SECTION, _
                     _VERIFY_MESSAGE_VOLUME2, _
