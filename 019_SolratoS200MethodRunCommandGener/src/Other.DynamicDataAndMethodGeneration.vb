@@ -295,7 +295,7 @@ Partial Public Class [Other]
         Dim injectID As String
         Dim dissociationTime As String
         Dim reportPointTimeMDLCode As String
-        Dim isMixActive As Boolean
+        Dim contactTimeIsVariable As Boolean
         Dim contactTimeValue As String
         Dim extraWashVolumeValue As String
         Dim dynData As SystemData
@@ -312,7 +312,7 @@ Partial Public Class [Other]
         solutionData = DirectCast(Me.GetDataClassifierObject(_DYN_DATA_CONTACT_TIME), FieldData)
         ' Whether contact time is variable decides further down if the contact time is written
         ' as a parameter identifier or as the literal ContactTime value.
-        isMixActive = solutionData.IsVariable
+        contactTimeIsVariable = solutionData.IsVariable
 
         solutionData = DirectCast(Me.GetDataClassifierObject(_DYN_DATA_FLOW), FieldData)
         ' A variable field is written into the script by its parameter identifier. Otherwise
@@ -363,7 +363,7 @@ Partial Public Class [Other]
         End If
 
 
-        If isMixActive Then
+        If contactTimeIsVariable Then
             contactTimeValue = DirectCast(Me.GetDataClassifierObject(_DYN_DATA_CONTACT_TIME), FieldData).ParameterIdentifier
         Else
             contactTimeValue = CStr(Me.ContactTime)
@@ -465,7 +465,7 @@ Partial Public Class [Other]
 
         'contact time
         solutionData = DirectCast(Me.GetDataClassifierObject(_DYN_DATA_CONTACT_TIME), FieldData)
-        Dim isMixActive As Boolean = solutionData.IsVariable
+        Dim contactTimeIsVariable As Boolean = solutionData.IsVariable
 
         'flow rate
         solutionData = DirectCast(Me.GetDataClassifierObject(_DYN_DATA_FLOW), FieldData)
@@ -547,7 +547,7 @@ Partial Public Class [Other]
             mDLCodeLine = "* Inject" & " " & mixSolutionPosition & " " & flowMixVariableName & " " & flowMixVolumeVariable & " " & flowRateValue & " " & dissociationTime
         End If
 
-        If isMixActive Then
+        If contactTimeIsVariable Then
             contactTimeValue = DirectCast(Me.GetDataClassifierObject(_DYN_DATA_CONTACT_TIME), FieldData).ParameterIdentifier
         Else
             contactTimeValue = CStr(Me.ContactTime)
