@@ -237,9 +237,9 @@ Partial Public Class Sample
   ''' Command Purpose must equal one of the keys returned by GetPurposes.
   ''' </summary>
   Private Function VerifyPurpose(ByRef message As Text.StringBuilder) As Boolean
-    Dim No As String = Purpose
+    Dim myPurpose As String = Purpose
     For Each item As DictionaryEntry In GetPurposes()
-      If CType(item.Key, String) = No Then
+      If CType(item.Key, String) = myPurpose Then
         Return True
       End If
     Next
