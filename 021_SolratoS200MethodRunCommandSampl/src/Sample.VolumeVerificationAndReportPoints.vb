@@ -468,7 +468,7 @@ Partial Public Class Sample
 
         For index As Integer = 0 To Me.UserDefinedColumns.Count - 1
             anUserDefineColumn = DirectCast(Me.UserDefinedColumns.Item(index).Value, UserDefinedValues).VariableName
-            dataClassifierId = DirectCast(GetDataClassifierObject(anUserDefineColumn), DataClassifierBase).Id
+            dataClassifierId = GetDataClassifierObject(anUserDefineColumn).Id
             identifier = Name & " " & CStr(Me.NameIdentifier)
             columnText = New System.Text.StringBuilder(identifier & " " & Me.UserDefinedColumns.Item(index).Key.ToString())
             ' A unit is appended only for predefined columns. Concentration and text columns
