@@ -358,7 +358,7 @@ Partial Public Class MainForm
 
     Protected Overrides Sub OnClosed(ByVal e As System.EventArgs)
         Try
-            ' Bug 72548: The instrument manager (InstrumentControlForm) does not have an internal eventloop and therefore also never terminates.
+            ' The instrument manager (InstrumentControlForm) does not have an internal eventloop and therefore also never terminates.
             ' Therefore it is not possible to depend upon the MainForm being terminated after the MainForm.OnClosing event handler otherwise
             ' the application state will never be updated before the application terminates.
             ' Therefore the application software state will be moved to an internal mechanism (the InstrumentManager) that will react upon 

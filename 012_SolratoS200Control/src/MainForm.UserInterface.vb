@@ -261,7 +261,7 @@ Partial Public Class MainForm
 
                'Moved from Hide Run as a workaround in order to allow offline wizard runs.
                'All wizards are disabled online during runs anyway.
-               ' #81561: Templates are not enabled now that AllowUndocked=false
+               ' Templates are not enabled now that AllowUndocked=false
                _runTemplateToolStripMenuItem.Visible = If(gxpBuild, False, isMethodBuilderInstalled)
                ' Below NoMethodLoaded, runs are also allowed without a docked chip when the
                ' offline wizard debug setting is on.
