@@ -10,7 +10,6 @@ Partial Class ToolsDialogBox
 	''' </summary>
 	''' <param name="disposing">true to release both managed and unmanaged resources; false to release only unmanaged resources.</param>
 	''' <filterpriority>2</filterpriority>
-	''' <remarks>Cases 532</remarks>
 	Protected Overloads Overrides Sub Dispose(ByVal disposing As Boolean)
 		If disposing Then
 			If Not (components Is Nothing) Then
@@ -24,16 +23,13 @@ Partial Class ToolsDialogBox
 	''' <summary>
 	''' The treeview which lists all service tools. 
 	''' </summary>
-	''' <remarks>Cases 532, 521, 36379</remarks>
 	Friend WithEvents _toolsTreeView As System.Windows.Forms.TreeView
 	''' <summary>Displays help text for a tool. </summary>
-	''' <remarks>Case 532</remarks>
 	Friend WithEvents _helpLabel As System.Windows.Forms.Label
 	Friend WithEvents Label1 As System.Windows.Forms.Label
 	''' <summary>
 	''' Groupbox which displays help text for a tool.
 	''' </summary>
-	''' <remarks>Case 532</remarks>
 	Friend WithEvents _helpGroupBox As System.Windows.Forms.GroupBox
 	''' <summary>
 	''' Displays the last run time of the selected tool. 
@@ -42,14 +38,12 @@ Partial Class ToolsDialogBox
 	''' <summary>
 	''' The last run time of the selected tool. 
 	''' </summary>
-	''' <remarks>Case 532</remarks>
 	Friend WithEvents _lastRunTimeLabel As System.Windows.Forms.Label
 	''' <summary>
 	''' Displays help for selected tool.
 	''' </summary>
 	Friend WithEvents _helpButton As System.Windows.Forms.Button
 	''' <summary>Start tool execution. </summary>
-	''' <remarks>Case 532</remarks>
 	Friend WithEvents _startButton As System.Windows.Forms.Button
 	''' <summary>Close dialog box. </summary>
 	Friend WithEvents _cancelButton As System.Windows.Forms.Button

@@ -9,7 +9,6 @@ Imports Solrato.S200.Control.ApplicationManagement
 ''' <summary>
 ''' The tools dialog box is used to select a tool for execution. 
 ''' </summary>
-''' <remarks>Cases 532, SPR17-81, 523</remarks>
 Public Class ToolsDialogBox : Inherits CloseableBaseForm
 
 #Region "Attributes"
@@ -31,7 +30,6 @@ Public Class ToolsDialogBox : Inherits CloseableBaseForm
 	''' </summary>
 	''' <param name="caption">The caption of the window.</param>
 	''' <param name="useTools"></param>
-	''' <remarks>Cases 532, 521, 670, 719</remarks>
 	Public Shared Sub DoModal(ByVal caption As String, ByVal useTools As WizardCollection)
 		Dim dlg As New ToolsDialogBox()
 		dlg.Text = caption
@@ -54,7 +52,6 @@ Public Class ToolsDialogBox : Inherits CloseableBaseForm
 	''' <summary>
 	''' Initializes a new instance of the <see cref="ToolsDialogBox"/> class.
 	''' </summary>
-	''' <remarks>Cases 532</remarks>
 	Public Sub New()
 		MyBase.New()
 
@@ -134,7 +131,6 @@ Public Class ToolsDialogBox : Inherits CloseableBaseForm
 	''' <summary>
 	''' Saves the dialog box state in the registry. 
 	''' </summary>
-	''' <remarks>Cases 532</remarks>
 	Private Sub SaveDialogState()
 		Dim collGroups As New System.Text.StringBuilder
 		For Each node As TreeNode In _toolsTreeView.Nodes
@@ -158,7 +154,6 @@ Public Class ToolsDialogBox : Inherits CloseableBaseForm
 	''' <summary>
 	''' Updates the information in the description and last runtime panel based on the selected tool. 
 	''' </summary>
-	''' <remarks>Cases 532</remarks>
 	Private Sub UpdateUserInterface()
 		Dim treeNode As TreeNode = _toolsTreeView.SelectedNode
 		Dim inst As InstrumentManager = InstrumentManager.Instance
@@ -226,7 +221,6 @@ Public Class ToolsDialogBox : Inherits CloseableBaseForm
 	''' Saves the dialog box state in the registry. 
 	''' </summary>
 	''' <param name="e">The <see cref="System.ComponentModel.CancelEventArgs"></see> instance containing the event data.</param>
-	''' <remarks>Cases 532</remarks>
 	Protected Overrides Sub OnClosing(ByVal e As CancelEventArgs)
 		Try
 			MyBase.OnClosing(e)
@@ -245,9 +239,6 @@ Public Class ToolsDialogBox : Inherits CloseableBaseForm
 	''' <param name="e">
 	''' A System.EventArgs that contains the event data.
 	''' </param>
-	''' <remarks>
-	''' Cases 36159, 36635
-	''' </remarks>
 	Private Sub _helpButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles _helpButton.Click
 		Try
 			' Reference comparison picks the service help topic only for the
@@ -266,7 +257,6 @@ Public Class ToolsDialogBox : Inherits CloseableBaseForm
 	''' <summary>
 	''' Starts tool execution.
 	''' </summary>
-	''' <remarks>Cases 532</remarks>
 	Private Sub _startButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles _startButton.Click
 		Try
 			If _toolsTreeView.SelectedNode Is Nothing Then
@@ -288,7 +278,6 @@ Public Class ToolsDialogBox : Inherits CloseableBaseForm
 	''' </summary>
 	''' <param name="sender">The source of the call.</param>
 	''' <param name="e">A System.EventArgs that contains the event data.</param>
-	''' <remarks>Cases 532</remarks>
 	Private Sub _cancelButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles _cancelButton.Click
 		Try
 			Me.DialogResult = DialogResult.Cancel
@@ -303,7 +292,6 @@ Public Class ToolsDialogBox : Inherits CloseableBaseForm
 	''' </summary>
 	''' <param name="sender">The source of the call.</param>
 	''' <param name="e">A System.EventArgs that contains the event data.</param>
-	''' <remarks>Cases 532</remarks>
 	Private Sub _toolsTreeView_AfterSelect(ByVal sender As Object, ByVal e As System.Windows.Forms.TreeViewEventArgs) Handles _toolsTreeView.AfterSelect
 		Try
 			UpdateUserInterface()
@@ -318,7 +306,6 @@ Public Class ToolsDialogBox : Inherits CloseableBaseForm
 	''' </summary>
 	''' <param name="sender">The source of the call.</param>
 	''' <param name="e">A System.EventArgs that contains the event data.</param>
-	''' <remarks>Cases 532</remarks>
 	Private Sub _toolsTreeView_DoubleClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles _toolsTreeView.DoubleClick
 		Try
 			' Uses the node under the mouse, not the selection, so double-clicking a group
