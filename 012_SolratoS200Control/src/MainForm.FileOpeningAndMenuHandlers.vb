@@ -561,7 +561,7 @@ Partial Public Class MainForm
         Try
             ' Menu items 1 to 8 map to list indices 0 to 7. The entry is refreshed in the list
             ' only after a successful open.
-            Dim info As String = CStr(_recentFileList.FileName(0))
+            Dim info As String = _recentFileList.FileName(0)
 
             If AnalyzeAndOpenAppropriateFileType(info) Then
                 _recentFileList.AddFileInEval(info)
@@ -574,7 +574,7 @@ Partial Public Class MainForm
 
     Private Sub _recentFile2ToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles _recentFile2ToolStripMenuItem.Click
         Try
-            Dim info As String = CStr(_recentFileList.FileName(1))
+            Dim info As String = _recentFileList.FileName(1)
 
             If AnalyzeAndOpenAppropriateFileType(info) Then
                 _recentFileList.AddFileInEval(info)
@@ -586,7 +586,7 @@ Partial Public Class MainForm
 
     Private Sub _recentFile3ToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles _recentFile3ToolStripMenuItem.Click
         Try
-            Dim info As String = CStr(_recentFileList.FileName(2))
+            Dim info As String = _recentFileList.FileName(2)
 
             If AnalyzeAndOpenAppropriateFileType(info) Then
                 _recentFileList.AddFileInEval(info)
@@ -598,7 +598,7 @@ Partial Public Class MainForm
 
     Private Sub _recentFile4ToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles _recentFile4ToolStripMenuItem.Click
         Try
-            Dim info As String = CStr(_recentFileList.FileName(3))
+            Dim info As String = _recentFileList.FileName(3)
 
             If AnalyzeAndOpenAppropriateFileType(info) Then
                 _recentFileList.AddFileInEval(info)
@@ -610,7 +610,7 @@ Partial Public Class MainForm
 
     Private Sub _recentFile5ToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles _recentFile5ToolStripMenuItem.Click
         Try
-            Dim info As String = CStr(_recentFileList.FileName(4))
+            Dim info As String = _recentFileList.FileName(4)
 
             If AnalyzeAndOpenAppropriateFileType(info) Then
                 _recentFileList.AddFileInEval(info)
@@ -622,7 +622,7 @@ Partial Public Class MainForm
 
     Private Sub _recentFile6ToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles _recentFile6ToolStripMenuItem.Click
         Try
-            Dim info As String = CStr(_recentFileList.FileName(5))
+            Dim info As String = _recentFileList.FileName(5)
 
             If AnalyzeAndOpenAppropriateFileType(info) Then
                 _recentFileList.AddFileInEval(info)
@@ -634,7 +634,7 @@ Partial Public Class MainForm
 
     Private Sub _recentFile7ToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles _recentFile7ToolStripMenuItem.Click
         Try
-            Dim info As String = CStr(_recentFileList.FileName(6))
+            Dim info As String = _recentFileList.FileName(6)
 
             If AnalyzeAndOpenAppropriateFileType(info) Then
                 _recentFileList.AddFileInEval(info)
@@ -646,7 +646,7 @@ Partial Public Class MainForm
 
     Private Sub _recentFile8ToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles _recentFile8ToolStripMenuItem.Click
         Try
-            Dim info As String = CStr(_recentFileList.FileName(7))
+            Dim info As String = _recentFileList.FileName(7)
 
             If AnalyzeAndOpenAppropriateFileType(info) Then
                 _recentFileList.AddFileInEval(info)
