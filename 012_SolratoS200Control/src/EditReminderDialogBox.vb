@@ -145,7 +145,7 @@ Partial Public Class EditReminderDialogBox
 
 		str = _nameTextBox.Text.Trim()
 		' Names that are empty after trimming, or that contain square brackets, are rejected.
-		If str.IndexOfAny("[]".ToCharArray()) >= 0 OrElse CStr(str).Length = 0 Then
+		If str.IndexOfAny("[]".ToCharArray()) >= 0 OrElse str.Length = 0 Then
 			MyMessageBox.Show(MessageResourceId.InvalidReminderName, MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
 			_nameTextBox.Focus()
 			_nameTextBox.SelectAll()
