@@ -349,7 +349,7 @@ Partial Friend Class selectTemplateDialogBoxControl
             End If
 
             For Each ward As WizardDefinition In ApplicationManager.Wizards
-                _fileExtensionAndWizardNameMap.Add(CType(ward, XmlBagCollection).TemplateExtension, ward.Name)
+                _fileExtensionAndWizardNameMap.Add(ward.TemplateExtension, ward.Name)
             Next
 
             Dim di As DirectoryInfo = New DirectoryInfo(S200Settings.TemplateDirectory)
@@ -564,7 +564,7 @@ Partial Friend Class selectTemplateDialogBoxControl
 
                 ' fill bottom part of listview (files)
 
-                For Each fileName In Directory.GetFiles(folder, "*." & DirectCast(_currentWizard, XmlBagCollection).TemplateExtension)
+                For Each fileName In Directory.GetFiles(folder, "*." & _currentWizard.TemplateExtension)
                     ' Files found here go into the My Templates list, not into the tree.
                     AddFileToTemplateListView(fileName)
                 Next
@@ -605,7 +605,7 @@ Partial Friend Class selectTemplateDialogBoxControl
 
             If _dialogStyle = SelectTemplateDialogStyle.EditMethod Or _
                _dialogStyle = SelectTemplateDialogStyle.RunMethod Then
-                If String.Compare(fileExtension, DirectCast(_currentWizard, XmlBagCollection).TemplateExtension, True) = 0 Then
+                If String.Compare(fileExtension, _currentWizard.TemplateExtension, True) = 0 Then
                     imageIndex = 4
                 End If
             End If
@@ -636,9 +636,9 @@ Partial Friend Class selectTemplateDialogBoxControl
             If _dialogStyle = SelectTemplateDialogStyle.EditMethod OrElse _
                 _dialogStyle = SelectTemplateDialogStyle.RunMethod Then
                 .Append("Methods (*.")
-                .Append(CType(_currentWizard, XmlBagCollection).TemplateExtension)
+                .Append(_currentWizard.TemplateExtension)
                 .Append(")|*.")
-                .Append(CType(_currentWizard, XmlBagCollection).TemplateExtension)
+                .Append(_currentWizard.TemplateExtension)
                 filter = .ToString
             Else
                 If _currentWizard Is Nothing Then
@@ -652,7 +652,7 @@ Partial Friend Class selectTemplateDialogBoxControl
                             .Append(";")
                         End If
                         .Append("*.")
-                        .Append(CType(ward, XmlBagCollection).TemplateExtension)
+                        .Append(ward.TemplateExtension)
                     Next
 
                     ' The insert is done once, giving e.g. "All Templates|*.a;*.b|W1 (*.a)|*.a|W2
@@ -663,10 +663,10 @@ Partial Friend Class selectTemplateDialogBoxControl
                         .Append("|")
                         .Append(ward.Name)
                         .Append(" (*.")
-                        .Append(CType(ward, XmlBagCollection).TemplateExtension)
+                        .Append(ward.TemplateExtension)
                         .Append(")|")
                         .Append("*.")
-                        .Append(CType(ward, XmlBagCollection).TemplateExtension)
+                        .Append(ward.TemplateExtension)
                     Next ward
 
                     filter = sb.ToString
@@ -676,9 +676,9 @@ Partial Friend Class selectTemplateDialogBoxControl
                     ' (*.x)|*.x|All Templates|*.x;*.y".
                     .Append(_currentWizard.Name)
                     .Append("Templates (*.")
-                    .Append(CType(_currentWizard, XmlBagCollection).TemplateExtension)
+                    .Append(_currentWizard.TemplateExtension)
                     .Append(")|*.")
-                    .Append(CType(_currentWizard, XmlBagCollection).TemplateExtension)
+                    .Append(_currentWizard.TemplateExtension)
                     .Append("|All Templates|")
                     Dim nWizardCount As Integer = 0
 
@@ -688,7 +688,7 @@ Partial Friend Class selectTemplateDialogBoxControl
                             .Append(";")
                         End If
                         .Append("*.")
-                        .Append(CType(ward, XmlBagCollection).TemplateExtension)
+                        .Append(ward.TemplateExtension)
                         nWizardCount += 1
                     Next
 
