@@ -348,8 +348,8 @@ Partial Friend Class selectTemplateDialogBoxControl
                 _fileExtensionAndWizardNameMap.Add(CType(ApplicationManager.MethodBuilder, XmlBagCollection).TemplateExtension, ApplicationManager.MethodBuilder.Name)
             End If
 
-            For Each ward As WizardDefinition In ApplicationManager.Wizards
-                _fileExtensionAndWizardNameMap.Add(ward.TemplateExtension, ward.Name)
+            For Each wizard As WizardDefinition In ApplicationManager.Wizards
+                _fileExtensionAndWizardNameMap.Add(wizard.TemplateExtension, wizard.Name)
             Next
 
             Dim di As DirectoryInfo = New DirectoryInfo(S200Settings.TemplateDirectory)
@@ -644,30 +644,30 @@ Partial Friend Class selectTemplateDialogBoxControl
                 If _currentWizard Is Nothing Then
 
                     ' Need to include ALL templates
-                    Dim ward As WizardDefinition
-                    For Each ward In ApplicationManager.Wizards
+                    Dim wizard As WizardDefinition
+                    For Each wizard In ApplicationManager.Wizards
                         ' The builder is empty before the first pattern, so a separator goes only
                         ' between patterns.
                         If .Length > 0 Then
                             .Append(";")
                         End If
                         .Append("*.")
-                        .Append(ward.TemplateExtension)
+                        .Append(wizard.TemplateExtension)
                     Next
 
                     ' The insert is done once, giving e.g. "All Templates|*.a;*.b|W1 (*.a)|*.a|W2
                     ' (*.b)|*.b".
                     .Insert(0, "All Templates|", 1)
 
-                    For Each ward In ApplicationManager.Wizards
+                    For Each wizard In ApplicationManager.Wizards
                         .Append("|")
-                        .Append(ward.Name)
+                        .Append(wizard.Name)
                         .Append(" (*.")
-                        .Append(ward.TemplateExtension)
+                        .Append(wizard.TemplateExtension)
                         .Append(")|")
                         .Append("*.")
-                        .Append(ward.TemplateExtension)
-                    Next ward
+                        .Append(wizard.TemplateExtension)
+                    Next wizard
 
                     filter = sb.ToString
 
@@ -682,13 +682,13 @@ Partial Friend Class selectTemplateDialogBoxControl
                     .Append("|All Templates|")
                     Dim nWizardCount As Integer = 0
 
-                    Dim ward As WizardDefinition
-                    For Each ward In ApplicationManager.Wizards
+                    Dim wizard As WizardDefinition
+                    For Each wizard In ApplicationManager.Wizards
                         If nWizardCount > 0 Then
                             .Append(";")
                         End If
                         .Append("*.")
-                        .Append(ward.TemplateExtension)
+                        .Append(wizard.TemplateExtension)
                         nWizardCount += 1
                     Next
 
