@@ -63,7 +63,7 @@ Public Class ControlSoftwareServices
 		Get
 			' Tool timing is reported only if it has been switched on and the service mode level
 			' is at least 4.
-			Return _performToolTiming AndAlso StateManager.Instance.ServiceModeLevel >= 4
+			Return _performToolTiming AndAlso StateManager.Instance.ServiceModeLevel >= ServiceModeLevels.Internal
 		End Get
 	End Property
 
@@ -271,7 +271,7 @@ Public Class ControlSoftwareServices
 		' This debug step is offered only at service mode level 4 or above, or with a debugger
 		' attached, and only when the view setting is on. Otherwise the wizard continues straight
 		' away.
-		If StateManager.Instance.ServiceModeLevel < 4 AndAlso Not Debugger.IsAttached Then
+		If StateManager.Instance.ServiceModeLevel < ServiceModeLevels.Internal AndAlso Not Debugger.IsAttached Then
 			Return WizardReturnValue.[Next]
 		End If
 

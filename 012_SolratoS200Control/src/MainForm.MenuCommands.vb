@@ -184,7 +184,7 @@ Partial Public Class [MainForm]
 
                 ' Only AutoScript tools at service mode level 3 or higher get the timing question.
                 ' Every other tool starts with timing off.
-                If wizardDef.ToolType = ToolType.WIZARD AndAlso CInt(StateManager.Instance.ServiceModeLevel) >= 3 Then
+                If wizardDef.ToolType = ToolType.WIZARD AndAlso StateManager.Instance.ServiceModeLevel >= ServiceModeLevels.Service Then
 
                     ' Yes turns timing on and No leaves it off. Any other result returns without
                     ' starting the tool.

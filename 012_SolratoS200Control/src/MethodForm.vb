@@ -274,7 +274,7 @@ Public Class MethodForm
                 AndAlso Not instrumentBusy_l
 
             ' Service popup menu item:
-            If StateManager.Instance.ServiceModeLevel = 0 Then
+            If StateManager.Instance.ServiceModeLevel = ServiceModeLevels.None Then
                 _servicePopupMenuItem.Visible = False
             Else
                 _servicePopupMenuItem.Visible = True

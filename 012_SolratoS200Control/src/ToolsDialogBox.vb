@@ -120,7 +120,7 @@ Public Class ToolsDialogBox : Inherits CloseableBaseForm
 		_lastRunTimeLabel.Text = ""
 		' Only shown from service mode level 4 up. SaveDialogState checks the level again, so
 		' a checked but hidden box never turns timing on.
-		_performToolTimingCheckBox.Visible = StateManager.Instance.ServiceModeLevel >= 4
+		_performToolTimingCheckBox.Visible = StateManager.Instance.ServiceModeLevel >= ServiceModeLevels.Internal
 		_performToolTimingCheckBox.Checked = _lastToolTimingSetting_st
 
 		' Refills the labels cleared just above. With no stored selection, the start button
@@ -148,7 +148,7 @@ Public Class ToolsDialogBox : Inherits CloseableBaseForm
 		End If
 		_lastToolTimingSetting_st = _performToolTimingCheckBox.Checked
 		'store tool timing setting
-		controlSoftwareServices_gb.SetPerformToolTiming(_performToolTimingCheckBox.Checked AndAlso StateManager.Instance.ServiceModeLevel >= 4)
+		controlSoftwareServices_gb.SetPerformToolTiming(_performToolTimingCheckBox.Checked AndAlso StateManager.Instance.ServiceModeLevel >= ServiceModeLevels.Internal)
 	End Sub
 
 	''' <summary>
