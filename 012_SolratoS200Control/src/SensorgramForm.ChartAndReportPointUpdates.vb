@@ -229,10 +229,10 @@ Partial Public Class SensorgramForm
         Dim chart As AxBchartLib.AxBchart
         chart = _sensorgramBChart
         Try
-            ' When MethodState is above 1 and the active window shows the last cycle, every
+            ' When MethodState is above IDLE and the active window shows the last cycle, every
             ' auto-scaled axis is fitted to its curves instead of getting the fixed
             ' adjustments below. _activeCycleWindow must be set for this test.
-            If InstrumentManager.Instance.InstrumentState.MethodState > 1 AndAlso _activeCycleWindow.Cycle Is GetLastCycle() Then
+            If InstrumentManager.Instance.InstrumentState.MethodState > MethodState.IDLE AndAlso _activeCycleWindow.Cycle Is GetLastCycle() Then
                 lastCycleIsActive = True
                 SetupAutoScaleParametersForRun(False)
             End If

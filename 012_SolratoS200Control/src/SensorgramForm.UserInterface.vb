@@ -284,21 +284,21 @@ Partial Public Class SensorgramForm
                 ' The main toolbar Save button is enabled if either Save or Save As is.
                 [Global].mainForm_gb.SaveToolbarButton.Enabled = _saveMenuItem.Enabled OrElse _saveAsMenuItem.Enabled
                 _auditTrailMenuItem.Enabled = _data.AuditTrail.Exists
-                ' Exports are offered only while MethodState is 1 or lower.
-                _exportReportPointTableMenuItem.Enabled = currentInstrumentState.MethodState <= 1
-                _exportToExcelMenuItem.Enabled = currentInstrumentState.MethodState <= 1
-                _exportToXMLMenuItem.Enabled = currentInstrumentState.MethodState <= 1
+                ' Exports are offered only while MethodState is IDLE or lower.
+                _exportReportPointTableMenuItem.Enabled = currentInstrumentState.MethodState <= MethodState.IDLE
+                _exportToExcelMenuItem.Enabled = currentInstrumentState.MethodState <= MethodState.IDLE
+                _exportToXMLMenuItem.Enabled = currentInstrumentState.MethodState <= MethodState.IDLE
             End If
             _auditTrailMenuItem.Visible = InstalledAddonPackages.GxpPackagedInstalled
 
             Dim reportPointSelected As Boolean = _reportPointListView.SelectedItems.Count > 0
-            ' Above MethodState 1, adding, editing and deleting report points and editing the
+            ' Above MethodState IDLE, adding, editing and deleting report points and editing the
             ' title need AllowEditResultsDuringRun. Adding and the title also need an active
             ' cycle window; editing and deleting need a selected row.
-            _addReportPointMenuItem.Enabled = (AllowEditResultsDuringRun OrElse currentInstrumentState.MethodState <= 1) AndAlso _activeCycleWindow IsNot Nothing
+            _addReportPointMenuItem.Enabled = (AllowEditResultsDuringRun OrElse currentInstrumentState.MethodState <= MethodState.IDLE) AndAlso _activeCycleWindow IsNot Nothing
             [Global].mainForm_gb.AddReportPointToolbarButton.Enabled = _addReportPointMenuItem.Enabled
-            _editReportPointMenuItem.Enabled = reportPointSelected AndAlso (AllowEditResultsDuringRun OrElse Not (currentInstrumentState.MethodState > 1))
-            _deleteReportPointMenuItem.Enabled = reportPointSelected AndAlso (AllowEditResultsDuringRun OrElse Not (currentInstrumentState.MethodState > 1))
+            _editReportPointMenuItem.Enabled = reportPointSelected AndAlso (AllowEditResultsDuringRun OrElse Not (currentInstrumentState.MethodState > MethodState.IDLE))
+            _deleteReportPointMenuItem.Enabled = reportPointSelected AndAlso (AllowEditResultsDuringRun OrElse Not (currentInstrumentState.MethodState > MethodState.IDLE))
             ' The toolbar button's Visible is written only when it differs from
             ' AllowEditResultsDuringRun.
             If [Global].mainForm_gb.AddReportPointToolbarButton.Visible <> AllowEditResultsDuringRun Then
@@ -308,7 +308,7 @@ Partial Public Class SensorgramForm
             _viewPopupMenuItem.Enabled = True
             ' Unzoom is available only while the chart's zoom stack holds at least one entry.
             _unzoomMenuItem.Enabled = BChart5.cZoomGetStackSize(_sensorgramBChart.lChart) > 0
-            _titleMenuItem.Enabled = _activeCycleWindow IsNot Nothing AndAlso (AllowEditResultsDuringRun OrElse Not (currentInstrumentState.MethodState > 1))
+            _titleMenuItem.Enabled = _activeCycleWindow IsNot Nothing AndAlso (AllowEditResultsDuringRun OrElse Not (currentInstrumentState.MethodState > MethodState.IDLE))
             _referenceLineMenuItem.Checked = _referenceLine.Visible
             [Global].mainForm_gb.ReferenceLineToolbarButton.Checked = _referenceLine.Visible
             ' Baseline can only be toggled while the reference line is shown.
@@ -321,20 +321,20 @@ Partial Public Class SensorgramForm
             _eventLogToolStripButton.Enabled = _eventLogMenuItem.Enabled
 
             _mdlMethodMenuItem.Visible = _data.Method.IsAvailable AndAlso Not (StateManager.Instance.ServiceModeLevel < ServiceModeLevels.Advanced)
-            _mdlMethodMenuItem.Enabled = currentInstrumentState.MethodState <= 1
+            _mdlMethodMenuItem.Enabled = currentInstrumentState.MethodState <= MethodState.IDLE
             _wizardMDLMethodMenuItem.Visible = StateManager.Instance.ServiceModeLevel >= ServiceModeLevels.Internal
-            _wizardMDLMethodMenuItem.Enabled = _data.GetDataReader().AppDataStreams.ContainsKey(AppDataStreams.Wizard) AndAlso Not (currentInstrumentState.MethodState > 1)
+            _wizardMDLMethodMenuItem.Enabled = _data.GetDataReader().AppDataStreams.ContainsKey(AppDataStreams.Wizard) AndAlso Not (currentInstrumentState.MethodState > MethodState.IDLE)
             _notebookMenuItem.Enabled = True
             ' CreatedByMethodOrTemplate is read here and repeats the wizard lookup on each
             ' call while it is still Unknown.
             _wizardTemplateMenuItem.Visible = CreatedByMethodOrTemplate = CreatedFromMethodOrTemplate.Template AndAlso Not gxpRestrictedUser
-            _wizardTemplateMenuItem.Enabled = currentInstrumentState.MethodState <= 1
+            _wizardTemplateMenuItem.Enabled = currentInstrumentState.MethodState <= MethodState.IDLE
             _methodMenuItem.Visible = CreatedByMethodOrTemplate = CreatedFromMethodOrTemplate.Method AndAlso Not gxpRestrictedUser
-            _methodMenuItem.Enabled = currentInstrumentState.MethodState <= 1
+            _methodMenuItem.Enabled = currentInstrumentState.MethodState <= MethodState.IDLE
             _wizardResultsMenuItem.Visible = _data.AppDataStreams.ContainsKey(AppDataStreams.WizardResults)
-            _wizardResultsMenuItem.Enabled = currentInstrumentState.MethodState <= 1
+            _wizardResultsMenuItem.Enabled = currentInstrumentState.MethodState <= MethodState.IDLE
             _separatorAfterWizardResultsMenuItem.Visible = _data.AppDataStreams.ContainsKey(AppDataStreams.WizardResults)
-            _viewCurrentToolResultToolStripMenuItem.Visible = currentInstrumentState.MethodState >= 2 AndAlso StateManager.Instance.ServiceModeLevel >= ServiceModeLevels.Advanced AndAlso [Global].controlSoftwareServices_gb IsNot Nothing
+            _viewCurrentToolResultToolStripMenuItem.Visible = currentInstrumentState.MethodState >= MethodState.RUN AndAlso StateManager.Instance.ServiceModeLevel >= ServiceModeLevels.Advanced AndAlso [Global].controlSoftwareServices_gb IsNot Nothing
 
             Dim serviceLevel As ServiceModeLevels = StateManager.Instance.ServiceModeLevel
             ' At level None this whole block is skipped, so the service menu text and the
@@ -353,9 +353,9 @@ Partial Public Class SensorgramForm
                 _servicePopupMenuItem.Text = menuText
 
                 _viewResultFileDipsMenuItem.Visible = _data.AppDataStreams.ContainsKey(AppDataStreams.Dip) AndAlso Not (serviceLevel < ServiceModeLevels.Advanced)
-                _viewResultFileDipsMenuItem.Enabled = currentInstrumentState.MethodState <= 1
+                _viewResultFileDipsMenuItem.Enabled = currentInstrumentState.MethodState <= MethodState.IDLE
                 _dumpDataMenuItem.Visible = _data.AppDataStreams.ContainsKey(AppDataStreams.Dump) AndAlso Not (serviceLevel < ServiceModeLevels.Advanced)
-                _dumpDataMenuItem.Enabled = currentInstrumentState.MethodState <= 1
+                _dumpDataMenuItem.Enabled = currentInstrumentState.MethodState <= MethodState.IDLE
                 _resultFileEnvironmentMenuItem.Visible = serviceLevel >= ServiceModeLevels.Internal
                 _resultFileBioconfMenuItem.Visible = serviceLevel >= ServiceModeLevels.Advanced
             End If
