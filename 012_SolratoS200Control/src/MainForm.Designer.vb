@@ -87,7 +87,7 @@ Partial Public Class MainForm
         Me._debugViewWizardMethodToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem
         Me._debugPopupToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem
         Me._debugEnableOfflineWizardRunToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem
-        ToolStripMenuItem1 = New ToolStripSeparator()
+        _exitServiceModeSeparatorToolStripMenuItem = New ToolStripSeparator()
         Me._exitServiceModeToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem
         Me._debugPopupMenuItem = New System.Windows.Forms.ToolStripMenuItem
         Me._debugThrowExceptionToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem
@@ -558,7 +558,7 @@ Partial Public Class MainForm
         '
         '_servicePopupMenuItem
         '
-        Me._servicePopupMenuItem.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me._serviceToolsToolStripMenuItem, Me._openToolToolStripMenuItem, Me._traceSeparatorToolStripMenuItem, Me._viewMethodTraceToolStripMenuItem, Me._serviceLevel4SeparatorToolStripMenuItem, Me._degasserInformationToolStripMenuItem, Me._vacuumUnitToolStripMenuItem, Me._reloadCommandConfigurationToolStripMenuItem, Me._gcCollectToolStripMenuItem, Me._serviceRemindersToolStripMenuItem, Me._serviceSettingsSeparatorToolStripMenuItem, Me._autoExportReportPointTableToolStripMenuItem, Me._debugViewWizardMethodToolStripMenuItem, Me._debugPopupToolStripMenuItem, Me.ToolStripMenuItem1, Me._exitServiceModeToolStripMenuItem})
+        Me._servicePopupMenuItem.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me._serviceToolsToolStripMenuItem, Me._openToolToolStripMenuItem, Me._traceSeparatorToolStripMenuItem, Me._viewMethodTraceToolStripMenuItem, Me._serviceLevel4SeparatorToolStripMenuItem, Me._degasserInformationToolStripMenuItem, Me._vacuumUnitToolStripMenuItem, Me._reloadCommandConfigurationToolStripMenuItem, Me._gcCollectToolStripMenuItem, Me._serviceRemindersToolStripMenuItem, Me._serviceSettingsSeparatorToolStripMenuItem, Me._autoExportReportPointTableToolStripMenuItem, Me._debugViewWizardMethodToolStripMenuItem, Me._debugPopupToolStripMenuItem, Me._exitServiceModeSeparatorToolStripMenuItem, Me._exitServiceModeToolStripMenuItem})
         Me._servicePopupMenuItem.MergeIndex = 6
         Me._servicePopupMenuItem.Name = "_servicePopupMenuItem"
         Me._servicePopupMenuItem.Size = New System.Drawing.Size(56, 20)
@@ -667,11 +667,11 @@ Partial Public Class MainForm
         Me._debugEnableOfflineWizardRunToolStripMenuItem.Size = New System.Drawing.Size(211, 22)
         Me._debugEnableOfflineWizardRunToolStripMenuItem.Text = "&Enable Offline Wizard Run"
         '
-        'ToolStripMenuItem1
+        '_exitServiceModeSeparatorToolStripMenuItem
         '
-        Me.ToolStripMenuItem1.MergeIndex = 13
-        Me.ToolStripMenuItem1.Name = "ToolStripMenuItem1"
-        Me.ToolStripMenuItem1.Size = New System.Drawing.Size(270, 6)
+        Me._exitServiceModeSeparatorToolStripMenuItem.MergeIndex = 13
+        Me._exitServiceModeSeparatorToolStripMenuItem.Name = "_exitServiceModeSeparatorToolStripMenuItem"
+        Me._exitServiceModeSeparatorToolStripMenuItem.Size = New System.Drawing.Size(270, 6)
         '
         '_exitServiceModeToolStripMenuItem
         '

@@ -22,11 +22,7 @@ Partial Public Class MainForm
     Private WithEvents _beforeAboutSeparatorToolStripMenuItem As ToolStripSeparator
     Private WithEvents _traceSeparatorToolStripMenuItem As ToolStripSeparator
     Private WithEvents _serviceLevel4SeparatorToolStripMenuItem As ToolStripSeparator
-    ''' <summary>
-    ''' Despite its name this field is a ToolStripSeparator, not a ToolStripMenuItem, so code
-    ''' written for a menu item does not fit it.
-    ''' </summary>
-    Private WithEvents ToolStripMenuItem1 As ToolStripSeparator
+    Private WithEvents _exitServiceModeSeparatorToolStripMenuItem As ToolStripSeparator
     Private WithEvents _tileHorizontallyToolStripMenuItem As ToolStripMenuItem
     Private WithEvents _tileVerticallyToolStripMenuItem As ToolStripMenuItem
     Private WithEvents _cascadeToolStripMenuItem As ToolStripMenuItem
