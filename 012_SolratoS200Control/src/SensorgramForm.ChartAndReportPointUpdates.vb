@@ -44,11 +44,11 @@ Partial Public Class SensorgramForm
                         Dim indexStart As Integer = curve.CurveName.IndexOf("Dip Time=") + "Dip Time=".Length
                         ' The time is the text between "Dip Time=" and " Fc=", parsed with
                         ' invariant culture. Text that does not parse is left out of dipTimes.
-                        Dim temp As String = curve.CurveName.Substring(indexStart, curve.CurveName.IndexOf(" Fc=") - indexStart)
+                        Dim dipTimeText As String = curve.CurveName.Substring(indexStart, curve.CurveName.IndexOf(" Fc=") - indexStart)
 
-                        Dim temp2 As Double = 0.0
-                        If Double.TryParse(temp, Globalization.NumberStyles.Float, Globalization.NumberFormatInfo.InvariantInfo, temp2) Then
-                            dipTimes.Add(temp2)
+                        Dim dipTime As Double = 0.0
+                        If Double.TryParse(dipTimeText, Globalization.NumberStyles.Float, Globalization.NumberFormatInfo.InvariantInfo, dipTime) Then
+                            dipTimes.Add(dipTime)
                         End If
                     End If
                 Next
