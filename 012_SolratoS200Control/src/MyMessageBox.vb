@@ -34,13 +34,13 @@ Friend Class MyMessageBox
 
   ' Set button names at load time.
   Shared Sub New()
-    AbortRetryIgnoreString = ApplicationResources.GetString(Enum1.AbortRetryIgnore)
-    OKString = ApplicationResources.GetString(Enum1.OK)
-    OKCancelString = ApplicationResources.GetString(Enum1.OKCancel)
-    RetryCancelString = ApplicationResources.GetString(Enum1.RetryCancel)
-    YesNoCancelString = ApplicationResources.GetString(Enum1.YesNoCancel)
-    YesNoString = ApplicationResources.GetString(Enum1.YesNo)
-    HelpString = ApplicationResources.GetString(Enum1.Help)
+    AbortRetryIgnoreString = ApplicationResources.GetString(ButtonResourceId.AbortRetryIgnore)
+    OKString = ApplicationResources.GetString(ButtonResourceId.OK)
+    OKCancelString = ApplicationResources.GetString(ButtonResourceId.OKCancel)
+    RetryCancelString = ApplicationResources.GetString(ButtonResourceId.RetryCancel)
+    YesNoCancelString = ApplicationResources.GetString(ButtonResourceId.YesNoCancel)
+    YesNoString = ApplicationResources.GetString(ButtonResourceId.YesNo)
+    HelpString = ApplicationResources.GetString(ButtonResourceId.Help)
   End Sub
 
   ''' <summary>
