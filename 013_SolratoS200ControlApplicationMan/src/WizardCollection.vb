@@ -21,7 +21,7 @@ Public Class WizardCollection
 
 	ReadOnly Property Count() As Integer
 		Get
-			Return CType(_wizardHashtable.Count, Integer)
+			Return _wizardHashtable.Count
 		End Get
 	End Property
 
