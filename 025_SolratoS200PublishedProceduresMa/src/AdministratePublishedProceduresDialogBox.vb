@@ -224,7 +224,7 @@ Friend Class AdministratePublishedProceduresDialogBox
         ' stack gives the root itself.
         Dim currentPath As String = ""
         For Each folder As String In _currentFolderOffset
-            currentPath = Path.Combine(CType(folder, String), currentPath)
+            currentPath = Path.Combine(folder, currentPath)
         Next
         Return Path.Combine(_publishedProceduresDirectory, currentPath)
     End Function
