@@ -607,8 +607,7 @@ Public Class WizardDefinition
      xmlDocument.Load(FileName)
      ' The path is relative to the document, so it matches customXmlData directly under the
      ' xmlBagCollection root element.
-     Dim node As XmlNode = xmlDocument.SelectSingleNode(_CUSTOMXMLDATA_XPATH)
-     Return node
+     Return xmlDocument.SelectSingleNode(_CUSTOMXMLDATA_XPATH)
    End Function
 
 #End Region
