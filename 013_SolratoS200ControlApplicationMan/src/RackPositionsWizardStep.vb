@@ -1021,18 +1021,18 @@ Friend Class RackPositionsWizardStep
 
                 ' First time, default width - remember this
                 If _wizardService.RackPositionsWizardStepGridcontentColumnMinwidth = 0 Then
-                    ' Column 3 is _CONTENT_COLUMN. Its first fitted width is kept in the wizard
+                    ' The first fitted width of the content column is kept in the wizard
                     ' service, also for later openings, and is the lower limit once user-set
                     ' widths exist.
-                    _wizardService.RackPositionsWizardStepGridcontentColumnMinwidth = _grid.ColWidths(3)
+                    _wizardService.RackPositionsWizardStepGridcontentColumnMinwidth = _grid.ColWidths(_CONTENT_COLUMN)
                 End If
 
                 ' Width of grid minus column width when width is smallest
-                w = .GridBounds.Width - .ColWidths.GetTotal(_POSITIONS_COLUMN, .ColCount) + .ColWidths.GetSize(3)
-                If w > .ColWidths.Item(3) Then
+                w = .GridBounds.Width - .ColWidths.GetTotal(_POSITIONS_COLUMN, .ColCount) + .ColWidths.GetSize(_CONTENT_COLUMN)
+                If w > .ColWidths.Item(_CONTENT_COLUMN) Then
                     ' Enlarge if we have constraint space. The reason we don't set column width to actual remaining width 
                     ' in every resize is that if we do this we never get any horizontal scrollbar and thats not good...
-                    .ColWidths.Item(3) = w
+                    .ColWidths.Item(_CONTENT_COLUMN) = w
                 End If
 
                 ' Get height of each cell in col 4
@@ -1040,12 +1040,12 @@ Friend Class RackPositionsWizardStep
                 .RowHeights.ResizeToFit(GridRangeInfo.Cells(_POSITIONS_COLUMN, .ColCount, .RowCount, .ColCount), _
                                                                                 GridResizeToFitOptions.NoShrinkSize Or GridResizeToFitOptions.IncludeHeaders)
             Else
-                w = .GridBounds.Width - .ColWidths.GetTotal(_POSITIONS_COLUMN, .ColCount) + .ColWidths.GetSize(3)
+                w = .GridBounds.Width - .ColWidths.GetTotal(_POSITIONS_COLUMN, .ColCount) + .ColWidths.GetSize(_CONTENT_COLUMN)
                 ' Unlike the autosize branch, this can make the content column narrower than it is
                 ' now. It only takes a width greater than the minimum remembered at the first
                 ' autosize.
                 If w > _wizardService.RackPositionsWizardStepGridcontentColumnMinwidth Then
-                    .ColWidths.Item(3) = w
+                    .ColWidths.Item(_CONTENT_COLUMN) = w
                 End If
             End If
 
