@@ -554,7 +554,7 @@ Friend Class RackPositionsWizardStep
 
     Private Sub UpdateAllMethodPositionsInGrid()
         Dim row As Integer
-        row = 1 ' = _HEADLINE_ROW + _ROW_OFFSET
+        row = _HEADLINE_ROW + _ROW_OFFSET
 
         Dim methodPosition As MDLMethodPosition
         With _grid
@@ -700,17 +700,17 @@ Friend Class RackPositionsWizardStep
             Next
 
             ' Set content...
-            For row = 1 To _grid.RowCount
+            For row = _HEADLINE_ROW + _ROW_OFFSET To _grid.RowCount
                 positionName = Solrato.Windows.Forms.RackTray.RackTray.FormatVialName(_grid.Item(row, _POSITIONS_COLUMN).Text, False)
 
                 ' A row beyond the list ends the whole method; the Finally block still ends both
                 ' updates.
-                If (row - 1) >= _gridMDLPositions.Count Then
+                If (row - _ROW_OFFSET) >= _gridMDLPositions.Count Then
                     ' When the row is pointing on the insert-row: quit
                     Exit Sub
                 End If
 
-                methodPosition = CType(_gridMDLPositions.Item(row - 1), MDLMethodPosition)
+                methodPosition = CType(_gridMDLPositions.Item(row - _ROW_OFFSET), MDLMethodPosition)
 
                 ' A locked position keeps its vial whatever text the row holds, and the cell is
                 ' rewritten to that vial.
@@ -961,7 +961,7 @@ Friend Class RackPositionsWizardStep
 
             Dim rowIndex As Integer
             Dim methodPosition As MDLMethodPosition
-            rowIndex = 1 ' = _HEADLINE_ROW + _ROW_OFFSET
+            rowIndex = _HEADLINE_ROW + _ROW_OFFSET
 
             For Each methodPosition In _gridMDLPositions
                 ' Positions are matched to the rack by reference, and locked positions keep their
