@@ -534,7 +534,7 @@ Friend Class AutoPositioningDialogBox
     Private Sub _grid_CurrentCellActivating(ByVal sender As Object, ByVal e As Syncfusion.Windows.Forms.Grid.GridCurrentCellActivatingEventArgs) Handles _grid.CurrentCellActivating
         Try
             ' The name column is static, so activation there is redirected to the hidden column 0.
-            If e.ColIndex = 1 Then
+            If e.ColIndex = _REGION_GRID_NAME_COLUMN Then
                 e.ColIndex = 0
             End If
             UpdateButtons(e.RowIndex)
