@@ -140,7 +140,7 @@ Public Class WizardCollection
 		Implements IEnumerable
 
 		Private _groupName As String = ""
-		Private _groupSortOrder As Integer = 10000
+		Private _groupSortOrder As Integer = WizardDefinition._SORTORDER_DEFAULT
 		Private _wizards As New ArrayList
 
 		ReadOnly Property Name() As String
@@ -159,10 +159,10 @@ Public Class WizardCollection
 		Friend Sub Add(wizard As WizardDefinition)
 			_wizards.Add(wizard)
 
-			' 10000 means no sort order set. A group takes the lowest order set by any member,
-			' e.g. members with 10000, 30 and 20 give 20.
-			If wizard.GroupSortOrder <> 10000 Then
-				If _groupSortOrder = 10000 Then
+			' _SORTORDER_DEFAULT (10000) means no sort order set. A group takes the lowest order set
+			' by any member, e.g. members with 10000, 30 and 20 give 20.
+			If wizard.GroupSortOrder <> WizardDefinition._SORTORDER_DEFAULT Then
+				If _groupSortOrder = WizardDefinition._SORTORDER_DEFAULT Then
 					_groupSortOrder = wizard.GroupSortOrder
 				Else
 					If wizard.GroupSortOrder < _groupSortOrder Then
