@@ -320,7 +320,7 @@ Public Class EnterRunVariablesForm
 
         'Everthing is the same for generic fields
         If Not (fields Is Nothing) Then
-            If CType(fields, FieldData).IsVariable Then
+            If fields.IsVariable Then
                 fieldId = fields.Id
 
                 variables = cycleDataTable.GetVariableValues(fieldId)
@@ -345,7 +345,7 @@ Public Class EnterRunVariablesForm
 
             'Everthing is the same for generic fields
             If Not (fields Is Nothing) Then
-                If CType(fields, FieldData).IsVariable Then
+                If fields.IsVariable Then
                     fieldId = fields.Id
                     variables = cycleDataTable.GetVariableValues(fieldId)
                     For Cnt As Integer = 0 To variables.Count - 1
