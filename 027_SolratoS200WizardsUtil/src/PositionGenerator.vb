@@ -395,7 +395,7 @@ Public Class PositionGenerator
                     Dim blockList As Dictionary(Of String, String)
                     If Not _wizardService.ImportedSampleData Is Nothing Then
                         If _wizardService.ImportedSampleData.SampleData.ContainsKey(methodAdapter.BlockName) Then
-                            blockList = CType(_wizardService.ImportedSampleData.SampleData(methodAdapter.BlockName), Dictionary(Of String, String))
+                            blockList = _wizardService.ImportedSampleData.SampleData(methodAdapter.BlockName)
 
 
                             ' The lookup key is the command's GUI name followed by the
