@@ -297,10 +297,8 @@ Public Class DataManager
 	End Sub
 
 	Private Function CreateReportPointTableForExport(ByVal excludeList As StringCollection, ByVal renameList As StringDictionary) As XmlSection
-		Dim Sec As XmlSection
 		' The empty row collection means the table gets no Row attributes.
-		Sec = New XmlSection(Table2XML("ReportPointTable", GetReportPointTableColumns(excludeList, renameList), New StringCollection, GetReportPointTable(excludeList, renameList, Nothing).ToString))
-		Return Sec
+		Return New XmlSection(Table2XML("ReportPointTable", GetReportPointTableColumns(excludeList, renameList), New StringCollection, GetReportPointTable(excludeList, renameList, Nothing).ToString))
 	End Function
 
 	Private Function Table2XML(ByVal name As String, ByVal columns As StringCollection, ByVal rows As StringCollection, ByVal data As String) As XmlElement
