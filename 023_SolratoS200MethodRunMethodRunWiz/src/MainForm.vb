@@ -178,12 +178,10 @@ Public Class MainForm
 
     End Function
     Private Function GetGeneralSettingsDetectionText() As String
-        Dim GeneralSettingsResult As String
         Dim DetStaticValue As Solrato.MethodRun.Model.StaticSetValue
         ' Throws if the "Detection" entry holds anything other than a StaticSetValue.
         DetStaticValue = CType(Solrato.MethodRun.Model.MethodManager.Instance.GetDetectionAdapter.GetDetectionValue("Detection").Value, Solrato.MethodRun.Model.StaticSetValue)
-        GeneralSettingsResult = "Detection = " + DetStaticValue.Value
-        Return GeneralSettingsResult
+        Return "Detection = " + DetStaticValue.Value
     End Function
 
     Private Sub _closeButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles _closeButton.Click
