@@ -50,7 +50,7 @@ Friend Class ImmobilizationWizardStep
 
             ' Selection compares boxed Integers with the items 1, 2 and 4, so a stored value
             ' outside those leaves no mode selected and no row shown.
-            _immobModeComboBox.SelectedItem = bag.GetInteger("DetectionType", 1)
+            _immobModeComboBox.SelectedItem = bag.GetInteger("DetectionType", [SINGLE])
             For n = 0 To _flowcellSettings.GetUpperBound(0)
                 ' Chip defaults are written before the bag read for this slot, so the read comes
                 ' last.
@@ -120,9 +120,9 @@ Friend Class ImmobilizationWizardStep
             _flowcellUserControls(4) = _flowcell12UserControl
             _flowcellUserControls(5) = _flowcell34UserControl
             _flowcellUserControls(6) = _flowcell1234UserControl
-            _immobModeComboBox.Items.Add(1)
-            _immobModeComboBox.Items.Add(2)
-            _immobModeComboBox.Items.Add(4)
+            _immobModeComboBox.Items.Add([SINGLE])
+            _immobModeComboBox.Items.Add(DUAL)
+            _immobModeComboBox.Items.Add(MULTI)
 #End Region
 
             Dim defaultRegenSolution As String = CType(WizardDefinition_gb, XmlBagCollection).GetString("Config", "DefaultAimForWashSolution")
@@ -135,25 +135,25 @@ Friend Class ImmobilizationWizardStep
                 Select Case n
                     Case 0, 1, 2, 3
                         _flowcellSettings(n).DetectionText = (n + 1).ToString
-                        _flowcellSettings(n).ImobilizationMode = 1
-                        _flowcellUserControls(n).ImmobilizationMode = 1
+                        _flowcellSettings(n).ImobilizationMode = [SINGLE]
+                        _flowcellUserControls(n).ImmobilizationMode = [SINGLE]
                         ' Indices 0-3 become enum values 1-4.
                         _flowcellUserControls(n).FlowCell = CType(n + 1, flowCellIds)
                     Case 4
                         _flowcellSettings(n).DetectionText = "1,2"
-                        _flowcellSettings(n).ImobilizationMode = 2
-                        _flowcellUserControls(n).ImmobilizationMode = 2
+                        _flowcellSettings(n).ImobilizationMode = DUAL
+                        _flowcellUserControls(n).ImmobilizationMode = DUAL
                         _flowcellUserControls(n).FlowCell = flowCellIds.flowcell1
                     Case 5
                         _flowcellSettings(n).DetectionText = "3,4"
-                        _flowcellSettings(n).ImobilizationMode = 2
-                        _flowcellUserControls(n).ImmobilizationMode = 2
+                        _flowcellSettings(n).ImobilizationMode = DUAL
+                        _flowcellUserControls(n).ImmobilizationMode = DUAL
                         _flowcellUserControls(n).FlowCell = flowCellIds.flowcell3
                     Case 6
                         ' This text becomes the cycle name passed to Cycle.
                         _flowcellSettings(n).DetectionText = "1,2,3,4"
-                        _flowcellSettings(n).ImobilizationMode = 4
-                        _flowcellUserControls(n).ImmobilizationMode = 4
+                        _flowcellSettings(n).ImobilizationMode = MULTI
+                        _flowcellUserControls(n).ImmobilizationMode = MULTI
                         _flowcellUserControls(n).FlowCell = flowCellIds.flowcell1
                 End Select
             Next n
