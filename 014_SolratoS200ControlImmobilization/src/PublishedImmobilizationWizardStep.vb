@@ -116,15 +116,15 @@ Friend Class PublishedImmobilizationWizardStep
         _flowcellMask = 0
         ' A missing value means single mode. Values other than 1, 2 or 4 load no slots and leave
         ' the list empty, so Next reports an error.
-        _immobMode = immobilizationBag.GetInteger("DetectionType", 1)
+        _immobMode = immobilizationBag.GetInteger("DetectionType", [SINGLE])
         _immobModelLabel.Text = _immobMode.ToString
 
         Select Case _immobMode
-            Case 1 'single mode
+            Case [SINGLE] 'single mode
                 LoadSingleModeData()
-            Case 2 'dual mode
+            Case DUAL 'dual mode
                 LoadDualModeData()
-            Case 4 'multi mode
+            Case MULTI 'multi mode
                 LoadMultiModeData()
         End Select
 
@@ -157,16 +157,16 @@ Friend Class PublishedImmobilizationWizardStep
 
         Select Case _flowcellMask
             Case 3, 12
-                f = New FlowcellOption(3, 2)
+                f = New FlowcellOption(3, DUAL)
                 _flowcellComboBox.Items.Add(f)
                 If f.FlowcellMask = _flowcellMask Then _flowcellComboBox.SelectedItem = f
-                f = New FlowcellOption(12, 2)
+                f = New FlowcellOption(12, DUAL)
                 _flowcellComboBox.Items.Add(f)
                 If f.FlowcellMask = _flowcellMask Then _flowcellComboBox.SelectedItem = f
                 _pluralLabel.Visible = True
 
             Case 15
-                f = New FlowcellOption(_flowcellMask, 2)
+                f = New FlowcellOption(_flowcellMask, DUAL)
                 _flowcellComboBox.Items.Add(f)
                 _flowcellComboBox.SelectedItem = f
                 _pluralLabel.Visible = True
@@ -187,7 +187,7 @@ Friend Class PublishedImmobilizationWizardStep
         _pluralLabel.Visible = False
         _singularLabel.Visible = False
 
-        Dim f As New FlowcellOption(_flowcellMask, 4)
+        Dim f As New FlowcellOption(_flowcellMask, MULTI)
         _flowcellComboBox.Items.Add(f)
         _flowcellComboBox.SelectedItem = f
         _pluralLabel.Visible = True
@@ -217,7 +217,7 @@ Friend Class PublishedImmobilizationWizardStep
         If _flowcellMask = 1 OrElse _flowcellMask = 2 OrElse _flowcellMask = 4 OrElse _flowcellMask = 8 Then
             'one flowcell
             For Iter = 0 To 3
-                f = New FlowcellOption(CInt(2 ^ Iter), 1)
+                f = New FlowcellOption(CInt(2 ^ Iter), [SINGLE])
                 _flowcellComboBox.Items.Add(f)
                 If f.FlowcellMask = _flowcellMask Then
                     _flowcellComboBox.SelectedItem = f
@@ -225,15 +225,15 @@ Friend Class PublishedImmobilizationWizardStep
             Next
             _singularLabel.Visible = True
         ElseIf _flowcellMask = 3 OrElse _flowcellMask = 12 Then
-            f = New FlowcellOption(3, 1)
+            f = New FlowcellOption(3, [SINGLE])
             _flowcellComboBox.Items.Add(f)
             If f.FlowcellMask = _flowcellMask Then _flowcellComboBox.SelectedItem = f
-            f = New FlowcellOption(12, 1)
+            f = New FlowcellOption(12, [SINGLE])
             _flowcellComboBox.Items.Add(f)
             If f.FlowcellMask = _flowcellMask Then _flowcellComboBox.SelectedItem = f
             _pluralLabel.Visible = True
         Else
-            f = New FlowcellOption(_flowcellMask, 1)
+            f = New FlowcellOption(_flowcellMask, [SINGLE])
             _flowcellComboBox.Items.Add(f)
             _flowcellComboBox.SelectedItem = f
             _pluralLabel.Visible = True
