@@ -74,7 +74,7 @@ Friend Class ImmobilizeFlowcellUserControl
             ' Mode 1 shows one flow cell, mode 2 a pair and mode 4 all four. Any other mode
             ' only stores the value.
             Select Case Me.ImmobilizationMode()
-                Case 1
+                Case [SINGLE]
                     Me._aimRadioButton.Visible = True
                     Me._flowcellGroupBox.Text = CStr(Me._flowcellGroupBox.Tag).Replace("#", CInt(Value).ToString())
                     Me._flowcellCheckBox.Text = CStr(Me._flowcellCheckBox.Tag).Replace("#", CInt(Value).ToString())
@@ -82,7 +82,7 @@ Friend Class ImmobilizeFlowcellUserControl
                     ' shows "3" and image 2.
                     Me._flowcellCheckBox.ImageIndex = CInt(Value) - 1
                     Exit Select
-                Case 2
+                Case DUAL
                     ' Aiming for a target level is offered only in single flow cell mode.
                     Me._aimRadioButton.Visible = False
                     ' Only flowcell1 and flowcell3 start a pair. Any other value leaves the
@@ -99,7 +99,7 @@ Friend Class ImmobilizeFlowcellUserControl
                     Me._flowcellGroupBox.Text = CStr(Me._flowcellGroupBox.Tag).Replace("#", FlowCells)
                     Me._flowcellCheckBox.Text = CStr(Me._flowcellCheckBox.Tag).Replace("#", FlowCells)
                     Exit Select
-                Case 4
+                Case MULTI
                     Me._aimRadioButton.Visible = False
                     ' Mode 4 covers all four cells whatever Value is.
                     FlowCells = "1,2,3,4"
@@ -611,7 +611,7 @@ Friend Class ImmobilizeFlowcellUserControl
     ''' <summary>
     ''' 1 is the single flow cell mode of the FlowCell setter.
     ''' </summary>
-    Private _immobMode As Integer = 1
+    Private _immobMode As Integer = [SINGLE]
     Private _useChip As Chip
     Private _customMethods As CustomMethods
     ''' <summary>
