@@ -83,7 +83,7 @@ Class FlowcellOption
         Dim selectedCount As Integer = 0
         Dim selectedList As StringBuilder = New StringBuilder
         Select Case _immobMode
-            Case 1
+            Case [SINGLE]
                 For index = 0 To 3
                     DrawFlowcell(g, location.X, location.Y, index, _useFlowcell(index))
                     If _useFlowcell(index) Then
@@ -94,7 +94,7 @@ Class FlowcellOption
                 Next
             ' Mode 2 pairs flow cells 1,2 and 3,4 and reads only the flags of cells 1 and 3. The
             ' count is forced to 2 so the label is plural.
-            Case 2
+            Case DUAL
                 For index = 0 To 3
                     DrawFlowcell(g, location.X, location.Y, index, _useFlowcell(index))
                 Next
@@ -108,7 +108,7 @@ Class FlowcellOption
                 selectedCount = 2
             ' Mode 4 draws all four as selected whatever the flags hold. Any other mode draws no
             ' flow cells and an empty label.
-            Case 4
+            Case MULTI
                 DrawFlowcell(g, location.X, location.Y, 0, True)
                 DrawFlowcell(g, location.X, location.Y, 1, True)
                 DrawFlowcell(g, location.X, location.Y, 2, True)
@@ -151,15 +151,15 @@ Class FlowcellOption
     Public Function GetSelectedFlowCellIndex() As List(Of Integer)
         Dim returnList As List(Of Integer) = New List(Of Integer)
         Select Case _immobMode
-            Case 1
+            Case [SINGLE]
                 Dim index As Integer
                 For index = 0 To _useFlowcell.GetUpperBound(0)
                     If _useFlowcell(index) Then returnList.Add(index)
                 Next
-            Case 2
+            Case DUAL
                 If _useFlowcell(0) Then returnList.Add(4)
                 If _useFlowcell(2) Then returnList.Add(5)
-            Case 4
+            Case MULTI
                 returnList.Add(6)
         End Select
         Return returnList
