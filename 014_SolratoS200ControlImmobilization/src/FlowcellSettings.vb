@@ -22,7 +22,7 @@ Class FlowcellSettings
     Protected _regenerationSolution As String = ""
     Protected _contactTime As Integer = 420
     Protected _flowRate As Integer = 10
-    Protected _immobMode As Integer = 1
+    Protected _immobMode As Integer = [SINGLE]
     Protected _detectionText As String = ""
 
     Public Property DetectionText() As String
