@@ -645,7 +645,7 @@ Public Class WizardMain
                 ' Error code 4 here, against 5 in OnSubSeqReady, tells a failure at command
                 ' start apart from one after a subsequence. A command that is no longer
                 ' running is not terminated again.
-                customCommand.TerminateWithErrorCode(249, 4)
+                customCommand.TerminateWithErrorCode(EXITCODE_MODULEID, EXCEPTION_EXITCODE)
             End If
         End Try
     End Sub
@@ -674,7 +674,7 @@ Public Class WizardMain
         Catch ex As Exception
             ControlSoftware.ShowExceptionMessage(ex)
             If (Not _currentCustomCommand Is Nothing) AndAlso _currentCustomCommand.IsRunning Then
-                _currentCustomCommand.TerminateWithErrorCode(249, 5)
+                _currentCustomCommand.TerminateWithErrorCode(EXITCODE_MODULEID, SUBSEQUENCE_EXITCODE)
             End If
         End Try
     End Sub
