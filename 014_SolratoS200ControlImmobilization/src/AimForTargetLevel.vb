@@ -381,7 +381,7 @@ Friend Class AimForTargetLevel
             ' The command may already have been terminated before the exception was raised.
             ' Error code 1 marks pre-concentration, and 2 marks the pulse handler.
             If customCommand.IsRunning Then
-                customCommand.TerminateWithErrorCode(EXITCODE_MODULEID, 1)
+                customCommand.TerminateWithErrorCode(EXITCODE_MODULEID, PRECONCENTRATIONFAILED_EXITCODE)
             End If
         End Try
     End Sub
@@ -508,7 +508,7 @@ Friend Class AimForTargetLevel
         Catch e As Exception
             ControlSoftware.ShowExceptionMessage(e)
             If customCommand.IsRunning Then
-                customCommand.TerminateWithErrorCode(EXITCODE_MODULEID, 2)
+                customCommand.TerminateWithErrorCode(EXITCODE_MODULEID, PULSESTARTFAILED_EXITCODE)
             End If
         End Try
     End Sub
