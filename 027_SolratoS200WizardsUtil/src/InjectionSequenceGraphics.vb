@@ -505,9 +505,9 @@ Public Class InjectionSequenceGraphics
             Me._gridWrapper.SetCoveredCell(0, 1, 0, 2, "")
             Me._gridWrapper.SetCoveredCell(0, 5, 0, .ColCount, "")
             .Item(0, 1).Text = "Flow Cell 1"
-            .Item(0, 3).Text = "Flow Cell 2"
-            .Item(0, 4).Text = "Flow Cell 3"
-            .Item(0, 5).Text = "Flow Cell 4"
+            .Item(0, FC2_COLUMN).Text = "Flow Cell 2"
+            .Item(0, FC3_COLUMN).Text = "Flow Cell 3"
+            .Item(0, FC4_COLUMN).Text = "Flow Cell 4"
         End With
         ' Together with AllowSelection None, this makes the grid display-only: no resizing and no
         ' mouse selection.
@@ -520,10 +520,10 @@ Public Class InjectionSequenceGraphics
         Me._dialogSequenceGrid.ColWidths(1) = SIDE_COLUMN_WIDTH
         ' The 10 pixels are the two side columns of SIDE_COLUMN_WIDTH. For example, a width of 190
         ' gives (190 - 10) * 0.25 = 45 per flow cell column.
-        Me._dialogSequenceGrid.ColWidths(2) = CInt((Me.Width - 10) * 0.25)
-        Me._dialogSequenceGrid.ColWidths(3) = CInt((Me.Width - 10) * 0.25)
-        Me._dialogSequenceGrid.ColWidths(4) = CInt((Me.Width - 10) * 0.25)
-        Me._dialogSequenceGrid.ColWidths(5) = CInt((Me.Width - 10) * 0.25)
+        Me._dialogSequenceGrid.ColWidths(FC1_COLUMN) = CInt((Me.Width - 10) * 0.25)
+        Me._dialogSequenceGrid.ColWidths(FC2_COLUMN) = CInt((Me.Width - 10) * 0.25)
+        Me._dialogSequenceGrid.ColWidths(FC3_COLUMN) = CInt((Me.Width - 10) * 0.25)
+        Me._dialogSequenceGrid.ColWidths(FC4_COLUMN) = CInt((Me.Width - 10) * 0.25)
         Me._dialogSequenceGrid.ColWidths(6) = SIDE_COLUMN_WIDTH
     End Sub
 
