@@ -275,11 +275,11 @@ Partial Friend Class ResultsDialogBox
                     ' A detection string not listed here appends nothing after the caption.
                     Select Case result.Detection
                         Case "1", "2", "3", "4" 'NOTRANS
-                            sb.Append((1).ToString())
+                            sb.Append([SINGLE].ToString())
                         Case "1,2", "3,4" 'NOTRANS
-                            sb.Append((2).ToString())
+                            sb.Append(DUAL.ToString())
                         Case "1,2,3,4" 'NOTRANS
-                            sb.Append((4).ToString())
+                            sb.Append(MULTI.ToString())
                     End Select
                 Else
                     sb.Append("#NA") 'NOTRANS
