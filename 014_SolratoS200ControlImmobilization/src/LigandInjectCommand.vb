@@ -38,8 +38,8 @@ Friend Class LigandInjectCommand
 		If Not TryParseInteger(targetLevelText, iTarget) Then
 			iTarget = Integer.MinValue
 		End If
-		If iTarget < 10 OrElse iTarget > 100000 Then
-			returnedErrorMessage = "Invalid target level. Valid range " & 10.ToString & " - " & 100000.ToString &  " (integer values only)"
+		If iTarget < AIMFOR_MIN OrElse iTarget > AIMFOR_MAX Then
+			returnedErrorMessage = "Invalid target level. Valid range " & AIMFOR_MIN.ToString & " - " & AIMFOR_MAX.ToString &  " (integer values only)"
 			Return False
 		End If
 		returnedTargetLevel = iTarget
