@@ -21,7 +21,7 @@ Friend Class InjectDialogBox
 			' The designer texts 180 and 30 are always replaced here, in both modes.
 			_solutionTextBox.Text = ""
 			_contactTimeTextBox.Text = InjectSupport.DEFAULT_CONTACTTIME.ToString()
-			_flowRateTextBox.Text = (10).ToString()
+			_flowRateTextBox.Text = FlowSupport.DEFAULT_FLOW.ToString()
 		Else
 			_solutionTextBox.Text = inject.SolutionName
 			_contactTimeTextBox.Text = inject.ContactTime.ToString()

@@ -14,10 +14,10 @@ Friend Class MixInjectDialogBox
     Public Sub InitializeDialog(ByVal mixInject As MixInjectCommand, ByVal edit As Boolean)
         If mixInject Is Nothing Then
             _solutionTextBox.Text = ""
-            _mixPercentTextBox.Text = (50).ToString
+            _mixPercentTextBox.Text = MixSupport.DEFAULT_MIXPERCENT.ToString
             _mixWithTextBox.Text = ""
-            _contactTimeTextBox.Text = (420).ToString
-            _flowRateTextBox.Text = (10).ToString
+            _contactTimeTextBox.Text = InjectSupport.DEFAULT_CONTACTTIME.ToString
+            _flowRateTextBox.Text = FlowSupport.DEFAULT_FLOW.ToString
         Else
             _solutionTextBox.Text = mixInject.SolutionName
             _contactTimeTextBox.Text = mixInject.ContactTime.ToString
