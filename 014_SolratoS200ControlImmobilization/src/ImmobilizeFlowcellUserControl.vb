@@ -314,7 +314,7 @@ Friend Class ImmobilizeFlowcellUserControl
         ' MaxLength limits only typing, so a longer stored value is still shown in full. The
         ' limit applies once the user edits; for example, the dilution percent allows 2
         ' characters, so at most 99 can be typed.
-        Me._ligandTextBox.MaxLength = 30
+        Me._ligandTextBox.MaxLength = MAX_SOLUTIONNAME_LENGTH
 
         Me._addMolecularWeightCheckBox.Checked = settings.LigandMolecularWeightIsAvailable
 
@@ -329,11 +329,11 @@ Friend Class ImmobilizeFlowcellUserControl
         Me._dilutePercentTextBox.Text = settings.DiluteWithPercent.ToString()
         Me._dilutePercentTextBox.MaxLength = 2
         Me._diluteWithTextBox.Text = settings.DiluteWithSolution
-        Me._diluteWithTextBox.MaxLength = 30
+        Me._diluteWithTextBox.MaxLength = MAX_SOLUTIONNAME_LENGTH
         Me._tagetLevelTextBox.Text = settings.TargetLevel.ToString()
         Me._tagetLevelTextBox.MaxLength = 6
         Me._regenerationTextBox.Text = settings.RegenerationSolution
-        Me._regenerationTextBox.MaxLength = 30
+        Me._regenerationTextBox.MaxLength = MAX_SOLUTIONNAME_LENGTH
 
         Me._contactTimeTextBox.Text = settings.ContactTime.ToString()
         Me._contactTimeTextBox.MaxLength = 5

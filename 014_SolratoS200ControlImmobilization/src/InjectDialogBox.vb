@@ -29,7 +29,7 @@ Friend Class InjectDialogBox
 		End If
 
 		' These limits cap the contact time at five digits and the flow at three.
-		_solutionTextBox.MaxLength = 30
+		_solutionTextBox.MaxLength = MAX_SOLUTIONNAME_LENGTH
 		_contactTimeTextBox.MaxLength = 5
 		_flowRateTextBox.MaxLength = 3
 

@@ -27,10 +27,10 @@ Friend Class MixInjectDialogBox
         End If
         ' MaxLength limits typing only; text loaded above is not cut short. Two digits keep the
         ' typed fraction at 0 to 99.
-        _solutionTextBox.MaxLength = 30
+        _solutionTextBox.MaxLength = MAX_SOLUTIONNAME_LENGTH
         _contactTimeTextBox.MaxLength = 5
         _mixPercentTextBox.MaxLength = 2
-        _mixWithTextBox.MaxLength = 30
+        _mixWithTextBox.MaxLength = MAX_SOLUTIONNAME_LENGTH
         _flowRateTextBox.MaxLength = 3
 
         _mixInjectCommand = mixInject

@@ -13,7 +13,7 @@ Friend Class WashDialogBox
             Me._solutionTextBox.Text = wash.SolutionName
         End If
         ' MaxLength limits typing only; a longer stored name set above is still shown in full.
-        Me._solutionTextBox.MaxLength = 30
+        Me._solutionTextBox.MaxLength = MAX_SOLUTIONNAME_LENGTH
         Me._washCommand = wash
 
         ' add or edit mode
