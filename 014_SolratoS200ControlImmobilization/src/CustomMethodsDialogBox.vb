@@ -69,7 +69,7 @@ Friend Class CustomMethodsDialogBox
         Me._useChip = useChip
         ' MaxLength limits only what the user types. Names set from code are checked by
         ' VerifyName when OK is clicked.
-        Me._nameTextBox.MaxLength = 30
+        Me._nameTextBox.MaxLength = Method.MAX_NAME_LENGTH
         Me._customMethods = New CustomMethods(WizardService_gb.PropertyBags)
         Me.UpdateMethodsList(Nothing)
         Me.UpdateUserInterface()
