@@ -151,7 +151,7 @@ Friend Class PublishedImmobilizationWizardStep
 
         Dim f As FlowcellOption
         _flowcellComboBox.Items.Clear()
-        _flowcellComboBox.ItemHeight = 28
+        _flowcellComboBox.ItemHeight = FlowcellOption.HEIGHT
         _pluralLabel.Visible = False
         _singularLabel.Visible = False
 
@@ -183,7 +183,7 @@ Friend Class PublishedImmobilizationWizardStep
         'if multimode 
         _flowcellMask = 15
         _flowcellComboBox.Items.Clear()
-        _flowcellComboBox.ItemHeight = 28
+        _flowcellComboBox.ItemHeight = FlowcellOption.HEIGHT
         _pluralLabel.Visible = False
         _singularLabel.Visible = False
 
@@ -208,7 +208,7 @@ Friend Class PublishedImmobilizationWizardStep
 
         Dim f As FlowcellOption
         _flowcellComboBox.Items.Clear()
-        _flowcellComboBox.ItemHeight = 28
+        _flowcellComboBox.ItemHeight = FlowcellOption.HEIGHT
         _pluralLabel.Visible = False
         _singularLabel.Visible = False
 
