@@ -15,7 +15,7 @@ Friend Class CommandEnvironment
     Private _uniquePositionId As Integer = 0
     Private _regionName As String = "uninitialized"
     Private _initialFlow As Integer = -1
-    Private _lastFlow As Integer = 10
+    Private _lastFlow As Integer = FlowSupport.DEFAULT_FLOW
     Private _lastInjectVolume As Integer = 50
     ' Hashtable of content -> position id:s, used when creating confs in the method
     Private _positionMap As New Hashtable(CaseInsensitiveHashCodeProvider.DefaultInvariant, CaseInsensitiveComparer.DefaultInvariant)
@@ -28,7 +28,7 @@ Friend Class CommandEnvironment
     Public ReadOnly Property InitialFlow() As Integer
         Get
             If _initialFlow <= 0 Then
-                Return 10
+                Return FlowSupport.DEFAULT_FLOW
             Else
                 Return _initialFlow
             End If

@@ -20,8 +20,8 @@ Class FlowcellSettings
     Protected _diluteWithSolution As String = ""
     Protected _targetLevel As Integer = 10000
     Protected _regenerationSolution As String = ""
-    Protected _contactTime As Integer = 420
-    Protected _flowRate As Integer = 10
+    Protected _contactTime As Integer = InjectSupport.DEFAULT_CONTACTTIME
+    Protected _flowRate As Integer = FlowSupport.DEFAULT_FLOW
     Protected _immobMode As Integer = [SINGLE]
     Protected _detectionText As String = ""
 

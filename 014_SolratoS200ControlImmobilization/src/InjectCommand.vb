@@ -18,8 +18,8 @@ Friend Class InjectCommand
 	Inherits CommandBase
 
 	Private _solutionName As String = ""
-	Private _contactTime As Integer = 420	' seconds
-	Private _flowRate As Integer = 10		' microlitres per minute 
+	Private _contactTime As Integer = InjectSupport.DEFAULT_CONTACTTIME	' seconds
+	Private _flowRate As Integer = FlowSupport.DEFAULT_FLOW		' microlitres per minute 
 
 	Private Const _COMMAND_NAME As String = "INJECT"
 

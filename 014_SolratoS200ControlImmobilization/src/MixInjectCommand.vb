@@ -19,7 +19,7 @@ Friend Class MixInjectCommand
         End Set
     End Property
 
-    Private _mixPercent As Integer = 50
+    Private _mixPercent As Integer = MixSupport.DEFAULT_MIXPERCENT
     Public Property MixPercent() As Integer
         Get
             Return Me._mixPercent
@@ -39,7 +39,7 @@ Friend Class MixInjectCommand
         End Set
     End Property
 
-    Private _contactTime As Integer = 420
+    Private _contactTime As Integer = InjectSupport.DEFAULT_CONTACTTIME
     Public Property ContactTime() As Integer
         Get
             Return Me._contactTime
@@ -49,7 +49,7 @@ Friend Class MixInjectCommand
         End Set
     End Property
 
-    Private _flowRate As Integer = 10
+    Private _flowRate As Integer = FlowSupport.DEFAULT_FLOW
     Public Property FlowRate() As Integer
         Get
             Return Me._flowRate
