@@ -468,7 +468,7 @@ Public Class DataManager
 			' Only "Result File" (any case) with a descriptor no higher than 12 is accepted,
 			' the same pair InternalSaveResultFile writes, so files from this code always
 			' pass.
-			If Descriptor > 12 Or Not CycleName.ToUpper.Equals("Result File".ToUpper) Then
+			If Descriptor > COMPATIBILITY_VERSION Or Not CycleName.ToUpper.Equals("Result File".ToUpper) Then
 				Throw New FileIOException(FileIOExceptionType.BadFileType)
 			End If
 
@@ -1026,7 +1026,7 @@ Public Class DataManager
 			End If
 
 			' Set compability
-			ReturnValue = Bdata2.dStgFileSetCompability(ResultFileID, "Result File", 12)
+			ReturnValue = Bdata2.dStgFileSetCompability(ResultFileID, "Result File", COMPATIBILITY_VERSION)
 			If ReturnValue <> Nothing Then
 				Throw New FileIOException(FileIOExceptionType.GenericBDEFailure, New String((ReturnValue.ToString).ToCharArray))
 			End If
