@@ -52,7 +52,6 @@ Public Class RunSetUp
         ' must be set before filling.
         _uiUpdateInProgress = True
         Me.EnterRunningFlowPathValues()
-        'Bug 9453
         If _publishedMode = True Then
             ' In published mode the user cannot go back to earlier steps.
             _backButton.Enabled = False
@@ -183,7 +182,6 @@ Public Class RunSetUp
             _wizardService.SetWizardCaption(Me)
             ' Buttons are laid out before the saved window position is applied.
             WizardService.SetupWizardButtonPositions(_buttonsPanel)
-            '(Wiz) Bug#2227
             _wizardService.SetWizardPosition(Me)
         Catch ex As Exception
             ExceptionManager.Instance.ShowDialog(Me, ex)
