@@ -109,7 +109,7 @@ Public Class WizardMain
             ' If reading the result file failed, data stays Nothing. Every cycle then falls
             ' into the catch below, and no spot information is changed.
             Dim invalidComputation As Boolean = False
-            Dim cycleInvalid As Boolean
+            Dim cycleInResultFile As Boolean
             Dim bindingLevelMax As ReportPointItem
             Dim relaxedValueMin As ReportPointItem
             Dim selection As DataSelection
@@ -130,7 +130,7 @@ Public Class WizardMain
                     ' The first flowcell result's cycle number is the key into the result
                     ' data. When Results is empty, this line throws and the cycle is treated
                     ' as an invalid computation.
-                    cycleInvalid = data.Cycles.ContainsKey(Run.Cycle(cycleCounter).Results(0).CycleNumber.ToString())
+                    cycleInResultFile = data.Cycles.ContainsKey(Run.Cycle(cycleCounter).Results(0).CycleNumber.ToString())
                     selection = New DataSelection(Run.Cycle(cycleCounter).Results(0).CycleNumber.ToString())
 
                     Dim curves As System.Collections.ArrayList
@@ -230,7 +230,7 @@ Public Class WizardMain
                             ssInfo.SetImmobilizationResultFile(ControlSoftware.ResultFileName)
                             ssInfo.SetImmobilizationDate(immobilizedDate)
                             ssInfo.SetImmobilizationComment("")
-                        ElseIf cycleInvalid Then
+                        ElseIf cycleInResultFile Then
                             ssInfo.SetLigandName("[Incomplete results]")
                             ssInfo.SetLigandLevel(Double.NaN)
                             ssInfo.SetImmobilizationResultFile(ControlSoftware.ResultFileName)
