@@ -121,9 +121,9 @@ Public Class InjectionSequenceGraphics
             ' Two rows per inject plus one. For example, 3 injects give RowCount 7.
             .RowCount = (TotalNumberOfInjects() * 2) + 1
             .Item(0, 1).Text = "Flow Cell 1"
-            .Item(0, 3).Text = "Flow Cell 2"
-            .Item(0, 4).Text = "Flow Cell 3"
-            .Item(0, 5).Text = "Flow Cell 4"
+            .Item(0, FC2_COLUMN).Text = "Flow Cell 2"
+            .Item(0, FC3_COLUMN).Text = "Flow Cell 3"
+            .Item(0, FC4_COLUMN).Text = "Flow Cell 4"
             'GST
             For i As Integer = 0 To Me._numberOfGSTInjetct
                 ' No arrow goes above the very first box. previousPosition carries over between
