@@ -107,7 +107,7 @@ Public Class InjectionSequenceGraphics
     Public Sub UpdateInjectionGraphics()
         ' Grid row of the next box. It starts at 2 and steps by 2 so that an arrow row always sits
         ' between two boxes.
-        Dim currentColumnPosition As Integer = 2
+        Dim currentRowIndex As Integer = 2
         Dim injectColumn As List(Of InjectPosition)
         Dim injectName As String
         Dim previousPosition As InjectPosition = InjectPosition.None
@@ -129,84 +129,84 @@ Public Class InjectionSequenceGraphics
                 ' No arrow goes above the very first box. previousPosition carries over between
                 ' categories, so an arrow also links the last box of one step to the first box of
                 ' the next.
-                If currentColumnPosition > 2 Then
-                    DrawArrow(currentColumnPosition, previousPosition, Me._gstInjectsPositions(i))
+                If currentRowIndex > 2 Then
+                    DrawArrow(currentRowIndex, previousPosition, Me._gstInjectsPositions(i))
                 End If
                 ' Besides returning the target columns, this merges cells in the box row. It must
                 ' therefore run for the box row before DrawTextBox writes that row.
-                injectColumn = GetInjectColumn(Me._gstInjectsPositions(i), currentColumnPosition)
+                injectColumn = GetInjectColumn(Me._gstInjectsPositions(i), currentRowIndex)
                 injectName = "GST"
                 ' The number suffix is added only when the step has more than one inject (count
                 ' field > 0).
                 If Me._numberOfGSTInjetct > 0 Then
                     injectName = injectName & " " & (i + 1)
                 End If
-                DrawTextBox(injectName, currentColumnPosition, injectColumn)
-                currentColumnPosition = currentColumnPosition + 2
+                DrawTextBox(injectName, currentRowIndex, injectColumn)
+                currentRowIndex = currentRowIndex + 2
                 previousPosition = Me._gstInjectsPositions(i)
             Next
             'Nickel
             For i As Integer = 0 To Me._numberOfNickelInjects
-                If currentColumnPosition > 2 Then
-                    DrawArrow(currentColumnPosition, previousPosition, Me._nickelInjectsPositions(i))
+                If currentRowIndex > 2 Then
+                    DrawArrow(currentRowIndex, previousPosition, Me._nickelInjectsPositions(i))
                 End If
-                injectColumn = GetInjectColumn(Me._nickelInjectsPositions(i), currentColumnPosition)
+                injectColumn = GetInjectColumn(Me._nickelInjectsPositions(i), currentRowIndex)
                 injectName = "Nickel"
                 If Me._numberOfNickelInjects > 0 Then
                     injectName = injectName & " " & (i + 1)
                 End If
-                DrawTextBox(injectName, currentColumnPosition, injectColumn)
-                currentColumnPosition = currentColumnPosition + 2
+                DrawTextBox(injectName, currentRowIndex, injectColumn)
+                currentRowIndex = currentRowIndex + 2
                 previousPosition = Me._nickelInjectsPositions(i)
             Next
             'Oligo
             For i As Integer = 0 To Me._numberOfOligoInjects
-                If currentColumnPosition > 2 Then
-                    DrawArrow(currentColumnPosition, previousPosition, Me._oligoInjectsPositions(i))
+                If currentRowIndex > 2 Then
+                    DrawArrow(currentRowIndex, previousPosition, Me._oligoInjectsPositions(i))
                 End If
-                injectColumn = GetInjectColumn(Me._oligoInjectsPositions(i), currentColumnPosition)
+                injectColumn = GetInjectColumn(Me._oligoInjectsPositions(i), currentRowIndex)
                 injectName = "Capture reagent"
                 If Me._numberOfOligoInjects > 0 Then
                     injectName = injectName & " " & (i + 1)
                 End If
-                DrawTextBox(injectName, currentColumnPosition, injectColumn)
-                currentColumnPosition = currentColumnPosition + 2
+                DrawTextBox(injectName, currentRowIndex, injectColumn)
+                currentRowIndex = currentRowIndex + 2
                 previousPosition = Me._oligoInjectsPositions(i)
             Next
             'Ligand capture
             For i As Integer = 0 To Me._numberOfCaptureInjects
-                If currentColumnPosition > 2 Then
-                    DrawArrow(currentColumnPosition, previousPosition, Me._captureInjectsPositions(i))
+                If currentRowIndex > 2 Then
+                    DrawArrow(currentRowIndex, previousPosition, Me._captureInjectsPositions(i))
                 End If
-                injectColumn = GetInjectColumn(Me._captureInjectsPositions(i), currentColumnPosition)
+                injectColumn = GetInjectColumn(Me._captureInjectsPositions(i), currentRowIndex)
                 injectName = "Ligand capture"
                 If Me._numberOfCaptureInjects > 0 Then
                     injectName = injectName & " " & (i + 1)
                 End If
-                DrawTextBox(injectName, currentColumnPosition, injectColumn)
-                currentColumnPosition = currentColumnPosition + 2
+                DrawTextBox(injectName, currentRowIndex, injectColumn)
+                currentRowIndex = currentRowIndex + 2
                 previousPosition = Me._captureInjectsPositions(i)
             Next
             'Sample
             For i As Integer = 0 To Me._numberOfSampleInjects
-                If currentColumnPosition > 2 Then
-                    DrawArrow(currentColumnPosition, previousPosition, Me._sampleInjectsPositions(i))
+                If currentRowIndex > 2 Then
+                    DrawArrow(currentRowIndex, previousPosition, Me._sampleInjectsPositions(i))
                 End If
-                injectColumn = GetInjectColumn(Me._sampleInjectsPositions(i), currentColumnPosition)
+                injectColumn = GetInjectColumn(Me._sampleInjectsPositions(i), currentRowIndex)
                 injectName = "Sample"
                 If Me._numberOfSampleInjects > 0 Then
                     injectName = injectName & " " & (i + 1)
                 End If
-                DrawTextBox(injectName, currentColumnPosition, injectColumn)
-                currentColumnPosition = currentColumnPosition + 2
+                DrawTextBox(injectName, currentRowIndex, injectColumn)
+                currentRowIndex = currentRowIndex + 2
                 previousPosition = Me._sampleInjectsPositions(i)
             Next
             'Enhancement
             For i As Integer = 0 To Me._numberOfEnhancementInjects
-                If currentColumnPosition > 2 Then
-                    DrawArrow(currentColumnPosition, previousPosition, Me._enhancementInjectsPositions(i))
+                If currentRowIndex > 2 Then
+                    DrawArrow(currentRowIndex, previousPosition, Me._enhancementInjectsPositions(i))
                 End If
-                injectColumn = GetInjectColumn(Me._enhancementInjectsPositions(i), currentColumnPosition)
+                injectColumn = GetInjectColumn(Me._enhancementInjectsPositions(i), currentRowIndex)
                 injectName = "Enhance."
                 Select Case Me._enhancementInjectsPositions(i)
                     Case InjectPosition.None
@@ -216,16 +216,16 @@ Public Class InjectionSequenceGraphics
                 If Me._numberOfEnhancementInjects > 0 Then
                     injectName = injectName & " " & (i + 1)
                 End If
-                DrawTextBox(injectName, currentColumnPosition, injectColumn)
-                currentColumnPosition = currentColumnPosition + 2
+                DrawTextBox(injectName, currentRowIndex, injectColumn)
+                currentRowIndex = currentRowIndex + 2
                 previousPosition = Me._enhancementInjectsPositions(i)
             Next
             'Regeneration
             For i As Integer = 0 To Me._numberOfRegenerationInjects
-                If currentColumnPosition > 2 Then
-                    DrawArrow(currentColumnPosition, previousPosition, Me._regenerationInjectsPositions(i))
+                If currentRowIndex > 2 Then
+                    DrawArrow(currentRowIndex, previousPosition, Me._regenerationInjectsPositions(i))
                 End If
-                injectColumn = GetInjectColumn(Me._regenerationInjectsPositions(i), currentColumnPosition)
+                injectColumn = GetInjectColumn(Me._regenerationInjectsPositions(i), currentRowIndex)
                 injectName = "Regen."
                 Select Case Me._regenerationInjectsPositions(i)
                     Case InjectPosition.None
@@ -234,8 +234,8 @@ Public Class InjectionSequenceGraphics
                 If Me._numberOfRegenerationInjects > 0 Then
                     injectName = injectName & " " & (i + 1)
                 End If
-                DrawTextBox(injectName, currentColumnPosition, injectColumn)
-                currentColumnPosition = currentColumnPosition + 2
+                DrawTextBox(injectName, currentRowIndex, injectColumn)
+                currentRowIndex = currentRowIndex + 2
                 previousPosition = Me._regenerationInjectsPositions(i)
             Next
 
