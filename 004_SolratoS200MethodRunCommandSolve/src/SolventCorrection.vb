@@ -486,8 +486,8 @@ Public Class SolventCorrection
 		For Each d In Me
 			' Only FieldData entries that are Constant or InputVary are returned. The flow
 			' field is created as ResponseAndInputVary, so it is not in this list.
-			If (TypeOf d.Value Is FieldData AndAlso (CType(CType(d.Value, FieldData), FieldData).DynamicDataDescriptor.Varies = DynamicDataVaries.AlwaysVaries Or _
-			   CType(CType(d.Value, FieldData), FieldData).DynamicDataDescriptor.Varies = DynamicDataVaries.MayNotVary)) Then
+			If (TypeOf d.Value Is FieldData AndAlso (CType(d.Value, FieldData).DynamicDataDescriptor.Varies = DynamicDataVaries.AlwaysVaries Or _
+			   CType(d.Value, FieldData).DynamicDataDescriptor.Varies = DynamicDataVaries.MayNotVary)) Then
 				fList.Add(d.Value)
 			End If
 		Next
@@ -1004,7 +1004,7 @@ Public Class SolventCorrection
                ' verification passes one volume while the method runs another.
                Dim flow As Integer = CInt((ContactTime * flowFieldVal) / 60.0)
                solvSys = CType(GetDataClassifierObject(_DYN_DATA_VOLUME), SystemData)
-               If Not solvSys.Value.Verify(CType(flow, Integer), tempMsg) Then
+               If Not solvSys.Value.Verify(flow, tempMsg) Then
                    verificationResult = False
 
                    Dim errorMessage As String = MessageManager.Instance.GetMessageText(messageSection, messageKey, New String() {GuiName, CType(flow, String)})
