@@ -999,15 +999,15 @@ Public Class SolventCorrection
                Else
                    flowFieldVal = FlowRate
                End If
-               ' Same flow-times-contact-time formula as GetCalculatedSystemDataValues. Here
-               ' "flow" holds a volume in µl, not a flow rate. If the two formulas drift apart,
+               ' Same flow-times-contact-time formula as GetCalculatedSystemDataValues, giving
+               ' a volume in µl. If the two formulas drift apart,
                ' verification passes one volume while the method runs another.
-               Dim flow As Integer = CInt((ContactTime * flowFieldVal) / 60.0)
+               Dim volume As Integer = CInt((ContactTime * flowFieldVal) / 60.0)
                solvSys = CType(GetDataClassifierObject(_DYN_DATA_VOLUME), SystemData)
-               If Not solvSys.Value.Verify(flow, tempMsg) Then
+               If Not solvSys.Value.Verify(volume, tempMsg) Then
                    verificationResult = False
 
-                   Dim errorMessage As String = MessageManager.Instance.GetMessageText(messageSection, messageKey, New String() {GuiName, CType(flow, String)})
+                   Dim errorMessage As String = MessageManager.Instance.GetMessageText(messageSection, messageKey, New String() {GuiName, CType(volume, String)})
                    Dim cycleMessage As String = MessageManager.Instance.GetMessageText(messageSection, _VERIFY_MESSAGE_VALUE_IN_CMD, New String() {GuiName, CycleReference.name})
                    message.Append(errorMessage & " " & tempMsg.ToString & " " & cycleMessage & System.Environment.NewLine)
                End If
