@@ -893,7 +893,7 @@ Public Class SolventCorrection
 	''' <param name="message">String containing the error message.</param>
        Private Function VerifyValue(ByVal field As FieldData, ByVal optionalMessageArgument As String, ByVal value As String, _
                ByVal messageSection As String, ByVal messageKey As String, ByVal message As StringBuilder) As Boolean
-           Dim ersuchen As Boolean
+           Dim verified As Boolean
 
            'Bug ens00011670
            Dim responseMessage As StringBuilder = New StringBuilder
@@ -904,7 +904,7 @@ Public Class SolventCorrection
 
            If Not field.Value.Verify(value, responseMessage) Then
 
-               ersuchen = False
+               verified = False
                Dim errorMessage As String = MessageManager.Instance.GetMessageText(messageSection, messageKey, messagearguments)
                message.Append(errorMessage)
                message.Append(" " & responseMessage.ToString)
@@ -923,7 +923,7 @@ Public Class SolventCorrection
            Else
                Return True
            End If
-           Return ersuchen
+           Return verified
        End Function
 
        ''' <summary>
@@ -939,7 +939,7 @@ Public Class SolventCorrection
        Private Function VerifyValue(ByVal field As FieldData, _
            ByVal optionalMessageArgument As String, ByVal messageSection As String, _
            ByVal messageKey As String, ByVal message As StringBuilder) As Boolean
-           Dim erka As Boolean
+           Dim verified As Boolean
 
            Dim responseMessage As StringBuilder = New StringBuilder
 
@@ -947,7 +947,7 @@ Public Class SolventCorrection
                {GuiName, field.Value.ToString, optionalMessageArgument}
 
            If Not field.Value.Verify(responseMessage) Then
-               erka = False
+               verified = False
                Dim errorMessage As String = _
                    MessageManager.Instance.GetMessageText(messageSection, messageKey, messagearguments)
                message.Append(errorMessage)
@@ -964,7 +964,7 @@ Public Class SolventCorrection
            Else
                Return True
            End If
-           Return erka
+           Return verified
        End Function
 
 	''' <summary>
