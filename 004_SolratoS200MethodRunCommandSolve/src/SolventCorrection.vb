@@ -895,7 +895,6 @@ Public Class SolventCorrection
                ByVal messageSection As String, ByVal messageKey As String, ByVal message As StringBuilder) As Boolean
            Dim verified As Boolean
 
-           'Bug ens00011670
            Dim responseMessage As StringBuilder = New StringBuilder
 
            ' The message text receives the arguments in this order: command name, checked value,
