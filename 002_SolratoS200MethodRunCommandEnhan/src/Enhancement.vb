@@ -1091,8 +1091,8 @@ Public Class Enhancement
 
         Dim selectedFlowPath As String = CType(CType(Me.GetDataClassifierObject(_DYN_DATA_FLOW_PATH), FieldData).Value, StringValue).Value
 
-        Dim daptor As DetectionAdapter = Me._detectionAdapter
-        Dim detectionMode As DataClassifierBase = daptor.GetDetectionValue("Detection")
+        Dim adapter As DetectionAdapter = Me._detectionAdapter
+        Dim detectionMode As DataClassifierBase = adapter.GetDetectionValue("Detection")
         Dim availableFlowpaths As DataClassifierBase
 
         ' In single detection, the configured single flow path is used and the user's selection is
@@ -1101,10 +1101,10 @@ Public Class Enhancement
         ' "Second" on "4-3" gives "4". In multi detection the selection is passed through
         ' unchanged. Any other combination returns "".
         If detectionMode.Value.ToString.Equals("Single") Then
-            availableFlowpaths = daptor.GetDetectionValue("DetectionSingle")
+            availableFlowpaths = adapter.GetDetectionValue("DetectionSingle")
             flowPathValue = CType(availableFlowpaths.Value, StaticSetValue).Value
         ElseIf detectionMode.Value.ToString.Equals("Dual") Then
-            availableFlowpaths = daptor.GetDetectionValue("DetectionDual")
+            availableFlowpaths = adapter.GetDetectionValue("DetectionDual")
             If selectedFlowPath.Equals("First") Then
                 If CType(availableFlowpaths.Value, StaticSetValue).Value.Equals("1,2") Or CType(availableFlowpaths.Value, StaticSetValue).Value.Equals("2-1") Then
                     flowPathValue = "1"
@@ -1229,14 +1229,14 @@ Public Class Enhancement
     End Sub
 
     Public Overrides Function GetFieldByEnum(ByVal enumType As Integer) As DataClassifierBase
-        Dim enu As FieldDataType
+        Dim fieldType As FieldDataType
         Dim f As DataClassifierBase = Nothing
 
-        enu = CType(enumType, FieldDataType)
+        fieldType = CType(enumType, FieldDataType)
 
         ' Returns Nothing for an unknown value, or for an optional entry that is currently
         ' removed.
-        Select Case enu
+        Select Case fieldType
             Case FieldDataType.solution
                 f = MyBase.GetDataClassifierObject(_DYN_DATA_SOLUTION_NAME)
             Case FieldDataType.flowRate
@@ -1790,12 +1790,12 @@ Public Class Enhancement
     End Sub
 
     Public Overrides Sub Initialize(ByVal id As String)
-        Dim aas As Object
+        Dim configSection As Object
 
         ' A failing section read is only written to the console. Start-up then continues with
         ' whatever EnhancementConfiguration.Instance holds.
         Try
-            aas = ConfigurationManager.Instance.GetSection(ENHANCEMENT_CONFIGURATION_SECTION_NAME)
+            configSection = ConfigurationManager.Instance.GetSection(ENHANCEMENT_CONFIGURATION_SECTION_NAME)
         Catch ex As Exception
             Console.WriteLine(ex.Message)
         End Try
@@ -2209,19 +2209,19 @@ Public Class Enhancement
     Friend Function GetCurrentFlowPathValues() As ArrayList
         Dim currentFlowPaths As New ArrayList
         Dim flowPaths As StaticSetValue
-        Dim daptor As DetectionAdapter = Me._detectionAdapter
-        Dim detectionMode As DataClassifierBase = daptor.GetDetectionValue("Detection")
+        Dim adapter As DetectionAdapter = Me._detectionAdapter
+        Dim detectionMode As DataClassifierBase = adapter.GetDetectionValue("Detection")
         If detectionMode.Value.ToString.Equals("Single") Then
             ' Single detection has one valid value, "-", which SetFlowPath also uses as its
             ' default for that mode.
             currentFlowPaths.Add("-")
         ElseIf detectionMode.Value.ToString.Equals("Dual") Then
-            flowPaths = CType(daptor.GetDetectionValue("FlowCellDual").Value, StaticSetValue)
+            flowPaths = CType(adapter.GetDetectionValue("FlowCellDual").Value, StaticSetValue)
             For ite As Integer = 0 To flowPaths.AvailableValues.Count - 1
                 currentFlowPaths.Add(CStr(flowPaths.AvailableValues.Item(ite).Value))
             Next
         ElseIf detectionMode.Value.ToString.Equals("Multi") Then
-            flowPaths = CType(daptor.GetDetectionValue("FlowCellMulti").Value, StaticSetValue)
+            flowPaths = CType(adapter.GetDetectionValue("FlowCellMulti").Value, StaticSetValue)
             For ite As Integer = 0 To flowPaths.AvailableValues.Count - 1
                 currentFlowPaths.Add(CStr(flowPaths.AvailableValues.Item(ite).Value))
             Next
