@@ -177,7 +177,7 @@ Public Class CarryOver
         ' A failure to get the section is written to the console and rethrown, so
         ' initialization stops before reading CarryOverConfiguration.Instance.
         Try
-            Dim tempObject As Object = ConfigurationManager.Instance.GetSection(CARRY_OVER_CONFIGURATION_SECTION_NAME)
+            Dim configSection As Object = ConfigurationManager.Instance.GetSection(CARRY_OVER_CONFIGURATION_SECTION_NAME)
         Catch ex As Exception
             Console.WriteLine(ex.Message)
             Throw
