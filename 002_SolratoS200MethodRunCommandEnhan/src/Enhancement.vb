@@ -1633,7 +1633,7 @@ Public Class Enhancement
         If f.IsVariable Then
             keywords = keywords & CType(idField, FieldData).ParameterIdentifier.Trim()
         Else
-            keywords = keywords & """" & CType(Me.EnhancementSolution, String) & """"
+            keywords = keywords & """" & Me.EnhancementSolution & """"
         End If
 
         Return keywords
@@ -1806,7 +1806,7 @@ Public Class Enhancement
         ' Id has to be set before CreateInternalDataPlaceholders, since every
         ' DynamicDataDescriptor is built with it.
         Me.Id = id
-        MyBase.Name = CType(EnhancementConfiguration.Instance.commandName, String)
+        MyBase.Name = EnhancementConfiguration.Instance.commandName
         Me.CommandRuleType = EnhancementConfiguration.Instance.ruleType
         Me._detectionAdapter = MethodManager.Instance.GetDetectionAdapter
         CreateInternalDataPlaceholders()
