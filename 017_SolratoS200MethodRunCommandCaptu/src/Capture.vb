@@ -1851,7 +1851,7 @@ Public Class Capture
            If curField.IsVariable Then
                result.Add(curField.UiText & ": " & _TEXT_VARIES_BY_CYCLE)
            Else
-               result.Add(curField.UiText & ": " & CStr(Me.FlowPath))
+               result.Add(curField.UiText & ": " & Me.FlowPath)
            End If
 
 		If Predip Then
@@ -2249,7 +2249,7 @@ Public Class Capture
 		' Flow rate and flow path are checked whether or not they are variable. Solution and
 		' contact time are checked only when fixed.
 		success = success And VerifyFlowRate(FlowRate.ToString(), message)
-		success = success And VerifyFlowPath(CStr(FlowPath), message)
+		success = success And VerifyFlowPath(FlowPath, message)
 		If _useExtraWash = True Then
 			success = success And VerifyExtraWashSolution(extraWash, message)
 		End If
@@ -2361,7 +2361,7 @@ Public Class Capture
 
            fieldId = CType(GetDataClassifierObject(_DYN_DATA_SOLUTION_NAME), FieldData).Id
 
-           If (CType(GetDataClassifierObject(_DYN_DATA_SOLUTION_NAME), FieldData).Value.Verify(CStr(value), errorMessage) = False) Then
+           If (CType(GetDataClassifierObject(_DYN_DATA_SOLUTION_NAME), FieldData).Value.Verify(value, errorMessage) = False) Then
                msg = MessageManagement.MessageManager.Instance.GetMessageText(_VERIFY_MESSAGE_SECTION, _VERIFY_MESSAGE_SOLUTION, GuiName, value)
                message.Append(msg & " ")
                message.Append(errorMessage.ToString())
@@ -2379,7 +2379,7 @@ Public Class Capture
            Dim fieldId As String
 
            fieldId = CType(GetDataClassifierObject(_DYN_DATA_CONTACT_TIME), FieldData).Id
-           If (CType(GetDataClassifierObject(_DYN_DATA_CONTACT_TIME), FieldData).Value.Verify(CStr(value), errorMessage) = False) Then
+           If (CType(GetDataClassifierObject(_DYN_DATA_CONTACT_TIME), FieldData).Value.Verify(value, errorMessage) = False) Then
                msg = MessageManagement.MessageManager.Instance.GetMessageText(_VERIFY_MESSAGE_SECTION, _VERIFY_MESSAGE_CONTACT_TIME, GuiName, value)
                message.Append(msg & " ")
                message.Append(errorMessage.ToString())
@@ -2397,7 +2397,7 @@ Public Class Capture
            Dim fieldId As String
 
            fieldId = CType(GetDataClassifierObject(_DYN_DATA_CONC), FieldData).Id
-           If (CType(GetDataClassifierObject(_DYN_DATA_CONC), FieldData).Value.Verify(CStr(value), errorMessage) = False) Then
+           If (CType(GetDataClassifierObject(_DYN_DATA_CONC), FieldData).Value.Verify(value, errorMessage) = False) Then
                msg = MessageManagement.MessageManager.Instance.GetMessageText(_VERIFY_MESSAGE_SECTION, _VERIFY_MESSAGE_CONCENTRATION, GuiName, value)
                message.Append(msg & " ")
                message.Append(errorMessage.ToString())
@@ -2415,7 +2415,7 @@ Public Class Capture
            Dim fieldId As String
 
            fieldId = CType(GetDataClassifierObject(_DYN_DATA_EXTRA_WASH_W_SOLUTION), FieldData).Id
-           If (CType(GetDataClassifierObject(_DYN_DATA_EXTRA_WASH_W_SOLUTION), FieldData).Value.Verify(CStr(value), errorMessage) = False) Then
+           If (CType(GetDataClassifierObject(_DYN_DATA_EXTRA_WASH_W_SOLUTION), FieldData).Value.Verify(value, errorMessage) = False) Then
                msg = MessageManagement.MessageManager.Instance.GetMessageText(_VERIFY_MESSAGE_SECTION, _VERIFY_MESSAGE_EXTRAWASH_SOLUTION, GuiName, value)
                message.Append(msg & " ")
                message.Append(errorMessage.ToString())
@@ -2433,7 +2433,7 @@ Public Class Capture
            Dim fieldId As String
 
            fieldId = CType(GetDataClassifierObject(_DYN_DATA_STABILIZATION_PERIOD), FieldData).Id
-           If (CType(GetDataClassifierObject(_DYN_DATA_STABILIZATION_PERIOD), FieldData).Value.Verify(CStr(value), errorMessage) = False) Then
+           If (CType(GetDataClassifierObject(_DYN_DATA_STABILIZATION_PERIOD), FieldData).Value.Verify(value, errorMessage) = False) Then
                msg = MessageManagement.MessageManager.Instance.GetMessageText(_VERIFY_MESSAGE_SECTION, _VERIFY_MESSAGE_STABILZATION_PERIOD, GuiName, value)
                message.Append(msg & " ")
                message.Append(errorMessage.ToString())
@@ -2450,7 +2450,7 @@ Public Class Capture
            Dim fieldId As String
 
            fieldId = CType(GetDataClassifierObject(_DYN_DATA_FLOW_RATE), FieldData).Id
-           If (CType(GetDataClassifierObject(_DYN_DATA_FLOW_RATE), FieldData).Value.Verify(CStr(value), errorMessage) = False) Then
+           If (CType(GetDataClassifierObject(_DYN_DATA_FLOW_RATE), FieldData).Value.Verify(value, errorMessage) = False) Then
                msg = MessageManagement.MessageManager.Instance.GetMessageText(_VERIFY_MESSAGE_SECTION, _VERIFY_MESSAGE_FLOW_RATE, GuiName, value)
                message.Append(msg & " ")
                message.Append(errorMessage.ToString())
