@@ -652,15 +652,15 @@ Public Class Capture
            ByVal fieldUiText As String, _
            ByVal visibility As FieldDataVisibility _
        ) As FieldData
-           Dim cld As FieldData
+           Dim data As FieldData
 
-           cld = New FieldData(dynamicDataObject, value, ownerUiText, fieldUiText)
-           cld.IsVariable = isVariable
-           cld.UiText = fieldUiText
-           cld.Visibility = visibility
-           AddDataClassifierObject(cld.DynamicDataDescriptor.Name, cld)
+           data = New FieldData(dynamicDataObject, value, ownerUiText, fieldUiText)
+           data.IsVariable = isVariable
+           data.UiText = fieldUiText
+           data.Visibility = visibility
+           AddDataClassifierObject(data.DynamicDataDescriptor.Name, data)
 
-           Return cld
+           Return data
        End Function
 
        Private Function CreateSystemData( _
@@ -668,13 +668,13 @@ Public Class Capture
            ByVal value As ValueBase, _
            ByVal isVariable As Boolean _
        ) As SystemData
-           Dim cld As SystemData
+           Dim data As SystemData
 
-           cld = New SystemData(dynamicDataObject, value)
-           cld.IsVariable = isVariable
-           AddDataClassifierObject(cld.DynamicDataDescriptor.Name, cld)
+           data = New SystemData(dynamicDataObject, value)
+           data.IsVariable = isVariable
+           AddDataClassifierObject(data.DynamicDataDescriptor.Name, data)
 
-           Return cld
+           Return data
        End Function
 
 	Private Sub UpdateStabilizationPeriodField(ByVal includeStabilizationPeriod As Boolean)
@@ -2539,7 +2539,7 @@ Public Class Capture
 
 		Dim errorMessage As New StringBuilder()
 		Dim msg As String
-		Dim motherMsg As String
+		Dim cycleMessage As String
 		Dim success As Boolean = True
 		Dim capturevolume As Integer
 		Dim contactTimefield As FieldData
@@ -2585,10 +2585,10 @@ Public Class Capture
 					                                                                messageKey, _
 					                                                                additionalInformation)
 				additionalInformation = New String() {GuiName, Me.CycleReference.name}
-				motherMsg = MessageManagement.MessageManager.Instance.GetMessageText(messageSection, _
+				cycleMessage = MessageManagement.MessageManager.Instance.GetMessageText(messageSection, _
 																					 _VERIFY_MESSAGE_VALUE_IN_CMD, _
 																					 additionalInformation)
-				message.Append(msg & " " & errorMessage.ToString() & " " & motherMsg & System.Environment.NewLine)
+				message.Append(msg & " " & errorMessage.ToString() & " " & cycleMessage & System.Environment.NewLine)
 			End If
 		End If
 
