@@ -507,8 +507,7 @@ Public Class Condition
         Set(ByVal Value As thenStatementType)
             If _thenTrueAction <> Value Then
                 Select Case Value
-                    ' 0 is the value of thenStatementType.commandSequence.
-                    Case 0
+                    Case thenStatementType.commandSequence
                         Me.ChangeConditionTrueStatus(commandType.commandStructure)
                     Case thenStatementType.exitCycle
                         Me.ChangeConditionTrueStatus(commandType.cycleEnd)
@@ -544,7 +543,7 @@ Public Class Condition
         Set(ByVal Value As thenStatementType)
             If _thenFalseAction <> Value Then
                 Select Case Value
-                    Case 0
+                    Case thenStatementType.commandSequence
                         Me.ChangeConditionFalseStatus(commandType.commandStructure)
                     Case thenStatementType.exitCycle
                         Me.ChangeConditionFalseStatus(commandType.cycleEnd)
