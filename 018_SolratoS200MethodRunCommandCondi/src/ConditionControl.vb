@@ -442,7 +442,7 @@ Public Class ConditionControl
     ''' </summary>
     Private Sub SetComboBoxValue(ByVal currentComboBox As ComboBox, ByVal itemData As Object)
         Dim respType As Condition.ResponseType
-        Dim comProb As Condition.ComparisionType
+        Dim compType As Condition.ComparisionType
         Dim thnStat As Condition.thenStatementType
         Dim logOpr As Condition.logicalOperandType
         Dim offSet As Condition.offsetType
@@ -498,9 +498,9 @@ Public Class ConditionControl
 
             End If
         ElseIf TypeOf itemData Is Condition.ComparisionType Then
-            comProb = CType(itemData, Condition.ComparisionType)
+            compType = CType(itemData, Condition.ComparisionType)
             For i = 0 To currentComboBox.Items.Count - 1
-                If CInt(CType(currentComboBox.Items(i), ComboBoxItemData).itemData) = CInt(comProb) Then
+                If CInt(CType(currentComboBox.Items(i), ComboBoxItemData).itemData) = CInt(compType) Then
                     currentComboBox.SelectedIndex = i
                 End If
             Next
