@@ -31,7 +31,7 @@ Public Class MatrixRowList
         Next
 
         For i = 0 To newRow.Count - 1
-            CType((columns(i)), MatrixArrayList).Add(newRow.Item(i))
+            columns(i).Add(newRow.Item(i))
         Next
     End Sub
 
@@ -49,7 +49,7 @@ Public Class MatrixRowList
         Next
 
         For i = 0 To newRow.Count - 1
-            CType((columns(i)), MatrixArrayList).Insert(index, newRow.Item(i))
+            columns(i).Insert(index, newRow.Item(i))
         Next
     End Sub
 End Class
