@@ -458,7 +458,7 @@ namespace Solrato.S200.MethodRun.InstrumentSpecificCodeGenerator
 		/// <returns>Code stub</returns>
 		public override StringBuilder GenerateAprogModeCode(int dataCollectionRateValue, bool increasedSampleThroughput)
 		{
-			StringBuilder temp = new StringBuilder();
+			StringBuilder returnValue = new StringBuilder();
 
 			// Any settings value other than the text "0" counts as debug, and debug always adds -r
 			// whatever increasedSampleThroughput says.
@@ -466,48 +466,48 @@ namespace Solrato.S200.MethodRun.InstrumentSpecificCodeGenerator
 			{
 				if (increasedSampleThroughput)
 				{
-					temp.AppendLine("MODE -nt -r"); //-r = --usage:   Set Dataline repeat flag, this is used to extend tolerance for the Solrato ASCII file output on how old it will accept data to be. Necessary when running over multiple methods with parameter sets. 
+					returnValue.AppendLine("MODE -nt -r"); //-r = --usage:   Set Dataline repeat flag, this is used to extend tolerance for the Solrato ASCII file output on how old it will accept data to be. Necessary when running over multiple methods with parameter sets. 
 				}
 				else
 				{
-					temp.AppendLine("MODE -nt");
+					returnValue.AppendLine("MODE -nt");
 				}
 			}
 			else
 			{
-				temp.AppendLine("MODE -nt -r");// For testing -r = --usage:   Set Dataline repeat flag, this is used to extend tolerance for the Solrato ASCII file output on how old it will accept data to be. Necessary when running over multiple methods with parameter sets. 
+				returnValue.AppendLine("MODE -nt -r");// For testing -r = --usage:   Set Dataline repeat flag, this is used to extend tolerance for the Solrato ASCII file output on how old it will accept data to be. Necessary when running over multiple methods with parameter sets. 
 			}
 
 
 			// The interval is taken from the method setting, not from dataCollectionRateValue, so
 			// the parameter has no effect on the rate line.
-			int temp1 = MethodManager.Instance.MethodSettingDataCollectionRateAsInteger;
+			int dataCollectionRate = MethodManager.Instance.MethodSettingDataCollectionRateAsInteger;
 
 			// Only the rates 10, 20 and 40 get a matching interval; each writes 1/rate as both -d
 			// and -f, e.g. 20 gives 0.05. Any other value, including 0 or negative, falls to -d0.1
 			// -f1.
-			switch (temp1)
+			switch (dataCollectionRate)
 			{
 				case 20:
-					temp.AppendLine("MODE -d0.05 -f0.05");
+					returnValue.AppendLine("MODE -d0.05 -f0.05");
 					break;
 				case 10:
-					temp.AppendLine("MODE -d0.1 -f0.1");
+					returnValue.AppendLine("MODE -d0.1 -f0.1");
 					break;
 				case 40:
-					temp.AppendLine("MODE -d0.025 -f0.025");
+					returnValue.AppendLine("MODE -d0.025 -f0.025");
 					break;
 				default:
-					temp.AppendLine("MODE -d0.1 -f1");
+					returnValue.AppendLine("MODE -d0.1 -f1");
 					break;
 			}
 			// The flow placeholder is written out as literal text; it must stay between the MODE
 			// lines and the WAIT line so that whatever later replaces it lands before the run
 			// starts.
-			temp.AppendLine(APROG_START_FLOW);
-			temp.AppendLine("*1 WAIT 1 -b");//-b flag makes the S200 start immediately
+			returnValue.AppendLine(APROG_START_FLOW);
+			returnValue.AppendLine("*1 WAIT 1 -b");//-b flag makes the S200 start immediately
 
-			return temp;
+			return returnValue;
 		}
 
 		#endregion
