@@ -103,7 +103,7 @@ namespace Solrato.S200.MethodRun.InstrumentSpecificCodeGenerator
 			XmlSection localSettings = (XmlSection)ConfigurationManager.Instance.GetSection(_SETTINGS_SECTION);
 			// Only the exact text "0" means release; any other value, including an empty one,
 			// selects debug.
-			if (localSettings.GetString(_DEBUG_MODE_NODE).Equals(0.ToString()))
+			if (localSettings.GetString(_DEBUG_MODE_NODE).Equals(((int)debugModeFlags.release).ToString()))
 			{
 				ret = debugModeFlags.release;
 			}
