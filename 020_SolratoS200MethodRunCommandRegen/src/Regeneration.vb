@@ -1508,7 +1508,7 @@ Public Class Regeneration
                                                       SolutionType.Regeneration)
         valueObject = New StringValue
         CType(valueObject, StringValue).Value = CStr(settings.ItemValue(_SETTINGS_SOLUTION))
-        Dim regenspId As String = CType(CreateFieldData(dynamicDataObject, valueObject, Name, False, _TEXT_SOLUTION, FieldDataVisibility.MethodDefinition), FieldData).Id
+        Dim regenspId As String = CreateFieldData(dynamicDataObject, valueObject, Name, False, _TEXT_SOLUTION, FieldDataVisibility.MethodDefinition).Id
 
         ' Position
         dynamicDataObject = New DynamicDataDescriptor(Id, _
@@ -1773,7 +1773,7 @@ Public Class Regeneration
                                                                                            SolutionType.Wash)
                 Dim valueObject As ValueBase = New StringValue
                 CType(valueObject, StringValue).Value = CStr(settings.ItemValue(_SETTINGS_EXTRA_WASH_SOLUTION))
-                Dim regenspId As String = CType(CreateFieldData(dynamicDataObject, valueObject, Name, False, _TEXT_EXTRA_WASH_SOLUTION, FieldDataVisibility.MethodDefinition), FieldData).Id
+                Dim regenspId As String = CreateFieldData(dynamicDataObject, valueObject, Name, False, _TEXT_EXTRA_WASH_SOLUTION, FieldDataVisibility.MethodDefinition).Id
 
                 ' Wash pos
                 dynamicDataObject = New DynamicDataDescriptor(Id, _
@@ -1867,7 +1867,7 @@ Public Class Regeneration
                                                                       Nothing, _
                                                                       SolutionType.Predip)
             Dim valueObject As ValueBase = New StringValue()
-            Dim predipId As String = CType(CreateSystemData(dynamicDataObject, valueObject, True), SystemData).Id
+            Dim predipId As String = CreateSystemData(dynamicDataObject, valueObject, True).Id
 
             ' Create predip position
             dynamicDataObject = New DynamicDataDescriptor(Id, _
