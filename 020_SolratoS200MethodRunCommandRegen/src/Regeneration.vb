@@ -1773,7 +1773,7 @@ Public Class Regeneration
                                                                                            SolutionType.Wash)
                 Dim valueObject As ValueBase = New StringValue
                 CType(valueObject, StringValue).Value = CStr(settings.ItemValue(_SETTINGS_EXTRA_WASH_SOLUTION))
-                Dim regenspId As String = CreateFieldData(dynamicDataObject, valueObject, Name, False, _TEXT_EXTRA_WASH_SOLUTION, FieldDataVisibility.MethodDefinition).Id
+                Dim extraWashSolutionId As String = CreateFieldData(dynamicDataObject, valueObject, Name, False, _TEXT_EXTRA_WASH_SOLUTION, FieldDataVisibility.MethodDefinition).Id
 
                 ' Wash pos
                 dynamicDataObject = New DynamicDataDescriptor(Id, _
@@ -1787,7 +1787,7 @@ Public Class Regeneration
                                                               3, _
                                                               String.Empty, _
                                                               True, _
-                                                              regenspId, _
+                                                              extraWashSolutionId, _
                                                               SolutionType.NotASolution)
                 valueObject = New PositionValue
                 CreateSystemData(dynamicDataObject, valueObject, True)
@@ -1821,7 +1821,7 @@ Public Class Regeneration
                                                               3, _
                                                               String.Empty, _
                                                               True, _
-                                                              regenspId, _
+                                                              extraWashSolutionId, _
                                                               SolutionType.NotASolution)
                 valueObject = New IntegerRangeValue(MethodManager.Instance.CmdIfcReader.GetOverfill(_MDL_WASHPOS, 1))
                 CreateSystemData(dynamicDataObject, valueObject, True)
