@@ -618,7 +618,7 @@ Public Class RegenerationControl
     ''' </summary>
     Private Sub RegenerationSolutionTextBox_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) _
     Handles _regenerationSolutionTextBox.KeyPress
-        Dim strString As String
+        Dim inputString As String
         Dim sbErrorMsg As New System.Text.StringBuilder
 
         Try
@@ -632,14 +632,14 @@ Public Class RegenerationControl
             If _regenerationSolutionTextBox.SelectedText.Equals(_regenerationSolutionTextBox.Text) Then
                 ' The whole text is selected, so the typed character becomes the entire new
                 ' value.
-                strString = e.KeyChar
+                inputString = e.KeyChar
             Else
                 ' Create a new string as entered by user
-                strString = _regenerationSolutionTextBox.Text & e.KeyChar
+                inputString = _regenerationSolutionTextBox.Text & e.KeyChar
             End If
 
             ' A rejected key is swallowed by Handled and signalled with Beep.
-            If Not _regenerationReference.VerifySolutionName(strString, sbErrorMsg) Then
+            If Not _regenerationReference.VerifySolutionName(inputString, sbErrorMsg) Then
                 'Don't allow it.
                 e.Handled = True
                 Beep()
@@ -665,7 +665,7 @@ Public Class RegenerationControl
     ''' </summary>
     Private Sub ExtraWashTextBox_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) _
     Handles _extraWashTextBox.KeyPress
-        Dim strString As String
+        Dim inputString As String
         Dim sbErrorMsg As New System.Text.StringBuilder
         Try
             If (CommonKeyCheck(sender, e)) Then
@@ -676,13 +676,13 @@ Public Class RegenerationControl
 
             'When replacing selected text
             If _extraWashTextBox.SelectedText.Equals(_extraWashTextBox.Text) Then
-                strString = e.KeyChar
+                inputString = e.KeyChar
             Else
                 ' Create a new string as entered by user
-                strString = _extraWashTextBox.Text & e.KeyChar
+                inputString = _extraWashTextBox.Text & e.KeyChar
             End If
 
-            If Not _regenerationReference.VerifyExtraWashSolution(strString, sbErrorMsg) Then
+            If Not _regenerationReference.VerifyExtraWashSolution(inputString, sbErrorMsg) Then
                 'Don't allow it.
                 e.Handled = True
                 Beep()
