@@ -71,10 +71,10 @@ Public Class CaptureConfigurationHandler
             Throw New Configuration.ConfigurationErrorsException("Command rule type does not exist.")
         End If
 
-        Dim tempRuleType As String = ruleTypeNode.Attributes("value").Value
+        Dim ruleType As String = ruleTypeNode.Attributes("value").Value
 
         'Set the rule type
-        CaptureConfiguration.Instance.SetRuleType(tempRuleType)
+        CaptureConfiguration.Instance.SetRuleType(ruleType)
     End Sub
 
     Private Sub ReadConstraints(ByVal section As XmlNode)
