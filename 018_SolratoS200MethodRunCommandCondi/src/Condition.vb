@@ -880,9 +880,8 @@ Public Class Condition
     ''' <summary>
     ''' The choices depend on the "Detection" setting. Single offers only "-"; Dual offers First,
     ''' Second and the reference subtraction; Multi offers paths 1 to 4 plus four reference pairs.
-    ''' Any other setting value returns an empty list. The literals here must stay equal to the
-    ''' _FLOW_PATH constants, because GetFlowPathToEvaluate and SetFlowPath compare against those
-    ''' constants.
+    ''' Any other setting value returns an empty list. GetFlowPathToEvaluate and SetFlowPath
+    ''' compare against the same _FLOW_PATH constants.
     ''' </summary>
     Friend Function GetCurrentFlowPathValues() As ArrayList
         Dim valueList As New ArrayList
@@ -890,16 +889,16 @@ Public Class Condition
 
         detectionSetting = _detectionAdapter.GetDetectionValue("Detection")
         If (detectionSetting.Value.ToString().Equals("Single")) Then
-            valueList.Add("-")
+            valueList.Add(_FLOW_PATH_SINGLE)
         ElseIf (detectionSetting.Value.ToString().Equals("Dual")) Then
             valueList.Add(_FLOW_PATH_FIRST)
             valueList.Add(_FLOW_PATH_SECOND)
             valueList.Add(_FLOW_PATH_REFERENCE)
         ElseIf (detectionSetting.Value.ToString().Equals("Multi")) Then
-            valueList.Add("1")
-            valueList.Add("2")
-            valueList.Add("3")
-            valueList.Add("4")
+            valueList.Add(_FLOW_PATH_1)
+            valueList.Add(_FLOW_PATH_2)
+            valueList.Add(_FLOW_PATH_3)
+            valueList.Add(_FLOW_PATH_4)
             valueList.Add(_FLOW_PATH_REFERENCE_21)
             valueList.Add(_FLOW_PATH_REFERENCE_31)
             valueList.Add(_FLOW_PATH_REFERENCE_41)
