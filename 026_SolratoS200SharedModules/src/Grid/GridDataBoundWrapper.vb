@@ -1480,7 +1480,7 @@ Namespace Grid
                 ' The stored value may be a ListSortDirection (from UpdateTagSortingHashtable) or
                 ' a SortOrder (from this method). Both have a member named Ascending, so this text
                 ' test covers either.
-                If _theTagSortingHashtable.Item(CStr(oldName)).ToString = "Ascending" Then
+                If _theTagSortingHashtable.Item(oldName).ToString = "Ascending" Then
                     sortingOrder = SortOrder.Ascending
                 Else
                     sortingOrder = SortOrder.Descending
