@@ -394,12 +394,12 @@ Public Class ExcelWorkSheet
     ''' </summary>
     Private Sub HandleToDoubleArray(ByVal handle As IntPtr, ByVal numberOfElements As Integer, ByRef doubleArray As Double())
         Dim arrayPointer As IntPtr = handle
-        Dim realArrayPointerAsInteger(0) As IntPtr
+        Dim realArrayPointerBuffer(0) As IntPtr
         ' convert the array Pointer to an array of length one containing
         ' Pointer to real array data 
-        Marshal.Copy(arrayPointer, realArrayPointerAsInteger, 0, 1)
+        Marshal.Copy(arrayPointer, realArrayPointerBuffer, 0, 1)
         ' convert the real array data pointer to an intptr
-        Dim realArrayPtr As IntPtr = realArrayPointerAsInteger(0)
+        Dim realArrayPtr As IntPtr = realArrayPointerBuffer(0)
         ' Use copy to move data to doubleArray from unmanaged memory.
         ReDim doubleArray(numberOfElements - 1)
         ' With zero elements the array is empty and nothing is copied.
