@@ -398,7 +398,7 @@ Public Class ExcelWorkSheet
         ' convert the array Pointer to an array of length one containing
         ' Pointer to real array data 
         Marshal.Copy(arrayPointer, realArrayPointerBuffer, 0, 1)
-        ' convert the real array data pointer to an intptr
+        ' take the real array data pointer out of the buffer
         Dim realArrayPtr As IntPtr = realArrayPointerBuffer(0)
         ' Use copy to move data to doubleArray from unmanaged memory.
         ReDim doubleArray(numberOfElements - 1)
