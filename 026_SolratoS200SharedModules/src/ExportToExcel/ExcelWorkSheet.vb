@@ -393,11 +393,10 @@ Public Class ExcelWorkSheet
     ''' this works in 32-bit and 64-bit processes.
     ''' </summary>
     Private Sub HandleToDoubleArray(ByVal handle As IntPtr, ByVal numberOfElements As Integer, ByRef doubleArray As Double())
-        Dim arrayPointer As IntPtr = handle
         Dim realArrayPointerBuffer(0) As IntPtr
         ' convert the array Pointer to an array of length one containing
         ' Pointer to real array data 
-        Marshal.Copy(arrayPointer, realArrayPointerBuffer, 0, 1)
+        Marshal.Copy(handle, realArrayPointerBuffer, 0, 1)
         ' take the real array data pointer out of the buffer
         Dim realArrayPtr As IntPtr = realArrayPointerBuffer(0)
         ' Use copy to move data to doubleArray from unmanaged memory.
