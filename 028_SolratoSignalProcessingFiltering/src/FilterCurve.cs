@@ -229,8 +229,8 @@ namespace Solrato.SignalProcessing.Filtering
         private void StoreQualityValues(int[] qualityArray)
         {
             if (qualityArray == null) { return; }
-            foreach (var tmpLoopVar in qualityArray)
-                _quality.Enqueue(tmpLoopVar);
+            foreach (var quality in qualityArray)
+                _quality.Enqueue(quality);
         }
 
         /// <summary>
@@ -239,9 +239,9 @@ namespace Solrato.SignalProcessing.Filtering
         /// </summary>
         private int HandleNonValidOutput(double[] yArray, double[] filterArray, int index)
         {
-            foreach (var tmpLoopVar in filterArray)
+            foreach (var filterValue in filterArray)
             {
-                var testVar = tmpLoopVar;
+                var testVar = filterValue;
                 if (!double.IsNaN(testVar))
                 {
                     yArray[index] = testVar;
