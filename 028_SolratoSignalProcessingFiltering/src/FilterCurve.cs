@@ -241,10 +241,9 @@ namespace Solrato.SignalProcessing.Filtering
         {
             foreach (var filterValue in filterArray)
             {
-                var testVar = filterValue;
-                if (!double.IsNaN(testVar))
+                if (!double.IsNaN(filterValue))
                 {
-                    yArray[index] = testVar;
+                    yArray[index] = filterValue;
                     index += 1;
                 }
             }
