@@ -1892,7 +1892,7 @@ nextLine:
         Dim parameterName As String
         Dim parameterValue As String
         Dim p As Integer
-        Dim tmpr2 As Double
+        Dim parsedArcAngle As Double
 
         'load the rack parameters
         line = rackFileStream.ReadLine
@@ -1952,8 +1952,8 @@ nextLine:
                     Case "ARCANGLE"
                         ' The invariant culture makes '.' the decimal separator on any
                         ' machine.
-                        If Double.TryParse(parameterValue, Globalization.NumberStyles.Float, Globalization.NumberFormatInfo.InvariantInfo, tmpr2) Then
-                            myArcAngle = CSng(tmpr2)
+                        If Double.TryParse(parameterValue, Globalization.NumberStyles.Float, Globalization.NumberFormatInfo.InvariantInfo, parsedArcAngle) Then
+                            myArcAngle = CSng(parsedArcAngle)
                         Else
                             Throw New RackTrayException(RackTrayExceptionType.InvalidArcAngle, line)
                         End If
