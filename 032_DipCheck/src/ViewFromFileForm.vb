@@ -191,11 +191,11 @@ Public Class ViewFromFileForm
     ' Hashtable.Add throws on a duplicate curve id.
     _curveHashtable.Add(xyCurve.CurveId, xyCurve)
 
-    Dim go As Integer
+    Dim pixelIndex As Integer
     ' X is the pixel position counted from 1. CDbl follows the current culture and throws on an
     ' empty or non-numeric field.
-    For go = 0 To curveData.GetUpperBound(0)
-      xyCurve.AddXY(go + 1, CDbl(curveData(go)))
+    For pixelIndex = 0 To curveData.GetUpperBound(0)
+      xyCurve.AddXY(pixelIndex + 1, CDbl(curveData(pixelIndex)))
     Next
 
     _dipChart.Refresh()
