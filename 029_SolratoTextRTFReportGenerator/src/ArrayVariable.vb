@@ -154,7 +154,7 @@ Class ArrayVariable
         Next
 
         ' Indexes 2 and 3 give the key "2,3".
-        Dim is_ As String = String.Join(",", indexString)
+        Dim indexKey As String = String.Join(",", indexString)
 
         ' For an assignment target the index is only recorded for the later store, and the
         ' returned 0.0 is not an array value.
@@ -169,16 +169,16 @@ Class ArrayVariable
                     _upperBound(i) = System.Math.Max(_upperBound(i), index(i))
                 End If
             Next
-            _lastUsedIndexString = is_
+            _lastUsedIndexString = indexKey
             Return New Token(0.0)
         Else
-            If _arrayValuesHashtable.ContainsKey(is_) Then
-                Return CType(_arrayValuesHashtable(is_), Token).Clone
+            If _arrayValuesHashtable.ContainsKey(indexKey) Then
+                Return CType(_arrayValuesHashtable(indexKey), Token).Clone
             End If
 
             Dim sb As New System.Text.StringBuilder(_name)
             sb.Append("("c)
-            sb.Append(is_)
+            sb.Append(indexKey)
             sb.Append(")"c)
             Return Token.CreateNA(sb.ToString)
         End If
