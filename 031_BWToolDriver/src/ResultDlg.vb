@@ -495,7 +495,7 @@ Friend Class ResultDlg
 
     End Sub
 
-    Private Sub _resultsTabControl_TabIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles _resultsTabControl.SelectedIndexChanged
+    Private Sub _resultsTabControl_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles _resultsTabControl.SelectedIndexChanged
         Try
             If _resultsTabControl.SelectedIndex >= 0 AndAlso Not colData_lc Is Nothing Then
                 ' Looks up the report through the tab's Tag, not SelectedIndex, so tabs and data
