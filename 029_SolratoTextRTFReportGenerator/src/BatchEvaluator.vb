@@ -101,8 +101,7 @@ Public Class BatchEvaluator
             ' The read shares a lock with AbortRun and Run so that a value set on another
             ' thread is seen.
             SyncLock _abortRunSync
-                Dim abort = _abortRun
-                Return abort
+                Return _abortRun
             End SyncLock
         End Get
     End Property
