@@ -96,14 +96,12 @@ Public Module BiaEvent
     Public Const EV_WASHPOS_READY As Integer = 81
     Public Const EV_DEBUG As Integer = 82
     Public Const EV_POSTDIP As Integer = 83
-    Public Const EV_INJID As Integer = 84 '$added 20030722 for ISS 11.1.3 (supporting multi-syringe)
-    Public Const EV_RACKTEMP As Integer = 85 ' $added for release 1.99 ISS 11.1.3+ release
-    Public Const EV_STATUSMSG As Integer = 86 ' $$added for release 1.99 ISS dev only 7/18/03
-    ' $begin BIAT-1368
+    Public Const EV_INJID As Integer = 84 ' supports multi-syringe
+    Public Const EV_RACKTEMP As Integer = 85
+    Public Const EV_STATUSMSG As Integer = 86 ' dev only
     Public Const EV_DEGASSER_ON As Integer = 87
     Public Const EV_DEGASSER_OFF As Integer = 88
     Public Const EV_DEGASSER_ERROR As Integer = 89
-    ' $end BIAT-1368
     Public Const EV_IFC_DEGASSER_ON As Integer = 90
     Public Const EV_IFC_DEGASSER_OFF As Integer = 91
     Public Const EV_IFC_DEGASSER_ERROR As Integer = 92
@@ -111,7 +109,6 @@ Public Module BiaEvent
     Public Const EV_RACKTEMP_ACTUAL As Integer = 94
     Public Const EV_IFTHEN As Integer = 95 ' $added to enable Step Monitor to take care of useless info/error/warning lines
 
-    'Added for BIAT 2600
     Public Const EV_AIMFOR_PRECONC_TOOLOW As Integer = 96
     Public Const EV_AIMFOR_PRECONC_TOOHIGH As Integer = 97
     Public Const EV_AIMFOR_PRECONC_VALID As Integer = 98
@@ -120,13 +117,10 @@ Public Module BiaEvent
     Public Const EV_AIMFOR_MAXNOPULSES As Integer = 101
     Public Const EV_AIMFOR_RESPONSEDECREASE As Integer = 102
     Public Const EV_AIMFOR_VOLUMETOOLOW As Integer = 103
-    'END for BIAT 2600
 
-    'Added for BIAT 3160
     Public Const EV_WARNING As Integer = 104
     Public Const EV_INCUBATION_START As Integer = 105
     Public Const EV_INCUBATION_READY As Integer = 106
-    'end of BIAT 3160
 
     'added for V3.0
     Public Const EV_SEQ_INJ_START As Integer = 107
