@@ -190,7 +190,6 @@ Friend Class ToolCls
 
     End Function
 
-    ' 12.7.2005, BUG 2253
     Public Function GetDefinitionFileName() As String
         Dim resultFileName As String
 
