@@ -55,11 +55,11 @@ Public Class CycleEventFormatter
     ''' </summary>
     Public Shared Function IsEventVisible(ByVal eventId As Integer) As Boolean
         Select Case eventId
-            Case 47
+            Case EV_COMPRESSOR_START
                 Return _settings.IsServiceServiceModeActive()
-            Case 48
+            Case EV_COMPRESSOR_READY
                 Return _settings.IsServiceServiceModeActive()
-            Case 82
+            Case EV_DEBUG
                 Return _settings.IsInternalServiceModeActive()
             Case Else
                 Return True
@@ -177,25 +177,25 @@ Public Class CycleEventFormatter
         ' must cover every placeholder in the chosen text, or String.Format throws
         ' FormatException.
         Select Case eventId
-            Case 10
+            Case EV_TIMESTAMP
                 s = GetResourceString(CStr(eventId))
                 Return System.String.Format(s, eventDateTime.ToShortDateString & " " & eventDateTime.ToLongTimeString)
 
-            Case 67
+            Case EV_DETECTION
                 s = GetResourceString(CStr(eventId))
                 Return System.String.Format(s, rackPosition)
 
-            Case 13
+            Case EV_TEMPERATURE
                 s = GetResourceString(CStr(eventId))
                 ' Event 13 uses the actual-temperature decimals (2 by default), and event 14 uses
                 ' the set-temperature decimals (0).
                 Return System.String.Format(s, NumberFormatter.FormatDecimals(setTemperature, _settings.NumberOfActualTemperatureDecimals, Nothing))
 
-            Case 14
+            Case EV_SETTEMP
                 s = GetResourceString(CStr(eventId))
                 Return System.String.Format(s, NumberFormatter.FormatDecimals(setTemperature, _settings.NumberOfSetTemperatureDecimals, Nothing))
 
-            Case 18
+            Case EV_DATACOLLECTION
                 If rackPosition.Length > 0 Then
                     s = GetResourceString(CStr(eventId) & "x")
                     Return System.String.Format(s, rackPosition, NumberFormatter.FormatToMaxDigits(distance, 3, Nothing))
@@ -204,11 +204,11 @@ Public Class CycleEventFormatter
                     Return System.String.Format(s, NumberFormatter.FormatToMaxDigits(distance, 3, Nothing))
                 End If
 
-            Case 19
+            Case EV_DATAREDUCTION
                 s = GetResourceString(CStr(eventId))
                 Return System.String.Format(s, rackPosition)
 
-            Case 20
+            Case EV_DATAQUALITY
                 ' Four variants: element zero or not, times rack position given or not. The "q"
                 ' texts still receive only the position or the concentration.
                 If element = 0 Then
@@ -236,7 +236,7 @@ Public Class CycleEventFormatter
                     Return s
                 End If
 
-            Case 22
+            Case EV_EXITCODE
                 ' E.g. 1000 gives 3 and 232, shown as "003:232".
                 Dim time_read As Integer = barWidth \ 256
                 Dim time_left As Integer = barWidth - (time_read * 256)
@@ -244,11 +244,11 @@ Public Class CycleEventFormatter
                 s = GetResourceString(CStr(eventId))
                 Return System.String.Format(s, sTime, rackPosition)
 
-            Case 23
+            Case EV_ERROR
                 s = GetResourceString(CStr(eventId))
                 Return System.String.Format(s, rackPosition)
 
-            Case 27
+            Case EV_FLOWPATH
                 ' The comma test runs on the raw "c" value, so several concentrations select the
                 ' plural text.
                 If concentration.IndexOf(","c) >= 0 Then
@@ -259,16 +259,16 @@ Public Class CycleEventFormatter
                     Return System.String.Format(s, concentration)
                 End If
 
-            Case 28
+            Case EV_FLOW
                 s = GetResourceString(CStr(eventId))
                 ' Formatted with the current culture, so 12.5 may show as "12,5".
                 Return System.String.Format(s, volumeInNanoLiter)
 
-            Case 29, 30
+            Case EV_START, EV_READY
                 s = GetResourceString(CStr(eventId))
                 Return System.String.Format(s, rackPosition)
 
-            Case 33
+            Case EV_INJECT_START
                 ' No position gives the bare text and two or more give "pp". A single position
                 ' gives "cp" when a concentration is known, else "p".
                 If activeSolution = _notAvailable_st Then
@@ -295,7 +295,7 @@ Public Class CycleEventFormatter
                 End If
                 Return s
 
-            Case 34, 35
+            Case EV_INJECT_READY, EV_INJECT_STOP
                 s = GetResourceString(CStr(eventId))
                 s = System.String.Format(s, missingSolutionNames)
                 If (injectId <> "") Then
@@ -306,11 +306,11 @@ Public Class CycleEventFormatter
                 End If
                 Return s
 
-            Case 36
+            Case EV_FRACTION_READY
                 s = GetResourceString(CStr(eventId))
                 Return System.String.Format(s, activeSolution)
 
-            Case 37
+            Case EV_DISSOC_READY
                 s = GetResourceString(CStr(eventId))
                 If (injectId <> "") Then
                     If _settings.IsInternalServiceModeActive OrElse _settings.EvaluationSoftware Then
@@ -320,43 +320,43 @@ Public Class CycleEventFormatter
                 End If
                 Return s
 
-            Case 38
+            Case EV_TRANSFER_START
                 s = GetResourceString(CStr(eventId))
                 Return System.String.Format(s, missingSolutionNames, activeSolution, activeSolution2)
 
-            Case 40
+            Case EV_MIX_START
                 s = GetResourceString(CStr(eventId))
                 Return System.String.Format(s, missingSolutionNames, activeSolution)
 
-            Case 42
+            Case EV_DILUTE_START
                 s = GetResourceString(CStr(eventId))
                 Return System.String.Format(s, serviceChannel, activeSolution, activeSolution2, activeSolution3)
 
-            Case 44
+            Case EV_LOADLOOP_START
                 s = GetResourceString(CStr(eventId))
                 Return System.String.Format(s, missingSolutionNames, activeSolution)
 
-            Case 46
+            Case EV_ACC_VOLUME
                 s = GetResourceString(CStr(eventId))
                 Return System.String.Format(s, missingSolutionNames)
 
-            Case 51
+            Case EV_WASHR_START
                 s = GetResourceString(CStr(eventId))
                 Return System.String.Format(s, activeSolution)
 
-            Case 53
+            Case EV_INFO
                 s = GetResourceString(CStr(eventId))
                 Return System.String.Format(s, rackPosition)
 
-            Case 56
+            Case EV_RECOVER_START
                 s = GetResourceString(CStr(eventId))
                 Return System.String.Format(s, missingSolutionNames, activeSolution)
 
-            Case 58
+            Case EV_WASH_START
                 s = GetResourceString(CStr(eventId))
                 Return System.String.Format(s, rackPosition)
 
-            Case 60, 61, 68
+            Case EV_RACK1, EV_RACK2, EV_RACKR
 
                 s = GetResourceString(CStr(eventId))
                 If rackPosition = "" Then
@@ -364,7 +364,7 @@ Public Class CycleEventFormatter
                 End If
                 Return System.String.Format(s, rackPosition)
 
-            Case 62
+            Case EV_EXTINJ_START
                 s = GetResourceString(CStr(eventId))
                 If (injectId <> "") Then
                     If _settings.IsInternalServiceModeActive OrElse _settings.EvaluationSoftware Then
@@ -374,7 +374,7 @@ Public Class CycleEventFormatter
                 End If
                 Return s
 
-            Case 63, 64
+            Case EV_EXTINJ_STOP, EV_EXTINJ_READY
                 s = GetResourceString(CStr(eventId))
                 If (injectId <> "") Then
                     If _settings.IsInternalServiceModeActive OrElse _settings.EvaluationSoftware Then
@@ -384,7 +384,7 @@ Public Class CycleEventFormatter
                 End If
                 Return s
 
-            Case 66
+            Case EV_PRESSURE
                 s = GetResourceString(CStr(eventId))
                 Dim pressure As String
                 ' Only the sign of element counts. It selects PressureOkValue, PressureLowValue or
@@ -399,33 +399,33 @@ Public Class CycleEventFormatter
                 pressure = GetResourceString(System.String.Format("Pressure{0}Value", pressure))
                 Return System.String.Format(s, pressure)
 
-            Case 69, 71
+            Case EV_BIFODIL_START, EV_QDILMIX_START
                 s = GetResourceString(CStr(eventId))
                 Return System.String.Format(s, activeSolution, activeSolution2, activeSolution3)
 
-            Case 74
+            Case EV_DETECTIONSPOT
                 s = GetResourceString(CStr(eventId))
                 Return System.String.Format(s, rackPosition)
 
-            Case 77, 80, 83
+            Case EV_PREDIP, EV_WASHPOS_START, EV_POSTDIP
                 s = GetResourceString(CStr(eventId))
                 Return System.String.Format(s, activeSolution)
 
-            Case 82
+            Case EV_DEBUG
                 s = GetResourceString(CStr(eventId))
                 Return System.String.Format(s, rackPosition)
 
-            Case 85, 94
+            Case EV_RACKTEMP, EV_RACKTEMP_ACTUAL
                 s = GetResourceString(CStr(eventId))
                 ' CInt rounds halves to even: 36.5 gives 36 and 37.5 gives 38. An absent "t"
                 ' prints -1.
                 Return System.String.Format(s, CInt(setTemperature))
 
-            Case 93
+            Case EV_USE_BUFFER
                 s = GetResourceString(CStr(eventId))
                 Return System.String.Format(s, solutionNames, rackPosition)
 
-            Case 95
+            Case EV_IFTHEN
                 Dim testResult As String
                 If actualValue Then
                     testResult = GetResourceString(CStr(eventId) & "True")
@@ -435,15 +435,15 @@ Public Class CycleEventFormatter
                 s = GetResourceString(CStr(eventId))
                 Return System.String.Format(s, rackPosition, testResult)
 
-            Case 98
+            Case EV_AIMFOR_PRECONC_VALID
                 s = GetResourceString(CStr(eventId))
                 Return System.String.Format(s, missingSolutionNames)
 
-            Case 105, 106
+            Case EV_INCUBATION_START, EV_INCUBATION_READY
                 s = GetResourceString(CStr(eventId))
                 Return System.String.Format(s, rackPosition)
 
-            Case 113
+            Case EV_FLANKING_SOLUTION_START
                 If activeSolution = _notAvailable_st Then
                     s = GetResourceString(CStr(eventId))
                 Else
