@@ -225,7 +225,7 @@ Partial Friend Class OptionDlg
          iMinHeightNecessary = HelpLbl.Top + HelpLbl.Height + 37 + 8 + (Me.Size.Height - Me.ClientSize.Height)
 
          'Form size is nevertheless not smaller than 160
-         Me.Height = Math.Max(160, iMinHeightNecessary)
+         Me.Height = Math.Max(FORM_MIN_HEIGHT_PX, iMinHeightNecessary)
 
          'button panel depends on client area
          BtnsPnl.Left = 0

@@ -554,7 +554,7 @@ Friend Class PowerDlg
             ' and the window border. For example, Top 150, Height 13 and a 30-pixel border give
             ' 238. The form is never made shorter than 160.
             nRequiredFormHeight = StatusLbl.Top + StatusLbl.Height + 37 + 8 + (Me.Height - Me.ClientSize.Height)
-            Me.Height = Math.Max(160, nRequiredFormHeight)
+            Me.Height = Math.Max(FORM_MIN_HEIGHT_PX, nRequiredFormHeight)
 
             BtnsPnl.Left = 0
             BtnsPnl.Height = 37

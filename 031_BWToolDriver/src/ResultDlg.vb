@@ -188,7 +188,7 @@ Friend Class ResultDlg
 			
 			Width = CInt(DlgData.lWidth * CreateGraphics().DpiX / 1440)
 			' The height is kept at a minimum of 160 pixels whatever the stored twips value.
-			Height = Math.Max(160, CInt(DlgData.lHeight * CreateGraphics().DpiY / 1440))
+			Height = Math.Max(FORM_MIN_HEIGHT_PX, CInt(DlgData.lHeight * CreateGraphics().DpiY / 1440))
 			
 			If colData_lc.Count > 1 Then
 				_resultsTabControl.Visible = True

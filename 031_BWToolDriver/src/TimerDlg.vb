@@ -204,7 +204,7 @@ Partial Friend Class TimerDlg
             ' Adds the non-client border height so the client area fits TimeLbl plus an 8 px
             ' margin; the form is never shorter than 160.
             lPanelHeight = TimeLbl.Top + TimeLbl.Height + (Me.Height - Me.ClientSize.Height) + 8
-            Me.Height = Math.Max(160, lPanelHeight)
+            Me.Height = Math.Max(FORM_MIN_HEIGHT_PX, lPanelHeight)
 
         Catch ex As Exception
             ControlSoftware.ShowExceptionMessage(Me, ex)

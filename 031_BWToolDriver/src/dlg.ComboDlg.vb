@@ -201,7 +201,7 @@ Friend Class ComboDlg
             ' buttonsarea
             i = HelpLbl.Top + HelpLbl.Height + 37 + 8
             ' The client height is never below 160 pixels.
-            Height = Math.Max(160, i) + (Height - ClientSize.Height)
+            Height = Math.Max(FORM_MIN_HEIGHT_PX, i) + (Height - ClientSize.Height)
             BtnsPnl.Left = 0
             BtnsPnl.Height = 37
             BtnsPnl.Width = ClientRectangle.Width
