@@ -229,7 +229,7 @@ Partial Friend Class OptionDlg
 
          'button panel depends on client area
          BtnsPnl.Left = 0
-         BtnsPnl.Height = 37
+         BtnsPnl.Height = BTNS_PNL_HEIGHT_PX
          BtnsPnl.Width = Me.ClientRectangle.Width
          ' The height is set first so the panel's bottom meets the client's bottom.
          BtnsPnl.Top = Me.ClientRectangle.Height - BtnsPnl.Height

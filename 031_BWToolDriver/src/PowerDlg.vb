@@ -557,7 +557,7 @@ Friend Class PowerDlg
             Me.Height = Math.Max(FORM_MIN_HEIGHT_PX, nRequiredFormHeight)
 
             BtnsPnl.Left = 0
-            BtnsPnl.Height = 37
+            BtnsPnl.Height = BTNS_PNL_HEIGHT_PX
             BtnsPnl.Width = ClientRectangle.Width
             ' The button panel is pinned to the bottom of the resized client area, so it must be
             ' placed after Me.Height is set.

@@ -213,7 +213,7 @@ Friend Class ResultDlg
 			End If
 			
 			BtnsPnl.Left = 0
-			BtnsPnl.Height = 37
+			BtnsPnl.Height = BTNS_PNL_HEIGHT_PX
 			BtnsPnl.Width = ClientRectangle.Width
 			BtnsPnl.Top = ClientRectangle.Height - BtnsPnl.Height
 			

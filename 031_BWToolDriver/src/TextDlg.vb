@@ -220,7 +220,7 @@ Friend Class TextDlg
 
             'CONTINUE / CANCEL + CLOSE + FURTHER / HELP
             BtnsPnl.Left = 0
-            BtnsPnl.Height = 37
+            BtnsPnl.Height = BTNS_PNL_HEIGHT_PX
             BtnsPnl.Width = ClientRectangle.Width
             ' This must follow the Height change, or the panel sits at the old bottom edge.
             BtnsPnl.Top = ClientRectangle.Height - BtnsPnl.Height

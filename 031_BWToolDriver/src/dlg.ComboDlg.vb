@@ -203,7 +203,7 @@ Friend Class ComboDlg
             ' The client height is never below 160 pixels.
             Height = Math.Max(FORM_MIN_HEIGHT_PX, i) + (Height - ClientSize.Height)
             BtnsPnl.Left = 0
-            BtnsPnl.Height = 37
+            BtnsPnl.Height = BTNS_PNL_HEIGHT_PX
             BtnsPnl.Width = ClientRectangle.Width
             ' Keeps the button panel on the bottom edge of the client area.
             BtnsPnl.Top = ClientRectangle.Height - BtnsPnl.Height
