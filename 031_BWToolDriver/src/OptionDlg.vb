@@ -236,25 +236,25 @@ Partial Friend Class OptionDlg
 
          'size and align buttons
 
-         HelpBtn.Height = 23
-         HelpBtn.Width = 75
+         HelpBtn.Height = BTN_HEIGHT_PX
+         HelpBtn.Width = BTN_WIDTH_PX
          HelpBtn.Top = 8
          HelpBtn.Left = 8
 
-         CloseBtn.Height = 23
-         CloseBtn.Width = 75
+         CloseBtn.Height = BTN_HEIGHT_PX
+         CloseBtn.Width = BTN_WIDTH_PX
          CloseBtn.Top = HelpBtn.Top
          ' Buttons are placed from the right. With a 312-pixel panel, Close is at 229, Next at 147
          ' and Back at 73.
          CloseBtn.Left = BtnsPnl.Width - CloseBtn.Width - 8
 
-         NextBtn.Height = 23
-         NextBtn.Width = 75
+         NextBtn.Height = BTN_HEIGHT_PX
+         NextBtn.Width = BTN_WIDTH_PX
          NextBtn.Top = HelpBtn.Top
          NextBtn.Left = CloseBtn.Left - NextBtn.Width - 7
 
-         BackBtn.Height = 23
-         BackBtn.Width = 75
+         BackBtn.Height = BTN_HEIGHT_PX
+         BackBtn.Width = BTN_WIDTH_PX
          BackBtn.Top = HelpBtn.Top
          BackBtn.Left = NextBtn.Left - BackBtn.Width
 

@@ -563,23 +563,23 @@ Friend Class PowerDlg
             ' placed after Me.Height is set.
             BtnsPnl.Top = ClientRectangle.Height - BtnsPnl.Height
 
-            HelpBtn.Height = 23
-            HelpBtn.Width = 75
+            HelpBtn.Height = BTN_HEIGHT_PX
+            HelpBtn.Width = BTN_WIDTH_PX
             HelpBtn.Top = 8
             HelpBtn.Left = 8
 
-            CloseBtn.Height = 23
-            CloseBtn.Width = 75
+            CloseBtn.Height = BTN_HEIGHT_PX
+            CloseBtn.Width = BTN_WIDTH_PX
             CloseBtn.Top = HelpBtn.Top
             CloseBtn.Left = BtnsPnl.Width - CloseBtn.Width - 8
 
-            NextBtn.Height = 23
-            NextBtn.Width = 75
+            NextBtn.Height = BTN_HEIGHT_PX
+            NextBtn.Width = BTN_WIDTH_PX
             NextBtn.Top = HelpBtn.Top
             NextBtn.Left = CloseBtn.Left - NextBtn.Width - 7
 
-            BackBtn.Height = 23
-            BackBtn.Width = 75
+            BackBtn.Height = BTN_HEIGHT_PX
+            BackBtn.Width = BTN_WIDTH_PX
             BackBtn.Top = HelpBtn.Top
             BackBtn.Left = NextBtn.Left - BackBtn.Width
         Catch ex As Exception

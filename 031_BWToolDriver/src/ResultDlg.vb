@@ -217,13 +217,13 @@ Friend Class ResultDlg
 			BtnsPnl.Width = ClientRectangle.Width
 			BtnsPnl.Top = ClientRectangle.Height - BtnsPnl.Height
 			
-			HelpBtn.Height = 23
-			HelpBtn.Width = 75
+			HelpBtn.Height = BTN_HEIGHT_PX
+			HelpBtn.Width = BTN_WIDTH_PX
 			HelpBtn.Top = 8
 			HelpBtn.Left = 8
 			
-			PrintBtn.Height = 23
-			PrintBtn.Width = 75
+			PrintBtn.Height = BTN_HEIGHT_PX
+			PrintBtn.Width = BTN_WIDTH_PX
 			PrintBtn.Top = HelpBtn.Top
 			' The Print button moves into the Help slot when Help is hidden.
 			If Not DlgData Is Nothing AndAlso DlgData.IsHelpButtonVisible = True Then
@@ -236,18 +236,18 @@ Friend Class ResultDlg
 			AcceptChk.Top = HelpBtn.Top
 			AcceptChk.Left = PrintBtn.Left + PrintBtn.Width + 7
 			
-			CloseBtn.Height = 23
-			CloseBtn.Width = 75
+			CloseBtn.Height = BTN_HEIGHT_PX
+			CloseBtn.Width = BTN_WIDTH_PX
 			CloseBtn.Top = HelpBtn.Top
 			CloseBtn.Left = BtnsPnl.Width - CloseBtn.Width - 8
 			
-			NextBtn.Height = 23
-			NextBtn.Width = 75
+			NextBtn.Height = BTN_HEIGHT_PX
+			NextBtn.Width = BTN_WIDTH_PX
 			NextBtn.Top = HelpBtn.Top
 			NextBtn.Left = CloseBtn.Left - NextBtn.Width - 7
 			
-			BackBtn.Height = 23
-			BackBtn.Width = 75
+			BackBtn.Height = BTN_HEIGHT_PX
+			BackBtn.Width = BTN_WIDTH_PX
 			BackBtn.Top = HelpBtn.Top
 			BackBtn.Left = NextBtn.Left - BackBtn.Width
 			

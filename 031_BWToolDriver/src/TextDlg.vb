@@ -225,23 +225,23 @@ Friend Class TextDlg
             ' This must follow the Height change, or the panel sits at the old bottom edge.
             BtnsPnl.Top = ClientRectangle.Height - BtnsPnl.Height
 
-            HelpBtn.Height = 23
-            HelpBtn.Width = 75
+            HelpBtn.Height = BTN_HEIGHT_PX
+            HelpBtn.Width = BTN_WIDTH_PX
             HelpBtn.Top = iMargin
             HelpBtn.Left = iMargin
 
-            CloseBtn.Height = 23
-            CloseBtn.Width = 75
+            CloseBtn.Height = BTN_HEIGHT_PX
+            CloseBtn.Width = BTN_WIDTH_PX
             CloseBtn.Top = HelpBtn.Top
             CloseBtn.Left = BtnsPnl.Width - CloseBtn.Width - iMargin
 
-            NextBtn.Height = 23
-            NextBtn.Width = 75
+            NextBtn.Height = BTN_HEIGHT_PX
+            NextBtn.Width = BTN_WIDTH_PX
             NextBtn.Top = HelpBtn.Top
             NextBtn.Left = CloseBtn.Left - NextBtn.Width - 7
 
-            BackBtn.Height = 23
-            BackBtn.Width = 75
+            BackBtn.Height = BTN_HEIGHT_PX
+            BackBtn.Width = BTN_WIDTH_PX
             BackBtn.Top = HelpBtn.Top
             ' Buttons are laid out from the right. With a 400 px panel, Close is at 317, Next at
             ' 235 and Back at 160, right against Next.

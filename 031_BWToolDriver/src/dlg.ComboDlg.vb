@@ -209,28 +209,28 @@ Friend Class ComboDlg
             BtnsPnl.Top = ClientRectangle.Height - BtnsPnl.Height
 
             ' help button
-            HelpBtn.Height = 23
-            HelpBtn.Width = 75
+            HelpBtn.Height = BTN_HEIGHT_PX
+            HelpBtn.Width = BTN_WIDTH_PX
             HelpBtn.Top = 8
             HelpBtn.Left = 8
 
             ' close button
-            CloseBtn.Height = 23
-            CloseBtn.Width = 75
+            CloseBtn.Height = BTN_HEIGHT_PX
+            CloseBtn.Width = BTN_WIDTH_PX
             CloseBtn.Top = HelpBtn.Top
             ' Buttons are placed right to left from Close. With a 541-pixel panel, Close starts at
             ' 458 and Next at 376.
             CloseBtn.Left = BtnsPnl.Width - CloseBtn.Width - 8
 
             ' next button
-            NextBtn.Height = 23
-            NextBtn.Width = 75
+            NextBtn.Height = BTN_HEIGHT_PX
+            NextBtn.Width = BTN_WIDTH_PX
             NextBtn.Top = HelpBtn.Top
             NextBtn.Left = CloseBtn.Left - NextBtn.Width - 7
 
             ' back button
-            BackBtn.Height = 23
-            BackBtn.Width = 75
+            BackBtn.Height = BTN_HEIGHT_PX
+            BackBtn.Width = BTN_WIDTH_PX
             BackBtn.Top = HelpBtn.Top
             BackBtn.Left = NextBtn.Left - BackBtn.Width
          Catch exc As Exception
