@@ -422,9 +422,9 @@ Public MustInherit Class BChartCurveBase
 		Get
 			' Only ids 0 and 1 map to named X axes. Any other id reads back as VirtualAxis.
 			Select Case Me._mappedToXAxisId
-				Case 0
+				Case BChartXAxisId.Bottom
 					Return BChartXAxisId.Bottom
-				Case 1
+				Case BChartXAxisId.Top
 					Return BChartXAxisId.Top
 				Case Else
 					Return BChartXAxisId.VirtualAxis
@@ -481,9 +481,9 @@ Public MustInherit Class BChartCurveBase
 		Get
 			' Only ids 2 and 3 map to named Y axes. Any other id reads back as VirtualAxis.
 			Select Case Me._mappedToYAxisId
-				Case 2
+				Case BChartYAxisId.Left
 					Return BChartYAxisId.Left
-				Case 3
+				Case BChartYAxisId.Right
 					Return BChartYAxisId.Right
 				Case Else
 					Return BChartYAxisId.VirtualAxis
