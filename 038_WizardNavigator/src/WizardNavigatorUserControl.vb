@@ -435,9 +435,9 @@ Public Class WizardNavigatorUserControl
                 Dim t3topWidth As Point = New Point(xStepStart + 4, line)
                 Dim t2branchWidth As Point = New Point(xStepStart + 7, line)
                 Dim t3branchWidth As Point = New Point(xStepStart + 8, line)
-                Dim t2bottomBranchWidth As Point = New Point(xStepStart + 3, height)
+                Dim t2bottomTopWidth As Point = New Point(xStepStart + 3, height)
                 Dim t3bottomTopWidth As Point = New Point(xStepStart + 4, height)
-                Dim t2bottomBranchWidth2 As Point = New Point(xStepStart + 7, height)
+                Dim t2bottomBranchWidth As Point = New Point(xStepStart + 7, height)
                 Dim t3bottomBranchWidth As Point = New Point(xStepStart + 8, height)
 
 
@@ -447,19 +447,19 @@ Public Class WizardNavigatorUserControl
                 Dim t3topWidthBack As Point = New Point(xStepStart + stepTotalWidth - 7, line)
                 Dim t2branchWidthBack As Point = New Point(xStepStart + stepTotalWidth - 4, line)
                 Dim t3branchWidthBack As Point = New Point(xStepStart + stepTotalWidth - 3, line)
-                Dim t2bottomBranchWidthBack As Point = New Point(xStepStart + stepTotalWidth - 8, height)
+                Dim t2bottomTopWidthBack As Point = New Point(xStepStart + stepTotalWidth - 8, height)
                 Dim t3bottomTopWidthBack As Point = New Point(xStepStart + stepTotalWidth - 7, height)
-                Dim t2bottomBranchWidth2Back As Point = New Point(xStepStart + stepTotalWidth - 4, height)
+                Dim t2bottomBranchWidthBack As Point = New Point(xStepStart + stepTotalWidth - 4, height)
                 Dim t3bottomBranchWidthBack As Point = New Point(xStepStart + stepTotalWidth - 3, height)
 
-                g.DrawLine(pen, t2topWidth, t2bottomBranchWidth)
+                g.DrawLine(pen, t2topWidth, t2bottomTopWidth)
                 g.DrawLine(pen2, t3topWidth, t3bottomTopWidth)
-                g.DrawLine(pen, t2branchWidth, t2bottomBranchWidth2)
+                g.DrawLine(pen, t2branchWidth, t2bottomBranchWidth)
                 g.DrawLine(pen2, t3branchWidth, t3bottomBranchWidth)
 
-                g.DrawLine(pen, t2topWidthBack, t2bottomBranchWidthBack)
+                g.DrawLine(pen, t2topWidthBack, t2bottomTopWidthBack)
                 g.DrawLine(pen2, t3topWidthBack, t3bottomTopWidthBack)
-                g.DrawLine(pen, t2branchWidthBack, t2bottomBranchWidth2Back)
+                g.DrawLine(pen, t2branchWidthBack, t2bottomBranchWidthBack)
                 g.DrawLine(pen2, t3branchWidthBack, t3bottomBranchWidthBack)
 
             End If
