@@ -28,14 +28,14 @@ Public NotInheritable Class ColorByHSLProvider
         ' 6.375 is 255 / 40, so each 40-unit hue band ramps one channel from 0 to 255. For
         ' example, hue 20 gives green 20 * 6.375 = 127.5, which is stored as 128 when assigned to
         ' an Integer.
-        Dim msdnHueToColorRandomger As Double = 6.375
+        Dim msdnHueToColorFactor As Double = 6.375
         If (hue <= 40) Then
 
             Dim mincrement As Integer
 
             theRed = 255
             theBlue = 0
-            mincrement = hue * msdnHueToColorRandomger / 1
+            mincrement = hue * msdnHueToColorFactor / 1
             theGreen = mincrement
         ElseIf (hue > 40 And hue <= 80) Then
 
@@ -43,7 +43,7 @@ Public NotInheritable Class ColorByHSLProvider
 
             theGreen = 255
             theBlue = 0
-            mincrement = (80 - hue) * msdnHueToColorRandomger / 1
+            mincrement = (80 - hue) * msdnHueToColorFactor / 1
             theRed = mincrement
         ElseIf (hue > 80 And hue <= 120) Then
 
@@ -51,7 +51,7 @@ Public NotInheritable Class ColorByHSLProvider
 
             theGreen = 255
             theRed = 0
-            mincrement = (hue - 80) * msdnHueToColorRandomger / 1
+            mincrement = (hue - 80) * msdnHueToColorFactor / 1
             theBlue = mincrement
         ElseIf (hue > 120 And hue <= 160) Then
 
@@ -59,7 +59,7 @@ Public NotInheritable Class ColorByHSLProvider
 
             theBlue = 255
             theRed = 0
-            mincrement = (160 - hue) * msdnHueToColorRandomger / 1
+            mincrement = (160 - hue) * msdnHueToColorFactor / 1
             theGreen = mincrement
         ElseIf (hue > 160 And hue <= 200) Then
 
@@ -68,7 +68,7 @@ Public NotInheritable Class ColorByHSLProvider
             theBlue = 255
             theGreen = 0
 
-            mincrement = (hue - 160) * msdnHueToColorRandomger / 1
+            mincrement = (hue - 160) * msdnHueToColorFactor / 1
             theRed = mincrement
         ElseIf (hue > 200 And hue <= 240) Then
 
@@ -76,7 +76,7 @@ Public NotInheritable Class ColorByHSLProvider
 
             theRed = 255
             theGreen = 0
-            mincrement = (240 - hue) * msdnHueToColorRandomger / 1
+            mincrement = (240 - hue) * msdnHueToColorFactor / 1
             theBlue = mincrement
         End If
 
