@@ -267,12 +267,12 @@ Friend Class [Global]
     Public Shared Function CalculateAbsValueOnRow(ByVal originalRowData As String, ByVal newRowData As String) As String
         ' The split of newRowData sets how many values are output. originalRowData needs at least
         ' as many entries.
-        Dim originalRawValues() As String = newRowData.Split(";"c)
-        Dim newRawValues() As String = originalRowData.Split(";"c)
+        Dim newRawValues() As String = newRowData.Split(";"c)
+        Dim originalRawValues() As String = originalRowData.Split(";"c)
         Dim o As New Text.StringBuilder
         Dim onlyMinus As Boolean = True
 
-        For Each cmd As String In originalRawValues
+        For Each cmd As String In newRawValues
             If Not cmd.Trim().Equals("-1") Then
                 onlyMinus = False
             End If
@@ -284,12 +284,12 @@ Friend Class [Global]
             Return newRowData
         End If
 
-        For i As Integer = 0 To originalRawValues.GetUpperBound(0)
+        For i As Integer = 0 To newRawValues.GetUpperBound(0)
             If o.Length > 0 Then
                 o.Append(";")
             End If
             ' Example: new "5;3" against original "2;7" gives "3;4".
-            o.Append(CStr(Math.Abs(CDbl(originalRawValues(i)) - CDbl(newRawValues(i)))))
+            o.Append(CStr(Math.Abs(CDbl(newRawValues(i)) - CDbl(originalRawValues(i)))))
         Next i
 
         Return o.ToString()
