@@ -272,11 +272,11 @@ Friend Class [Global]
         Dim o As New Text.StringBuilder
         Dim onlyMinus As Boolean = True
 
-        For Each cmd As String In newRawValues
-            If Not cmd.Trim().Equals("-1") Then
+        For Each rawValue As String In newRawValues
+            If Not rawValue.Trim().Equals("-1") Then
                 onlyMinus = False
             End If
-        Next cmd
+        Next rawValue
 
         'if no real data return.
         If onlyMinus Then
