@@ -187,7 +187,7 @@ Public Class LedLastCurrentDialog
     Private Sub _setButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles _setButton.Click
         Try
             ' The value 3 is the ready state, as in the Connection handler.
-            If _ledLastCurrentLink.ConnectionState <> 3 Then ' ready
+            If _ledLastCurrentLink.ConnectionState <> AxBCOMLNKLib.lnkConnection.lnkOn Then ' ready
                 MessageManager.Instance.ShowDialog(Me, "DipCheckMessages", "NoConnectionWithInstrument")
                 Exit Sub
             End If

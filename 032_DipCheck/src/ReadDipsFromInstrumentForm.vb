@@ -204,7 +204,7 @@ Public Class ReadDipsFromInstrumentForm
     Private Sub SetEnableStateOnGUI()
 
         ' There might be better ways..
-        If _dipLink.ConnectionState <> 3 Then
+        If _dipLink.ConnectionState <> AxBCOMLNKLib.lnkConnection.lnkOn Then
             _readFromInstrumentButton.Enabled = False
         ElseIf _dipLink.Busy Or _dipSettings.FetchStateOnData <> FetchState.Finished Then
             Me.Cursor = Cursors.WaitCursor
@@ -430,7 +430,7 @@ Public Class ReadDipsFromInstrumentForm
     ' Both the Read Dip and the Add Dips Button.
     Private Sub _readFromInstrumentButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles _readFromInstrumentButton.Click
         Try
-            If _dipLink.ConnectionState <> 3 Then
+            If _dipLink.ConnectionState <> AxBCOMLNKLib.lnkConnection.lnkOn Then
                 MessageManager.Instance.ShowDialog(Me, "DipCheckMessages", "NoConnectionWithInstrument")
             Else
                 ' Without "Add dips", the chart is emptied before the new read. With it checked,
@@ -476,7 +476,7 @@ Public Class ReadDipsFromInstrumentForm
 
     Private Sub _testButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles _testButton.Click
         Try
-            If _dipSettings.SpotMapLink Is Nothing OrElse _dipSettings.SpotMapLink.ConnectionState <> 3 Then
+            If _dipSettings.SpotMapLink Is Nothing OrElse _dipSettings.SpotMapLink.ConnectionState <> AxBCOMLNKLib.lnkConnection.lnkOn Then
                 MessageManager.Instance.ShowDialog(Me, "DipCheckMessages", "NoConnectionWithInstrument")
             Else
                 Dim texten As StringBuilder = New StringBuilder()
@@ -495,7 +495,7 @@ Public Class ReadDipsFromInstrumentForm
     Private Sub _settingsButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles _settingsButton.Click
         Try
             Me.Cursor = Cursors.WaitCursor
-            If _dipSettings.SpotMapLink Is Nothing OrElse _dipSettings.SpotMapLink.ConnectionState <> 3 Then
+            If _dipSettings.SpotMapLink Is Nothing OrElse _dipSettings.SpotMapLink.ConnectionState <> AxBCOMLNKLib.lnkConnection.lnkOn Then
                 MessageManager.Instance.ShowDialog(Me, "DipCheckMessages", "NoConnectionWithInstrument")
             ElseIf _dipSettings.FetchStateOnData <> FetchState.Finished Then
                 MessageManager.Instance.ShowDialog(Me, "DipCheckMessages", "InitiatingNotFinished")
@@ -514,7 +514,7 @@ Public Class ReadDipsFromInstrumentForm
     Private Sub _lightButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles _lightButton.Click
         Try
             Me.Cursor = Cursors.WaitCursor
-            If _dipSettings.SpotMapLink Is Nothing OrElse _dipSettings.SpotMapLink.ConnectionState <> 3 Then
+            If _dipSettings.SpotMapLink Is Nothing OrElse _dipSettings.SpotMapLink.ConnectionState <> AxBCOMLNKLib.lnkConnection.lnkOn Then
                 MessageManager.Instance.ShowDialog(Me, "DipCheckMessages", "NoConnectionWithInstrument")
             Else
                 If _lightForm Is Nothing OrElse _lightForm.IsDisposed Then
@@ -536,7 +536,7 @@ Public Class ReadDipsFromInstrumentForm
 
     Private Sub _ledLastCurrentButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles _ledLastCurrentButton.Click
         Try
-            If _dipSettings.SpotMapLink Is Nothing OrElse _dipSettings.SpotMapLink.ConnectionState <> 3 Then
+            If _dipSettings.SpotMapLink Is Nothing OrElse _dipSettings.SpotMapLink.ConnectionState <> AxBCOMLNKLib.lnkConnection.lnkOn Then
                 MessageManager.Instance.ShowDialog(Me, "DipCheckMessages", "NoConnectionWithInstrument")
             Else
                 Dim f1 As LedLastCurrentDialog = New LedLastCurrentDialog(_dipSettings.ProcessingUnit)
