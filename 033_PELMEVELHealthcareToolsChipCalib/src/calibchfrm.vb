@@ -132,7 +132,7 @@ Friend Class CalibChFrm
 
         On Error Resume Next
 
-        If chipSensorComLnk.ConnectionState = 3 Then
+        If chipSensorComLnk.ConnectionState = lnkConnection.lnkOn Then
             chipSensorStatusLbl.Text = "Reading..."
             Text4.Text = "Reading..."
             chipSensorComLnk.QueueSpawn = "devstate y"
@@ -169,7 +169,7 @@ Friend Class CalibChFrm
 
 
             ExitBtn.Enabled = True
-            If configComLnk.ConnectionState = 3 Then
+            If configComLnk.ConnectionState = lnkConnection.lnkOn Then
                 configComLnk.QueueSpawn = "config chipload_offset"
             End If
             Call GetChipSensorStatus()
@@ -199,7 +199,7 @@ Friend Class CalibChFrm
 
             ExitBtn.Enabled = True
 
-            If configComLnk.ConnectionState = 3 Then
+            If configComLnk.ConnectionState = lnkConnection.lnkOn Then
                 configComLnk.QueueSpawn = "config chipload_data"
             End If
 
@@ -338,7 +338,7 @@ Friend Class CalibChFrm
 
     Public Sub OpticalUnitCheck()
         ' A query is sent only in link state 3; otherwise bOpticalUnitCheck is left as it was.
-        If BComLnk1.ConnectionState = 3 Then
+        If BComLnk1.ConnectionState = lnkConnection.lnkOn Then
             Text5.Text = ""
             BComLnk1.QueueSpawn = "devstate d"
             If Err.Number Then
