@@ -422,8 +422,7 @@ Namespace Grid
 				End If
 
 				If compareResult <> 0 Then
-					' 0 is ListSortDirection.Ascending.
-					If (_sortDirection = 0) Then
+					If (_sortDirection = ListSortDirection.Ascending) Then
 						Return compareResult
 					Else
 						Return compareResult * -1
