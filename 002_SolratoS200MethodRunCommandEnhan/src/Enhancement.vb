@@ -1607,8 +1607,7 @@ Public Class Enhancement
             ' Returns only user fields that vary per run or per cycle. System data and fields that
             ' vary by method, such as flow path and dissociation time, are left out.
             If TypeOf d.Value Is FieldData AndAlso _
-                (CType(d.Value, FieldData).DynamicDataDescriptor.Varies = DynamicDataVaries.CanVary Or _
-                CType(d.Value, FieldData).DynamicDataDescriptor.Varies = DynamicDataVaries.CanVary) Then
+                CType(d.Value, FieldData).DynamicDataDescriptor.Varies = DynamicDataVaries.CanVary Then
                 A.Add(d.Value)
             End If
         Next

@@ -290,10 +290,9 @@ Public Class CarryOver
 
         For Each myEntry In Me
             If TypeOf myEntry.Value Is FieldData Then
-                ' Only Constant and MethodConstant fields are returned. The two fields created
-                ' in CreateDynamicData are CycleConstant and are not selected.
-                If CType(myEntry.Value, FieldData).DynamicDataDescriptor.Varies = DynamicDataVaries.MayNotVary Or _
-                                    CType(myEntry.Value, FieldData).DynamicDataDescriptor.Varies = DynamicDataVaries.MayNotVary Then
+                ' Only MayNotVary fields are returned. The two fields created
+                ' in CreateDynamicData are CanVary and are not selected.
+                If CType(myEntry.Value, FieldData).DynamicDataDescriptor.Varies = DynamicDataVaries.MayNotVary Then
                     fields.Add(myEntry.Value)
                 End If
             End If

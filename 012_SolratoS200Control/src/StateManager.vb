@@ -308,15 +308,14 @@ Public Class StateManager
 
                     'Registration for Standby event:
                     If Not _isStandbyRunning Then
-                        ' Standby and StandbyPending can both arrive. The flag makes sure only
+                        ' RUN and STARTING can both arrive. The flag makes sure only
                         ' the first one registers.
                         UsageLog.LogUsage("Standby", InstrumentManagement.LogClass.USAGE, InstrumentManagement.LogType.TIMINGSTART)
                     End If
                     _isStandbyRunning = True
 
-                ' Transition counts as leaving standby and closes the registration.
+                ' ENDING counts as leaving standby and closes the registration.
                 Case InstrumentManagement.StandbyState.ENDING, _
-                     InstrumentManagement.StandbyState.ENDING, _
                      InstrumentManagement.StandbyState.IDLE
 
                     'De-Registration for Standby event:

@@ -234,10 +234,9 @@ Partial Public Class Other
         ' objects.
         For Each entry In Me
             If TypeOf entry.Value Is FieldData Then
-                ' Only FieldData entries whose Varies is Variable or ValueFromVariable are
+                ' Only FieldData entries whose Varies is CanVary are
                 ' collected, so SystemData entries never appear here even when variable.
-                If CType(entry.Value, FieldData).DynamicDataDescriptor.Varies = DynamicDataVaries.CanVary _
-                    Or CType(entry.Value, FieldData).DynamicDataDescriptor.Varies = DynamicDataVaries.CanVary Then
+                If CType(entry.Value, FieldData).DynamicDataDescriptor.Varies = DynamicDataVaries.CanVary Then
                     dataClassifierList.Add(entry.Value)
                 End If
             End If

@@ -985,7 +985,7 @@ Public Class Regeneration
         Dim entry As DictionaryEntry
         For Each entry In Me
             If TypeOf entry.Value Is FieldData Then
-                If CType(entry.Value, FieldData).DynamicDataDescriptor.Varies = DynamicDataVaries.CanVary Or CType(entry.Value, FieldData).DynamicDataDescriptor.Varies = DynamicDataVaries.CanVary Then
+                If CType(entry.Value, FieldData).DynamicDataDescriptor.Varies = DynamicDataVaries.CanVary Then
                     ' Don't add datafields with Initial.
                     fieldDataList.Add(entry.Value)
                 End If

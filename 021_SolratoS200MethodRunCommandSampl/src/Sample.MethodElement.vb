@@ -372,10 +372,7 @@ Partial Public Class Sample
         Dim arrayList As New ArrayList
         For Each myDictionaryEntry As DictionaryEntry In Me
             If TypeOf myDictionaryEntry.Value Is FieldData Then
-                ' Or evaluates both comparisons, so DynamicDataDescriptor is read twice for each
-                ' entry.
-                If CType(myDictionaryEntry.Value, FieldData).DynamicDataDescriptor.Varies = DynamicDataVaries.CanVary Or _
-                CType(myDictionaryEntry.Value, FieldData).DynamicDataDescriptor.Varies = DynamicDataVaries.CanVary Then
+                If CType(myDictionaryEntry.Value, FieldData).DynamicDataDescriptor.Varies = DynamicDataVaries.CanVary Then
                     arrayList.Add(myDictionaryEntry.Value)
                 End If
             End If

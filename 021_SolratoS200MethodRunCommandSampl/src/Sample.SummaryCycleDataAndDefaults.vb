@@ -190,10 +190,9 @@ Partial Public Class Sample
             ' NameIdentifier "1", column key "Conc" and unit "U", the key is "Sample 1 Conc
             ' (U)". Custom columns get no unit suffix.
             If CType(MyBase.UserDefinedColumns.Item(colIndex).Value, UserDefinedValues).PredefinedColumn Then
-                ' Concentration and Cstart columns share the method's concentration unit. Or
-                ' does not short-circuit, so both comparisons always run.
+                ' Concentration and Cstart columns share the method's concentration unit.
                 If MyBase.GetDataClassifierObject(fieldVariableName).DynamicDataDescriptor.TypeOfData = _
-                        Solrato.MethodRun.Model.DynamicDataType.Concentration Or MyBase.GetDataClassifierObject(fieldVariableName).DynamicDataDescriptor.TypeOfData = Solrato.MethodRun.Model.DynamicDataType.Concentration Then
+                        Solrato.MethodRun.Model.DynamicDataType.Concentration Then
                     key.Append(" (" & MethodManager.Instance.MethodSettingConcentrationUnitValue & ")")
                 ElseIf MyBase.GetDataClassifierObject(fieldVariableName).DynamicDataDescriptor.TypeOfData = Solrato.MethodRun.Model.DynamicDataType.MoleculeWeight Then
                     key.Append(" (" & MethodManager.Instance.MethodSettingMoleculeWeightUnitValue & ")")
