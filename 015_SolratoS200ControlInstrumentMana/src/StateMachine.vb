@@ -276,10 +276,10 @@ Public Class StateMachine
   ''' previous state, or 0 if the call failed. Outside Windows kernel32 has no such call: the
   ''' power settings stay as they are and 0 is returned.
   ''' </summary>
-  Private Declare Function SetThreadExecutionStateApi Lib "kernel32" Alias "SetThreadExecutionState" (ByVal ByValesFlags As Integer) As Integer
-  Private Shared Function SetThreadExecutionState(ByVal ByValesFlags As Integer) As Integer
+  Private Declare Function SetThreadExecutionStateApi Lib "kernel32" Alias "SetThreadExecutionState" (ByVal esFlags As Integer) As Integer
+  Private Shared Function SetThreadExecutionState(ByVal esFlags As Integer) As Integer
     Try
-      Return SetThreadExecutionStateApi(ByValesFlags)
+      Return SetThreadExecutionStateApi(esFlags)
     Catch ex As EntryPointNotFoundException
     Catch ex As DllNotFoundException
     End Try
