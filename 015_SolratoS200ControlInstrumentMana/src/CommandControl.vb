@@ -46,7 +46,7 @@ Public Class CommandControl
         ' next spawn.
         _commandCommunicationLink.ComPort = InstrumentManager.Instance.comPort
         ' lets wait until the communication link is conected
-        While Not _commandCommunicationLink.ConnectionState = 3
+        While Not _commandCommunicationLink.ConnectionState = BCommunicationLinkConnectionState.Connected
             ' All processing should be stopped while reconnected
             ' so just wait for reconnect
             Thread.Sleep(50)

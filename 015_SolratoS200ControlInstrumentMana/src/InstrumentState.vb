@@ -1062,11 +1062,11 @@ Public Class InstrumentState
 #End Region
 
     ''' <summary>
-    ''' Any connection value other than 3 is handled like exit code 2 without shutdown: states
+    ''' Any connection value other than Connected is handled like exit code 2 without shutdown: states
     ''' are reset, but nothing is logged as an error.
     ''' </summary>
     Private Sub stateComLink_ConnectionEvent(ByVal Connection As Integer) Handles stateComLink.ConnectionEvent
-        If Connection <> 3 Then
+        If Connection <> BCommunicationLinkConnectionState.Connected Then
             stateComLink_ExitcodeEvent(2, False)
         End If
     End Sub

@@ -601,7 +601,7 @@ Public Class MethodControl
         _log.Debug("Run ready: Error=" & errorFound.ToString() & " Errorline=" & ErrorLine.ToString())
 
         ' End runprep
-        If Me._runPreparationCommunicationLink.ConnectionState = 3 Then
+        If Me._runPreparationCommunicationLink.ConnectionState = BCommunicationLinkConnectionState.Connected Then
             Me._runPreparationCommunicationLink.QueueSpawn = "sequence -q RunEnd.seq"
         End If
 

@@ -532,9 +532,9 @@ Friend Class RunDataLink
   End Sub
 
   Private Sub sensorgramCommunicationLink_ConnectionEvent(ByVal Connection As Integer) Handles sensorgramCommunicationLink.ConnectionEvent
-    ' Any connection value other than 3 resets the state, so the next data line logs initial
+    ' Any connection value other than Connected resets the state, so the next data line logs initial
     ' events again.
-    If Connection <> 3 Then
+    If Connection <> BCommunicationLinkConnectionState.Connected Then
       InstrumentManager.Instance.State.SensorgramState = SensorgramState.UNDEF
     End If
   End Sub

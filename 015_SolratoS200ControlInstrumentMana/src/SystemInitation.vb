@@ -151,7 +151,7 @@ Public Class SystemInitation
             Me._failure = True
             Me.AddInitiationException(New SystemInitiationException(SystemInitiationExceptionType.InitSeqTimeout))
             _log.Fatal("Instrument initiation sequence timed out.")
-        ElseIf InstrumentManager.IsAborted(Me._supervisorComLink) OrElse Me._supervisorComLink.ConnectionState <> 3 Then
+        ElseIf InstrumentManager.IsAborted(Me._supervisorComLink) OrElse Me._supervisorComLink.ConnectionState <> BCommunicationLinkConnectionState.Connected Then
             Me.AddInitiationException(New SystemInitiationException(SystemInitiationExceptionType.InitSeqAborted))
             Me._failure = True
         ElseIf Me._supervisorComLink.LastExitcode <> 0 Then
@@ -193,7 +193,7 @@ Public Class SystemInitation
             Threading.Thread.Sleep(50)
         End While
         If InstrumentManager.Instance.Aborted Or _
-                InstrumentManager.Instance.InstrumentStateMonitor.stateComLink.ConnectionState <> 3 Then
+                InstrumentManager.Instance.InstrumentStateMonitor.stateComLink.ConnectionState <> BCommunicationLinkConnectionState.Connected Then
             _log.Error("Wait for Chip state - Unconnected or aborted")
             Me._failure = True
         ElseIf Now > deadLine Then
