@@ -355,57 +355,57 @@ Friend Class RunDataLink
   Private Sub LogInitialCycleEvents()
     Dim stateMonitor As InstrumentState
     Try
-      AddEvent(10, 0, "d" & Date.Now.ToOADate.ToString(System.Globalization.NumberFormatInfo.InvariantInfo)) 'Add start time event as d-event (elapsed since 30-12-1899 in days)
+      AddEvent(BiaEvent.EV_TIMESTAMP, 0, "d" & Date.Now.ToOADate.ToString(System.Globalization.NumberFormatInfo.InvariantInfo)) 'Add start time event as d-event (elapsed since 30-12-1899 in days)
       'The following events will be logged after a reset (during calibration) no metohodstart and cmdheader are visible
       stateMonitor = InstrumentManager.Instance.InstrumentStateMonitor
       If stateMonitor.TemperatureControlActive Then 'Safety for beta instruments which miss cartridge data
 
-        AddEvent(14, 0, "t" & stateMonitor.ReferenceTemperature.ToString(System.Globalization.NumberFormatInfo.InvariantInfo))
-        AddEvent(13, 0, "t" & stateMonitor.ActualTemperature.ToString(System.Globalization.NumberFormatInfo.InvariantInfo))
-        If Not stateMonitor.TemperatureStabile Then AddEvent(17, 0, "")
+        AddEvent(BiaEvent.EV_SETTEMP, 0, "t" & stateMonitor.ReferenceTemperature.ToString(System.Globalization.NumberFormatInfo.InvariantInfo))
+        AddEvent(BiaEvent.EV_TEMPERATURE, 0, "t" & stateMonitor.ActualTemperature.ToString(System.Globalization.NumberFormatInfo.InvariantInfo))
+        If Not stateMonitor.TemperatureStabile Then AddEvent(BiaEvent.EV_TEMP_UNSTABLE, 0, "")
 
       Else
 
-        AddEvent(15, 0, "")
+        AddEvent(BiaEvent.EV_TEMP_OFF, 0, "")
       End If
       ' Values of zero or below are not logged.
       If stateMonitor.ReferenceRackTemperature > 0 Then
-        AddEvent(85, 0, "t" & stateMonitor.ReferenceRackTemperature.ToString(System.Globalization.NumberFormatInfo.InvariantInfo))
+        AddEvent(BiaEvent.EV_RACKTEMP, 0, "t" & stateMonitor.ReferenceRackTemperature.ToString(System.Globalization.NumberFormatInfo.InvariantInfo))
       End If
       If stateMonitor.ActualRackTemperature > 0 Then
-        AddEvent(94, 0, "t" & stateMonitor.ActualRackTemperature.ToString(System.Globalization.NumberFormatInfo.InvariantInfo))
+        AddEvent(BiaEvent.EV_RACKTEMP_ACTUAL, 0, "t" & stateMonitor.ActualRackTemperature.ToString(System.Globalization.NumberFormatInfo.InvariantInfo))
       End If
-      AddEvent(27, 0, "c" & stateMonitor.Flowcell)
-      If stateMonitor.FlowRate >= 0 Then AddEvent(28, 0, "f" & CStr(stateMonitor.FlowRate))
+      AddEvent(BiaEvent.EV_FLOWPATH, 0, "c" & stateMonitor.Flowcell)
+      If stateMonitor.FlowRate >= 0 Then AddEvent(BiaEvent.EV_FLOW, 0, "f" & CStr(stateMonitor.FlowRate))
       Dim samplingRate As Double = _currentCycle.CurrentSamplingRate
       If samplingRate <> 0 Then
-        AddEvent(18, 0, "z" & samplingRate.ToString(System.Globalization.NumberFormatInfo.InvariantInfo))
+        AddEvent(BiaEvent.EV_DATACOLLECTION, 0, "z" & samplingRate.ToString(System.Globalization.NumberFormatInfo.InvariantInfo))
       End If
-      If stateMonitor.BufferId <> "" Then AddEvent(93, 0, "b" & stateMonitor.BufferId)
+      If stateMonitor.BufferId <> "" Then AddEvent(BiaEvent.EV_USE_BUFFER, 0, "b" & stateMonitor.BufferId)
       ' Degasser states other than these three log no event.
       Select Case stateMonitor.DegasserState
         Case DegasserStates.Failure
-          AddEvent(89, 0, "")
+          AddEvent(BiaEvent.EV_DEGASSER_ERROR, 0, "")
         Case DegasserStates.Off
-          AddEvent(88, 0, "")
+          AddEvent(BiaEvent.EV_DEGASSER_OFF, 0, "")
         Case DegasserStates.Run
-          AddEvent(87, 0, "")
+          AddEvent(BiaEvent.EV_DEGASSER_ON, 0, "")
       End Select
       If InstrumentManager.Instance.InstrumentConfiguration.VacuumUnitExists Then
         Select Case stateMonitor.VacuumUnitState
           Case VacuumUnitState.Failure
-            AddEvent(112, 0, "")
+            AddEvent(BiaEvent.EV_VACUUMUNIT_ERROR, 0, "")
           Case VacuumUnitState.Off
-            AddEvent(111, 0, "")
+            AddEvent(BiaEvent.EV_VACUUMUNIT_OFF, 0, "")
           Case VacuumUnitState.Working
-            AddEvent(110, 0, "")
+            AddEvent(BiaEvent.EV_VACUUMUNIT_ON, 0, "")
           ' PressureOk logs the same event as Working.
           Case VacuumUnitState.PressureOk
-            AddEvent(110, 0, "")
+            AddEvent(BiaEvent.EV_VACUUMUNIT_ON, 0, "")
         End Select
       End If
       If stateMonitor.PowerSave Then
-        AddEvent(53, 0, "xWARNING: Power save mode on")
+        AddEvent(BiaEvent.EV_INFO, 0, "xWARNING: Power save mode on")
       End If
       ' Set only when every event above was added without an exception.
       _currentCycle.AreInitialCycleEventsPresent = True
@@ -593,7 +593,7 @@ Friend Class RunDataLink
       If Exitcode <> 0 Then
 
         ' A failing pass ends the whole read; no raw pass follows.
-        Me.AddEvent(22, "e" & CStr(Exitcode) & ";x- dip state=" & dipCommunicationLink.ComLinkTag)
+        Me.AddEvent(BiaEvent.EV_EXITCODE, "e" & CStr(Exitcode) & ";x- dip state=" & dipCommunicationLink.ComLinkTag)
 
         _currentDipCustomCommand.TerminateWithErrorCode(Exitcode)
         Return
