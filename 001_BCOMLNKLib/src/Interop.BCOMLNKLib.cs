@@ -96,7 +96,7 @@ namespace BCOMLNKLib
             // If the control has no such connection point, the COM call fails and the exception
             // escapes the add_ accessor. The lock is still released by its finally block.
             m_ConnectionPointContainer.FindConnectionPoint(ref tmp, out pCP);
-            m_ConnectionPoint = (global::System.Runtime.InteropServices.ComTypes.IConnectionPoint)pCP;
+            m_ConnectionPoint = pCP;
             // The sink list is created together with the connection point and set back to null
             // together with it. Code may rely on the two being null or non-null at the same time.
             m_aEventSinkHelpers = new global::System.Collections.ArrayList();
