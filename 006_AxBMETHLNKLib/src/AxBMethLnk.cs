@@ -1000,8 +1000,7 @@ namespace AxBMETHLNKLib
 		}
 
 		/// <summary>
-		/// The COM result is cast to bool. The call throws when the control is not attached rather
-		/// than returning false.
+		/// The call throws when the control is not attached rather than returning false.
 		/// </summary>
 		public virtual bool IsMethBusy()
 		{
@@ -1011,7 +1010,7 @@ namespace AxBMETHLNKLib
 			}
 			else
 			{
-				bool ret = (bool) ocx.IsMethBusy();
+				bool ret = ocx.IsMethBusy();
 				return ret;
 			}
 		}
@@ -1095,13 +1094,13 @@ namespace AxBMETHLNKLib
 			}
 			else
 			{
-				BMETHLNKLib.MethodSensIdTypes ret = (BMETHLNKLib.MethodSensIdTypes) ocx.SensorgramIdType();
+				BMETHLNKLib.MethodSensIdTypes ret = ocx.SensorgramIdType();
 				return ret;
 			}
 		}
 
 		/// <summary>
-		/// Returns the control's result cast to bool. Whether null section or procedure names are
+		/// Returns the control's result. Whether null section or procedure names are
 		/// accepted is up to the control.
 		/// </summary>
 		public virtual bool IdleStart(System.String pszSect, System.String pszProc)
@@ -1112,7 +1111,7 @@ namespace AxBMETHLNKLib
 			}
 			else
 			{
-				bool ret = (bool) ocx.IdleStart(pszSect, pszProc);
+				bool ret = ocx.IdleStart(pszSect, pszProc);
 				return ret;
 			}
 		}
@@ -1149,7 +1148,7 @@ namespace AxBMETHLNKLib
 			}
 			else
 			{
-				short ret = (short) ocx.IdleState();
+				short ret = ocx.IdleState();
 				return ret;
 			}
 		}
@@ -1167,7 +1166,7 @@ namespace AxBMETHLNKLib
 			}
 			else
 			{
-				short ret = (short) ocx.IdleGetInfo(ref szSect, ref szProc, ref lExitCode);
+				short ret = ocx.IdleGetInfo(ref szSect, ref szProc, ref lExitCode);
 				return ret;
 			}
 		}
