@@ -297,13 +297,13 @@ Public Class InjectCommand
             command = Nothing
             ' Splits on single spaces, so repeated spaces yield empty items and fail the count
             ' check.
-            Dim x As String() = text.Split(" "c)
-            If x.Length <> 3 Then
+            Dim items As String() = text.Split(" "c)
+            If items.Length <> 3 Then
                 errorMessage = "Invalid number of Inject parameters, expects two parameters"
                 Return True
             End If
 
-            Dim vialPosition As String = x(1)
+            Dim vialPosition As String = items(1)
             If Not (RackPopupForm.IsVialNameValid(vialPosition)) Then
                 errorMessage = "The Inject vial position " + vialPosition + " is invalid"
                 Return True
@@ -312,7 +312,7 @@ Public Class InjectCommand
             ' checks it again at run time.
             Dim flow As Integer = ManualRunControl.Instance.GetFlowForCommand(-1)
             Dim contactTimeAsInteger As Integer
-            If Not ParseAndVerifyContactTime(x(2), flow, contactTimeAsInteger, errorMessage) Then
+            If Not ParseAndVerifyContactTime(items(2), flow, contactTimeAsInteger, errorMessage) Then
                 Return True
             End If
             command = New InjectCommand(vialPosition, contactTimeAsInteger)
