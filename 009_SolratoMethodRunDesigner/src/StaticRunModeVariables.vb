@@ -37,8 +37,8 @@ Public Class StaticRunModeVariables
         ' don't update as we are accessing the data model directly
         _runModeVariablesGrid.SuspendLayout()
 
-        Dim foo As Boolean
-        _runModeVariablesGrid.ClearCells(_runModeVariablesGrid.GridCellsRange, foo)
+        Dim clearStyle As Boolean
+        _runModeVariablesGrid.ClearCells(_runModeVariablesGrid.GridCellsRange, clearStyle)
 
         ' hide the default column and row header so that we can set it to our own later if we want to.
         _runModeVariablesGrid.Rows.HeaderCount = 0
