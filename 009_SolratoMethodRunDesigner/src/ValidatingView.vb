@@ -29,8 +29,8 @@ Public Class ValidatingView
         Dim violTextBoxDisplayString As String
         ' VerifyMethod fills sb with the messages. A True result shows only the OK text;
         ' otherwise sb's lines are reformatted below.
-        Dim ruleVioliationInMgr As Boolean = MethodManager.Instance.VerifyMethod(sb, VerificationMode.templateMode)
-        If ruleVioliationInMgr Then
+        Dim methodIsValid As Boolean = MethodManager.Instance.VerifyMethod(sb, VerificationMode.templateMode)
+        If methodIsValid Then
             violTextBoxDisplayString = MessageManager.Instance.GetMessageText(_VERIFICATION_VIEW, _VERIFICATION_OK)
         Else
             'loop through each line returns by get verify message and 
