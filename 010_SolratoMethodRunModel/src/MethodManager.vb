@@ -1245,7 +1245,7 @@ Public Class MethodManager
             ' A throwaway instance with a placeholder id is created only to read each
             ' command's display name.
             Dim cmd As BaseCommand = CommandFactory.Instance.CreateCmdInstance(commandName, "dummy_id")
-            Dim item As New AvailableCommandInformation(cmd.Name, CStr(commandName))
+            Dim item As New AvailableCommandInformation(cmd.Name, commandName)
             result.Add(item)
 
         Next
