@@ -390,7 +390,7 @@ Public Class BlockDefinitionView
             ' and the one which is excluded.
             If block.Reocurring = False And block.BlockId.Equals(excludeBlockId) = False Then
                 blockInfo = New ComboBoxItemData
-                blockInfo.visibleData = CType(block.BlockName, String)
+                blockInfo.visibleData = block.BlockName
                 blockInfo.itemData = block.BlockId
                 _reoccurringInComboBox.Items.Add(blockInfo)
                 validBlockCount += 1
