@@ -37,9 +37,7 @@ Public Class ReportPointsInCycleDef
     Const COL_BASELINE As Integer = 7
     ''' <summary>
     ''' The report point ID sits in this hidden column, and DeleteReportPoints uses it to remove
-    ''' the point from the model. The literals 7 and 8 in the tab, copy, paste and CellsChanged
-    ''' handlers stand for COL_BASELINE and COL_REPORTPOINTID/MAX_NR_OF_COLUMNS. Renumbering the
-    ''' columns means changing those too.
+    ''' the point from the model.
     ''' </summary>
     Const COL_REPORTPOINTID As Integer = 8
     Const MAX_NR_OF_COLUMNS As Integer = 8
@@ -111,11 +109,11 @@ Public Class ReportPointsInCycleDef
             .Rows.HeaderCount = 0
             .Cols.HeaderCount = 0
             ' nr of columns and rows
-            .ColCount = 8
+            .ColCount = MAX_NR_OF_COLUMNS
             ' Starts with a single empty row for entry; PopulateReportPointGrid resizes it to
             ' the data.
             .RowCount = 1
-            .Cols.Hidden(8) = True
+            .Cols.Hidden(COL_REPORTPOINTID) = True
 
             .BaseStylesMap("Standard").StyleInfo.TextColor = Color.Black
             .BaseStylesMap("Column Header").StyleInfo.TextColor = Color.Black
@@ -520,8 +518,8 @@ Public Class ReportPointsInCycleDef
             ' Column 7 is Baseline, the last visible column. Both the column remembered at
             ' KeyDown and the current column must be 7, and then Tab wraps to the Name column
             ' of the next row.
-            If CStr(e.KeyChar) = vbTab AndAlso (Me._reportPointsGridControl.CurrentCell.ColIndex = 7 And Me._currentCellColIndex = 7) Then
-                Me._reportPointsGridControl.CurrentCell.MoveTo(Me._reportPointsGridControl.CurrentCell.RowIndex + 1, 1)
+            If CStr(e.KeyChar) = vbTab AndAlso (Me._reportPointsGridControl.CurrentCell.ColIndex = COL_BASELINE And Me._currentCellColIndex = COL_BASELINE) Then
+                Me._reportPointsGridControl.CurrentCell.MoveTo(Me._reportPointsGridControl.CurrentCell.RowIndex + 1, COL_NAME)
             End If
         Catch ex As Exception
             ExceptionManager.Instance.ShowDialog(Me.ParentForm, ex)
@@ -705,7 +703,7 @@ Public Class ReportPointsInCycleDef
                     For i As Integer = topRowIndex To bottomRowIndex
                         ' Only columns 1 to 7 are copied, so the hidden report point ID never
                         ' goes to the clipboard.
-                        copyRanges.Add(GridRangeInfo.Cells(i, 1, i, 7))
+                        copyRanges.Add(GridRangeInfo.Cells(i, COL_NAME, i, COL_BASELINE))
                     Next
                 Next
                 _reportPointsGridControl.CutPaste.CopyRange(copyRanges)
@@ -728,7 +726,7 @@ Public Class ReportPointsInCycleDef
                 ' The active range is the table range
                 e.Handled = True
                 copyRanges = New GridRangeInfoList
-                copyRanges.Add(GridRangeInfo.Cells(0, 0, _reportPointsGridControl.RowCount, 7))
+                copyRanges.Add(GridRangeInfo.Cells(0, 0, _reportPointsGridControl.RowCount, COL_BASELINE))
                 _reportPointsGridControl.CutPaste.CopyRange(copyRanges)
             End If
         Catch ex As Exception
@@ -750,7 +748,7 @@ Public Class ReportPointsInCycleDef
                     topRowIndex = e.RangeList(selRage).Top
                     bottomRowIndex = e.RangeList(selRage).Bottom
                     For i As Integer = topRowIndex To bottomRowIndex
-                        copyRanges.Add(GridRangeInfo.Cells(i, 1, i, 7))
+                        copyRanges.Add(GridRangeInfo.Cells(i, COL_NAME, i, COL_BASELINE))
                     Next
                 Next
                 ' DeleteReportPoints works on the grid's current selection, not on
@@ -805,14 +803,14 @@ Public Class ReportPointsInCycleDef
                     ' column 5, 3 columns end at 7 (5+3=8, allowed), while 4 columns would
                     ' reach 8 (5+4=9, refused). When e.Handled stays False, the grid performs
                     ' its own paste.
-                    If leftColIndex + nrOfColumns > 8 Then
+                    If leftColIndex + nrOfColumns > MAX_NR_OF_COLUMNS Then
                         e.Handled = True
                         MessageManager.Instance.ShowDialog(Me.ParentForm, "The area are to small for the paste content!", "Method Builder", MessageBoxButtons.OK, MessageBoxIcon.Asterisk, MessageBoxDefaultButton.Button1, "")
                     End If
                 Next rangeNr
             Else
                 leftColIndex = Me._reportPointsGridControl.CurrentCell.ColIndex
-                If leftColIndex + nrOfColumns > 8 Then
+                If leftColIndex + nrOfColumns > MAX_NR_OF_COLUMNS Then
                     e.Handled = True
                     MessageManager.Instance.ShowDialog(Me.ParentForm, "The area are to small for the paste content!", "Method Builder", MessageBoxButtons.OK, MessageBoxIcon.Asterisk, MessageBoxDefaultButton.Button1, "")
                 End If
@@ -840,7 +838,7 @@ Public Class ReportPointsInCycleDef
             Try
                 Dim col As Integer
                 ' Any text in columns 1 to 7 of the last row adds a new empty row below it.
-                For col = 1 To 7
+                For col = COL_NAME To COL_BASELINE
                     checkemptyness.Append(Me._reportPointsGridControl.Item(Me._reportPointsGridControl.RowCount, col).Text)
                 Next
 
