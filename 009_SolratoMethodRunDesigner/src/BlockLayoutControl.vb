@@ -104,7 +104,7 @@ Partial Public Class BlockLayoutControl
         For i = 1 To _blocksGridControl.RowCount
             ' The first match is the block's name row, because its spacer row holds "Blank".
             ' An unknown id leaves the current cell and selection unchanged.
-            If String.Compare(_blocksGridControl(i, 1).Text, blockId) = 0 Then
+            If String.Compare(_blocksGridControl(i, HIDDEN_COLUMN).Text, blockId) = 0 Then
                 Me._blocksGridControl.Focus()
                 _blocksGridControl.CurrentCell.MoveTo(i, FIRST_COLUMN_TO_USE)
                 Me.ScrollCellInView()
@@ -181,7 +181,7 @@ Partial Public Class BlockLayoutControl
         ' Populating always starts from zero rows.
         grid.ColCount = 8
         grid.RowCount = 0
-        grid.Cols.Hidden.Item(1) = True
+        grid.Cols.Hidden.Item(HIDDEN_COLUMN) = True
         row = 0
 
 
@@ -427,7 +427,7 @@ Partial Public Class BlockLayoutControl
         Try
             Dim i As Integer
             For i = 1 To _blocksGridControl.RowCount
-                If String.Compare(_blocksGridControl(i, 1).Text, blockId) = 0 Then
+                If String.Compare(_blocksGridControl(i, HIDDEN_COLUMN).Text, blockId) = 0 Then
                     Me._blocksGridControl.Focus()
                     _blocksGridControl.CurrentCell.MoveTo(i, FIRST_COLUMN_TO_USE)
                     Me.ScrollCellInView()
