@@ -118,16 +118,16 @@ Public Class CycleRunListView
       .ColCount = 1
 
       .BeginUpdate()
-      Me._runListGridControl.Item(0, 0).Text = "Cycle"
+      Me._runListGridControl.Item(0, _COL_CYCLE_NUMBER).Text = "Cycle"
 
-      Me._runListGridControl.Item(0, 1).Text = "Assay step name"
+      Me._runListGridControl.Item(0, _COL_BLOCK_NAME).Text = "Assay step name"
       Dim lineInstanceData As KeyValueList
       Dim indexInteger As Integer
       For i As Integer = 0 To model.GetNrOfCycleInstances - 1
         'add row number
         lineInstanceData = model.GetCycleInstanceData(i)
-        Me._runListGridControl.Item(i + 1, 0).Text = CType(i + 1, String)
-        Me._runListGridControl.Item(i + 1, 1).Text = model.GetBlockNameForInstance(i)
+        Me._runListGridControl.Item(i + 1, _COL_CYCLE_NUMBER).Text = CType(i + 1, String)
+        Me._runListGridControl.Item(i + 1, _COL_BLOCK_NAME).Text = model.GetBlockNameForInstance(i)
         If Not lineInstanceData Is Nothing Then
           For j As Integer = 0 To lineInstanceData.Count - 1
             indexInteger = Me.GetColumn(i + 1, CStr(lineInstanceData(j).Key))

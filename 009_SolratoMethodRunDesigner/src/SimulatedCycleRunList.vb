@@ -210,18 +210,18 @@ Public Class SimulatedCycleRunList
         _runListGridControl.ColCount = 3
         _runListGridControl.BeginUpdate()
 
-        _runListGridControl(0, 0).Text = "Cycle"
-        _runListGridControl(0, 1).Text = "Assay step name"
-        _runListGridControl(0, 2).Text = "Assay step purpose"
-        _runListGridControl(0, 3).Text = "Cycle type"
+        _runListGridControl(0, _COL_CYCLE_NUMBER).Text = "Cycle"
+        _runListGridControl(0, _COL_BLOCK_NAME).Text = "Assay step name"
+        _runListGridControl(0, _COL_BLOCK_TYPE).Text = "Assay step purpose"
+        _runListGridControl(0, _COL_CYCLE_TYPE).Text = "Cycle type"
 
         ' Instances are zero-based in the adapter, but they are shown one-based in grid rows that
         ' start at 1.
         For i As Integer = 0 To cycleListAdapter.GetNrOfCycleInstances - 1
-            _runListGridControl(i + 1, 0).Text = CStr(i + 1)
-            _runListGridControl(i + 1, 1).Text = cycleListAdapter.GetBlockNameForInstance(i)
-            _runListGridControl(i + 1, 2).Text = cycleListAdapter.GetBlockTypeForInstance(i)
-            _runListGridControl(i + 1, 3).Text = cycleListAdapter.GetCycleNameForInstance(i)
+            _runListGridControl(i + 1, _COL_CYCLE_NUMBER).Text = CStr(i + 1)
+            _runListGridControl(i + 1, _COL_BLOCK_NAME).Text = cycleListAdapter.GetBlockNameForInstance(i)
+            _runListGridControl(i + 1, _COL_BLOCK_TYPE).Text = cycleListAdapter.GetBlockTypeForInstance(i)
+            _runListGridControl(i + 1, _COL_CYCLE_TYPE).Text = cycleListAdapter.GetCycleNameForInstance(i)
         Next
 
         ' The range starts at row 0 so the titles count toward column widths and row heights.
