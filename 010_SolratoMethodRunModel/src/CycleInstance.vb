@@ -357,9 +357,7 @@ Public Class CycleInstance
         If _codeBetweenCyclesVariables Is Nothing Then
             Return Nothing
         Else
-            Dim testvalue As String
-            testvalue = CStr(_codeBetweenCyclesVariables.ItemValue(variableName))
-            Return testvalue
+            Return CStr(_codeBetweenCyclesVariables.ItemValue(variableName))
         End If
     End Function
 
@@ -377,8 +375,7 @@ Public Class CycleInstance
             Return Nothing
         Else
 
-            Dim testvalue As String = CStr(_cycleVariableList.ItemValue(variableName))
-            Return testvalue
+            Return CStr(_cycleVariableList.ItemValue(variableName))
         End If
     End Function
 
