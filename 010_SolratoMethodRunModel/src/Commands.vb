@@ -467,9 +467,7 @@ Friend Class Commands
         Dim i As Integer
         'insert next to last makes it a lot faster to build a method, at least for a big one
         i = _commandList.Count
-        Dim suc As Boolean
-        suc = _commandList.Insert(i, command.Id, command)
-        Return suc
+        Return _commandList.Insert(i, command.Id, command)
 
     End Function
 #End Region
