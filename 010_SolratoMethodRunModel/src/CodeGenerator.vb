@@ -66,10 +66,10 @@ Friend Class CodeGenerator
             Dim currentCycle As Cycle = currentBlock.CycleReference
             ' The block's code is built from the CycleCode collected above for its cycle.
             Dim cc As CycleCode = cyclesDictionary.ItemValue(currentCycle.Id)
-            Dim ksi As Integer
-            ksi = blockGeneratedCodesDictionary.Add(currentBlock.Id, currentBlock.GenerateMDLCode(cc))
+            Dim addedIndex As Integer
+            addedIndex = blockGeneratedCodesDictionary.Add(currentBlock.Id, currentBlock.GenerateMDLCode(cc))
             ' A return of -1 from Add is treated as failure and stops the whole generation.
-            If ksi = -1 Then
+            If addedIndex = -1 Then
                 _log.Error("GenerateMethod: The block " & currentBlock.Id & " " & currentBlock.Name & " it is not possible to add item to the keyValueList.")
                 Throw New MethodGenerationException(MethodGenerationExceptionType.keyValueListFailure, "It is not possible to generate code for the whole method.")
             End If
@@ -224,9 +224,9 @@ Friend Class CodeGenerator
             End If
             Dim currentCycle As Cycle = currentBlock.CycleReference
             Dim cc As CycleCode = cyclesDictionary.ItemValue(currentCycle.Id)
-            Dim ksi As Integer
-            ksi = blockGeneratedCodesDictionary.Add(currentBlock.Id, currentBlock.SimulateCodeGeneration(cc, cycleCounters.Item(z)))
-            If ksi = -1 Then
+            Dim addedIndex As Integer
+            addedIndex = blockGeneratedCodesDictionary.Add(currentBlock.Id, currentBlock.SimulateCodeGeneration(cc, cycleCounters.Item(z)))
+            If addedIndex = -1 Then
                 _log.Error("GenerateMethod: The block " & currentBlock.Id & " " & currentBlock.Name & " it is not possible to add item to the keyValueList.")
                 Throw New MethodGenerationException(MethodGenerationExceptionType.keyValueListFailure, "It is not possible to generate code for the whole method.")
             End If
