@@ -493,21 +493,21 @@ Friend Class ReportPoints
 	Friend Function GetReportPointsName(ByVal commandId As String) As KeyValueList
 		' Lists the id and name of the report points that a command can refer to, as points of
 		' commands that run before it. Points of the command itself are not included.
-		Dim rpList As ArrayList, rpList2 As ArrayList
+		Dim commandInfoList As ArrayList, sectionCommands As ArrayList
 		Dim commandInfo As CommandInformation = Nothing
 		Dim currentCommandInfo As CommandInformation = Nothing
 		Dim auxCommandInfo As CommandInformation = Nothing
 		Dim seqIndex As Integer, currentIndex As Integer, auxIndex As Integer
-		Dim countSS As Integer
-		Dim ok As Boolean
+		Dim pointIndex As Integer
+		Dim inSection As Boolean
 		Dim rpKeyValueList As New KeyValueList
 
 		' Store the commandId informaiton from cycle into
 		' an arraylist
-		rpList = _cycleRef.GetListOfCommandInformation()
+		commandInfoList = _cycleRef.GetListOfCommandInformation()
 		' Returns Nothing only when the cycle gives no command list. Otherwise the result can
 		' be empty.
-		If rpList Is Nothing Then
+		If commandInfoList Is Nothing Then
 			Return Nothing
 		End If
 
@@ -515,8 +515,8 @@ Friend Class ReportPoints
 		currentIndex = -1
 		' Stops on reaching the command, or once it has been located inside a condition
 		' section.
-		While seqIndex < rpList.Count
-			commandInfo = CType(rpList(seqIndex), CommandInformation)
+		While seqIndex < commandInfoList.Count
+			commandInfo = CType(commandInfoList(seqIndex), CommandInformation)
 
 			' Exit from the loop if the what we are looking for has been reached
 			If String.Compare(commandId, commandInfo.CommandId) = 0 _
@@ -530,23 +530,23 @@ Friend Class ReportPoints
 				' Collects the commands nested under this condition command, then moves
 				' seqIndex to the end of that section so they are not visited again as
 				' top-level commands.
-				rpList2 = New ArrayList
+				sectionCommands = New ArrayList
 
 				' Save the section
 				auxIndex = seqIndex + 1
-				ok = True
-				While auxIndex < rpList.Count And ok
-					auxCommandInfo = CType(rpList(auxIndex), CommandInformation)
+				inSection = True
+				While auxIndex < commandInfoList.Count And inSection
+					auxCommandInfo = CType(commandInfoList(auxIndex), CommandInformation)
 
 					' A depth of 0 marks the next top-level command and ends the section.
 					If auxCommandInfo.Depth = 0 Then
-						ok = False
+						inSection = False
 					Else
 						' Avoid save elements from another cycle
 						If Not _cycleRef.GetCommand(auxCommandInfo.CommandId) Is Nothing Then
 							' Commands that GetCommand cannot resolve in this cycle are left
 							' out of the section.
-							rpList2.Add(auxCommandInfo)
+							sectionCommands.Add(auxCommandInfo)
 						End If
 						auxIndex += 1
 					End If
@@ -558,8 +558,8 @@ Friend Class ReportPoints
 				currentIndex = -1
 				' currentIndex is -1 when the command is not in this section. In that case no
 				' points are added from the section.
-				For auxIndex = 0 To (rpList2.Count - 1)
-					auxCommandInfo = CType(rpList2.Item(auxIndex), CommandInformation)
+				For auxIndex = 0 To (sectionCommands.Count - 1)
+					auxCommandInfo = CType(sectionCommands.Item(auxIndex), CommandInformation)
 					If String.Compare(commandId, auxCommandInfo.CommandId) = 0 Then
 						currentIndex = auxIndex
 						Exit For
@@ -569,7 +569,7 @@ Friend Class ReportPoints
 				' Check if the command was found within the section
 				If currentIndex > -1 Then
 					' We should look only for previous commands
-					Dim rpList3 As New ArrayList
+					Dim precedingCommands As New ArrayList
 
 					' Walks backwards from the command. It keeps earlier commands in the same
 					' depth and subset, and commands at a shallower depth that enclose it.
@@ -577,19 +577,19 @@ Friend Class ReportPoints
 					' skipped.
 					auxIndex = currentIndex - 1
 					While auxIndex >= 0
-						currentCommandInfo = CType(rpList2.Item(auxIndex), CommandInformation)
+						currentCommandInfo = CType(sectionCommands.Item(auxIndex), CommandInformation)
 
 						If currentCommandInfo.Depth = auxCommandInfo.Depth _
 						  And String.Compare(currentCommandInfo.SubSet, auxCommandInfo.SubSet) = 0 Then
 							' add current and change auxCommandInfo
-							rpList3.Add(currentCommandInfo)
+							precedingCommands.Add(currentCommandInfo)
 							auxCommandInfo = currentCommandInfo
 						ElseIf currentCommandInfo.Depth = auxCommandInfo.Depth _
 							  And String.Compare(currentCommandInfo.SubSet, auxCommandInfo.SubSet) <> 0 Then
 							' do nothing
 						ElseIf currentCommandInfo.Depth <= auxCommandInfo.Depth Then
 							' add current and change auxCommandInfo
-							rpList3.Add(currentCommandInfo)
+							precedingCommands.Add(currentCommandInfo)
 							auxCommandInfo = currentCommandInfo
 						End If
 
@@ -597,15 +597,15 @@ Friend Class ReportPoints
 					End While
 
 					' Pick all report points for previous commands
-					auxIndex = rpList3.Count - 1
-					' rpList3 was filled backwards, so it is read from the end to add points
-					' in run order.
+					auxIndex = precedingCommands.Count - 1
+					' precedingCommands was filled backwards, so it is read from the end to add
+					' points in run order.
 					While auxIndex >= 0
-						auxCommandInfo = CType(rpList3.Item(auxIndex), CommandInformation)
-						Dim rpList4 As ArrayList = GetReportPointForCommand(auxCommandInfo.CommandId)
-						If Not rpList4 Is Nothing Then
-							For countSS = 0 To rpList4.Count - 1
-								rpKeyValueList.Add(CType(rpList4.Item(countSS), ReportPoint).id, CType(rpList4.Item(countSS), ReportPoint).name)
+						auxCommandInfo = CType(precedingCommands.Item(auxIndex), CommandInformation)
+						Dim pointsOfCommand As ArrayList = GetReportPointForCommand(auxCommandInfo.CommandId)
+						If Not pointsOfCommand Is Nothing Then
+							For pointIndex = 0 To pointsOfCommand.Count - 1
+								rpKeyValueList.Add(CType(pointsOfCommand.Item(pointIndex), ReportPoint).id, CType(pointsOfCommand.Item(pointIndex), ReportPoint).name)
 							Next
 						End If
 
@@ -615,10 +615,10 @@ Friend Class ReportPoints
 			Else
 				' Outside condition sections, only top-level commands contribute points.
 				If commandInfo.Depth = 0 Then
-					Dim rpList4 As ArrayList = GetReportPointForCommand(commandInfo.CommandId)
-					If Not rpList4 Is Nothing Then
-						For countSS = 0 To rpList4.Count - 1
-							rpKeyValueList.Add(CType(rpList4.Item(countSS), ReportPoint).id, CType(rpList4.Item(countSS), ReportPoint).name)
+					Dim pointsOfCommand As ArrayList = GetReportPointForCommand(commandInfo.CommandId)
+					If Not pointsOfCommand Is Nothing Then
+						For pointIndex = 0 To pointsOfCommand.Count - 1
+							rpKeyValueList.Add(CType(pointsOfCommand.Item(pointIndex), ReportPoint).id, CType(pointsOfCommand.Item(pointIndex), ReportPoint).name)
 						Next
 					End If
 				End If
