@@ -1401,7 +1401,7 @@ Public Class MethodManager
                     nt = nt.BaseType
                     If Not nt Is Nothing Then
                         If nt Is GetType(BaseRule) Then
-                            classReference = CObj(myassembly.CreateInstance(t.FullName))
+                            classReference = myassembly.CreateInstance(t.FullName)
                             Exit Do
                         End If
                     Else
@@ -1447,7 +1447,7 @@ Public Class MethodManager
                     nt = nt.BaseType
                     If Not nt Is Nothing Then
                         If nt Is GetType(InstrumentSpecificGenerateMDLBase) Then
-                            classReference = CObj(myassembly.CreateInstance(t.FullName))
+                            classReference = myassembly.CreateInstance(t.FullName)
                             Exit Do
                         End If
                     Else
