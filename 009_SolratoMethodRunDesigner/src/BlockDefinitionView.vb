@@ -704,7 +704,7 @@ Public Class BlockDefinitionView
                 MessageManagement.MessageManager.Instance.ShowDialog(Me.ParentForm, _MESSAGE_SECTION, _BLOCK_NAME_EMPTY)
                 e.Cancel = True
                 Exit Sub
-            ElseIf Not BlockAdapter.VerifyBlockName(CType(_blockNameTextBox.Text, String)) Then
+            ElseIf Not BlockAdapter.VerifyBlockName(_blockNameTextBox.Text) Then
                 MessageManagement.MessageManager.Instance.ShowDialog(Me.ParentForm, _MESSAGE_SECTION, _ILLEGAL_CHARACTERS_MESSAGE)
                 e.Cancel = True
                 Exit Sub
@@ -741,7 +741,7 @@ Public Class BlockDefinitionView
             ' Validated runs every time focus leaves, so the block is written and refreshed
             ' only on a real change.
             If Not _selectedBlock.BlockName.Equals(_blockNameTextBox.Text) Then
-                _selectedBlock.BlockName = CType(_blockNameTextBox.Text, String)
+                _selectedBlock.BlockName = _blockNameTextBox.Text
                 RefreshAll()
             End If
         Catch ex As Exception
