@@ -643,9 +643,9 @@ Public Class EnterVariablesView
                     Me._runSetupVariablesGridControl.RowCount += 1
                     rowCountTemp = Me._runSetupVariablesGridControl.RowCount
                     Me._runSetupVariablesGridControl.Item(rowCountTemp, 2).Text = CType(variableFieldData.OwnerUiText & "/" & CType(variableFieldData.DynamicDataDescriptor.GroupName & "/" & variableFieldData.UiText, String), String)
-                    Me._runSetupVariablesGridControl.Item(rowCountTemp, 2).Tag = CType(variableFieldData.Id, String)
+                    Me._runSetupVariablesGridControl.Item(rowCountTemp, 2).Tag = variableFieldData.Id
                     'set checkbox value
-                    If Not Me._dataAdapter.IsUserDefined(CType(variableFieldData.Id, String)) Then
+                    If Not Me._dataAdapter.IsUserDefined(variableFieldData.Id) Then
                         Me._runSetupVariablesGridControl.Item(rowCountTemp, 1).CellValue = _TRUE
                     Else
                         Me._runSetupVariablesGridControl.Item(rowCountTemp, 1).CellValue = _FALSE
@@ -799,7 +799,7 @@ Public Class EnterVariablesView
         Try
             Dim currentRow As Integer = Me._blocksGridControl.CurrentCell.RowIndex()
             ' Hidden column 0 holds the block key written by InitializeBlocksGrid.
-            Dim blockId As String = CType(Me._blocksGridControl.Item(currentRow, 0).Text, String)
+            Dim blockId As String = Me._blocksGridControl.Item(currentRow, 0).Text
             Me._selectedBlock = MethodManager.Instance.FetchBlockAdapter(blockId)
             ' Only a block connected to a cycle has cycle data to edit; otherwise the data grids
             ' are hidden.
