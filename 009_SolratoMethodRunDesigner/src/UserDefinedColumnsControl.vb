@@ -195,7 +195,7 @@ Public Class UserDefinedColumnsControl
             ' Names are copied first because a RemoveColumn handler may rebuild the list and clear
             ' SelectedItems while it is being walked.
             For index = 0 To _userDefinedColumnsListView.SelectedItems.Count - 1
-                textItems.Add(CType(_userDefinedColumnsListView.SelectedItems.Item(index).Text, String))
+                textItems.Add(_userDefinedColumnsListView.SelectedItems.Item(index).Text)
             Next
 
             For index = 0 To textItems.Count - 1
@@ -223,7 +223,7 @@ Public Class UserDefinedColumnsControl
                         objKey = CType(_predefinedListView.Items.Item(e.Index).Tag.ToString(), String)
                         RaiseEvent AddColumn(objKey)
                     Else
-                        objKey = CType(_predefinedListView.Items.Item(e.Index).Text, String)
+                        objKey = _predefinedListView.Items.Item(e.Index).Text
                         RaiseEvent RemoveColumn(objKey)
                     End If
                 Else
@@ -235,7 +235,7 @@ Public Class UserDefinedColumnsControl
                             e.NewValue = CheckState.Checked
                         End If
                     Else
-                        objKey = CType(_predefinedListView.Items.Item(e.Index).Text, String)
+                        objKey = _predefinedListView.Items.Item(e.Index).Text
                         If _alwaysVariesList.Contains(objKey) Then
                             e.NewValue = CheckState.Checked
                         End If
