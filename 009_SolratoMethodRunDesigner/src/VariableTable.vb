@@ -973,7 +973,7 @@ Public Class VariableTable
          Dim fieldId As String = CType(_columnFieldMapping.ItemValue(e.ColIndex.ToString), String)
          Dim y As Integer = e.RowIndex
          Dim x As Integer = e.ColIndex
-         Dim currentValue As String = CStr(_variablesGridControl(y, x).Text)
+         Dim currentValue As String = _variablesGridControl(y, x).Text
          ' Only non-empty text that fails verification turns red; empty cells keep the normal
          ' colour.
          If VerifyAndConvertValue(fieldId, currentValue) Is Nothing And Not (currentValue = Nothing OrElse currentValue.Equals("")) Then
