@@ -457,7 +457,7 @@ Public Class MethodRunEngine
                 If variableValue IsNot Nothing Then
                     Return variableValue
                 Else
-                    Return matchItem.Value.ToString
+                    Return matchItem.Value
                 End If
             End If
         End If
@@ -474,7 +474,7 @@ Public Class MethodRunEngine
             variableValue = """" & variableValue & """"
             Return variableValue
         Else
-            Return matchItem.Value.ToString
+            Return matchItem.Value
         End If
     End Function
 
@@ -492,7 +492,7 @@ Public Class MethodRunEngine
             variableValue = """" & variableValue & """"
             Return variableValue
         Else
-            Return matchItem.Value.ToString
+            Return matchItem.Value
         End If
     End Function
 
@@ -506,7 +506,7 @@ Public Class MethodRunEngine
             variableValue = """" & variableValue & """"
             Return variableValue
         Else
-            Return matchItem.Value.ToString
+            Return matchItem.Value
         End If
     End Function
 
