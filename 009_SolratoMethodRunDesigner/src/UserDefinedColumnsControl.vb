@@ -220,7 +220,7 @@ Public Class UserDefinedColumnsControl
                         ' The checkbox change is reported by key (the Tag) when ticked, but by
                         ' display text when unticked, so AddColumn gets a key and RemoveColumn
                         ' gets a name.
-                        objKey = CType(_predefinedListView.Items.Item(e.Index).Tag.ToString(), String)
+                        objKey = _predefinedListView.Items.Item(e.Index).Tag.ToString()
                         RaiseEvent AddColumn(objKey)
                     Else
                         objKey = _predefinedListView.Items.Item(e.Index).Text
@@ -228,7 +228,7 @@ Public Class UserDefinedColumnsControl
                     End If
                 Else
                     If _compareByKey Then
-                        objKey = CType(_predefinedListView.Items.Item(e.Index).Tag.ToString(), String)
+                        objKey = _predefinedListView.Items.Item(e.Index).Tag.ToString()
                         If _alwaysVariesList.Contains(objKey) Then
                             ' Overriding NewValue cancels the user's untick, which locks the
                             ' variable on.
