@@ -642,7 +642,7 @@ Public Class EnterVariablesView
                 If variableFieldData.IsVariable Then
                     Me._runSetupVariablesGridControl.RowCount += 1
                     rowCountTemp = Me._runSetupVariablesGridControl.RowCount
-                    Me._runSetupVariablesGridControl.Item(rowCountTemp, 2).Text = CType(variableFieldData.OwnerUiText & "/" & CType(variableFieldData.DynamicDataDescriptor.GroupName & "/" & variableFieldData.UiText, String), String)
+                    Me._runSetupVariablesGridControl.Item(rowCountTemp, 2).Text = variableFieldData.OwnerUiText & "/" & variableFieldData.DynamicDataDescriptor.GroupName & "/" & variableFieldData.UiText
                     Me._runSetupVariablesGridControl.Item(rowCountTemp, 2).Tag = variableFieldData.Id
                     'set checkbox value
                     If Not Me._dataAdapter.IsUserDefined(variableFieldData.Id) Then
