@@ -303,16 +303,16 @@ Public Class MethodVariablesView
         Dim currentBlock As DictionaryEntry
 
         For Each currentBlock In blockList
-            Dim hasOnlyStaticFields As Boolean
+            Dim hasUserDefinedFields As Boolean
             'Only show block(s) whose variables, if any, can be defined without running an assay step.
             Try
-                hasOnlyStaticFields = MethodManager.Instance.FetchBlockAdapter(CType(currentBlock.Key, String)).GetCycleDataTableAdapter().HasUserDefinedFields
+                hasUserDefinedFields = MethodManager.Instance.FetchBlockAdapter(CType(currentBlock.Key, String)).GetCycleDataTableAdapter().HasUserDefinedFields
             Catch ex As SolratoException
             End Try
 
-            ' In run setup a step is listed only when the flag read above is True. In
+            ' In run setup a step is listed only when it has user-defined fields. In
             ' development every step is listed.
-            If (Not hasOnlyStaticFields And _currentViewPurpose = EnterVariablesViewPurpose.RunSetup) Then
+            If (Not hasUserDefinedFields And _currentViewPurpose = EnterVariablesViewPurpose.RunSetup) Then
             Else
 
                 ' RowCount is raised first and then used as the new row's index, because data
