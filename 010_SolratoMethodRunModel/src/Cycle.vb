@@ -1523,10 +1523,10 @@ Public Class Cycle
         matchList = paramsRegEx.Matches(tempString)
 
         If matchList.Count > 1 Then
-            Dim count As Integer
+            Dim matchIndex As Integer
 
-            For count = 0 To matchList.Count - 2
-                returnParams.Append(matchList(count).ToString.Trim & Environment.NewLine)
+            For matchIndex = 0 To matchList.Count - 2
+                returnParams.Append(matchList(matchIndex).ToString.Trim & Environment.NewLine)
             Next
         End If
 
@@ -1540,15 +1540,15 @@ Public Class Cycle
         If lastParamString.Length > 127 Then
             Dim tempSubString As String = lastParamString.Substring(0, 127).ToString
             Dim tempVariableString As String = lastParamString.Substring(127).ToString
-            Dim count As Integer
+            Dim charIndex As Integer
 
             ' Loop through the substring and detect the first word that can be removed
             ' and moved to next substringg
-            For count = 0 To (127 - 1)
+            For charIndex = 0 To (127 - 1)
                 ' If we got a white char set the new endOfString (workposition)
-                If Char.IsWhiteSpace(tempSubString(count)) Then
+                If Char.IsWhiteSpace(tempSubString(charIndex)) Then
                     ' Store the last find
-                    workPosition = count
+                    workPosition = charIndex
                 End If
             Next
 
