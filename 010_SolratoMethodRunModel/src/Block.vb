@@ -673,8 +673,8 @@ Friend Class Block
                 ' new rows from the origin's StartRow upward.
                 currentCycleDataTable.AddRow()
                 valueList = originCycleDataTable.GetVariableValuesByRow(rowNumber)
-                For fieldCount As Integer = 0 To valueList.Count - 1
-                    currentCycleDataTable.UpdateVariableValue(rowNumber, valueList.Item(fieldCount).Key.ToString, valueList.Item(fieldCount).Value)
+                For fieldIndex As Integer = 0 To valueList.Count - 1
+                    currentCycleDataTable.UpdateVariableValue(rowNumber, valueList.Item(fieldIndex).Key.ToString, valueList.Item(fieldIndex).Value)
                 Next
             Next
         End If
