@@ -585,8 +585,7 @@ Public Class EnterVariablesView
             colCount = colCount + 1
             grid.ColCount += 1
             Dim uiText As String
-            If CType(node.Value, FieldData).DynamicDataDescriptor.TypeOfData = DynamicDataType.Concentration Or _
-                CType(node.Value, FieldData).DynamicDataDescriptor.TypeOfData = DynamicDataType.Concentration Then
+            If CType(node.Value, FieldData).DynamicDataDescriptor.TypeOfData = DynamicDataType.Concentration Then
                 uiText = " (" & MethodManager.Instance.MethodSettingConcentrationUnitValue & ")"
             ElseIf CType(node.Value, FieldData).DynamicDataDescriptor.TypeOfData = DynamicDataType.MoleculeWeight Then
                 uiText = " (" & MethodManager.Instance.MethodSettingMoleculeWeightUnitValue & ")"
