@@ -53,7 +53,7 @@ namespace Solrato.SignalProcessing.Filtering
 				{
 					// A non-positive value is still stored by the prefix setter before being
 					// reported as an error.
-					bool errorNumber = parameters[key] <= 0;
+					bool valueNotPositive = parameters[key] <= 0;
 					//check parameter name
 					if (!Parameters.SetParamFromString(key, parameters[key]))
 					{
@@ -63,7 +63,7 @@ namespace Solrato.SignalProcessing.Filtering
 						continue;
 					}
 
-					if (errorNumber)
+					if (valueNotPositive)
 						codes += "Parameter " + key + " has an incorrect value, it should be > 0\\n";
 				}
 			}
