@@ -271,11 +271,11 @@ namespace Solrato.SignalProcessing.Filtering
             // samples are appended.
             Array.Resize(ref yArray, filtValues.Length);
             Array.Resize(ref qualityArray, filtValues.Length);
-            foreach (double testVar in filtValues)
+            foreach (double filterValue in filtValues)
             {
-                if (!double.IsNaN(testVar))
+                if (!double.IsNaN(filterValue))
                 {
-                    yArray[index] = testVar;
+                    yArray[index] = filterValue;
                     // Flushed tail samples have no queued flag left, so they keep the default
                     // value.
                     if (qualityArray != null & _quality.Count > 0)
