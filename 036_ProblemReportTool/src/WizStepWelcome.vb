@@ -127,7 +127,7 @@ Friend Class WizStepWelcome
             Dim tpBulNeckM As Integer = tpBul + 8
             Dim tpBulNeckB As Integer = tpBul + 11
             Dim btmBull As Integer = tpBul + 16 ' Bottom (three numbers used for outline)
-            Dim i, yOf, xOf As Integer ' X and Y offset for shadow, and number of loop = number of seperate triangles needed
+            Dim i, yOf, shadowOffsetY As Integer ' X and Y offset for shadow, and number of loop = number of seperate triangles needed
             ' Must equal HEIGHT_BULLETS + MARGIN_HALF (15 + 4 = 19) so each arrow lines up
             ' with its text line.
             Dim spcBul As Integer = 19
@@ -152,18 +152,18 @@ Friend Class WizStepWelcome
             ' it.
             For i = 0 To 2
                 yOf = spcBul * i
-                ' xOf moves the shadow down 3 px and shsxBullets moves it right 2 px.
-                xOf = 3
+                ' shadowOffsetY moves the shadow down 3 px and shsxBullets moves it right 2 px.
+                shadowOffsetY = 3
                 shsyBullets = 2
                 shsxBullets = 2
 
-                BulletCoordinates(0) = New Point(lf + shsxBullets, tpBulNeckT + yOf + xOf)
-                BulletCoordinates(1) = New Point(ln + shsxBullets, tpBulNeckT + yOf + xOf)
-                BulletCoordinates(2) = New Point(ln + shsxBullets, tpBul + yOf + xOf)
-                BulletCoordinates(3) = New Point(rt + shsxBullets, tpBulNeckM + yOf + xOf)
-                BulletCoordinates(4) = New Point(ln + shsxBullets, btmBull + yOf + xOf)
-                BulletCoordinates(5) = New Point(ln + shsxBullets, tpBulNeckB + yOf + xOf)
-                BulletCoordinates(6) = New Point(lf + shsxBullets, tpBulNeckB + yOf + xOf)
+                BulletCoordinates(0) = New Point(lf + shsxBullets, tpBulNeckT + yOf + shadowOffsetY)
+                BulletCoordinates(1) = New Point(ln + shsxBullets, tpBulNeckT + yOf + shadowOffsetY)
+                BulletCoordinates(2) = New Point(ln + shsxBullets, tpBul + yOf + shadowOffsetY)
+                BulletCoordinates(3) = New Point(rt + shsxBullets, tpBulNeckM + yOf + shadowOffsetY)
+                BulletCoordinates(4) = New Point(ln + shsxBullets, btmBull + yOf + shadowOffsetY)
+                BulletCoordinates(5) = New Point(ln + shsxBullets, tpBulNeckB + yOf + shadowOffsetY)
+                BulletCoordinates(6) = New Point(lf + shsxBullets, tpBulNeckB + yOf + shadowOffsetY)
 
                 g.FillPolygon(_bGreenShadow, BulletCoordinates)
 
