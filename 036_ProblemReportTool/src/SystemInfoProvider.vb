@@ -84,7 +84,7 @@ Public Class SystemInfoProvider
             logReader = New IO.StreamReader(externalFile)
             ' Without an explicit encoding, StreamReader defaults to UTF-8 and honours a byte
             ' order mark.
-            contents = CType(logReader.ReadToEnd, String)
+            contents = logReader.ReadToEnd
           Catch ex As Exception
             contents = "Could not read external file " & externalFile & ". Reason: " & ex.Message
           Finally
