@@ -160,7 +160,7 @@ Partial Public Class WizardContext
 
             ' newWizStep is one-based. For example, step 3 maps to list index 2, the
             ' collecting-data step.
-            Me._currentWizardStep = CType(Me._myWizardSteps.Item(newWizStep - 1), WizStepBase)
+            Me._currentWizardStep = Me._myWizardSteps.Item(newWizStep - 1)
 
             ' Make all steps invisible, then make the new step visible
             For Each wizStep As WizStepBase In Me._myWizardSteps
