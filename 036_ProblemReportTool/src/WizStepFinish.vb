@@ -49,12 +49,12 @@ Friend Class WizStepFinish
                 .BackColor = ColorByHSLProvider.GetColorByHSLProgramatic(Me.BackColor.GetHue, Me.BackColor.GetSaturation, Me.BackColor.GetBrightness * 1.15, True)
             End With
             _reportFileNameTextbox.BackColor = _finishMessagePanel.BackColor
-            Dim MAIN_HEADER As New RectangleF(7, 7, _finishMessagePanel.Width - 7, HEIGHT_HEADER)
-            Dim MESSAGE_INSTRUCTION_NOT_SAVED As New RectangleF(7, MAIN_HEADER.Y + MAIN_HEADER.Height + MARGIN_DOUBLE, _finishMessagePanel.Width - MARGIN_DOUBLE, HEIGHT_INSTR_NOT_SAVED)
-            Dim MESSAGE_INSTRUCTION_SAVED_1 As New RectangleF(7, MAIN_HEADER.Y + MAIN_HEADER.Height + 7, _finishMessagePanel.Width - MARGIN_DOUBLE, HEIGHT_INSTR_SAVED_1)
+            Dim MAIN_HEADER As New RectangleF(MARGIN_SINGLE, MARGIN_SINGLE, _finishMessagePanel.Width - MARGIN_SINGLE, HEIGHT_HEADER)
+            Dim MESSAGE_INSTRUCTION_NOT_SAVED As New RectangleF(MARGIN_SINGLE, MAIN_HEADER.Y + MAIN_HEADER.Height + MARGIN_DOUBLE, _finishMessagePanel.Width - MARGIN_DOUBLE, HEIGHT_INSTR_NOT_SAVED)
+            Dim MESSAGE_INSTRUCTION_SAVED_1 As New RectangleF(MARGIN_SINGLE, MAIN_HEADER.Y + MAIN_HEADER.Height + MARGIN_SINGLE, _finishMessagePanel.Width - MARGIN_DOUBLE, HEIGHT_INSTR_SAVED_1)
             ' With the designer panel width of 482, SAVED_2 starts at 34 + 30 + 55 = 119, which is
             ' the bottom of the file name box (50 + 69).
-            Dim MESSAGE_INSTRUCTION_SAVED_2 As New RectangleF(7, MESSAGE_INSTRUCTION_SAVED_1.Y + MESSAGE_INSTRUCTION_SAVED_1.Height + 55, _finishMessagePanel.Width - MARGIN_DOUBLE, HEIGHT_INSTR_SAVED_2)
+            Dim MESSAGE_INSTRUCTION_SAVED_2 As New RectangleF(MARGIN_SINGLE, MESSAGE_INSTRUCTION_SAVED_1.Y + MESSAGE_INSTRUCTION_SAVED_1.Height + 55, _finishMessagePanel.Width - MARGIN_DOUBLE, HEIGHT_INSTR_SAVED_2)
             ' Set visibility of file name
             _reportFileNameTextbox.Visible = Not WizardInfoChanged
             ' Draw header
