@@ -279,7 +279,7 @@ Friend Class CalibChFrm
             updateBtn.Enabled = True
         Else
             ' RunBandToHome leaves the position at 0, which is shown as HOME.
-            If lCurrentPosition = 0 Then
+            If lCurrentPosition = lHOME_POSITION Then
                 Text2.Text = "HOME"
                 updateBtn.Enabled = False
             Else
@@ -361,8 +361,8 @@ Friend Class CalibChFrm
         ' Str puts a leading space before non-negative numbers, and that space separates the
         ' fields, so this sends "wr chipa 0x0002 0 0 65000". lCurrentPosition is reset before the
         ' move has finished.
-        BComLnk1.QueueSpawn = "wr chipa 0x0002 0" & Str(0) & " 65000"
-        lCurrentPosition = 0
+        BComLnk1.QueueSpawn = "wr chipa 0x0002 0" & Str(lHOME_POSITION) & " 65000"
+        lCurrentPosition = lHOME_POSITION
         If Err.Number Then
 
             QueueSpawnErrorHandler()
@@ -411,7 +411,7 @@ Friend Class CalibChFrm
 
     Public Sub OpenHatch()
         ' The hatch opens only with the band at position 0; otherwise the code just beeps.
-        If lCurrentPosition = 0 Then
+        If lCurrentPosition = lHOME_POSITION Then
             BComLnk1.QueueSpawn = "wr chipa 0x0008"
             BComLnk1.QueueSpawn = "wr chipa 0x0009"
             If Err.Number Then
@@ -634,11 +634,11 @@ Friend Class CalibChFrm
             ' chipload_offset. This needs a chipload_data reply first, because only that reply
             ' fills szVerifyPositionCalib.
             lSteps = CInt(Val(szVerifyPositionCalib(1)) + Val(szVerifyPositionOffset))
-            BComLnk1.QueueSpawn = "wr chipa 0x0002 0" & Str(0) & " 65000"
+            BComLnk1.QueueSpawn = "wr chipa 0x0002 0" & Str(lHOME_POSITION) & " 65000"
             BComLnk1.QueueSpawn = "wr chipa  0x0003 1" & Str(lDeliverPosition + lSteps) & " 65000"
         Else
             lSteps = CInt(Val(szVerifyPositionCalib(1)))
-            BComLnk1.QueueSpawn = "wr chipa 0x0002 0" & Str(0) & " 65000"
+            BComLnk1.QueueSpawn = "wr chipa 0x0002 0" & Str(lHOME_POSITION) & " 65000"
             BComLnk1.QueueSpawn = "wr chipa  0x0003 1" & Str(lDeliverPosition + lSteps) & " 65000"
         End If
         If Err.Number Then
