@@ -556,7 +556,7 @@ Public Class WizardNavigatorUserControl
                     stepChanged = True
                 End If
 
-                If e.X > (xStepStart + stepTotalWidth) And (Not Me.CanProceed And Not Me.CanNotProceedBehaviour = 0) Then
+                If e.X > (xStepStart + stepTotalWidth) And (Not Me.CanProceed And Not Me.CanNotProceedBehaviour = BehaviourOnCanNotProceed.NO_ACTION) Then
                     Me.Cursor = Cursors.No
                     If stepChanged = False And _canNotProceedBehaviour = BehaviourOnCanNotProceed.SHOW_PROBLEM_MESSAGE Then
                         ShowCantProceedMessage()
