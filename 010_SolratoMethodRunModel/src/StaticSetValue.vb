@@ -145,7 +145,7 @@ Public Class StaticSetValue
     ''' <param name="node">XmlNode containing the object that should be loaded (in)</param>
     Public Overrides Sub Load(ByVal node As XmlNode, ByVal version As String)
         Dim myNode As XmlNode
-        Dim countData As XmlNode
+        Dim dataNode As XmlNode
 
         myNode = node.SelectSingleNode(MY_VALUE_SECTION_ELEMENT_NAME)
         If Not myNode Is Nothing Then
@@ -153,16 +153,16 @@ Public Class StaticSetValue
             Throw New ModelException("String 'valueItem' section not found.")
         End If
 
-        countData = myNode.SelectSingleNode(MY_VALUE_ELEMENT_NAME)
-        If Not countData Is Nothing Then
+        dataNode = myNode.SelectSingleNode(MY_VALUE_ELEMENT_NAME)
+        If Not dataNode Is Nothing Then
         Else
             Throw New ModelException("String 'value' section not found.")
         End If
 
         ' Text that is not among the available values is skipped without a message, and the
         ' previous value is kept.
-        If _availableValues.IndexOf(countData.InnerText) <> -1 Then
-            Value = countData.InnerText
+        If _availableValues.IndexOf(dataNode.InnerText) <> -1 Then
+            Value = dataNode.InnerText
         End If
 
     End Sub
