@@ -1086,17 +1086,17 @@ Public Class SolventCorrection
        ''' <remarks></remarks>
        Private Function FlowPathTextValue() As String
            Dim result As String = ""
-           Dim expCurveData As DataClassifierBase = MethodManager.Instance.GetDetectionAdapter.GetDetectionValue("Detection")
+           Dim detectionMode As DataClassifierBase = MethodManager.Instance.GetDetectionAdapter.GetDetectionValue("Detection")
            ' Display text for the flow path: Single shows "-", Dual shows "Both" whichever pair
            ' the MDL code selects, and Multi shows "1,2,3,4". Any other mode gives an empty
            ' string.
-           If expCurveData.Value.ToString.Equals("Single") Then
+           If detectionMode.Value.ToString.Equals("Single") Then
                result = "-"
            Else
-               If expCurveData.Value.ToString.Equals("Dual") Then
+               If detectionMode.Value.ToString.Equals("Dual") Then
                    result = "Both"
                Else
-                   If expCurveData.Value.ToString.Equals("Multi") Then
+                   If detectionMode.Value.ToString.Equals("Multi") Then
                        result = "1,2,3,4"
                    End If
                End If
