@@ -800,13 +800,13 @@ Public Class SolventCorrection
        ''' <remarks></remarks>
        Private Function VerifyMethodVariables(ByVal runMode As Boolean, ByVal fieldList As KeyValueList, ByVal methodValues As KeyValueList, ByVal userDefinedVariables As StringCollection, ByRef message As System.Text.StringBuilder) As Boolean
            Dim numberOfErrors As Integer = 0
-           Dim errChanged As Integer
+           Dim errorsBeforeFlowCheck As Integer
            ' Records the error count before the flow check, so a change in the count shows that
            ' the flow check failed.
-           errChanged = numberOfErrors
+           errorsBeforeFlowCheck = numberOfErrors
            numberOfErrors += VerifyFieldData(runMode, _DYN_DATA_FLOW_RATE, "", _VERIFY_MESSAGE_SECTION, _VERIFY_MESSAGE_FLOW_RATE, fieldList, methodValues, userDefinedVariables, message)
            Dim errorFound As Boolean
-           If errChanged <> numberOfErrors Then
+           If errorsBeforeFlowCheck <> numberOfErrors Then
                errorFound = True
            End If
            ' The volume is derived from the flow rate, so it is checked only when the flow rate
