@@ -399,14 +399,14 @@ Public Class CarryOver
             retVal.Add("-")
         ElseIf detVal.Value.ToString.Equals("Dual") Then
             Dim flowCellAvailableSets As StaticSetValue = _detectionAdapter.GetDetectionValue("FlowCellDual").Value
-            Dim currentAvailableValuesCount As Integer = flowCellAvailableSets.AvailableValues.Count - 1
-            For n As Integer = 0 To currentAvailableValuesCount
+            Dim lastValueIndex As Integer = flowCellAvailableSets.AvailableValues.Count - 1
+            For n As Integer = 0 To lastValueIndex
                 retVal.Add(CType(flowCellAvailableSets.AvailableValues.Item(n).Value, String))
             Next
         ElseIf detVal.Value.ToString.Equals("Multi") Then
             Dim flowCellAvailableSets As StaticSetValue = _detectionAdapter.GetDetectionValue("FlowCellMulti").Value
-            Dim currentAvailableValuesCount As Integer = flowCellAvailableSets.AvailableValues.Count - 1
-            For n As Integer = 0 To currentAvailableValuesCount
+            Dim lastValueIndex As Integer = flowCellAvailableSets.AvailableValues.Count - 1
+            For n As Integer = 0 To lastValueIndex
                 retVal.Add(CType(flowCellAvailableSets.AvailableValues.Item(n).Value, String))
             Next
         End If
