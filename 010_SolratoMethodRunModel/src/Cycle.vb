@@ -594,7 +594,7 @@ Public Class Cycle
         Dim paramCode As String
         Dim schedulerNumberKeyWords As String
         Dim codeString As StringBuilder
-        Dim DwellTime As String
+        Dim commandMdlCode As String
         Dim templateCode As StringBuilder
         Dim ParamNamesAndValues As StringBuilder
         Dim commandTemplateCode As String
@@ -695,10 +695,10 @@ Public Class Cycle
 
                 ' The report point list is passed in because report point code for child
                 ' commands is produced inside the condition command.
-                DwellTime = conditionCommand.GenerateMDLCode(_reportPointList, returnStructure)
+                commandMdlCode = conditionCommand.GenerateMDLCode(_reportPointList, returnStructure)
                 ' Add the new code to the stringbuilder which collect the complete code
                 ' for the application file
-                templateCode.Append(DwellTime & Environment.NewLine)
+                templateCode.Append(commandMdlCode & Environment.NewLine)
             Else
                 ' Read the data from all other types of commands
                 command = CType(commands(loopCounter), BaseCommand)
@@ -708,11 +708,11 @@ Public Class Cycle
                 End If
 
                 ' Get the apost code
-                DwellTime = command.GenerateMDLCode()
+                commandMdlCode = command.GenerateMDLCode()
 
                 ' Add the new code to the stringbuilder which collect the complete code
                 ' for the application file
-                templateCode.Append(DwellTime & Environment.NewLine)
+                templateCode.Append(commandMdlCode & Environment.NewLine)
 
                 ' Get the keywords
                 schedulerNumberKeyWords = command.GetKeyWords()
