@@ -612,7 +612,7 @@ Public Class Cycle
         ParamNamesAndValues = New StringBuilder
         templateCode = New StringBuilder
 
-        Dim systemVariableDynamicDataDescriptorrunName As DynamicDataDescriptor = New _
+        Dim baselineFlowDescriptor As DynamicDataDescriptor = New _
           DynamicDataDescriptor(Me.Id, DynamicDataOwnerType.Cycle, "_BaseLineFlow", _
                                 DynamicDataVaries.MayNotVary, _
                                 DynamicDataScope.internal, _
@@ -622,9 +622,9 @@ Public Class Cycle
                                 1, _
                                 "BlockBaselineFlow", True, Nothing, SolutionType.NotASolution)
         Dim baselineSpanRange As ValueBase = New IntegerRangeValue()
-        Dim systemVariableRunName As New SystemData(systemVariableDynamicDataDescriptorrunName, baselineSpanRange)
+        Dim baselineFlowVariable As New SystemData(baselineFlowDescriptor, baselineSpanRange)
         Dim cycleVariableBaselineflow As New ArrayList
-        cycleVariableBaselineflow.Add(systemVariableRunName)
+        cycleVariableBaselineflow.Add(baselineFlowVariable)
 
         returnStructure = New CycleCode(Id)
 
@@ -672,8 +672,8 @@ Public Class Cycle
 
         ' The baseline flow system variable always comes after the keywords and before any
         ' command parameters, in both the parameter line and the calling template.
-        Params.Append(systemVariableRunName.ParameterIdentifier & " ")
-        ParamNamesAndValues.Append(systemVariableRunName.VariableIdentifier & " ")
+        Params.Append(baselineFlowVariable.ParameterIdentifier & " ")
+        ParamNamesAndValues.Append(baselineFlowVariable.VariableIdentifier & " ")
 
         ' Create the code call with the detaileded properties
         commands = _commandList.GetCommands()
