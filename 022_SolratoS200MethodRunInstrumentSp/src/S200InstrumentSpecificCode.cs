@@ -299,22 +299,22 @@ namespace Solrato.S200.MethodRun.InstrumentSpecificCodeGenerator
 
 
 			//if single detection selected
-			DataClassifierBase singleSetting = detections.GetDetectionValue(_DETECTION_TEXT);
+			DataClassifierBase detectionSetting = detections.GetDetectionValue(_DETECTION_TEXT);
 			// Only the classifier's text is compared here, so "Single", "Dual" and "Multi" must
 			// match the stored values exactly; any other value goes down the dual/multi branch
 			// with both flags false.
-			if (singleSetting.Value.ToString().Equals(_SINGLE_TEXT))
+			if (detectionSetting.Value.ToString().Equals(_SINGLE_TEXT))
 			{
 				detectionMatch = true; //nothing to check for single detection setting, we believe theese are always OK
 			}
 			else //dual or multi is set
 			{
-				if (singleSetting.Value.ToString().Equals(_DUAL_TEXT))
+				if (detectionSetting.Value.ToString().Equals(_DUAL_TEXT))
 				{
 					dualDetection = true;
 					multiOption = detections.GetDetectionValue(_DETECTION_TEXT_DUAL);
 				}
-				else if (singleSetting.Value.ToString().Equals(_MULTI_TEXT))
+				else if (detectionSetting.Value.ToString().Equals(_MULTI_TEXT))
 				{
 					multiDetection = true;
 					multiOption = detections.GetDetectionValue(_DETECTION_TEXT_MULTI);
