@@ -744,7 +744,7 @@ Public Class Cycle
 
         ' Create the aprog
         ' Add the header to the app
-        ParamDefinitionCode.Append(headerString.ToString & Environment.NewLine)
+        ParamDefinitionCode.Append(headerString & Environment.NewLine)
 
         ParamDefinitionCode.Append("DEFINE APROG " & Id & Environment.NewLine)
 
@@ -1538,8 +1538,8 @@ Public Class Cycle
         ' through trimmed. A last line of up to 127 characters is kept whole, so 127 is the
         ' longest line this produces.
         If lastParamString.Length > 127 Then
-            Dim tempSubString As String = lastParamString.Substring(0, 127).ToString
-            Dim tempVariableString As String = lastParamString.Substring(127).ToString
+            Dim tempSubString As String = lastParamString.Substring(0, 127)
+            Dim tempVariableString As String = lastParamString.Substring(127)
             Dim charIndex As Integer
 
             ' Loop through the substring and detect the first word that can be removed
@@ -1555,9 +1555,9 @@ Public Class Cycle
             If workPosition < 254 Then
                 ' There is a point in the string where we can remove
                 ' something and move it to the next substring
-                Dim tempMoveString As String = tempSubString.Substring(workPosition + 1).ToString
-                tempSubString = tempSubString.Substring(0, workPosition + 1).ToString
-                tempVariableString = tempMoveString + tempVariableString.ToString
+                Dim tempMoveString As String = tempSubString.Substring(workPosition + 1)
+                tempSubString = tempSubString.Substring(0, workPosition + 1)
+                tempVariableString = tempMoveString + tempVariableString
             End If
 
             ' Add the current substring to the return stringBuilder
