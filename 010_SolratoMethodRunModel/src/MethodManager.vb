@@ -186,7 +186,7 @@ Public Class MethodManager
 
     Public ReadOnly Property MaxBlockNameLength() As Integer
         Get
-            ' CopyBlock and CopyCycle repeat this value as a literal 20, so change them
+            ' CopyCycle repeats this value as a literal 20 for cycle names, so change them
             ' together.
             Return 20 'Hard coded to limit imposed by the existing file format
         End Get
@@ -769,8 +769,8 @@ Public Class MethodManager
 
             ' Example: for "Association Phase" the first pass gives "Copy of Association " and
             ' the second gives "Copy (2) of Associat".
-            If newBlockName.Length > 20 Then
-                newBlockName = newBlockName.Substring(0, 20)
+            If newBlockName.Length > MaxBlockNameLength Then
+                newBlockName = newBlockName.Substring(0, MaxBlockNameLength)
             End If
             If Not _blocks.BlockNameExist(newBlockName) Then
                 Return _blocks.CopyBlock(originalBlockId, newBlockName)
