@@ -10,24 +10,24 @@ Public Class MethodSettings
     Inherits BaseSettings
 
     Private _useTemperatureBeforeRun As Boolean
-    'US7770 make the scope local for the Generator. Invisible for the AB
+    'Make the scope local for the Generator. Invisible for the AB
     Private _useTemperatureAfterRunUsed As Boolean
-    ' US7770, hide It from the AB : PartE, remove UI display of temperatureAfterRun
+    ' Hidden from the AB: no UI display of temperatureAfterRun
     Private _useTemperatureAfterRun As Boolean
     Private _useBaseLineFlowBeforeRun, _useBufferChangeBeforeRun As Boolean
     Private _useConcentrationUnit, _useMoleculeWeightUnit As Boolean
     Private _useDetection, _useDataCollectionRate As Boolean
     Private _useGenericSettings As Boolean
-    Private _useRackTemperature As Boolean   ' US7934, Temperature Control
-    Private _useRackTemperatureVaries As Boolean   'Defect 20138, shall not visible on AB
-    Private _useSampleRackName As Boolean   ' US7934, Temperature Control
+    Private _useRackTemperature As Boolean   ' Temperature Control
+    Private _useRackTemperatureVaries As Boolean   'Not visible on the AB
+    Private _useSampleRackName As Boolean   ' Temperature Control
     Private _useEvaluationPurpose As Boolean
 
-    Private _temperatureBeforeRun As FieldData   'US3810:Add new generator/application command
-    Private _temperatureAfterRunUsed As FieldData   'US3810:Add new generator/application command
-    Private _temperatureAfterRun As FieldData   ' per item 7 of Partner review. TPL-04
-    Private _rackTemperature As FieldData   ' US7934, Temperature Control; Method Wizard
-    Private _rackTemperatureVaries As FieldData   ' US7934, Temperature Control; Method Wizard
+    Private _temperatureBeforeRun As FieldData
+    Private _temperatureAfterRunUsed As FieldData
+    Private _temperatureAfterRun As FieldData
+    Private _rackTemperature As FieldData   ' Temperature Control; Method Wizard
+    Private _rackTemperatureVaries As FieldData   ' Temperature Control; Method Wizard
     Private _baseLineFlow As FieldData
     Private _bufferChange As FieldData
     Private _concentrationUnit As FieldData
@@ -38,17 +38,17 @@ Public Class MethodSettings
     Private _evaluationPurpose As FieldData
 
     Private Const _METHOD_SETTINGS_ELEMENT_NAME As String = "methodSettings"
-    Private Const _METHOD_SETTINGS_DATA_ELEMENT_NAME As String = "dataItems" ' US13838, support different, hide empty tags
-    Private Const _METHOD_SETTINGS_GENERIC_DATA_ELEMENT_NAME As String = "genericSettings" ' US13838, support different, hide empty tags
-    Private Const _METHOD_SETTINGS_GENERIC_DATA_ITEM_ELEMENT_NAME As String = "genericSetting" ' US13838, support different, hide empty tags
-    Private Const _KEY_ELEMENT_NAME As String = "key" ' US13838
-    Private Const _VALUE_ELEMENT_NAME As String = "value" ' US13838
-    Private Const _UI_NAME_ELEMENT_NAME As String = "uiName" ' US13838
+    Private Const _METHOD_SETTINGS_DATA_ELEMENT_NAME As String = "dataItems"
+    Private Const _METHOD_SETTINGS_GENERIC_DATA_ELEMENT_NAME As String = "genericSettings"
+    Private Const _METHOD_SETTINGS_GENERIC_DATA_ITEM_ELEMENT_NAME As String = "genericSetting"
+    Private Const _KEY_ELEMENT_NAME As String = "key"
+    Private Const _VALUE_ELEMENT_NAME As String = "value"
+    Private Const _UI_NAME_ELEMENT_NAME As String = "uiName"
     ''' <summary>
     ''' Replaced in the constructor by the clone from configuration, so this initial list never
     ''' reaches callers.
     ''' </summary>
-    Private _genericSettings As Util.KeyValueList = New Util.KeyValueList ' US13838
+    Private _genericSettings As Util.KeyValueList = New Util.KeyValueList
 
     ''' <summary>
     ''' Every use flag and field is set only in these Initialize calls. The flags are therefore
@@ -58,11 +58,11 @@ Public Class MethodSettings
         InitializeTemperatureBeforeRun(config)
         InitializeTemperatureAfterRunUsed(config)
         InitializeTemperatureAfterRun(config)
-        InitializeRackTemperature(config) ' US7934
+        InitializeRackTemperature(config)
         InitializeBaselineFlow(config)
         InitializeChangeBuffer(config)
         InitializeConcentrationUnit(config)
-        InitializeSampleRackName(config) ' US7934
+        InitializeSampleRackName(config)
         InitializeEvaluationPurpose( config )
         InitializeMoleculeWeightUnit(config)
         InitializeDetection(config)
@@ -92,14 +92,14 @@ Public Class MethodSettings
         End Get
     End Property
 
-    ' US7934, Temperature Control
+    ' Temperature Control
     Friend ReadOnly Property useRackTemperature() As Boolean
         Get
             Return _useRackTemperature
         End Get
     End Property
 
-    ' US7934, Temperature Control
+    ' Temperature Control
     Friend ReadOnly Property useRackTemperatureVaries() As Boolean
         Get
             Return _useRackTemperatureVaries
@@ -129,7 +129,7 @@ Public Class MethodSettings
         End Get
     End Property
 
-    ' US7934, Temperature Control
+    ' Temperature Control
     Friend ReadOnly Property useSampleRackName() As Boolean
         Get
             Return _useSampleRackName
@@ -195,13 +195,13 @@ Public Class MethodSettings
         End Set
     End Property
 
-    ' US7934, Temperature Control
+    ' Temperature Control
     Public ReadOnly Property RackTemperature() As Integer
         Get
             Return CType(_rackTemperature.Value, IntegerRangeValue).Value
         End Get
     End Property
-    ' US7934, Temperature Control
+    ' Temperature Control
     Friend WriteOnly Property SetRackTemperature() As Integer
         Set(ByVal value As Integer)
             CType(_rackTemperature.Value, IntegerRangeValue).Value = value
@@ -226,13 +226,13 @@ Public Class MethodSettings
         End Set
     End Property
 
-    ' US7934, Temperature Control
+    ' Temperature Control
     Public ReadOnly Property RackTemperatureVaries() As Boolean
         Get
             Return CType(_rackTemperatureVaries.Value, BooleanValue).Value
         End Get
     End Property
-    ' US7934, Temperature Control
+    ' Temperature Control
     Friend WriteOnly Property SetRackTemperatureVaries() As Boolean
         Set(ByVal value As Boolean)
             CType(_rackTemperatureVaries.Value, BooleanValue).Value = value
@@ -271,7 +271,7 @@ Public Class MethodSettings
         End Get
     End Property
 
-    ' US7934, Temperature Control
+    ' Temperature Control
     Public ReadOnly Property SampleRackName() As String
         Get
             Return CType(_sampleRackName.Value, StaticSetValue).Value
@@ -284,7 +284,7 @@ Public Class MethodSettings
         End Set
     End Property
 
-    ' US7934, Temperature Control
+    ' Temperature Control
     Friend WriteOnly Property SetSampleRackName() As String
         Set(ByVal value As String)
             CType(_sampleRackName.Value, StaticSetValue).Value = value
@@ -342,7 +342,6 @@ Public Class MethodSettings
         _temperatureBeforeRun.Value = CreateValueType(kvl)
     End Sub
 
-    ' US3810:Add new generator/application command
     Private Sub InitializeTemperatureAfterRunUsed(ByVal config As ModelConfiguration)
         Dim kvl As Util.KeyValueList = config.temperatureAfterRunUsed
         If String.Compare(CType(kvl.ItemValue("Include"), String).ToUpper(), "YES") = 0 Then
@@ -361,7 +360,6 @@ Public Class MethodSettings
         _temperatureAfterRunUsed.Value = CreateValueType(kvl)
     End Sub
 
-    ' per item 7 of Partner review. TPL-04
     Private Sub InitializeTemperatureAfterRun(ByVal config As ModelConfiguration)
         Dim kvl As Util.KeyValueList = config.temperatureAfterRun
         If String.Compare(CType(kvl.ItemValue("Include"), String).ToUpper(), "YES") = 0 Then
@@ -378,7 +376,7 @@ Public Class MethodSettings
         _temperatureAfterRun.Value = CreateValueType(kvl)
     End Sub
 
-    ' US7934, Temperature Control; Method Wizard
+    ' Temperature Control; Method Wizard
     Private Sub InitializeRackTemperature(ByVal config As ModelConfiguration)
         Dim kvl As Util.KeyValueList = config.rackTemperature
         If String.Compare(CType(kvl.ItemValue("Include"), String).ToUpper(), "YES") = 0 Then
@@ -591,7 +589,7 @@ Public Class MethodSettings
             CType(_temperatureAfterRun.Value, IntegerRangeValue).Min = value
         End Set
     End Property
-    ' US7934, Temperature Control
+    ' Temperature Control
     Friend Property RackTemperatureMax() As Integer
         Get
             Return CType(_rackTemperature.Value, IntegerRangeValue).Max
@@ -600,7 +598,7 @@ Public Class MethodSettings
             CType(_rackTemperature.Value, IntegerRangeValue).Max = value
         End Set
     End Property
-    ' US7934, Temperature Control
+    ' Temperature Control
     Friend Property RackTemperatureMin() As Integer
         Get
             Return CType(_rackTemperature.Value, IntegerRangeValue).Min
@@ -635,11 +633,10 @@ Public Class MethodSettings
     ''' all.
     ''' </summary>
     Friend Sub Save(ByVal method As Xml.XmlDocument, ByVal node As Xml.XmlNode)
-        'US13838: Start
         Dim workElement As Xml.XmlElement = method.CreateElement(_METHOD_SETTINGS_ELEMENT_NAME)
         node.AppendChild(workElement)
         Dim workParent As Xml.XmlNode = workElement
-        Dim methodSettingsNode As Xml.XmlNode = workParent ' US13838
+        Dim methodSettingsNode As Xml.XmlNode = workParent
         ' Detection is written straight under methodSettings, before dataItems is created. Load
         ' expects it at that level.
         If _useDetection Then
@@ -649,20 +646,16 @@ Public Class MethodSettings
         workElement = method.CreateElement(_METHOD_SETTINGS_DATA_ELEMENT_NAME)
         workParent.AppendChild(workElement)
         workParent = workElement
-        ' US3810:Add new generator/application command
         If _useTemperatureBeforeRun Then
             _temperatureBeforeRun.Save(method, workParent)
         End If
-        'US3810:Add new generator/application command
         If _useTemperatureAfterRunUsed Then
-            ' per item 7 of Partner review. TPL-04
             _temperatureAfterRunUsed.Save(method, workParent)
         End If
-        ' per item 7 of Partner review. TPL-04
         If _useTemperatureAfterRun Then
             _temperatureAfterRun.Save(method, workParent)
         End If
-        ' US7934, Temperature Control; Method Wizard
+        ' Temperature Control; Method Wizard
         If _useRackTemperature Then
             _rackTemperature.Save(method, workParent)
             ' The rack temperature varies. BO
@@ -685,14 +678,13 @@ Public Class MethodSettings
         If _useMoleculeWeightUnit Then
             _moleculeWeightUnit.Save(method, workParent)
         End If
-        ' US7934, Temperature Control; Method Wizard
+        ' Temperature Control; Method Wizard
         If _useSampleRackName Then
             _sampleRackName.Save(method, workParent)
         End If
         If _useEvaluationPurpose Then
             _evaluationPurpose.Save(method, workParent)
         End If
-        'US13838: Start
         Dim settings As Util.KeyValueList = _genericSettings
         Dim setting As GenericSetting
         Dim settingName As String , nameValueEntry As DictionaryEntry
@@ -714,7 +706,6 @@ Public Class MethodSettings
                 workParent.AppendChild(workElement)
             Next
         End If
-        'US13838: End
     End Sub
 
     Friend Sub Load(ByVal node As Xml.XmlNode, ByVal version As String)
@@ -739,19 +730,16 @@ Public Class MethodSettings
             Throw New ModelException("Section for data classifier objects missing (dataItems.")
         End If
 
-        ' US3810:Add new generator/application command
         If _useTemperatureBeforeRun Then
             _temperatureBeforeRun.Load(workElement, version)
         End If
         If _useTemperatureAfterRunUsed Then
-            'US3810:Add new generator/application command
             _temperatureAfterRunUsed.Load(workElement, version)
         End If
         If _useTemperatureAfterRun Then
-            ' per item 7 of Partner review. TPL-04
             _temperatureAfterRun.Load(workElement, version)
         End If
-        ' US7934, Temperature Control; Method Wizard
+        ' Temperature Control; Method Wizard
         If _useRackTemperature Then
             _rackTemperature.Load(workElement, version)
             ' The rack temperture varies. BO
@@ -771,7 +759,7 @@ Public Class MethodSettings
         If _useConcentrationUnit Then
             _concentrationUnit.Load(workElement, version)
         End If
-        ' US7934, Temperature Control; Method Wizard
+        ' Temperature Control; Method Wizard
         If _useSampleRackName Then
             _sampleRackName.Load(workElement, version)
         End If
@@ -782,7 +770,6 @@ Public Class MethodSettings
             _moleculeWeightUnit.Load(workElement, version)
         End If
 
-        'US13838: Start
         Dim settingName As String , settingValue As String
         ' Values read from the document go into this method's own generic settings list. A key that
         ' list does not contain is skipped, so such entries in a file are dropped without error.
@@ -805,7 +792,6 @@ Public Class MethodSettings
                 End If
             next
         End If    
-        'US13838: End
     End Sub
 
     ''' <summary>
@@ -829,7 +815,6 @@ Public Class MethodSettings
                 result = False
             End If
         End If
-        ' US3810:Add new generator/application command
         If _useTemperatureAfterRunUsed Then
             innerMessage = New Text.StringBuilder()
             If Not _temperatureAfterRunUsed.Value.Verify(innerMessage) Then
@@ -839,7 +824,6 @@ Public Class MethodSettings
                 result = False
             End If
         End If
-        ' per item 7 of Partner review. TPL-04
         If _useTemperatureAfterRun Then
             innerMessage = New Text.StringBuilder()
             If Not _temperatureAfterRun.Value.Verify(innerMessage) Then
@@ -849,7 +833,7 @@ Public Class MethodSettings
                 result = False
             End If
         End If
-        ' US7934, Temperature Control; Method Wizard; MgrR8
+        ' Temperature Control; Method Wizard
         If _useRackTemperature Then
             innerMessage = New Text.StringBuilder()
             If Not _rackTemperature.Value.Verify(innerMessage) Then
@@ -937,7 +921,6 @@ Public Class MethodSettings
         Return result
     End Function
 
-    'US13838
     Protected Shared Sub AppendAttribute( _
         ByVal document As System.Xml.XmlDocument, _
         ByVal workElement As System.Xml.XmlElement, _
