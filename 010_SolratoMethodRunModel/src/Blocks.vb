@@ -616,12 +616,12 @@ Friend Class Blocks
     Private Function RemoveReoccurringBlocks(ByVal blockId As String) As ArrayList
         Dim result As ArrayList = New ArrayList()
         Dim reoccuringBlock As Block
-        Dim moveDone As Boolean = True
+        Dim lookForReoccurringBlock As Boolean = True
         Dim reoccuringBlockId As String
         Dim currentBlockIdIndex As Integer = _blocksCollection.IndexOf(blockId)
 
         ' Locate all reoccurring blocks from "blockId" block and until next top level block
-        While moveDone And currentBlockIdIndex <> _blocksCollection.Count - 1
+        While lookForReoccurringBlock And currentBlockIdIndex <> _blocksCollection.Count - 1
             reoccuringBlockId = CType(_blocksCollection.Item(currentBlockIdIndex + 1).Key, String)
             reoccuringBlock = GetBlock(reoccuringBlockId)
             If reoccuringBlock.Reoccurring AndAlso reoccuringBlock.BlockWhenStatement.ReoccurringInBlock.Equals(blockId) Then
@@ -634,7 +634,7 @@ Friend Class Blocks
                 ' Add the block in the array list
                 result.Add(reoccuringBlock)
             Else
-                moveDone = False
+                lookForReoccurringBlock = False
             End If
         End While
 
