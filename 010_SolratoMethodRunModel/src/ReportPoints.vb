@@ -679,7 +679,7 @@ Friend Class ReportPoints
 		Dim rPoint As ReportPoint
 		Dim cmd As BaseCommand
 		Dim stringParams As String() = Nothing
-		Dim nameIsNotUnique As New ArrayList
+		Dim nonUniqueNames As New ArrayList
 		Dim result As Boolean = True
 
 		If reportPointType = ReportPointModel.NoReportPoints Then
@@ -700,10 +700,10 @@ Friend Class ReportPoints
 					message.Append(MessageManager.Instance.GetMessageText("reportPointsVerificationMessages", "invalidName") & System.Environment.NewLine)
 				End If
 				If Me.NameExists(rPoint.name, rPoint.id) _
-					AndAlso Not nameIsNotUnique.Contains(rPoint.name.ToUpper) Then
+					AndAlso Not nonUniqueNames.Contains(rPoint.name.ToUpper) Then
 					' Stored in upper case so a name shared by several points is reported only
 					' once.
-					nameIsNotUnique.Add(rPoint.name.ToUpper)
+					nonUniqueNames.Add(rPoint.name.ToUpper)
 					result = False
 					stringParams = New String(0) {rPoint.name}
 					message.Append(MessageManager.Instance.GetMessageText("reportPointsVerificationMessages", "invalidUniqeName", stringParams) + System.Environment.NewLine)
