@@ -359,9 +359,9 @@ Partial Public Class MessageDialogBox
   ''' </summary>
   Private Sub CreateButtons(ByVal buttons As String, ByVal helpTopic As String)
 
-    Dim ilButtonAdded As Boolean = False
+    Dim helpButtonAdded As Boolean = False
     If helpTopic IsNot Nothing AndAlso helpTopic.Length > 0 Then
-      ilButtonAdded = True
+      helpButtonAdded = True
       buttons = MyMessageBox.GetButtonString(ButtonResourceId.Help) & "|" & buttons
     End If
 
@@ -390,7 +390,7 @@ Partial Public Class MessageDialogBox
       aButton.Text = buttonSplit(i)
       aButton.TabIndex = i
 
-      If ilButtonAdded Then
+      If helpButtonAdded Then
         aButton.Tag = i - 1
         bIsHelpButton = (i = 0)
       Else
@@ -430,7 +430,7 @@ Partial Public Class MessageDialogBox
     ' Buttons are moved only when the row is narrower than the text. Otherwise the row starts at
     ' the left margin, and Initialize widens the form to fit it.
     If width < _messageRectangle.Right - _MARGINAL Then
-      If ilButtonAdded Then
+      If helpButtonAdded Then
         ' Align in lower right corner.
         startLocationPoint.X = startLocationPoint.X + _messageRectangle.Right - _MARGINAL - width
       Else
@@ -446,7 +446,7 @@ Partial Public Class MessageDialogBox
 
     ' Help is laid out first in the row and then put back at the left margin, so it stays on the
     ' left while the other buttons are right-aligned.
-    If ilButtonAdded Then
+    If helpButtonAdded Then
       startLocationPoint.X = _MARGINAL
       helpButton.Location = startLocationPoint
     End If
