@@ -259,8 +259,8 @@ Partial Public Class PreferencesDialogBox
                 ' The length of this sample name is subtracted from the 255 path limit, so the
                 ' backup folder is capped at 255 - 18 = 237 characters and a backup file name of
                 ' this length still fits under it.
-                Const days As String = "\ABCDEFG_b1234.blr" 'two longest names 
-                If Not VerifyDirectory(_backupFolderTextBox.Text, "Result Files Backup directory", 255 - days.Length) Then
+                Const longestBackupFileName As String = "\ABCDEFG_b1234.blr" 'two longest names 
+                If Not VerifyDirectory(_backupFolderTextBox.Text, "Result Files Backup directory", 255 - longestBackupFileName.Length) Then
                     _tabControl.SelectedTab = _backupTabPage
                     _backupFolderTextBox.Focus()
                     _backupFolderTextBox.SelectAll()
