@@ -102,12 +102,12 @@ ScaleSearchDone:
 
         ' The gap below the OK button is reused as the margin above and below the button row.
         Dim buttonToTopMargin As Integer = ClientSize.Height - _okButton.Top - _okButton.Height
-        Dim origin As Drawing.Size
+        Dim newSize As Drawing.Size
         ' Width minus ClientSize.Width is the border and caption. Adding the left margin once more
         ' leaves the same margin to the right of the last visible panel.
-        origin.Width = Width - ClientSize.Width + _xScaleAxisSettings.Left + lastScaleSettingControl.Left + lastScaleSettingControl.Width
-        origin.Height = Height - ClientSize.Height + _xScaleAxisSettings.Top + _xScaleAxisSettings.Height + _okButton.Height + buttonToTopMargin * 2
-        Size = origin
+        newSize.Width = Width - ClientSize.Width + _xScaleAxisSettings.Left + lastScaleSettingControl.Left + lastScaleSettingControl.Width
+        newSize.Height = Height - ClientSize.Height + _xScaleAxisSettings.Top + _xScaleAxisSettings.Height + _okButton.Height + buttonToTopMargin * 2
+        Size = newSize
     End Sub
 
     Public Sub New()
