@@ -1183,13 +1183,13 @@ Partial Friend Class selectTemplateDialogBoxControl
                 End If
             Else
                 _currentFolderOffset.Clear()
-                Dim loopLimit As Integer
+                Dim itemIndex As Integer
                 ' Items 1 through SelectedIndex are pushed in order, so the deepest folder ends up
                 ' on top. For items [Root, A, B], selecting 2 pushes A and B (Root\A\B), and
                 ' selecting 0 leaves the stack empty.
-                For loopLimit = 1 To _pathComboBox.SelectedIndex
-                    _currentFolderOffset.Push(_pathComboBox.Items(loopLimit).ToString)
-                Next loopLimit
+                For itemIndex = 1 To _pathComboBox.SelectedIndex
+                    _currentFolderOffset.Push(_pathComboBox.Items(itemIndex).ToString)
+                Next itemIndex
             End If
             UpdateMyTemplateListView()
 
