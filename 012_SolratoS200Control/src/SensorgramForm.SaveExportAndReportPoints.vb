@@ -40,10 +40,10 @@ Partial Public Class SensorgramForm
             End If
 
             Dim savedSelected As KeywordItem = Nothing
-            Dim savedSelectedIndex As String = ""
+            Dim savedSelectedText As String = ""
             If _keywordsListView.SelectedItems.Count > 0 Then
                 savedSelected = CType(_keywordsListView.SelectedItems(0).Tag, KeywordItem)
-                savedSelectedIndex = _keywordsListView.SelectedItems(0).Text
+                savedSelectedText = _keywordsListView.SelectedItems(0).Text
             End If
 
             ' ShowAllCurves adds no curve and keeps only the cycle and window filter, the same as
@@ -125,7 +125,7 @@ Partial Public Class SensorgramForm
             Me._keywordsListView.Columns(Me._keywordsListView.Columns.Count - 1).Width = 0
 
             ' Try to set the focus back to the same item that was previously selected.  If
-            ' the previous item is no longer available then choose the item with the same index.
+            ' the previous item is no longer available then choose the item with the same text.
             Me._keywordsListView.SelectedItems.Clear()
             Dim kwLVItem As ListViewItem
             For Each kwLVItem In Me._keywordsListView.Items
@@ -140,7 +140,7 @@ Partial Public Class SensorgramForm
                 For Each kwLVItem In Me._keywordsListView.Items
                     ' The fallback compares the displayed keyword text, ignoring case, not the row
                     ' position.
-                    If String.Compare(kwLVItem.Text, savedSelectedIndex, True) = 0 Then
+                    If String.Compare(kwLVItem.Text, savedSelectedText, True) = 0 Then
                         Me._keywordsListView.SelectedItems.Clear()
                         kwLVItem.Selected = True
                         Exit For
