@@ -65,7 +65,7 @@ Partial Public Class SensorgramForm
                     ' Pairs neighbours in time order. Times 10, 5 and 20 give the pairs (5,
                     ' 10) and (10, 20), and each later dip has the earlier one subtracted from
                     ' it.
-                    For nextCurveTime As Integer = 1 To orderedDips.Count - 1
+                    For nextDipIndex As Integer = 1 To orderedDips.Count - 1
                         Dim curveIndex1 As Integer = -1
                         Dim curveIndex2 As Integer = -1
                         ' Maps the two neighbouring sorted times back to positions in the
@@ -74,12 +74,12 @@ Partial Public Class SensorgramForm
                         ' that time.
                         For index As Integer = 0 To dipTimes.Count - 1 Step 1
                             If (curveIndex1 = -1 Or curveIndex2 = -1) And _
-                            nextCurveTime < orderedDips.Count And _
+                            nextDipIndex < orderedDips.Count And _
                             index < dipTimes.Count Then
-                                If orderedDips(nextCurveTime - 1) = dipTimes(index) Then
+                                If orderedDips(nextDipIndex - 1) = dipTimes(index) Then
                                     curveIndex1 = index
                                 End If
-                                If orderedDips(nextCurveTime) = dipTimes(index) Then
+                                If orderedDips(nextDipIndex) = dipTimes(index) Then
                                     curveIndex2 = index
                                 End If
                             End If
