@@ -50,7 +50,7 @@ Friend Class MethodAlertDialogBox
 		Dim tType As String
         Dim spacer As Integer
         Dim textLabelIndex As Integer
-		Dim singleLine As Long
+		Dim gotoLabelId As Long
 		Dim hitAGo As Boolean
 		Dim hitAStop As Boolean
         Dim buttonCount As Integer
@@ -113,9 +113,9 @@ Friend Class MethodAlertDialogBox
 						' The number before the first comma is the goto label id. For "B12,
 						' Retry", Str stores " 12" in Tag and the text is "Retry". Without a comma
 						' the id is 0 and the whole line is the text.
-						singleLine = CInt(Val(templateLine.Substring(0, firstComma - 1)))
+						gotoLabelId = CInt(Val(templateLine.Substring(0, firstComma - 1)))
 					Else
-						singleLine = 0
+						gotoLabelId = 0
 					End If
                     If _buttons.Count <= buttonCount Then
                         'Create a new button to hold the result.
@@ -124,7 +124,7 @@ Friend Class MethodAlertDialogBox
                         _buttons.Add(button)
                         AddHandler button.Click, AddressOf Button_Click
                         button.Visible = True
-						button.Tag = Str(singleLine)
+						button.Tag = Str(gotoLabelId)
                         button.Text = Trim(Mid(templateLine, firstComma + 1))
                         ' Each later jump button goes 60 pixels below the bottom of the previous
                         ' one. The first keeps its default position.
