@@ -56,19 +56,19 @@ Public Class CountdownTimerData
     End Sub
 
     Public Function GetCountdownTimerText() As String
-        ' This is the time remaining, not elapsed. Once it passes zero the wait text is shown.
-        Dim elapsedTime As TimeSpan = _readyTime.Subtract(DateTime.Now)
-        If (elapsedTime.TotalSeconds < 0) Then
+        ' Once the remaining time passes zero the wait text is shown.
+        Dim remainingTime As TimeSpan = _readyTime.Subtract(DateTime.Now)
+        If (remainingTime.TotalSeconds < 0) Then
             Return _countdownWait
         Else
             Dim time As String
             ' 3725 s shows "1:02:05", 125 s shows "2:05", 42 s shows "42".
-            If (elapsedTime.Hours > 0) Then
-                time = String.Format("{0}:{1:00}:{2:00}", elapsedTime.Hours, elapsedTime.Minutes, elapsedTime.Seconds)
-            ElseIf (elapsedTime.Minutes > 0) Then
-                time = String.Format("{0}:{1:00}", elapsedTime.Minutes, elapsedTime.Seconds)
+            If (remainingTime.Hours > 0) Then
+                time = String.Format("{0}:{1:00}:{2:00}", remainingTime.Hours, remainingTime.Minutes, remainingTime.Seconds)
+            ElseIf (remainingTime.Minutes > 0) Then
+                time = String.Format("{0}:{1:00}", remainingTime.Minutes, remainingTime.Seconds)
             Else
-                time = elapsedTime.Seconds.ToString()
+                time = remainingTime.Seconds.ToString()
             End If
             Return String.Format(_countdownText, time)
         End If
