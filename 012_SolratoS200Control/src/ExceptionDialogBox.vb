@@ -258,25 +258,24 @@ Public Class ExceptionDialogBox
             Dim size_loc As SizeF = _
                 graphics_loc.MeasureString(exceptionText, _exceptionTextBox.Font, _exceptionTextBox.Location, stringFormat_loc)
 
-            ' The flags are named for the bar each one triggers below, not for the overflowing
-            ' side: text wider than maxSize_loc sets verticalScrollBarShown, which later selects
-            ' ScrollBars.Horizontal, and text that is too tall sets horizontalScrollBarShown.
-            verticalScrollBarShown = size_loc.Width > maxSize_loc.Width
-            horizontalScrollBarShown = size_loc.Height > maxSize_loc.Height
+            ' Text wider than maxSize_loc needs a horizontal scroll bar, and text that is too tall
+            ' a vertical one.
+            horizontalScrollBarShown = size_loc.Width > maxSize_loc.Width
+            verticalScrollBarShown = size_loc.Height > maxSize_loc.Height
             ' A bar on one side takes room from the other, so one overflow can cause the second.
             ' With a 500 high limit, text 490 high and a 17 pixel bar gives 490 > 483, so both
             ' bars are shown.
-            If verticalScrollBarShown And Not horizontalScrollBarShown Then
-                horizontalScrollBarShown = size_loc.Height > maxSize_loc.Height - SystemInformation.HorizontalScrollBarHeight
-            End If
             If horizontalScrollBarShown And Not verticalScrollBarShown Then
-                verticalScrollBarShown = size_loc.Width > maxSize_loc.Width - SystemInformation.VerticalScrollBarWidth
+                verticalScrollBarShown = size_loc.Height > maxSize_loc.Height - SystemInformation.HorizontalScrollBarHeight
+            End If
+            If verticalScrollBarShown And Not horizontalScrollBarShown Then
+                horizontalScrollBarShown = size_loc.Width > maxSize_loc.Width - SystemInformation.VerticalScrollBarWidth
             End If
 
             _exceptionTextBox.Left = _headlineLabel.Left
             'if scrollbar from other dimension is shown then adjust the other size
 
-            If horizontalScrollBarShown Then
+            If verticalScrollBarShown Then
                 ' The measured size is capped at the limit. One scroll bar width is added, two
                 ' when the other bar is shown, plus six 3D border widths.
                 _exceptionTextBox.Width = _
@@ -290,7 +289,7 @@ Public Class ExceptionDialogBox
                     + SystemInformation.Border3DSize.Width * 6
             End If
 
-            If verticalScrollBarShown Then
+            If horizontalScrollBarShown Then
                 _exceptionTextBox.Height = _
                 System.Math.Min(size_loc.Height, maxSize_loc.Height) _
                 + SystemInformation.HorizontalScrollBarHeight * 2 _
@@ -323,11 +322,11 @@ Public Class ExceptionDialogBox
             _buttonsPanel.Left = clientSize_arg.Width - _buttonsPanel.Width
             _buttonsPanel.Top = clientSize_arg.Height - _buttonsPanel.Height
 
-            If verticalScrollBarShown AndAlso horizontalScrollBarShown Then
+            If horizontalScrollBarShown AndAlso verticalScrollBarShown Then
                 _exceptionTextBox.ScrollBars = ScrollBars.Both
-            ElseIf verticalScrollBarShown Then
-                _exceptionTextBox.ScrollBars = ScrollBars.Horizontal
             ElseIf horizontalScrollBarShown Then
+                _exceptionTextBox.ScrollBars = ScrollBars.Horizontal
+            ElseIf verticalScrollBarShown Then
                 _exceptionTextBox.ScrollBars = ScrollBars.Vertical
             Else
                 _exceptionTextBox.ScrollBars = ScrollBars.None
