@@ -200,20 +200,20 @@ Partial Public Class MainForm
             If InstalledAddonPackages.GxpPackagedInstalled = True Then
 
                 ' An Operator may open only files that carry a GxP snapshot entry or a wizard id
-                ' known to the tools list. IsUserCanOpenFile stays True only when neither holds,
+                ' known to the tools list. userCannotOpenFile stays True only when neither holds,
                 ' and then the file is closed and refused.
                 If CurrentUserAccessLevel.CurrentUserLevel = SolratoUserAccessLevels.User Then
 
-                    Dim IsUserCanOpenFile As Boolean = True
+                    Dim userCannotOpenFile As Boolean = True
 
                     If data.EnvironmentVariables.ContainsKey(EnvironmentVariableKeys.GxPSnapShot) = True Then
-                        IsUserCanOpenFile = False
+                        userCannotOpenFile = False
                     End If
                     If data.EnvironmentVariables.ContainsKey(EnvironmentVariableKeys.WizardId_gb) = True AndAlso ApplicationManager.Tools.ContainsWizard(data.EnvironmentVariables(EnvironmentVariableKeys.WizardId_gb).Value) = True Then
-                        IsUserCanOpenFile = False
+                        userCannotOpenFile = False
                     End If
 
-                    If IsUserCanOpenFile = True Then
+                    If userCannotOpenFile = True Then
                         MyMessageBox.Show(MessageResourceId.UserCannotOpenNonPublishedFiles, MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
                         data.CloseFile()
                         Return False
