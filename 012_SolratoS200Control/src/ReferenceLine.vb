@@ -193,7 +193,7 @@ Public Class ReferenceLine
   End Sub
 
   Private Sub ShowReferenceLineStatus()
-    Dim isSnapped As Boolean = False
+    Dim isInterpolated As Boolean = False
     Dim snappedX As Double
     Dim snappedY As Double
     Dim curX As Double
@@ -212,11 +212,11 @@ Public Class ReferenceLine
           curY -= baselineY
         End If
         Try
-          ' check if data are snapped
+          ' check if y lies between data points (interpolated)
           _activeCurve.Curve.BDataCurve.GetPointFromX(curX, snappedX, snappedY)
           ' Brackets mark a y value that is more than 0.0001 away from a data point.
           If System.Math.Abs(curX - snappedX) > 0.0001 Then
-            isSnapped = True
+            isInterpolated = True
           End If
         Catch
           ReferenceLineForm.ShowStatus(Me, "")
@@ -227,11 +227,11 @@ Public Class ReferenceLine
         message.Append(" (")
         message.Append(_xUnit)
         message.Append(")  ")
-        If isSnapped Then
+        If isInterpolated Then
           message.Append("[")
         End If
         message.Append(curY.ToString("####0.0"))
-        If isSnapped Then
+        If isInterpolated Then
           message.Append("]")
         End If
         message.Append(" (")
