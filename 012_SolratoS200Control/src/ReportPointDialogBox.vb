@@ -339,14 +339,14 @@ Public Class ReportPointDialogBox
         End Try
         If Me._applyToAllCurvesCheckBox.Checked Then
 
-            Dim window2remove As WindowItem = Nothing
+            Dim windowToCheck As WindowItem = Nothing
             If Not Me._reportPoint Is Nothing Then
-                window2remove = Me._reportPoint.Curve.Window
+                windowToCheck = Me._reportPoint.Curve.Window
             ElseIf Not Me._curve Is Nothing Then
-                window2remove = Me._curve.Window
+                windowToCheck = Me._curve.Window
             End If
             'Get all curves and check whether we can add a reportpoint to those curves too
-            For Each curveToCheck As CurveItem In window2remove.Curves
+            For Each curveToCheck As CurveItem In windowToCheck.Curves
                 If Not ValidateReportpoint(curveToCheck, time, window) Then
                     Return False
                 End If
