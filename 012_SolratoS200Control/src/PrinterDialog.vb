@@ -251,7 +251,7 @@ Partial Class PrinterDialog
                     Else
                         ' Single cycle
                         If CType(low, Integer) >= 1 AndAlso CType(low, Integer) <= _configuration.containsSensorgram.numberOfAvailableCycles AndAlso Not validCycles.Contains(CType(low, Integer)) Then
-                            validCycles.Add(CType(low, Integer), low.ToString)
+                            validCycles.Add(CType(low, Integer), low)
                         End If
                     End If
                 Catch
