@@ -226,10 +226,10 @@ Public Class ReportPointsInCycleDef
     Private Function FillInjectionComboboxInGrid() As Hashtable
         Dim injections As KeyValueList
         Dim datasourList As New ArrayList()
-        ' Keys have the form "u1:u2". PopulateReportPointGrid looks them up by joining U1 and
-        ' U2 with ":", and WriteReportPointDataToModel splits itemData on ":" and keeps only
-        ' parts 0 and 1. Add throws on a duplicate key, including one that differs only by
-        ' case.
+        ' Keys have the form "commandId:commandSubSet". PopulateReportPointGrid looks them up
+        ' by joining commandIds and commandSubSets with ":", and WriteReportPointDataToModel
+        ' splits itemData on ":" and keeps only parts 0 and 1. Add throws on a duplicate key,
+        ' including one that differs only by case.
         Dim itemDataHash As New Hashtable(System.StringComparer.OrdinalIgnoreCase)
 
         _reportPointsGridControl.SuspendLayout()
@@ -260,8 +260,8 @@ Public Class ReportPointsInCycleDef
         Dim beforeAfter As CycleAdapter.TypeBeforeAfter()
         Dim startEnd As CycleAdapter.TypeStartEnd()
         Dim description As String()
-        Dim U1 As String()
-        Dim U2 As String()
+        Dim commandIds As String()
+        Dim commandSubSets As String()
         Dim baseLine As CycleAdapter.TypeBaseLine()
         Dim windows As Integer()
         Dim DesingerID As String()
@@ -280,9 +280,10 @@ Public Class ReportPointsInCycleDef
             .BeginUpdate()
 
             ' The arrays come back filled, indexed from 0 to nrOfReportPoint - 1. The order of
-            ' U1, description and U2 here differs from the order used by AddReportPoint.
+            ' commandIds, description and commandSubSets here differs from the order used by
+            ' AddReportPoint.
             nrOfReportPoint = _cycleAdapter.GetReportPoints(reportPointIDs, reportPointNames, seconds, beforeAfter, startEnd,
-                                                            U1, description, U2, windows, baseLine, DesingerID)
+                                                            commandIds, description, commandSubSets, windows, baseLine, DesingerID)
 
             Dim rowStart = 1
             ' RowCount excludes header row 0, so this gives one empty row after the data. For
@@ -308,7 +309,7 @@ Public Class ReportPointsInCycleDef
                 ElseIf startEnd(row) = CycleAdapter.TypeStartEnd.injectEnd Then
                     .Item(rowStart + row, COL_STARTEND).Text = "End of"
                 End If
-                injectUID = U1(row) + ":" + U2(row)
+                injectUID = commandIds(row) + ":" + commandSubSets(row)
                 ' CellValue holds the ComboBoxItemData object itself, which
                 ' WriteReportPointDataToModel casts back. A key missing from the table yields
                 ' Nothing, leaving the cell empty.
@@ -387,7 +388,7 @@ Public Class ReportPointsInCycleDef
         Dim beforeAfter As CycleAdapter.TypeBeforeAfter
         Dim startEnd As CycleAdapter.TypeStartEnd
         Dim description As String
-        Dim u1, u2 As String
+        Dim commandId, commandSubSet As String
         Dim baseLine As CycleAdapter.TypeBaseLine
         Dim windows As Integer
 
@@ -457,16 +458,16 @@ Public Class ReportPointsInCycleDef
                 ' Check InjectName
                 If String.Compare(.Item(row, COL_INJECTNAME).Text, "") = 0 Then
                     description = Nothing
-                    u1 = Nothing
-                    u2 = Nothing
+                    commandId = Nothing
+                    commandSubSet = Nothing
                 Else
                     comboBoxData = CType(.Item(row, COL_INJECTNAME).CellValue, ComboBoxItemData)
                     description = comboBoxData.visibleData
                     ' itemData must hold exactly one ":" separator. With none, tempString(1)
                     ' throws.
                     tempString = CStr(comboBoxData.itemData).Split(CChar(":"))
-                    u1 = tempString(0)
-                    u2 = tempString(1)
+                    commandId = tempString(0)
+                    commandSubSet = tempString(1)
                 End If
 
                 ' ------------------------------------------
@@ -501,7 +502,7 @@ Public Class ReportPointsInCycleDef
 
                     ' name may be Nothing here, in which case the message ends after the
                     ' colon.
-                    If _cycleAdapter.AddReportPoint(name, seconds, beforeAfter, startEnd, u1, description, u2, windows, baseLine, "") Is Nothing Then
+                    If _cycleAdapter.AddReportPoint(name, seconds, beforeAfter, startEnd, commandId, description, commandSubSet, windows, baseLine, "") Is Nothing Then
                         Throw New ModelException("It was not possible to add the report point: " + name)
                     End If
                 End If
