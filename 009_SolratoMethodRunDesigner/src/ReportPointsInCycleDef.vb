@@ -264,7 +264,7 @@ Public Class ReportPointsInCycleDef
         Dim commandSubSets As String()
         Dim baseLine As CycleAdapter.TypeBaseLine()
         Dim windows As Integer()
-        Dim DesingerID As String()
+        Dim relativeTo As String()
 
         Dim nrOfReportPoint As Integer
         Dim row As Integer
@@ -283,7 +283,7 @@ Public Class ReportPointsInCycleDef
             ' commandIds, description and commandSubSets here differs from the order used by
             ' AddReportPoint.
             nrOfReportPoint = _cycleAdapter.GetReportPoints(reportPointIDs, reportPointNames, seconds, beforeAfter, startEnd,
-                                                            commandIds, description, commandSubSets, windows, baseLine, DesingerID)
+                                                            commandIds, description, commandSubSets, windows, baseLine, relativeTo)
 
             Dim rowStart = 1
             ' RowCount excludes header row 0, so this gives one empty row after the data. For
