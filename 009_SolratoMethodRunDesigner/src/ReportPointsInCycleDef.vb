@@ -293,8 +293,8 @@ Public Class ReportPointsInCycleDef
             injectHashTable = FillInjectionComboboxInGrid()
             _fillFromCode = True
             For row = 0 To nrOfReportPoint - 1
-                .Item(rowStart + row, COL_REPORTPOINTID).Text = CStr(reportPointIDs(row))
-                .Item(rowStart + row, COL_NAME).Text = CStr(reportPointNames(row))
+                .Item(rowStart + row, COL_REPORTPOINTID).Text = reportPointIDs(row)
+                .Item(rowStart + row, COL_NAME).Text = reportPointNames(row)
                 ' For the seconds the value -1 mean an empty cell
                 If seconds(row) <> -1 Then
                     .Item(rowStart + row, COL_SECONDS).Text = CStr(seconds(row))
