@@ -130,11 +130,11 @@ Public Class Overview
 
         ' detection settings
 
-        Dim loadGuardText As String = _generalSettingsDetectionText
+        Dim detectionSettingsText As String = _generalSettingsDetectionText
 
         ' Nothing when built with the parameterless constructor, so no detection line is added.
-        If Not loadGuardText Is Nothing Then
-            s.Append(loadGuardText & Environment.NewLine)
+        If Not detectionSettingsText Is Nothing Then
+            s.Append(detectionSettingsText & Environment.NewLine)
         End If
 
         _generalSettingsTextBox.Text = s.ToString
