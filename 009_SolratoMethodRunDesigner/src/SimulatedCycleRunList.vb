@@ -9,7 +9,7 @@ Public Class SimulatedCycleRunList
     Private Const _COL_CYCLE_TYPE As Integer = 3
 
     Private Const _HELP_TOPIC_SECTION As String = "helpTopics"
-    Private Const _PREvIEw_CYCLE_RUN_LIST As String = "previewCycleRunList"
+    Private Const _PREVIEW_CYCLE_RUN_LIST As String = "previewCycleRunList"
 
     Private Const _ERROR_MESSAGES_SECTION As String = "previewCycleRunListMessages"
     Private Const _HELP_TOPIC_NOT_FOUND_ERROR_MESSAGE As String = "helpTopicNotFound"
@@ -361,7 +361,7 @@ Public Class SimulatedCycleRunList
         ' configured help-not-found message instead of an exception.
         Try
             parsedSections = CType(ConfigurationManagement.ConfigurationManager.Instance.GetSection(_HELP_TOPIC_SECTION), XmlManagement.XmlHashTable)
-            helpTopicName = CType(parsedSections.Item(_PREvIEw_CYCLE_RUN_LIST), String)
+            helpTopicName = CType(parsedSections.Item(_PREVIEW_CYCLE_RUN_LIST), String)
 
             Help.HelpManager.Instance.ShowHelp(Me, System.Windows.Forms.HelpNavigator.Topic, helpTopicName)
 
