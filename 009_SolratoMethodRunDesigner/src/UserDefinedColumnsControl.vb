@@ -173,15 +173,15 @@ Public Class UserDefinedColumnsControl
     Private Sub _newUserDefinedColumnButton_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles _newUserDefinedColumnButton.Click
         ' The dialog calls back into AddUserDefinedColumn, so a new variable reaches the host only
         ' through the NewColumn event.
-        Dim perDialog As New UserDefinedColumn(AddressOf Me.AddUserDefinedColumn)
+        Dim userDefinedColumnDialog As New UserDefinedColumn(AddressOf Me.AddUserDefinedColumn)
         Try
 
-            perDialog.ShowDialog(ParentForm)
+            userDefinedColumnDialog.ShowDialog(ParentForm)
 
         Catch exception As System.Exception
             ExceptionManagement.ExceptionManager.Instance.ShowDialog(ParentForm, exception)
         Finally
-            perDialog.Dispose()
+            userDefinedColumnDialog.Dispose()
         End Try
 
     End Sub
