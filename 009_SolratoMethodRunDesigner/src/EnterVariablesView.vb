@@ -157,7 +157,7 @@ Public Class EnterVariablesView
 
     Private Sub InitializeBlocksGrid()
         Dim block As DictionaryEntry
-        Dim hasUserDevelopedFields As Boolean
+        Dim hasUserDefinedFields As Boolean
         ' Writable only while rows are being filled; it is set back to read-only at the end.
         Me._blocksGridControl.ReadOnly = False
         PrepareBlocksGridAppearance()
@@ -166,9 +166,9 @@ Public Class EnterVariablesView
         Dim requiresDataMessage As String = messageManagerInstance.GetMessageText(_MESSAGE_SECTION, _ASSAY_STEP_REQUIRES_DATA_MESSAGE)
         For Each block In blocks
             Try
-                hasUserDevelopedFields = MethodManager.Instance.FetchBlockAdapter(block.Key).GetCycleDataTableAdapter.HasUserDefinedFields()
+                hasUserDefinedFields = MethodManager.Instance.FetchBlockAdapter(block.Key).GetCycleDataTableAdapter.HasUserDefinedFields()
             Catch ex As SolratoException
-                hasUserDevelopedFields = False
+                hasUserDefinedFields = False
             End Try
             ' Rows are 1-based because header row 0 is hidden and no header rows are used. Each
             ' block adds one row: its key in hidden column 0 and its display name in column 1.
@@ -176,7 +176,7 @@ Public Class EnterVariablesView
             Me._blocksGridControl.Item(Me._blocksGridControl.RowCount, 0).Text = block.Key
             ' Only in run setup does a block with fields left for run setup get the extra notice
             ' after its name.
-            If hasUserDevelopedFields And _currentViewPurpose = EnterVariablesViewPurpose.RunSetup Then
+            If hasUserDefinedFields And _currentViewPurpose = EnterVariablesViewPurpose.RunSetup Then
                 Me._blocksGridControl.Item(Me._blocksGridControl.RowCount, 1).Text = block.Value & " " & requiresDataMessage
             Else
                 Me._blocksGridControl.Item(Me._blocksGridControl.RowCount, 1).Text = block.Value
