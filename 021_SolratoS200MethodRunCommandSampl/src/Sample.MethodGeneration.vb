@@ -29,7 +29,7 @@ Partial Public Class Sample
 #End Region
 
  Private Function GenerateMethodWithoutMix() As String
-  Dim exec As String
+  Dim exSampPos As String
   Dim inject As String
   Dim kinject As String
   Dim builder As New StringBuilder
@@ -89,21 +89,21 @@ Partial Public Class Sample
     sampleData = DirectCast(GetDataClassifierObject(String.Concat("sample_pos_#", CStr(counter))), SystemData)
     ' Each cycle has its own position entry keyed "sample_pos_#<n>". Every '#' is removed from
     ' the identifier before it goes into the script.
-    exec = sampleData.ParameterIdentifier.Replace("#", "")
+    exSampPos = sampleData.ParameterIdentifier.Replace("#", "")
     If Predip Then
      sampleData = DirectCast(GetDataClassifierObject(String.Concat("sample_predip_pos_#", CStr(counter))), SystemData)
      predipPos = sampleData.ParameterIdentifier.Replace("#", "")
     Else
      ' Without predip, the sample position is passed twice, so the command always gets both
      ' arguments.
-     predipPos = exec
+     predipPos = exSampPos
     End If
     ' Only the last cycle carries the dissociation time and the -L flag; earlier cycles pass 0.
     ' With 3 kinjects, counters 1 and 2 get "0 1" and "0 2", and counter 3 gets "<diss> 3 -L".
     If counter = _numberOfKinjects Then
-     kinject = String.Concat("* SeqKInject ", predipPos, " ", exec, " ", variableSampleVolName, " ", variableFlowRate, " ", variableDiss, " ", CStr(counter), " -L")
+     kinject = String.Concat("* SeqKInject ", predipPos, " ", exSampPos, " ", variableSampleVolName, " ", variableFlowRate, " ", variableDiss, " ", CStr(counter), " -L")
     Else
-     kinject = String.Concat("* SeqKInject ", predipPos, " ", exec, " ", variableSampleVolName, " ", variableFlowRate, " ", CStr(0), " ", CStr(counter))
+     kinject = String.Concat("* SeqKInject ", predipPos, " ", exSampPos, " ", variableSampleVolName, " ", variableFlowRate, " ", CStr(0), " ", CStr(counter))
     End If
     ' Report point parts are looked up per cycle as "INJECT<n>" and "DISSTIME<n>". The
     ' single-injection path below uses "INJECT" and "DISSTIME" without a number.
@@ -115,22 +115,22 @@ Partial Public Class Sample
    builder.Append(String.Concat(Environment.NewLine, "SeqKInjectWash ", variableSampleVolName))
   Else
    sampleVol = DirectCast(GetDataClassifierObject(_DYN_DATA_POS), SystemData)
-   exec = sampleVol.ParameterIdentifier
+   exSampPos = sampleVol.ParameterIdentifier
    If Predip Then
     predipPos = DirectCast(GetDataClassifierObject(_DYN_DATA_PREDIP_POSITION), SystemData).ParameterIdentifier
    Else
-    predipPos = exec
+    predipPos = exSampPos
    End If
    inject = String.Concat("INJECTID """, GetSampleIdentifierForMethod, """")
    builder.Append(String.Concat(Environment.NewLine, inject))
    'kinject command
    Select Case Purpose
     Case _PURPOSE_QUALITY, _PURPOSE_SCK
-     kinject = String.Concat("* Kinject ", predipPos, " ", exec, " ", variableSampleVolName, " ", variableFlowRate, " ", variableDiss)
+     kinject = String.Concat("* Kinject ", predipPos, " ", exSampPos, " ", variableSampleVolName, " ", variableFlowRate, " ", variableDiss)
     Case _PURPOSE_BINDING_LEVEL_SCREEN
      ' BindScreInject, CleaScreInject, AdaptInject and TempBuffInject take no predip position, so
      ' Predip has no effect for these purposes.
-     kinject = String.Concat("* BindScreInject ", exec, " ", variableSampleVolName, " ", variableFlowRate, " ", variableDiss)
+     kinject = String.Concat("* BindScreInject ", exSampPos, " ", variableSampleVolName, " ", variableFlowRate, " ", variableDiss)
     Case _PURPOSE_SCREENING
      'cleaScreInject if adaptive wash is not used
      'adaptInject sample_pos sample_volume sample_flow sample_diss sample_adap_wash_pos sample_adap_wash_val if adaptive wash is used
@@ -150,10 +150,10 @@ Partial Public Class Sample
       ' Building the script also overwrites the AdaptiveWashPosition property with the parameter
       ' identifier.
       AdaptiveWashPosition = sampleVol.ParameterIdentifier
-      kinject = String.Concat("* AdaptInject ", exec, " ", variableSampleVolName, " ", variableFlowRate, " ", variableDiss, " ", AdaptiveWashPosition, " ", washValue)
+      kinject = String.Concat("* AdaptInject ", exSampPos, " ", variableSampleVolName, " ", variableFlowRate, " ", variableDiss, " ", AdaptiveWashPosition, " ", washValue)
       Exit Select
      Else
-      kinject = String.Concat("* CleaScreInject ", exec, " ", variableSampleVolName, " ", variableFlowRate, " ", variableDiss)
+      kinject = String.Concat("* CleaScreInject ", exSampPos, " ", variableSampleVolName, " ", variableFlowRate, " ", variableDiss)
      End If
 
     Case _PURPOSE_BUFFER_INJECTION
@@ -174,9 +174,9 @@ Partial Public Class Sample
      End If
      ' The argument order is solution A position, first contact value, sample position, sample
      ' volume, flow and second contact time.
-     kinject = String.Concat("* TempBuffInject ", mySampleA, " ", firstContactTimeValue, " ", exec, " ", variableSampleVolName, " ", variableFlowRate, " ", secondTimeValue)
+     kinject = String.Concat("* TempBuffInject ", mySampleA, " ", firstContactTimeValue, " ", exSampPos, " ", variableSampleVolName, " ", variableFlowRate, " ", secondTimeValue)
     Case Else
-     kinject = String.Concat("* Inject ", predipPos, " ", exec, " ", variableSampleVolName, " ", variableFlowRate, " ", variableDiss)
+     kinject = String.Concat("* Inject ", predipPos, " ", exSampPos, " ", variableSampleVolName, " ", variableFlowRate, " ", variableDiss)
    End Select
 
    If contactTimeVariable Then
