@@ -161,8 +161,8 @@ Partial Public Class Sample
      Dim mySampleA As String = sampleVol.ParameterIdentifier
      'This field data is read only and the value of this variable is equal to some function that need to be applied
      'to derived parameters... ( sample_flow and SampleA_first_contact_time)
-     Dim firstTime As Integer = CInt(SolutionAFirstContactTime * FlowRate / 60)
-     Dim firstContactTimeValue As String = firstTime.ToString
+     Dim firstVolume As Integer = CInt(SolutionAFirstContactTime * FlowRate / 60)
+     Dim firstVolumeValue As String = firstVolume.ToString
 
      Dim variableSolASecondContactTime As FieldData = DirectCast(GetDataClassifierObject(_DYN_DATA_SAMPLE_A_SECOND_CONTACT_TIME), FieldData)
      Dim secondTimeValue As String
@@ -172,9 +172,9 @@ Partial Public Class Sample
       Dim secondTime As Integer = SolutionASecondContactTime
       secondTimeValue = secondTime.ToString
      End If
-     ' The argument order is solution A position, first contact value, sample position, sample
+     ' The argument order is solution A position, first volume, sample position, sample
      ' volume, flow and second contact time.
-     kinject = String.Concat("* TempBuffInject ", mySampleA, " ", firstContactTimeValue, " ", exSampPos, " ", variableSampleVolName, " ", variableFlowRate, " ", secondTimeValue)
+     kinject = String.Concat("* TempBuffInject ", mySampleA, " ", firstVolumeValue, " ", exSampPos, " ", variableSampleVolName, " ", variableFlowRate, " ", secondTimeValue)
     Case Else
      kinject = String.Concat("* Inject ", predipPos, " ", exSampPos, " ", variableSampleVolName, " ", variableFlowRate, " ", variableDiss)
    End Select
