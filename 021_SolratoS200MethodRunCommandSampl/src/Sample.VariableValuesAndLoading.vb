@@ -367,9 +367,9 @@ Partial Public Class Sample
         Dim userDefinedvalue As Model.UserDefinedValues
         Dim columnName As String
         ' Each entry is keyed by column name, and its value must be a Model.UserDefinedValues.
-        For Me_Element As Integer = 0 To CInt(Me.UserDefinedColumns.Count - 1)
-            userDefinedvalue = CType(Me.UserDefinedColumns.Item(Me_Element).Value, Model.UserDefinedValues)
-            columnName = CType(Me.UserDefinedColumns.Item(Me_Element).Key, String)
+        For columnIndex As Integer = 0 To CInt(Me.UserDefinedColumns.Count - 1)
+            userDefinedvalue = CType(Me.UserDefinedColumns.Item(columnIndex).Value, Model.UserDefinedValues)
+            columnName = CType(Me.UserDefinedColumns.Item(columnIndex).Key, String)
 
             ' Predefined columns are checked first, so their data type is not used. The
             ' remaining columns are Number or, for any other type, String.
