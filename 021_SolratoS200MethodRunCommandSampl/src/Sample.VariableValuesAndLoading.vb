@@ -367,7 +367,7 @@ Partial Public Class Sample
         Dim userDefinedvalue As Model.UserDefinedValues
         Dim columnName As String
         ' Each entry is keyed by column name, and its value must be a Model.UserDefinedValues.
-        For columnIndex As Integer = 0 To CInt(Me.UserDefinedColumns.Count - 1)
+        For columnIndex As Integer = 0 To Me.UserDefinedColumns.Count - 1
             userDefinedvalue = CType(Me.UserDefinedColumns.Item(columnIndex).Value, Model.UserDefinedValues)
             columnName = CType(Me.UserDefinedColumns.Item(columnIndex).Key, String)
 
