@@ -21,10 +21,10 @@ Partial Public Class Sample
     ''' <summary>
     ''' Updates field data relating to solution A, e.g. field input boxes in the GUI.
     ''' </summary>
-    ''' <param name="useSolutionB">If true, solution A will be used in the sample command. 
+    ''' <param name="useSolutionA">If true, solution A will be used in the sample command. 
     ''' If False, it is not used and some of fields data will be deleted if necessary.</param>
     ''' <remarks></remarks>
-    Private Sub UpdateSolutionAFileds(ByVal useSolutionB As Boolean)
+    Private Sub UpdateSolutionAFileds(ByVal useSolutionA As Boolean)
 
         Dim du As DynamicDataDescriptor
         Dim vb As ValueBase
@@ -34,7 +34,7 @@ Partial Public Class Sample
         Dim constraints As KeyValueList = GetCurrentConstraints()
         Dim gvSettings As KeyValueList = GetCurrentSettings()
 
-        If (useSolutionB = True) Then
+        If (useSolutionA = True) Then
             ' Enabling the flanking solution again while its name entry exists changes
             ' nothing, so values already edited are kept and no second set of entries is made.
             If Not Me.DataClassifierObjectExists(_DYN_DATA_SAMPLE_A_NAME) Then
