@@ -610,21 +610,21 @@ Public Class DataManager
 		If Not _allowSaveAs Then Throw New ControlDataManagementException(ControlDataManagementExceptionType.FileOpenedAsReadOnly_CantSave)
 		If Not ConfirmAuditTrailChanges() Then Return
 
-		Dim NewFileName As TransactedFileWriter
-		' Get new filename
+		Dim NewWriter As TransactedFileWriter
+		' Get the new writer
 		Try
 			' The new writer is obtained before the old writer or reader is closed, so a
 			' failure here leaves the current file open and unchanged.
 			If _transactionWriter Is Nothing Then
-				NewFileName = New TransactedFileWriter(fileName, TransactedFileWriterModes.Create)
+				NewWriter = New TransactedFileWriter(fileName, TransactedFileWriterModes.Create)
 			ElseIf String.Compare(Path.GetFullPath(fileName), Path.GetFullPath(_transactionWriter.DestinationFile), True) = 0 Then
 				' Saving under the same path (full path, case-insensitive) reuses the writer
 				' that already holds the file. Clearing the field keeps the close below from
 				' closing it.
-				NewFileName = _transactionWriter
+				NewWriter = _transactionWriter
 				_transactionWriter = Nothing
 			Else
-				NewFileName = New TransactedFileWriter(fileName, TransactedFileWriterModes.Create)
+				NewWriter = New TransactedFileWriter(fileName, TransactedFileWriterModes.Create)
 			End If
 
 			ResultFileInformation.SetFileName(fileName)
@@ -641,7 +641,7 @@ Public Class DataManager
 				_transactionReader = Nothing
 			End If
 
-			_transactionWriter = NewFileName
+			_transactionWriter = NewWriter
 		Catch ex As UnauthorizedAccessException
 			Throw New FileIOException(FileIOExceptionType.UnauthorizedAccess)
 		Catch ex2 As Exception
