@@ -101,13 +101,13 @@ Public Class DataModifier
     End Function
 
     Public Function AddFileTag(ByVal tag As String) As FileTagItem
-        Dim eventItem As FileTagItem
+        Dim fileTag As FileTagItem
 
-        eventItem = New FileTagItem(tag)
-        _data.ResultFileInformation.FileTags.Add(eventItem)
+        fileTag = New FileTagItem(tag)
+        _data.ResultFileInformation.FileTags.Add(fileTag)
         _data.MakeDirty()
 
-        Return eventItem
+        Return fileTag
     End Function
 
     Public Function AddEvent(ByVal cycle As CycleItem, ByVal eventId As Integer, _
