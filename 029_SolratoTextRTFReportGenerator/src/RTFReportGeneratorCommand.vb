@@ -133,16 +133,16 @@ Friend Class SetResultCommand
             Throw New SyntaxException("Failed to parse: " & _argumentString)
         End If
 
-        Dim resultGroupName As Boolean = matches.Groups("path").Success
+        Dim resultIsPlainName As Boolean = matches.Groups("path").Success
         Dim result As String
-        If resultGroupName Then
+        If resultIsPlainName Then
             result = matches.Groups("path").Value
 
             ' An unquoted first token that starts with '.' or contains '\' is treated as a
             ' literal path. It is never evaluated, and it is not allowed in the one-parameter
             ' form.
             If result.StartsWith(".") OrElse result.IndexOf("\") >= 0 Then
-                resultGroupName = False
+                resultIsPlainName = False
             End If
         Else
             result = matches.Groups("quotedpath").Value
@@ -156,7 +156,7 @@ Friend Class SetResultCommand
             expressionValue = batchEvaluator.Evaluate(value)
             ' Only a plain unquoted name is evaluated to get the path. For example, "SetResult
             ' n 1+1" stores 2 under the string value of n.
-            If resultGroupName Then
+            If resultIsPlainName Then
                 Try
                     result = batchEvaluator.EvaluateString(result)
                 Catch ex As Exception
@@ -167,7 +167,7 @@ Friend Class SetResultCommand
             ' In the one-parameter form the same text is both the result name and the
             ' expression for its value. For example, "SetResult total" stores the value of
             ' total under "total".
-            If Not resultGroupName Then
+            If Not resultIsPlainName Then
                 Throw New SyntaxException("Invalid use of the one parameter form of SetResultCommand, use two parameters instead to be able to use paths")
             End If
 
