@@ -199,7 +199,7 @@ Module ArrayFunctions
         ' Values that are NA or errors are dropped along with their formatted text. The rest
         ' keep their original indexes, so gaps remain until Pack is called.
         Dim be As BatchEvaluator = caller
-        Dim arrayValueCount As Integer = 0
+        Dim removedValueCount As Integer = 0
         Dim t As Token = parameterArray(0)
 
         Dim av As ArrayVariable = Nothing
@@ -221,7 +221,7 @@ Module ArrayFunctions
                     ' The key must match the "name(index)" form under which formatted values
                     ' are stored.
                     be.FormattedVariableValues.Remove(AssembleArrayVariableName(av, ent.Key))
-                    arrayValueCount += 1
+                    removedValueCount += 1
                 End If
             Next
 
@@ -231,7 +231,7 @@ Module ArrayFunctions
             Throw New SyntaxException(t.GetString & " is not an array variable")
         End If
 
-        Return New Token(arrayValueCount)
+        Return New Token(removedValueCount)
     End Function
 
     ''' <summary>
