@@ -423,15 +423,15 @@ Friend Class DlgCls
         Dim subMethod As MDLSubMethod
         Dim batchEval As BatchEvaluator
         Dim TempResultFile As TempFile = New TempFile("td~")
-        Dim ChogiResFile As ResultFile
+        Dim ResultFileCopy As ResultFile
 
         Try
             ' The report is evaluated on a temporary copy of the current result file, so the live
             ' result file is never opened or changed by the evaluator.
             System.IO.File.Copy(ControlSoftware.GetResultFile().FileName, TempResultFile.TempFileName, True)
-            ChogiResFile = New ResultFile(TempResultFile.TempFileName, ControlSoftware.GetResultFile().FileName)
+            ResultFileCopy = New ResultFile(TempResultFile.TempFileName, ControlSoftware.GetResultFile().FileName)
 
-            batchEval = New BatchEvaluator(szReportDefFile, ChogiResFile)
+            batchEval = New BatchEvaluator(szReportDefFile, ResultFileCopy)
             batchEval.Run()
 
             ' No DownloadExpName means no variables are passed on, and False is returned.
