@@ -1092,11 +1092,11 @@ Public NotInheritable Class SampleDataHandler
         Dim positionCol As PositionGridColumn
         Dim dt As DataTable
         Dim assayStepIndexes As Collection(Of Int32)
-        Dim cellStyle As DataGridViewCell = Nothing
+        Dim cellTemplate As DataGridViewCell = Nothing
 
         Try
-            cellStyle = New DataGridViewTextBoxCell()
-            cellStyle.Style.BackColor = Color.White
+            cellTemplate = New DataGridViewTextBoxCell()
+            cellTemplate.Style.BackColor = Color.White
             dt = ds.Tables(DYNAMIC_TABLE_NAME)
             assayStepIndexes = GetAllAssayStepIndexes()
 
@@ -1105,7 +1105,7 @@ Public NotInheritable Class SampleDataHandler
                     typedCol = DirectCast(dt.Columns(loopIndex), TypedDataSetColumn)
                     Select Case typedCol.DataColumnType
                         Case DataColumnType.AssayStepIndex
-                            assayStepIndexCol = New AssayStepIndexGridColumn(loopIndex, cellStyle)
+                            assayStepIndexCol = New AssayStepIndexGridColumn(loopIndex, cellTemplate)
 
                             assayStepIndexCol.HeaderText = "Assay Step Index"
                             assayStepIndexCol.AutoSizeMode = DataGridViewAutoSizeColumnMode.AllCells
@@ -1129,7 +1129,7 @@ Public NotInheritable Class SampleDataHandler
                         Case DataColumnType.RowNumber
                             ' The row number column is hidden and is not in PositionColumnIndexes,
                             ' so UpdateColumnState never touches it.
-                            col = New PositionGridColumn(loopIndex, cellStyle)
+                            col = New PositionGridColumn(loopIndex, cellTemplate)
                             col.HeaderText = "Row Number"
                             col.AutoSizeMode = DataGridViewAutoSizeColumnMode.AllCells
                             col.MinimumWidth = 100
@@ -1145,7 +1145,7 @@ Public NotInheritable Class SampleDataHandler
                             End If
                         Case DataColumnType.FieldData
                             fieldValueCol = DirectCast(typedCol, FieldDataSetColumn)
-                            fieldCol = New FieldDataGridColumn(loopIndex, cellStyle)
+                            fieldCol = New FieldDataGridColumn(loopIndex, cellTemplate)
                             fieldCol.HeaderText = ds.Tables(0).Columns(loopIndex).Caption
                             fieldCol.AutoSizeMode = DataGridViewAutoSizeColumnMode.AllCells
                             fieldCol.MinimumWidth = 100
@@ -1164,7 +1164,7 @@ Public NotInheritable Class SampleDataHandler
                             ' Position columns are keyed by command name, so a second column with
                             ' the same name is not added.
                             If Not .Columns.Contains(GetPositionColumnName(posCol.CommandName)) Then
-                                positionCol = New PositionGridColumn(loopIndex, cellStyle)
+                                positionCol = New PositionGridColumn(loopIndex, cellTemplate)
                                 positionCol.HeaderText = posCol.CommandName & " Position"
                                 positionCol.AutoSizeMode = DataGridViewAutoSizeColumnMode.AllCells
                                 positionCol.MinimumWidth = 100
@@ -1185,9 +1185,9 @@ Public NotInheritable Class SampleDataHandler
                 Next
             End With
         Finally
-            If Not cellStyle Is Nothing Then
-                cellStyle.Dispose()
-                cellStyle = Nothing
+            If Not cellTemplate Is Nothing Then
+                cellTemplate.Dispose()
+                cellTemplate = Nothing
             End If
         End Try
 
