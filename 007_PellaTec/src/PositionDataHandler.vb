@@ -204,7 +204,7 @@ Public NotInheritable Class PositionDataHandler
     ''' Of all double selected positions the position indicator is blanked out,
     ''' </remarks>
     Private Shared Function Checkpositions(ByVal positionDS As DataSet) As Boolean
-        Dim positionsOk As Boolean = False
+        Dim conflictFound As Boolean = False
         ' Only unassigned sample rows on positions starting with R1 trigger the prompt. Answering
         ' No leaves the file unwritten.
         Dim unusedSolutions() As DataRow = positionDS.Tables(POSITION_TABLE).Select("Used= false AND Position Like 'R1%' AND Type = 'Sample'")
@@ -230,14 +230,14 @@ Public NotInheritable Class PositionDataHandler
             If positionDStemp.Tables(POSITION_TABLE).Select("Used= true AND " & _
                                                             "(Position ='" & _
                                                             EscapeFilterValue(unusedPositions(index).Item(POSITION_COLUMN).ToString) & "')").Length > 0 Then
-                ' A free row that shares a position with an assigned row is blanked. positionsOk
+                ' A free row that shares a position with an assigned row is blanked. conflictFound
                 ' is set when such a conflict is found and only controls the message.
                 unusedPositions(index).Item(POSITION_COLUMN) = " "
-                positionsOk = True
+                conflictFound = True
             End If
 
         Next
-        If positionsOk Then
+        If conflictFound Then
             MessageBox.Show(My.Resources.POSITION_CONFLICT, _
                             My.Application.Info.Title, _
                             MessageBoxButtons.OK, _
