@@ -201,7 +201,7 @@ Friend Class TextDlg
             ' Start movin' ==============================================================
             Const iMargin As Integer = 8
 
-            Dim lBtnTotalWidth As Integer
+            Dim lRequiredFormHeight As Integer
             Dim lClientRight As Integer = ClientRectangle.Width - (iMargin * 2)
 
             'MAIN TEXT
@@ -212,10 +212,10 @@ Friend Class TextDlg
             AdjustLabelSize(TextLbl, lClientRight)
 
             ' total window placement
-            lBtnTotalWidth = iMargin * 2 + TextLbl.Height + 37 + (Height - ClientSize.Height) + iMargin
+            lRequiredFormHeight = iMargin * 2 + TextLbl.Height + 37 + (Height - ClientSize.Height) + iMargin
             ' Top gap 16 + label + 37 panel + window frame + 8 bottom. For example, a 50 px label
             ' and a 39 px frame give 150, which is raised to the 160 minimum.
-            Height = Math.Max(FORM_MIN_HEIGHT_PX, lBtnTotalWidth)
+            Height = Math.Max(FORM_MIN_HEIGHT_PX, lRequiredFormHeight)
 
 
             'CONTINUE / CANCEL + CLOSE + FURTHER / HELP
