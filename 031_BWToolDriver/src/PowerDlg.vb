@@ -553,7 +553,7 @@ Friend Class PowerDlg
             ' The height is the status label bottom plus the 37-pixel button panel, an 8-pixel gap
             ' and the window border. For example, Top 150, Height 13 and a 30-pixel border give
             ' 238. The form is never made shorter than 160.
-            nRequiredFormHeight = StatusLbl.Top + StatusLbl.Height + 37 + 8 + (Me.Height - Me.ClientSize.Height)
+            nRequiredFormHeight = StatusLbl.Top + StatusLbl.Height + BTNS_PNL_HEIGHT_PX + 8 + (Me.Height - Me.ClientSize.Height)
             Me.Height = Math.Max(FORM_MIN_HEIGHT_PX, nRequiredFormHeight)
 
             BtnsPnl.Left = 0

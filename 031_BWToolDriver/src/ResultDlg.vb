@@ -197,7 +197,7 @@ Friend Class ResultDlg
 				_resultsTabControl.Width = ClientRectangle.Width - 16
 				' Leaves 37 pixels for the button panel, e.g. client height 511 gives 511 - 16 -
 				' 37 = 458.
-				_resultsTabControl.Height = ClientSize.Height - _resultsTabControl.Top - 37
+				_resultsTabControl.Height = ClientSize.Height - _resultsTabControl.Top - BTNS_PNL_HEIGHT_PX
 				
 				_resultsRichTextBox.Left = _resultsTabControl.Left + 8
 				' 27 pixels below the tab top keeps the text box clear of the tab headers.
@@ -209,7 +209,7 @@ Friend Class ResultDlg
 				_resultsRichTextBox.Left = 8
 				_resultsRichTextBox.Top = 16
 				_resultsRichTextBox.Width = ClientRectangle.Width - 16
-				_resultsRichTextBox.Height = ClientSize.Height - _resultsRichTextBox.Top - 37
+				_resultsRichTextBox.Height = ClientSize.Height - _resultsRichTextBox.Top - BTNS_PNL_HEIGHT_PX
 			End If
 			
 			BtnsPnl.Left = 0

@@ -212,7 +212,7 @@ Friend Class TextDlg
             AdjustLabelSize(TextLbl, lClientRight)
 
             ' total window placement
-            lRequiredFormHeight = iMargin * 2 + TextLbl.Height + 37 + (Height - ClientSize.Height) + iMargin
+            lRequiredFormHeight = iMargin * 2 + TextLbl.Height + BTNS_PNL_HEIGHT_PX + (Height - ClientSize.Height) + iMargin
             ' Top gap 16 + label + 37 panel + window frame + 8 bottom. For example, a 50 px label
             ' and a 39 px frame give 150, which is raised to the 160 minimum.
             Height = Math.Max(FORM_MIN_HEIGHT_PX, lRequiredFormHeight)

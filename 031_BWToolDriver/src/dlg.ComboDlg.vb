@@ -199,7 +199,7 @@ Friend Class ComboDlg
             HelpLbl.Height = 33
 
             ' buttonsarea
-            i = HelpLbl.Top + HelpLbl.Height + 37 + 8
+            i = HelpLbl.Top + HelpLbl.Height + BTNS_PNL_HEIGHT_PX + 8
             ' The client height is never below 160 pixels.
             Height = Math.Max(FORM_MIN_HEIGHT_PX, i) + (Height - ClientSize.Height)
             BtnsPnl.Left = 0
