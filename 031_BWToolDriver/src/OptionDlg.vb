@@ -218,7 +218,7 @@ Partial Friend Class OptionDlg
          HelpLbl.Left = TextLbl.Left
          HelpLbl.Width = WidthOfClientArea
          HelpLbl.Top = HelpLine.Top + 7
-         HelpLbl.Height = 33
+         HelpLbl.Height = HELP_LBL_HEIGHT_PX
 
          ' This adds the panel height (37), an 8-pixel gap and the border/title height (outer
          ' minus client).

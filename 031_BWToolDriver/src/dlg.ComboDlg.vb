@@ -196,7 +196,7 @@ Friend Class ComboDlg
             HelpLbl.Left = TextLbl.Left
             HelpLbl.Width = maxwidth
             HelpLbl.Top = HelpLine.Top + HelpLine.Height + 7
-            HelpLbl.Height = 33
+            HelpLbl.Height = HELP_LBL_HEIGHT_PX
 
             ' buttonsarea
             i = HelpLbl.Top + HelpLbl.Height + BTNS_PNL_HEIGHT_PX + 8
