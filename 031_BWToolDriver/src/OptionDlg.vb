@@ -222,7 +222,7 @@ Partial Friend Class OptionDlg
 
          ' This adds the panel height (37), an 8-pixel gap and the border/title height (outer
          ' minus client).
-         iMinHeightNecessary = HelpLbl.Top + HelpLbl.Height + BTNS_PNL_HEIGHT_PX + 8 + (Me.Size.Height - Me.ClientSize.Height)
+         iMinHeightNecessary = HelpLbl.Top + HelpLbl.Height + BTNS_PNL_HEIGHT_PX + MARG_HELP_BTN_TO_PNL_UP_PX + (Me.Size.Height - Me.ClientSize.Height)
 
          'Form size is nevertheless not smaller than 160
          Me.Height = Math.Max(FORM_MIN_HEIGHT_PX, iMinHeightNecessary)

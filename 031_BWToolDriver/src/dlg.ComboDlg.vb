@@ -199,7 +199,7 @@ Friend Class ComboDlg
             HelpLbl.Height = HELP_LBL_HEIGHT_PX
 
             ' buttonsarea
-            i = HelpLbl.Top + HelpLbl.Height + BTNS_PNL_HEIGHT_PX + 8
+            i = HelpLbl.Top + HelpLbl.Height + BTNS_PNL_HEIGHT_PX + MARG_HELP_BTN_TO_PNL_UP_PX
             ' The client height is never below 160 pixels.
             Height = Math.Max(FORM_MIN_HEIGHT_PX, i) + (Height - ClientSize.Height)
             BtnsPnl.Left = 0
