@@ -144,7 +144,7 @@ Public Class LedLastCurrentDialog
         End Try
     End Sub
 
-    Private Sub _lightLink_Stdout(ByVal sender As Object, _
+    Private Sub _ledLastCurrentLink_Stdout(ByVal sender As Object, _
         ByVal e As AxBCOMLNKLib._DBComLnkEvents_StdoutEvent) _
         Handles _ledLastCurrentLink.Stdout
         Try
