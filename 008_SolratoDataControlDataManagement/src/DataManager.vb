@@ -373,7 +373,7 @@ Public Class DataManager
 	Public Sub OpenResultFile(ByVal fileName As String)
 		Dim CycleItem As CycleItem
 		Dim CycleNumber As Integer
-		Dim CycleName As String
+		Dim CompatibilityClass As String
 		Dim Descriptor As Integer
 		Dim FileGuids As New Hashtable
 		' Start as read-only with the final save marked done; each flag is raised only by the
@@ -460,15 +460,15 @@ Public Class DataManager
 			End Select
 
 			' Check for compatability
-			CycleName = Space(100)
+			CompatibilityClass = Space(100)
 			' The buffer is 100 spaces and the return value is the length actually used; a
 			' negative value leaves the padded buffer, which then fails the name check below.
-			Return_Value = Bdata2.dRFFileGetCompability(ResultFile, CycleName, CycleName.Length, Descriptor)
-			If Return_Value >= 0 Then CycleName = CycleName.Substring(0, Return_Value)
+			Return_Value = Bdata2.dRFFileGetCompability(ResultFile, CompatibilityClass, CompatibilityClass.Length, Descriptor)
+			If Return_Value >= 0 Then CompatibilityClass = CompatibilityClass.Substring(0, Return_Value)
 			' Only "Result File" (any case) with a descriptor no higher than 12 is accepted,
 			' the same pair InternalSaveResultFile writes, so files from this code always
 			' pass.
-			If Descriptor > COMPATIBILITY_VERSION Or Not CycleName.ToUpper.Equals("Result File".ToUpper) Then
+			If Descriptor > COMPATIBILITY_VERSION Or Not CompatibilityClass.ToUpper.Equals("Result File".ToUpper) Then
 				Throw New FileIOException(FileIOExceptionType.BadFileType)
 			End If
 
