@@ -365,7 +365,7 @@ Public NotInheritable Class RunInformation
         Dim evaluationPAurpose As String
         Dim adapativeWashSolution As Boolean
         Dim useSingleCyckeKinetics As Boolean
-        Dim ekvilibrationTime As Boolean
+        Dim highViscositySolution As Boolean
         Dim useExtraWashWithBuffer As Boolean
         Dim numberOfKinjects As Integer
         Dim mixStabilizationTime As String = Nothing
@@ -499,9 +499,7 @@ Public NotInheritable Class RunInformation
                         extraWash = ""
                     End If
                     predip = regenerationCommand.Predip
-                    ' ekvilibrationTime holds the HighViscositySolution flag and is printed
-                    ' under the label "High viscosity".
-                    ekvilibrationTime = regenerationCommand.HighViscositySolution
+                    highViscositySolution = regenerationCommand.HighViscositySolution
                     verify = regenerationCommand.Verify(verifyHintUpdate)
                     With sb
                         .Append("     Name                        = " & commandName & Environment.NewLine)
@@ -512,7 +510,7 @@ Public NotInheritable Class RunInformation
                         .Append("     Flow path                   = " & flowPath & Environment.NewLine)
                         .Append("     Flow rate                   = " & flowRate & Environment.NewLine)
                         .Append("     Predip                      = " & predip.ToString() & Environment.NewLine)
-                        .Append("     High viscosity              = " & ekvilibrationTime.ToString() & Environment.NewLine)
+                        .Append("     High viscosity              = " & highViscositySolution.ToString() & Environment.NewLine)
                         .Append("     Use stabilization period    = " & useStabilizationPeriod.ToString & ", " & stabilizationTime & Environment.NewLine)
                         .Append("     Use extra wash              = " & useExtraWash.ToString & ", " & extraWash & Environment.NewLine)
                         .Append("     Verified                    = " & verify.ToString & Environment.NewLine)
