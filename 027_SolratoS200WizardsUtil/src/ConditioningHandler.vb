@@ -562,26 +562,26 @@ Friend Class ConditioningHandler
     ''' them.
     ''' </summary>
     Private Sub BagHandler(ByVal readFromBag As Boolean)
-        Dim noChipName As String = ""
+        Dim chipName As String = ""
         Dim currentBag As XmlBag = GetOrCreateBag("ConditioningBag")
         'This skips the read the bag information if a new chip is set.
         If readFromBag = False Then
             If _currentChip IsNot Nothing Then
-                noChipName = _currentChip.Name
+                chipName = _currentChip.Name
             Else
-                noChipName = ""
+                chipName = ""
             End If
-            currentBag.SetString("ChipName", noChipName)
+            currentBag.SetString("ChipName", chipName)
             currentBag.SetBoolean("UseConditioning", Me.UseConditioning)
         Else
-            noChipName = currentBag.GetString("ChipName", noChipName)
+            chipName = currentBag.GetString("ChipName", chipName)
             ' Cleared first so that an empty or unknown chip name leaves no chip selected.
             _currentChip = Nothing
-            If noChipName IsNot Nothing AndAlso noChipName.Length > 0 Then
+            If chipName IsNot Nothing AndAlso chipName.Length > 0 Then
                 ' The stored name is matched against the chips the application offers. A chip
                 ' no longer offered is treated as no chip.
                 For Each aChip As Chip In ApplicationManager.PossibleChips
-                    If aChip.Name = noChipName Then
+                    If aChip.Name = chipName Then
                         _currentChip = aChip
                         Exit For
                     End If
