@@ -572,7 +572,7 @@ Public Class XmlBagCollection
 
         Dim res As String = ""
         If node("Properties") IsNot Nothing Then
-            res = node("Properties")("Software").InnerText.ToString
+            res = node("Properties")("Software").InnerText
         End If
 
         ' A missing fileType falls back to "generic".
