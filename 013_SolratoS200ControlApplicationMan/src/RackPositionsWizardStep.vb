@@ -572,8 +572,7 @@ Friend Class RackPositionsWizardStep
 
                 ' No CurrentCell, get it a cell to stand on if there are any cells to stand on
                 If Not .CurrentCell.HasCurrentCell Then
-                    ' _POSITIONS_COLUMN is 1, so this goes to row 1, column 1, the first data row.
-                    .CurrentCell.MoveTo(_POSITIONS_COLUMN, _POSITIONS_COLUMN)
+                    .CurrentCell.MoveTo(_HEADLINE_ROW + _ROW_OFFSET, _POSITIONS_COLUMN)
                 End If
 
                 ResizeGrid()
@@ -990,7 +989,7 @@ Friend Class RackPositionsWizardStep
         If selectedVial.IsUsed AndAlso TypeOf selectedVial.Tag Is MDLMethodPosition Then
             Dim selectedRow As Integer = _gridMDLPositions.IndexOf(selectedVial.Tag)
             If selectedRow >= 0 Then
-                SelectGridRow(selectedRow + 1) 'Correct offset
+                SelectGridRow(selectedRow + _ROW_OFFSET)
             End If
         End If
     End Sub 'SelectGridRowFromVial
@@ -1140,7 +1139,7 @@ Friend Class RackPositionsWizardStep
         If Not selectedPosition Is Nothing Then
             num = _gridMDLPositions.IndexOf(selectedPosition)
             If num >= 0 AndAlso num < _gridMDLPositions.Count Then
-                _grid.CurrentCell.MoveTo(num + 1, _POSITIONS_COLUMN)
+                _grid.CurrentCell.MoveTo(num + _ROW_OFFSET, _POSITIONS_COLUMN)
             End If
         End If
 
