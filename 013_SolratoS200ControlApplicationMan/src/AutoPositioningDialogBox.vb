@@ -264,7 +264,7 @@ Friend Class AutoPositioningDialogBox
         ' Columns are sized to their text first. The color column is then widened to the color
         ' list so the drop-down entries fit.
         _grid.ColWidths.ResizeToFit(GridRangeInfo.Cells(0, 0, _grid.RowCount, _grid.ColCount))
-        _grid.ColWidths(2) = _colorListBox.Width
+        _grid.ColWidths(_REGION_GRID_COLOR_COLUMN) = _colorListBox.Width
 
         _grid.EndUpdate()
 
