@@ -125,7 +125,7 @@ Public Class CycleRunDialog
         Try
             Me.Close()
         Catch ex As Exception
-            ExceptionManager.Instance.ShowDialog(CType(Me, System.Windows.Forms.Form), ex)
+            ExceptionManager.Instance.ShowDialog(Me, ex)
         End Try
     End Sub
 
