@@ -873,19 +873,19 @@ Public Class Enhancement
 
         result += VerifyFieldData(runMode, _DYN_DATA_SOLUTION_NAME, "", _VERIFY_MESSAGE_SECTION, _VERIFY_MESSAGE_SOLUTION, fieldList, methodValues, userDefinedVariables, message)
 
-        Dim solutionIsOK As Integer = result
+        Dim resultBeforeContactTime As Integer = result
         result += VerifyFieldData(runMode, _DYN_DATA_CONTACT_TIME, "", _VERIFY_MESSAGE_SECTION, _VERIFY_MESSAGE_CONTACT_TIME, fieldList, methodValues, userDefinedVariables, message)
 
         Dim contactTimeFailed, flowRateFailed As Boolean
-        ' solutionIsOK holds the count from before the contact-time check, so a change means
-        ' contact time failed. flowIsOK does the same for the flow rate.
-        If solutionIsOK <> result Then
+        ' resultBeforeContactTime holds the count from before the contact-time check, so a change means
+        ' contact time failed. resultBeforeFlowRate does the same for the flow rate.
+        If resultBeforeContactTime <> result Then
             contactTimeFailed = True
         End If
-        Dim flowIsOK As Integer = result
+        Dim resultBeforeFlowRate As Integer = result
 
         result += VerifyFieldData(runMode, _DYN_DATA_FLOW_RATE, "", _VERIFY_MESSAGE_SECTION, _VERIFY_MESSAGE_FLOW_RATE, fieldList, methodValues, userDefinedVariables, message)
-        If flowIsOK <> result Then
+        If resultBeforeFlowRate <> result Then
             flowRateFailed = True
         End If
 
