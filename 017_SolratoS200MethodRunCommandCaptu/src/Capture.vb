@@ -1137,12 +1137,11 @@ Public Class Capture
 		                                   methodValues, _
 		                                   userDefinedVariables, _
 		                                   message)
-		Dim contactTimeIsVariableFlag, flowRateIsVariableFlag As Boolean
+		Dim contactTimeFailed, flowRateFailed As Boolean
 		' These flags are set when that field's verification added a failure, by comparing the
-		' running fail count before and after. Despite the names, they do not reflect
-		' IsVariable.
+		' running fail count before and after.
 		If volFailCount <> verifyFailCount Then
-			contactTimeIsVariableFlag = True
+			contactTimeFailed = True
 		End If
 		volFailCount = verifyFailCount
 		verifyFailCount += VerifyFieldData(runMode, _
@@ -1156,7 +1155,7 @@ Public Class Capture
 		                                   message)
 		
 		If volFailCount <> verifyFailCount Then
-			flowRateIsVariableFlag = True
+			flowRateFailed = True
 		End If
 		' Verify FlowPath
 		verifyFailCount += VerifyFlowPath(runMode, _
@@ -1167,7 +1166,7 @@ Public Class Capture
 		                                   userDefinedVariables, _
 		                                   message)
 		' Only verify volume if both contact time and flow rate passed verification
-		If Not contactTimeIsVariableFlag And Not flowRateIsVariableFlag Then
+		If Not contactTimeFailed And Not flowRateFailed Then
 
 			verifyFailCount += VerifyVolume(runMode, _
 			                                _VERIFY_MESSAGE_SECTION, _
