@@ -1114,7 +1114,7 @@ Public Class Capture
 
 	Private Function VerifyMethodVariables(ByVal runMode As Boolean, ByVal fieldList As KeyValueList, ByVal methodValues As KeyValueList, ByVal userDefinedVariables As StringCollection, ByRef message As StringBuilder) As Boolean
 		Dim verifyFailCount As Integer
-		Dim volFailCount As Integer
+		Dim failCountBefore As Integer
 
 		verifyFailCount = 0
 		verifyFailCount += VerifyFieldData(runMode, _
@@ -1127,7 +1127,7 @@ Public Class Capture
 		                                   userDefinedVariables, _
 		                                   message)
 		' Snapshot of the fail count, so the next check can tell whether it added a failure.
-		volFailCount = verifyFailCount
+		failCountBefore = verifyFailCount
 		verifyFailCount += VerifyFieldData(runMode, _
 		                                   _DYN_DATA_CONTACT_TIME, _
 		                                   "", _
@@ -1140,10 +1140,10 @@ Public Class Capture
 		Dim contactTimeFailed, flowRateFailed As Boolean
 		' These flags are set when that field's verification added a failure, by comparing the
 		' running fail count before and after.
-		If volFailCount <> verifyFailCount Then
+		If failCountBefore <> verifyFailCount Then
 			contactTimeFailed = True
 		End If
-		volFailCount = verifyFailCount
+		failCountBefore = verifyFailCount
 		verifyFailCount += VerifyFieldData(runMode, _
 		                                   _DYN_DATA_FLOW_RATE, _
 		                                   "", _
@@ -1154,7 +1154,7 @@ Public Class Capture
 		                                   userDefinedVariables, _
 		                                   message)
 		
-		If volFailCount <> verifyFailCount Then
+		If failCountBefore <> verifyFailCount Then
 			flowRateFailed = True
 		End If
 		' Verify FlowPath
