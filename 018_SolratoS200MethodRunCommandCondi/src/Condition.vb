@@ -1368,7 +1368,7 @@ Public Class Condition
         Dim verified As Boolean = True
         Dim reportpointNameList As KeyValueList
         ' Read report point and test if they are available
-        Dim testAdditionalConditions As Boolean
+        Dim baselineFound As Boolean
 
         reportpointNameList = Me.CycleReference.GetReportPointsNames(Me.Id)
 
@@ -1383,7 +1383,7 @@ Public Class Condition
         ' Test must detect whether the a base line exists before the desired report point containing the desired
         ' flow path (only for relative responses)
         If Me.responseType1 = ResponseType.relative Then
-            testAdditionalConditions = False
+            baselineFound = False
             Dim counter As Integer
             ' The report point list is walked in order until the referenced point is reached. A
             ' baseline counts only if it appears strictly before that point. For example, with [A
@@ -1397,11 +1397,11 @@ Public Class Condition
                 End If
                 If Me.CycleReference.IsReportPointBaseLine(CStr(reportpointNameList.Item(counter).Key)) Then
                     ' Base line found before report point
-                    testAdditionalConditions = True
+                    baselineFound = True
                 End If
             Next
             ' Check if all tests succeded
-            If testAdditionalConditions = False Then
+            If baselineFound = False Then
                 message.Append(Me.GuiName + ": Report point 1 could not be set as relative response," _
                                 + Environment.NewLine + "because there is no baseline report point to relate to.")
                 message.Append(Environment.NewLine)
@@ -1425,7 +1425,7 @@ Public Class Condition
             ' Test must detect whether the a base line exists before the desired report point containing the desired
             ' flow path (only for relative responses)
             If Me.responseType2 = ResponseType.relative Then
-                testAdditionalConditions = False
+                baselineFound = False
                 Dim counter As Integer
                 For counter = 0 To reportpointNameList.Count - 1
                     If CStr(reportpointNameList.Item(counter).Key).Equals(Me.reportPointId2) Then
@@ -1434,11 +1434,11 @@ Public Class Condition
                     End If
                     If Me.CycleReference.IsReportPointBaseLine(CStr(reportpointNameList.Item(counter).Key)) Then
                         ' Base line found before report point
-                        testAdditionalConditions = True
+                        baselineFound = True
                     End If
                 Next
                 ' Check if all tests succeded
-                If testAdditionalConditions = False Then
+                If baselineFound = False Then
                     message.Append(Me.GuiName + ": Report point 2 could not be set as relative response," _
                                     + Environment.NewLine + "because there is no baseline report point to relate to.")
                     message.Append(Environment.NewLine)
@@ -1461,7 +1461,7 @@ Public Class Condition
             End If
 
             If Me.additionalResponseType1 = ResponseType.relative Then
-                testAdditionalConditions = False
+                baselineFound = False
                 Dim counter As Integer
                 For counter = 0 To reportpointNameList.Count - 1
                     If CStr(reportpointNameList.Item(counter).Key).Equals(Me.additionalReportPointId1) Then
@@ -1470,11 +1470,11 @@ Public Class Condition
                     End If
                     If Me.CycleReference.IsReportPointBaseLine(CStr(reportpointNameList.Item(counter).Key)) Then
                         ' Base line found before report point
-                        testAdditionalConditions = True
+                        baselineFound = True
                     End If
                 Next
                 ' Check if all tests succeded
-                If testAdditionalConditions = False Then
+                If baselineFound = False Then
                     message.Append(Me.GuiName + ": Report point 3 could not be set as relative response," _
                                     + Environment.NewLine + "because there is no baseline report point to relate to.")
                     message.Append(Environment.NewLine)
@@ -1490,7 +1490,7 @@ Public Class Condition
                 End If
 
                 If Me.additionalResponseType2 = ResponseType.relative Then
-                    testAdditionalConditions = False
+                    baselineFound = False
                     Dim counter As Integer
                     For counter = 0 To reportpointNameList.Count - 1
                         If CStr(reportpointNameList.Item(counter).Key).Equals(Me.additionalReportPointId2) Then
@@ -1499,11 +1499,11 @@ Public Class Condition
                         End If
                         If Me.CycleReference.IsReportPointBaseLine(CStr(reportpointNameList.Item(counter).Key)) Then
                             ' Base line found before report point
-                            testAdditionalConditions = True
+                            baselineFound = True
                         End If
                     Next
                     ' Check if all tests succeded
-                    If testAdditionalConditions = False Then
+                    If baselineFound = False Then
                         message.Append(Me.GuiName + ": Report point 4 could not be set as relative response," _
                                         + Environment.NewLine + "because there is no baseline report point to relate to.")
                         message.Append(Environment.NewLine)
