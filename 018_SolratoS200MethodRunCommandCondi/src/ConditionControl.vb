@@ -446,7 +446,7 @@ Public Class ConditionControl
         Dim thnStat As Condition.thenStatementType
         Dim logOpr As Condition.logicalOperandType
         Dim offSet As Condition.offsetType
-        Dim us As String
+        Dim reportPointId As String
         Dim i As Integer
 
         If TypeOf itemData Is Condition.ResponseType Then
@@ -552,9 +552,9 @@ Public Class ConditionControl
         ElseIf TypeOf itemData Is String Then
             ' Report point ids are matched with String.Equals, which is ordinal and
             ' case-sensitive.
-            us = CType(itemData, String)
+            reportPointId = CType(itemData, String)
             For i = 0 To currentComboBox.Items.Count - 1
-                If (CType(CType(currentComboBox.Items(i), ComboBoxItemData).itemData, String).Equals(us)) Then
+                If (CType(CType(currentComboBox.Items(i), ComboBoxItemData).itemData, String).Equals(reportPointId)) Then
                     currentComboBox.SelectedIndex = i
                 End If
             Next
