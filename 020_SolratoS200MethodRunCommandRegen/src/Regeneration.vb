@@ -1053,7 +1053,7 @@ Public Class Regeneration
         ' The user can change the sample volume by selecting a lower contact time. But Not less than
         ' the same values specified in the MDL script. At the moment MDL has 20 and 40 as sample volumes.
         Dim mdlMinimum As Integer
-        Dim dummy2 As Integer
+        Dim mdlMaximum As Integer
 
         Dim sampleClass As String = CommandSample.Sample.ClassName
         sampleSpecificInformation = CType(CycleReference.GetCommandSpecificValues(Cycle.searchOrder.searchNearestBefore, _
@@ -1063,9 +1063,9 @@ Public Class Regeneration
                                                                        methodValues), CommandSample.SampleSpecificInformation)
 
         If HighViscositySolution Then
-            MethodManager.Instance.CmdIfcReader.GetVolRange(_MDL_V_REGEN, mdlMinimum, dummy2, 3)
+            MethodManager.Instance.CmdIfcReader.GetVolRange(_MDL_V_REGEN, mdlMinimum, mdlMaximum, 3)
         Else
-            MethodManager.Instance.CmdIfcReader.GetVolRange(_MDL_REGEN, mdlMinimum, dummy2, 3)
+            MethodManager.Instance.CmdIfcReader.GetVolRange(_MDL_REGEN, mdlMinimum, mdlMaximum, 3)
         End If
 
         ' Without sample specific information, the MDL minimum for the chosen variant is used.
