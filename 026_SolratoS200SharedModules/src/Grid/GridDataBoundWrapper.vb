@@ -1549,8 +1549,8 @@ Namespace Grid
         Public Sub ClearSortingColumns()
             _sortingColumns.Clear()
             ' Sort signs are reset in header row 1, matching ColumnSortHandler.
-            For numberOfProduct As Integer = 1 To _grid.Model.ColCount
-                _grid.Model(1, numberOfProduct).Tag = SortOrder.None
+            For columnIndex As Integer = 1 To _grid.Model.ColCount
+                _grid.Model(1, columnIndex).Tag = SortOrder.None
             Next
         End Sub
 #End Region
