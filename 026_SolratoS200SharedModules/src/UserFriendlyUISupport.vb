@@ -133,7 +133,7 @@ Public Class SaveFileDialogAPI
                                ByVal usePropertiesFrom As System.Windows.Forms.SaveFileDialog, _
                                Optional ByVal fileOkHandler As System.ComponentModel.CancelEventHandler = Nothing) As DialogResult
 
-        Dim parentDisabled As Boolean
+        Dim parentWasEnabled As Boolean
         Dim dialogToPass As New Solrato.Windows.Forms.CloseableCommonDialog
 
         'Save current directory path                                   
@@ -151,7 +151,7 @@ Public Class SaveFileDialogAPI
         ' The sequence is necessary to for the dialogBox to be modeless correctly on multimonitor system.
 
         ' Disable the owner
-        parentDisabled = parent.Enabled
+        parentWasEnabled = parent.Enabled
 
         'Set this to something thats not the same as parent's handle,
         'otherwise we get the infamous Invalid Stream Handle again.
@@ -313,7 +313,7 @@ Public Class SaveFileDialogAPI
             End If
             ' This restores the Enabled value read before disabling, so a parent that was already
             ' disabled stays disabled.
-            parent.Enabled = parentDisabled
+            parent.Enabled = parentWasEnabled
             parent.RemoveOwnedForm(dialogToPass)
 
             dialogToPass.Owner = Nothing
