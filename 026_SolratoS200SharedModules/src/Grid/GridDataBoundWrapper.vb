@@ -2181,7 +2181,7 @@ PasteFinished:
         Private Sub ClipboardCopy(ByVal fulltable As Boolean)
             'Copy either the selection or the whole table.			
             Dim rangeInfoToBeCopied As GridRangeInfo
-            Dim addNewLine As Boolean
+            Dim firstCellInRow As Boolean
             Dim sb As New System.Text.StringBuilder
             If Not fulltable Then
                 ' Get the current slection range.				
@@ -2218,14 +2218,14 @@ PasteFinished:
                         ' displayed text, such as a format set with SetColumnNumericalFormat, not
                         ' the raw value.
                         If Not _grid.Model.Rows.Hidden(rowIndex) Then
-                            addNewLine = True
+                            firstCellInRow = True
                             For columnIndex = rangeInfoToBeCopied.Left To rangeInfoToBeCopied.Right
                                 If Not _grid.Model.Cols.Hidden(columnIndex) Then
                                     ' Add a tab delimiter to the current text.								
-                                    If Not addNewLine Then
+                                    If Not firstCellInRow Then
                                         sb.Append(ControlChars.Tab)
                                     Else
-                                        addNewLine = False
+                                        firstCellInRow = False
                                     End If
                                     ' Add the content of the cell.								
                                     sb.Append(_grid(rowIndex, columnIndex).FormattedText)
