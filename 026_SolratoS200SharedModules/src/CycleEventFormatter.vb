@@ -78,7 +78,7 @@ Public Class CycleEventFormatter
 
         ' Parameters
         Dim concentration As String = _notAvailable_st 'c
-        Dim barWidth As Integer = 0 'e
+        Dim exitCode As Integer = 0 'e
         Dim activeSolution As String = _notAvailable_st 'p
         Dim activeSolution2 As String = _notAvailable_st 'p
         Dim activeSolution3 As String = _notAvailable_st 'p
@@ -109,8 +109,8 @@ Public Class CycleEventFormatter
                         ' day, so .5 is noon.
                         eventDateTime = Date.FromOADate(System.Double.Parse(value, System.Globalization.NumberStyles.Float, Globalization.NumberFormatInfo.InvariantInfo))
                     Case "e"
-                        ' Packs two counts, value \ 256 and the remainder; see event 22.
-                        barWidth = CInt(value)
+                        ' The exit code, packed as module id * 256 + code; see event 22.
+                        exitCode = CInt(value)
                     Case "f"
                         volumeInNanoLiter = System.Double.Parse(value, System.Globalization.NumberStyles.Float, Globalization.NumberFormatInfo.InvariantInfo)
                     Case "i"
@@ -238,11 +238,11 @@ Public Class CycleEventFormatter
 
             Case EV_EXITCODE
                 ' E.g. 1000 gives 3 and 232, shown as "003:232".
-                Dim time_read As Integer = barWidth \ 256
-                Dim time_left As Integer = barWidth - (time_read * 256)
-                Dim sTime As String = String.Format("{0:000}:{1:000}", time_read, time_left)
+                Dim moduleId As Integer = exitCode \ 256
+                Dim moduleCode As Integer = exitCode - (moduleId * 256)
+                Dim exitCodeText As String = String.Format("{0:000}:{1:000}", moduleId, moduleCode)
                 s = GetResourceString(CStr(eventId))
-                Return System.String.Format(s, sTime, rackPosition)
+                Return System.String.Format(s, exitCodeText, rackPosition)
 
             Case EV_ERROR
                 s = GetResourceString(CStr(eventId))
