@@ -309,7 +309,7 @@ Public Class CaptureControl
 #Region " Event handlers "
 
     ' Control event handlers
-    Private Sub _enhancementSolutionTextBox_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles _captureSolutionTextBox.TextChanged
+    Private Sub _captureSolutionTextBox_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles _captureSolutionTextBox.TextChanged
         Try
             ' Avoid changing the value with the setting initiated from updating the UI
             If Not Me._uiUpdateInProgress Then
