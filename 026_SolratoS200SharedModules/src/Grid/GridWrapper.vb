@@ -234,7 +234,7 @@ Namespace Grid
 						'flips between the two modes.. it should be changed so that the second click is always a decending click
 						sortdirection = CType(_grid.Item(_grid.Rows.HeaderCount, sortcol).Tag, Integer)
 					Else
-						sortdirection = 0 'ascending
+						sortdirection = ListSortDirection.Ascending
 					End If
 				ElseIf (userDefinedDirection = GridSortDirection.Flip) Then
 					' Flip reverses the direction stored in the header cell's Tag by the previous
