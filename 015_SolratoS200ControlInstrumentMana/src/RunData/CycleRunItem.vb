@@ -766,7 +766,7 @@ Namespace RunData
                 _log.Debug("AddData2Curve: " & upperLine)
             End If
             Dim runCurve As CurveRunItem
-            Dim isDataAdded As Boolean
+            Dim dataReduction As Boolean
             Try
                 Dim data As New CurveDataPackage(line)
 
@@ -788,13 +788,13 @@ Namespace RunData
                     _lastXnotFiltered(runCurve.CurveId) += (data.XValues.Length * runCurve.DeltaX / 1000)
                     Dim filteredData As CurveDataPackage = runCurve.FilterData(data)
                     If Not filteredData Is Nothing Then
-                        runCurve.AddCurveData(filteredData, isDataAdded)
+                        runCurve.AddCurveData(filteredData, dataReduction)
                     End If
                 Else
-                    runCurve.AddCurveData(data, isDataAdded)
+                    runCurve.AddCurveData(data, dataReduction)
                 End If
-                If isDataAdded Then
-                    ' Event 19 marks new data on the curve: "x<name>", plus ";c<flowcell>" and
+                If dataReduction Then
+                    ' Event 19 marks data reduction on the curve: "x<name>", plus ";c<flowcell>" and
                     ' ";o<spot>" when they are set.
                     Dim filetrInfo As String = "x" & runCurve.Curve.CurveName
                     If Not runCurve.Curve.FlowCell = "" Then
@@ -1231,8 +1231,8 @@ Namespace RunData
                 If curve.FilterRequested Then
                     curveDataPackage = curve.FlushFilterData
                     If Not curveDataPackage Is Nothing Then
-                        ' isDataAdded is ignored here, so flushed data raises no event 19 and no
-                        ' reference update.
+                        ' The data reduction flag is ignored here, so flushed data raises no
+                        ' event 19 and no reference update.
                         curve.AddCurveData(curveDataPackage, dummy)
                     End If
                 End If
