@@ -233,7 +233,7 @@ Namespace RunData
 
             Dim singleParameter As String
             Select Case id
-                Case 84
+                Case BiaEvent.EV_INJID
                     ' Event 84 only registers injection ids and is not stored as a cycle event.
                     ' Each id is queued for the next start, end and dissociation event.
                     Dim injectedSubstance As String = GenerateInjectionIdSequenceNumbers(CycleEventItem.GetParameter(parameters, "I"), "#")
@@ -249,8 +249,8 @@ Namespace RunData
                     _injectionDissociationPending = False
                     Return Nothing
 
-                Case 33, _
-                        62
+                Case BiaEvent.EV_INJECT_START, _
+                        BiaEvent.EV_EXTINJ_START
 
                     ' This follows the same rule as event 84: an unconsumed dissociation id from
                     ' the previous start is discarded.
@@ -266,16 +266,16 @@ Namespace RunData
                     End If
                     AddEventDataToRefSub(time)
 
-                Case 34, _
-                        35, _
-                        63, _
-                        64
+                Case BiaEvent.EV_INJECT_READY, _
+                        BiaEvent.EV_INJECT_STOP, _
+                        BiaEvent.EV_EXTINJ_STOP, _
+                        BiaEvent.EV_EXTINJ_READY
                     If _injectionEndIds.Length > 0 Then
                         parameters &= ";i" & RemoveFirst(_injectionEndIds)
                     End If
                     AddEventDataToRefSub(time)
 
-                Case 37
+                Case BiaEvent.EV_DISSOC_READY
                     ' A dissociation event gets an id only when a start event armed it. The flag
                     ' is cleared afterwards in either case.
                     If _injectionDissociationPending = True AndAlso _
@@ -285,7 +285,7 @@ Namespace RunData
                     AddEventDataToRefSub(time)
                     _injectionDissociationPending = False
 
-                Case 27
+                Case BiaEvent.EV_FLOWPATH
                     For Each singleParameter In parameters.Split(";".ToCharArray)
                         If singleParameter.StartsWith("c") OrElse _
                             singleParameter.StartsWith("C") Then
@@ -298,7 +298,7 @@ Namespace RunData
                         End If
                     Next
 
-                Case 28
+                Case BiaEvent.EV_FLOW
                     For Each singleParameter In parameters.Split(";".ToCharArray)
                         If singleParameter.StartsWith("f") OrElse _
                             singleParameter.StartsWith("F") Then
@@ -317,7 +317,7 @@ Namespace RunData
                             Exit For
                         End If
                     Next
-                Case 82
+                Case BiaEvent.EV_DEBUG
                     If parameters.StartsWith("x") OrElse parameters.StartsWith("X") Then
                         _InstrumentSWLog.Debug(time.ToString + " " + parameters.Substring(1))
                     Else
@@ -325,7 +325,7 @@ Namespace RunData
                     End If
                     ' Event 82 only goes to the instrument log and is not stored as a cycle event.
                     Return Nothing
-                Case 113
+                Case BiaEvent.EV_FLANKING_SOLUTION_START
                     AddEventDataToRefSub(time)
             End Select
 
@@ -803,7 +803,7 @@ Namespace RunData
                     If Not runCurve.Curve.Spot = "" Then
                         filetrInfo = filetrInfo & ";o" & runCurve.Curve.Spot
                     End If
-                    AddEvent(19, runCurve.LastX, filetrInfo, True)
+                    AddEvent(BiaEvent.EV_DATAREDUCTION, runCurve.LastX, filetrInfo, True)
                 End If
                 ' Cycle data added, must check data for reference subtraction
                 UpdateReferenceCurves(runCurve)
