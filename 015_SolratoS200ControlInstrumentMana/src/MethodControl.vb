@@ -909,7 +909,7 @@ Public Class MethodControl
             InstrumentManager.Instance.State.SensorgramState = SensorgramState.IDLE
             ' InvariantInfo keeps the stored temperature text independent of the user's number
             ' format.
-            Me.runData.AddEvent(13, "t" & InstrumentManager.Instance.InstrumentStateMonitor.ActualTemperature.ToString(Globalization.NumberFormatInfo.InvariantInfo))
+            Me.runData.AddEvent(SharedModules.BiaEvent.EV_TEMPERATURE, "t" & InstrumentManager.Instance.InstrumentStateMonitor.ActualTemperature.ToString(Globalization.NumberFormatInfo.InvariantInfo))
 
 
             UsageLog.LogUsage("Cycles", LogClass.USAGE, LogType.TIMINGEND Or LogType.TIMINGEND_MAXTIME)
