@@ -43,7 +43,7 @@ Public Class NewCycleCommand
     Get
       ' Every "$(Flow)" and "$(Detection)" placeholder is replaced, matched case-insensitively.
       ' With flow 30, "$(Flow)" becomes "30".
-      Dim returnValue As String = Replace(Replace(CType(myWizardService_gb.WizardDefinition, XmlBagCollection).GetString(_NEW_CYCLE_BAG, _METHODLINES_KEY), "$(Flow)", _flow.ToString, 1, -1, CompareMethod.Text), "$(Detection)", _detectionMode.ToString, 1, -1, CompareMethod.Text)
+      Dim returnValue As String = Replace(Replace(myWizardService_gb.WizardDefinition.GetString(_NEW_CYCLE_BAG, _METHODLINES_KEY), "$(Flow)", _flow.ToString, 1, -1, CompareMethod.Text), "$(Detection)", _detectionMode.ToString, 1, -1, CompareMethod.Text)
       CurrentStatus.Flow = _flow
       CurrentStatus.Flowpath = FlowpathAndDetectionUserControl.DecodeDetectionMode(_detectionMode)
       CurrentStatus.DetectionMode = _detectionMode

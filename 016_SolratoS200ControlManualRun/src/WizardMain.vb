@@ -73,7 +73,7 @@ Public Class WizardMain
 
                         myMethod.Append(ControlChars.Lf)
 
-                        myMethod.Append(CType([Global].myWizardService_gb.WizardDefinition, XmlBagCollection).GetString("MethodTemplate", "Method"))
+                        myMethod.Append([Global].myWizardService_gb.WizardDefinition.GetString("MethodTemplate", "Method"))
 
                         ' Placeholders are matched case-insensitively, and any in the header lines
                         ' are replaced as well.
