@@ -22,8 +22,7 @@ Public Class FlowpathCommand
     Public Overloads Overrides ReadOnly Property InstrumentCommandSequence() As String
         Get
             Try
-                Dim _page As XmlBagCollection = myWizardService_gb.WizardDefinition
-                Return Replace(_page.GetString(_FLOWPATH_BAG, _METHODLINES_KEY), "$(Flowpath)", _flowpath)
+                Return Replace(myWizardService_gb.WizardDefinition.GetString(_FLOWPATH_BAG, _METHODLINES_KEY), "$(Flowpath)", _flowpath)
             Catch ex As Exception
                 ControlSoftware.ShowExceptionMessage(ex)
             End Try
