@@ -16,7 +16,7 @@ Public Class WizardMain
                          ByVal definition As WizardDefinition, _
                          ByVal wizardService As WizardService) Implements IWizard.StartWizard
       Try
-         Dim isNewWizard As Boolean = (wizardMode = wizardMode.Edit)
+         Dim isEditMode As Boolean = (wizardMode = wizardMode.Edit)
 
          Dim isTemplateAvailabe As Boolean = wizardService.IsTemplateAvailabe()
 
@@ -28,7 +28,7 @@ Public Class WizardMain
          ' without starting a run.
          If (isTemplateAvailabe AndAlso wizardService.WizardVersion < definition.CurrentVersion) Then
             'update template
-            If Not UpdateWizardTemplateVersion(wizardService, isNewWizard) Then
+            If Not UpdateWizardTemplateVersion(wizardService, isEditMode) Then
                Exit Sub
             End If
          End If
