@@ -253,19 +253,11 @@ Public Class InstrumentExitCodeLookup
     End Sub
 
     Public Shared Function GetMessage(ByVal exitCode As Integer, ByVal lineNumber As Integer) As String
-        Dim tmp As InstrumentExitCodeLookup
-
-        tmp = New InstrumentExitCodeLookup(exitCode, lineNumber)
-
-        Return tmp.Message
+        Return New InstrumentExitCodeLookup(exitCode, lineNumber).Message
     End Function
 
     Public Shared Function GetMessage(ByVal exitCode As Integer) As String
-        Dim tmp As InstrumentExitCodeLookup
-
-        tmp = New InstrumentExitCodeLookup(exitCode, -1)
-
-        Return tmp.Message
+        Return New InstrumentExitCodeLookup(exitCode, -1).Message
     End Function
 
     Private Shared Function FormatExitCode(ByVal exitCode As Integer, Optional ByVal lineNumber As Integer = -1) As String
