@@ -1010,8 +1010,7 @@ namespace AxBMETHLNKLib
 			}
 			else
 			{
-				bool ret = ocx.IsMethBusy();
-				return ret;
+				return ocx.IsMethBusy();
 			}
 		}
 
@@ -1094,8 +1093,7 @@ namespace AxBMETHLNKLib
 			}
 			else
 			{
-				BMETHLNKLib.MethodSensIdTypes ret = ocx.SensorgramIdType();
-				return ret;
+				return ocx.SensorgramIdType();
 			}
 		}
 
@@ -1111,8 +1109,7 @@ namespace AxBMETHLNKLib
 			}
 			else
 			{
-				bool ret = ocx.IdleStart(pszSect, pszProc);
-				return ret;
+				return ocx.IdleStart(pszSect, pszProc);
 			}
 		}
 
@@ -1148,8 +1145,7 @@ namespace AxBMETHLNKLib
 			}
 			else
 			{
-				short ret = ocx.IdleState();
-				return ret;
+				return ocx.IdleState();
 			}
 		}
 
@@ -1166,8 +1162,7 @@ namespace AxBMETHLNKLib
 			}
 			else
 			{
-				short ret = ocx.IdleGetInfo(ref szSect, ref szProc, ref lExitCode);
-				return ret;
+				return ocx.IdleGetInfo(ref szSect, ref szProc, ref lExitCode);
 			}
 		}
 
