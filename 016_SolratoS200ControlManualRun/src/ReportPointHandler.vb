@@ -236,18 +236,18 @@ Public Class ReportPointHandler
 
 		If _pendingReportPoints.Count > 0 Then
 			'check if any report point can be calculated
-			Dim relativeEventMissing As Boolean = False
+			Dim relativeEventKnown As Boolean = False
 
 			For Each reportPoint As AutoReportPoint In _pendingReportPoints
 				If Not reportPoint.IsRelativeEventMissing Then
 					' The reader is only opened when at least one pending point already has
 					' its event time.
-					relativeEventMissing = True
+					relativeEventKnown = True
 					Exit For
 				End If
 			Next
 
-			If relativeEventMissing Then
+			If relativeEventKnown Then
 				'get last time
 				Dim dataReader As DataReader = _resultFile.GetDataReader()
 				Dim LastCycle As Integer = dataReader.Cycles.Count
