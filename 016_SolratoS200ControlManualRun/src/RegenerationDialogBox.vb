@@ -174,7 +174,7 @@ Partial Public Class RegenerationDialogBox
            End Try
        End Sub
 
-       Private Sub _volumeTextBox_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles _contactTimeTextBox.TextChanged
+       Private Sub _contactTimeTextBox_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles _contactTimeTextBox.TextChanged
            Try
                UpdateUserInterface()
            Catch ex As Exception
