@@ -58,8 +58,8 @@ Partial Friend Class selectTemplateDialogBoxControl
 #Region " Enumerations "
 
     ''' <summary>
-    ''' The Edit styles start wizards in mode 0 and the Run styles in mode 1. The Method styles open
-    ''' through _currentWizard, and the Wizard styles through the file's SubType.
+    ''' The Edit styles start wizards in WizardMode.Edit and the Run styles in WizardMode.Run. The
+    ''' Method styles open through _currentWizard, and the Wizard styles through the file's SubType.
     ''' </summary>
     Friend Enum SelectTemplateDialogStyle
         RunWizard
@@ -307,9 +307,9 @@ Partial Friend Class selectTemplateDialogBoxControl
     End Sub
 
     Sub showAndPopulateFileMenu(ByVal dialogStyle As SelectTemplateDialogStyle)
-        ' IIf yields an Object that is converted to WizardMode: 0 for the edit styles and 1 for
-        ' the run styles.
-        _wizardMode = IIf(dialogStyle = SelectTemplateDialogStyle.EditMethod Or dialogStyle = SelectTemplateDialogStyle.EditWizard, 0, 1)
+        ' IIf yields an Object that is converted to WizardMode: Edit for the edit styles and Run
+        ' for the run styles.
+        _wizardMode = IIf(dialogStyle = SelectTemplateDialogStyle.EditMethod Or dialogStyle = SelectTemplateDialogStyle.EditWizard, WizardMode.Edit, WizardMode.Run)
         _dialogStyle = dialogStyle
         InitializeDialog(dialogStyle)
     End Sub
