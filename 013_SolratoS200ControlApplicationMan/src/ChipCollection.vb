@@ -319,16 +319,16 @@ Public Class Chip
 		' before any alias is read.
 		_displayName = GetKey(chipSections, _CONFIG_SECTION, _DISPLAYNAME_KEY)
 
-		Dim method As String
+		Dim keyValue As String
 
 		'allow preconc reads
-		method = GetKey(chipSections, _CONFIG_SECTION, _ALLOWPRECONC_KEY, "True")
-		method = method.Trim().ToUpper()
+		keyValue = GetKey(chipSections, _CONFIG_SECTION, _ALLOWPRECONC_KEY, "True")
+		keyValue = keyValue.Trim().ToUpper()
 
 		' After trimming and upper-casing, values starting with F, N or 0 mean false and
 		' anything else, including an empty value, means true. For example, "no" and "0" give
 		' false, while "yes" gives true.
-		If method.StartsWith("F") OrElse method.StartsWith("N") OrElse method.StartsWith("0") Then
+		If keyValue.StartsWith("F") OrElse keyValue.StartsWith("N") OrElse keyValue.StartsWith("0") Then
 			_allowPreConc = False
 		Else
 			_allowPreConc = True
@@ -365,119 +365,119 @@ Public Class Chip
 		End Try
 
 
-		method = GetKey(chipSections, _CONFIG_SECTION, _DEFAULT_LIGANDCONTACTTIME_KEY, Nothing)
+		keyValue = GetKey(chipSections, _CONFIG_SECTION, _DEFAULT_LIGANDCONTACTTIME_KEY, Nothing)
 		' The alias file's value wins over this file's value when both have the key. With no
 		' alias, otherSections is empty and the value from this file passes through unchanged.
-		method = GetKey(otherSections, _CONFIG_SECTION, _DEFAULT_LIGANDCONTACTTIME_KEY, method)
+		keyValue = GetKey(otherSections, _CONFIG_SECTION, _DEFAULT_LIGANDCONTACTTIME_KEY, keyValue)
 
-		If method Is Nothing Then
+		If keyValue Is Nothing Then
 			Throw New ApplicationManagementException(ApplicationManagementExceptionType.MissingDefaultContactTimeInChipFile, _
 				New String() {fileName, aliasFile})
 		Else
 			' A value that is not numeric makes CInt throw rather than fall back to a default.
-			_defaultLigandContactTime = CInt(method)
+			_defaultLigandContactTime = CInt(keyValue)
 		End If
 
 
-		method = GetKey(chipSections, _CONFIG_SECTION, _DEFAULT_LIGANDFLOW_KEY, Nothing)
+		keyValue = GetKey(chipSections, _CONFIG_SECTION, _DEFAULT_LIGANDFLOW_KEY, Nothing)
 		' As with contact time, a value in the alias file replaces this file's value, and a
 		' value missing from both throws.
-		method = GetKey(otherSections, _CONFIG_SECTION, _DEFAULT_LIGANDFLOW_KEY, method)
+		keyValue = GetKey(otherSections, _CONFIG_SECTION, _DEFAULT_LIGANDFLOW_KEY, keyValue)
 
-		If method Is Nothing Then
+		If keyValue Is Nothing Then
 			Throw New ApplicationManagementException(ApplicationManagementExceptionType.MissingDefaultFlowInChipFile, _
 				New String() {fileName, aliasFile})
 		Else
-			_defaultLigandFlow = CInt(method)
+			_defaultLigandFlow = CInt(keyValue)
 		End If
 
-		method = GetKey(chipSections, _CONFIG_SECTION, _DEFAULT_TARGETLEVEL_KEY, _defaultTargetLevel.ToString)
+		keyValue = GetKey(chipSections, _CONFIG_SECTION, _DEFAULT_TARGETLEVEL_KEY, _defaultTargetLevel.ToString)
 		' The built-in 10000 is used only when neither file has the key, and the alias file
 		' takes priority over this file.
-		method = GetKey(otherSections, _CONFIG_SECTION, _DEFAULT_TARGETLEVEL_KEY, method)
+		keyValue = GetKey(otherSections, _CONFIG_SECTION, _DEFAULT_TARGETLEVEL_KEY, keyValue)
 		'We have default value, no need to test for nothing
-		_defaultTargetLevel = CInt(method)
+		_defaultTargetLevel = CInt(keyValue)
 
-		method = GetKey(chipSections, _CONFIG_SECTION, _USE_NICKEL_ACTIVATION_KEY, "False")
+		keyValue = GetKey(chipSections, _CONFIG_SECTION, _USE_NICKEL_ACTIVATION_KEY, "False")
 		' If the key is present with an empty or non-boolean value, CBool throws, and the
 		' exception leaves the constructor. The same holds for every CBool and CInt read
 		' below, because the default is used only when the key line is absent.
-		_useNickelActivation = CBool(method)
+		_useNickelActivation = CBool(keyValue)
 
-		method = GetKey(chipSections, _CONFIG_SECTION, _USE_OLIGO_INJECTION_KEY, "False")
-		_useOligoInjection = CBool(method)
+		keyValue = GetKey(chipSections, _CONFIG_SECTION, _USE_OLIGO_INJECTION_KEY, "False")
+		_useOligoInjection = CBool(keyValue)
 
 		'CONDITIONING
 
-		method = GetKey(chipSections, _CONFIG_SECTION, _HAS_CONDITIONING, "False")
-		_hasConditioning = CBool(method)
+		keyValue = GetKey(chipSections, _CONFIG_SECTION, _HAS_CONDITIONING, "False")
+		_hasConditioning = CBool(keyValue)
 
-		method = GetKey(chipSections, _CONFIG_SECTION, _CONDITIONING_DEFAULT_HAS_CONDITIONING, "False")
-		_conditioningDefaultHasConditioinig = CBool(method)
+		keyValue = GetKey(chipSections, _CONFIG_SECTION, _CONDITIONING_DEFAULT_HAS_CONDITIONING, "False")
+		_conditioningDefaultHasConditioinig = CBool(keyValue)
 
-		method = GetKey(chipSections, _CONFIG_SECTION, _CONDITIONING_ONLY_FOR_CAPTURE, "False")
-		_conditioningOnlyForCapture = CBool(method)
+		keyValue = GetKey(chipSections, _CONFIG_SECTION, _CONDITIONING_ONLY_FOR_CAPTURE, "False")
+		_conditioningOnlyForCapture = CBool(keyValue)
 
-		method = GetKey(chipSections, _CONFIG_SECTION, _CONDITIONING_NUMBER_OF_INJECTS, "0")
-		_conditioningNumberOfInjects = CInt(method)
+		keyValue = GetKey(chipSections, _CONFIG_SECTION, _CONDITIONING_NUMBER_OF_INJECTS, "0")
+		_conditioningNumberOfInjects = CInt(keyValue)
 
-		method = GetKey(chipSections, _CONFIG_SECTION, _CONDITIONING_SOLUTION_NAME, "")
-		_conditioningSolutionName = method
+		keyValue = GetKey(chipSections, _CONFIG_SECTION, _CONDITIONING_SOLUTION_NAME, "")
+		_conditioningSolutionName = keyValue
 
-		method = GetKey(chipSections, _CONFIG_SECTION, _CONDITIONING_CONTACT_TIME, "0")
-		_conditioningContactTime = CInt(method)
+		keyValue = GetKey(chipSections, _CONFIG_SECTION, _CONDITIONING_CONTACT_TIME, "0")
+		_conditioningContactTime = CInt(keyValue)
 
-		method = GetKey(chipSections, _CONFIG_SECTION, _CONDITIONING_FLOW_RATE, "0")
-		_conditioningFlowRate = CInt(method)
+		keyValue = GetKey(chipSections, _CONFIG_SECTION, _CONDITIONING_FLOW_RATE, "0")
+		_conditioningFlowRate = CInt(keyValue)
 
-		method = GetKey(chipSections, _CONFIG_SECTION, _CONDITIONING_STABILIZATION_PERIOD, "0")
-		_conditioningStabilizationPeriod = CInt(method)
+		keyValue = GetKey(chipSections, _CONFIG_SECTION, _CONDITIONING_STABILIZATION_PERIOD, "0")
+		_conditioningStabilizationPeriod = CInt(keyValue)
 
-		method = GetKey(chipSections, _CONFIG_SECTION, _CONDITIONING_USE_EXTRA_WASH, "False")
-		_conditioningUseExtraWash = CBool(method)
+		keyValue = GetKey(chipSections, _CONFIG_SECTION, _CONDITIONING_USE_EXTRA_WASH, "False")
+		_conditioningUseExtraWash = CBool(keyValue)
 
-		method = GetKey(chipSections, _CONFIG_SECTION, _CONDITIONING_EXTRA_WASH_SOLUTION, "")
-		_conditioningExtraWashSolution = method
+		keyValue = GetKey(chipSections, _CONFIG_SECTION, _CONDITIONING_EXTRA_WASH_SOLUTION, "")
+		_conditioningExtraWashSolution = keyValue
 
 		'_regenerationUseExtraWash
-		method = GetKey(chipSections, _CONFIG_SECTION, _REGENERATION_USE_EXTRA_WASH, "False")
-		_regenerationUseExtraWash = CBool(method)
+		keyValue = GetKey(chipSections, _CONFIG_SECTION, _REGENERATION_USE_EXTRA_WASH, "False")
+		_regenerationUseExtraWash = CBool(keyValue)
 
 		'_regenerationExtraWashSolution
-		method = GetKey(chipSections, _CONFIG_SECTION, _REGENERATION_EXTRA_WASH_SOLUTION, "")
-		_regenerationExtraWashSolution = method
+		keyValue = GetKey(chipSections, _CONFIG_SECTION, _REGENERATION_EXTRA_WASH_SOLUTION, "")
+		_regenerationExtraWashSolution = keyValue
 
 		'_captureUseExtraWash
-		method = GetKey(chipSections, _CONFIG_SECTION, _CAPTURE_USE_EXTRA_WASH, "False")
-		_captureUseExtraWash = CBool(method)
+		keyValue = GetKey(chipSections, _CONFIG_SECTION, _CAPTURE_USE_EXTRA_WASH, "False")
+		_captureUseExtraWash = CBool(keyValue)
 
 		'_captureExtraWashSolution
-		method = GetKey(chipSections, _CONFIG_SECTION, _CAPTURE_EXTRA_WASH_SOLUTION, "")
-		_captureExtraWashSolution = method
+		keyValue = GetKey(chipSections, _CONFIG_SECTION, _CAPTURE_EXTRA_WASH_SOLUTION, "")
+		_captureExtraWashSolution = keyValue
 
 		'_obsolete
-		method = GetKey(chipSections, _CONFIG_SECTION, _OBSOLETE_KEY, "False")
-		_obsolete = CBool(method)
+		keyValue = GetKey(chipSections, _CONFIG_SECTION, _OBSOLETE_KEY, "False")
+		_obsolete = CBool(keyValue)
 
 		'_defaultNrOfLigandCaptureInjections
-		method = GetKey(chipSections, _CONFIG_SECTION, _DEFAULT_LIGANDCAPTURE_INJECTIONS, "0")
-		_defaultNrOfLigandCaptureInjections = CInt(method)
+		keyValue = GetKey(chipSections, _CONFIG_SECTION, _DEFAULT_LIGANDCAPTURE_INJECTIONS, "0")
+		_defaultNrOfLigandCaptureInjections = CInt(keyValue)
 
 		'_defaultNrOfCaptureReagentInjections
-		method = GetKey(chipSections, _CONFIG_SECTION, _DEFAULT_CAPTUREREAGENT_INJECTIONS, "0")
-		_defaultNrOfCaptureReagentInjections = CInt(method)
+		keyValue = GetKey(chipSections, _CONFIG_SECTION, _DEFAULT_CAPTUREREAGENT_INJECTIONS, "0")
+		_defaultNrOfCaptureReagentInjections = CInt(keyValue)
 		'_defaultNrOfRegenerationInjections
-		method = GetKey(chipSections, _CONFIG_SECTION, _DEFAULT_REGENERATION_INJECTIONS, "0")
-		_defaultNrOfRegenerationInjections = CInt(method)
+		keyValue = GetKey(chipSections, _CONFIG_SECTION, _DEFAULT_REGENERATION_INJECTIONS, "0")
+		_defaultNrOfRegenerationInjections = CInt(keyValue)
 		'_defaultNrOfNickelInjections
-		method = GetKey(chipSections, _CONFIG_SECTION, _DEFAULT_NICKEL_INJECTIONS, "0")
-		_defaultNrOfNickelInjections = CInt(method)
+		keyValue = GetKey(chipSections, _CONFIG_SECTION, _DEFAULT_NICKEL_INJECTIONS, "0")
+		_defaultNrOfNickelInjections = CInt(keyValue)
 		'_defaultNrOfSampleInjections
-		method = GetKey(chipSections, _CONFIG_SECTION, _DEFAULT_SAMPLE_INJECTIONS, "0")
-		_defaultNrOfSampleInjections = CInt(method)
+		keyValue = GetKey(chipSections, _CONFIG_SECTION, _DEFAULT_SAMPLE_INJECTIONS, "0")
+		_defaultNrOfSampleInjections = CInt(keyValue)
 		'_defaultNrOfEnhancementInjections
-		method = GetKey(chipSections, _CONFIG_SECTION, _DEFAULT_ENHANCEMENT_INJECTIONS, "0")
-		_defaultNrOfEnhancementInjections = CInt(method)
+		keyValue = GetKey(chipSections, _CONFIG_SECTION, _DEFAULT_ENHANCEMENT_INJECTIONS, "0")
+		_defaultNrOfEnhancementInjections = CInt(keyValue)
 
 		' Properties keep reporting this chip's own file, while AliasFileName holds the merged
 		' one.
