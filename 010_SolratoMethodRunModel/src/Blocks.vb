@@ -536,7 +536,7 @@ Friend Class Blocks
     ''' False - block was not moved</returns>
     Private Function MoveReoccurringBlock(ByVal blockToMove As Block, ByVal direction As MoveDirection) As Boolean
         Dim moveToPositionBlockId As String
-        Dim blockToReoccurdlockId As String
+        Dim nextBlockId As String
         Dim lCurrentIndex As Integer
         Dim moveResult As Boolean = False
         lCurrentIndex = _blocksCollection.IndexOf(blockToMove.Id)
@@ -546,9 +546,9 @@ Friend Class Blocks
                 moveResult = MoveBlock(blockToMove.Id, moveToPositionBlockId, True)
             End If
         ElseIf direction = MoveDirection.RunAfterNextBlock AndAlso lCurrentIndex < _blocksCollection.Count - 1 Then
-            blockToReoccurdlockId = CType(_blocksCollection.Item(lCurrentIndex + 1).Key, String)
-            If GetBlock(blockToReoccurdlockId).Reoccurring = blockToMove.Reoccurring Then
-                moveResult = MoveBlock(blockToMove.Id, blockToReoccurdlockId, False)
+            nextBlockId = CType(_blocksCollection.Item(lCurrentIndex + 1).Key, String)
+            If GetBlock(nextBlockId).Reoccurring = blockToMove.Reoccurring Then
+                moveResult = MoveBlock(blockToMove.Id, nextBlockId, False)
             End If
         End If
 
