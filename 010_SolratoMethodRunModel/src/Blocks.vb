@@ -693,17 +693,17 @@ Friend Class Blocks
     ''' <returns>The default top level block id or nothing if none found </returns>
     ''' <remarks>Used when setting a block to be reoccurrent and is not blocks are available to set it to run in</remarks>
     Private Function GetDefaultTopLevelBlock(ByVal blockPosition As String) As String
-        Dim blockToRunInIndex As Integer = _blocksCollection.IndexOf(blockPosition)
+        Dim sourceBlockIndex As Integer = _blocksCollection.IndexOf(blockPosition)
         Dim blockToRunInId As String = ""
 
         ' Run up!
         For i As Integer = _blocksCollection.Count - 1 To 0 Step -1
-            If i = blockToRunInIndex Then
+            If i = sourceBlockIndex Then
                 If Not String.IsNullOrEmpty(blockToRunInId) Then
                     Return blockToRunInId
                 End If
             Else
-                If i > blockToRunInIndex Then
+                If i > sourceBlockIndex Then
                     If Not CType(_blocksCollection.Item(i).Value, Block).Reoccurring Then
                         blockToRunInId = CType(_blocksCollection.Item(i).Value, Block).Id
                     End If
