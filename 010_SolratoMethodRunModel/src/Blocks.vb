@@ -56,12 +56,12 @@ Friend Class Blocks
 
         ' Load Blocks
         Dim blockNode As XmlNode
-        Dim newBlock As Block
+        Dim existingBlock As Block
         For Each blockNode In lBlocksNode
             If blockNode.Name.Equals("block") Then
-                newBlock = GetBlock(blockNode.Attributes("blockid").Value)
-                If newBlock IsNot Nothing Then
-                    newBlock.LoadRunSettings(blockNode, version)
+                existingBlock = GetBlock(blockNode.Attributes("blockid").Value)
+                If existingBlock IsNot Nothing Then
+                    existingBlock.LoadRunSettings(blockNode, version)
                 End If
             End If
         Next
