@@ -534,7 +534,7 @@ Public Class WizardNavigatorUserControl
 #End Region
 
 
-    Private Sub _pnlWizardProgress_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles _wizardProgressPanel.MouseDown
+    Private Sub _wizardProgressPanel_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles _wizardProgressPanel.MouseDown
         Try
             If e.Button = MouseButtons.Left And Me._noOfWizardSteps > 0 And Not _timer.IsActive Then
                 _pnlMouseDown = True
@@ -570,7 +570,7 @@ Public Class WizardNavigatorUserControl
         End Try
     End Sub
 
-    Private Sub _pnlWizardProgress_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles _wizardProgressPanel.Paint
+    Private Sub _wizardProgressPanel_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles _wizardProgressPanel.Paint
         Try
             UpdateGui(e.Graphics)
         Catch ex As ApplicationException
@@ -578,7 +578,7 @@ Public Class WizardNavigatorUserControl
         End Try
     End Sub
 
-    Private Sub _pnlWizardProgress_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles _wizardProgressPanel.MouseUp
+    Private Sub _wizardProgressPanel_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles _wizardProgressPanel.MouseUp
         Try
             _pnlMouseDown = False
             ' Ending a drag also restarts the delay timer, which MouseDown and SetWizardStep check
@@ -590,7 +590,7 @@ Public Class WizardNavigatorUserControl
 
     End Sub
 
-    Private Sub _pnlWizardProgress_MouseLeave(ByVal sender As Object, ByVal e As System.EventArgs) Handles _wizardProgressPanel.MouseLeave
+    Private Sub _wizardProgressPanel_MouseLeave(ByVal sender As Object, ByVal e As System.EventArgs) Handles _wizardProgressPanel.MouseLeave
         Try
             _pnlMouseDown = False
             ' Leaving the panel ends the drag the same way as releasing the button, so a drag
@@ -601,7 +601,7 @@ Public Class WizardNavigatorUserControl
         End Try
     End Sub
 
-    Private Sub _pnlWizardProgress_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles _wizardProgressPanel.MouseMove
+    Private Sub _wizardProgressPanel_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles _wizardProgressPanel.MouseMove
         Try
             Dim stepTotalWidth As Integer
             Dim xStepStart As Integer
