@@ -251,23 +251,23 @@ Public Class WizardNavigatorUserControl
             ElseIf Not wasFirstStep And Not increment Then
 
                 ' Handle back. Check for hidden review steps
-                Dim increase As Boolean
+                Dim stepIsShown As Boolean
                 ' Going back keeps stepping down while it lands on a step listed in
                 ' _hiddenStepsOnBack, so a hidden step is skipped over. Forward movement never
                 ' checks this list, so a hidden step is still shown on the way forward.
                 Do
-                    increase = True
+                    stepIsShown = True
                     _currentWizardStep -= 1
 
                     If _hiddenStepsOnBack IsNot Nothing Then
                         For Each [step] As Integer In _hiddenStepsOnBack
                             If [step] = _currentWizardStep Then
-                                increase = False
+                                stepIsShown = False
                                 Exit For
                             End If
                         Next
                     End If
-                Loop Until increase Or _currentWizardStep <= 1
+                Loop Until stepIsShown Or _currentWizardStep <= 1
             End If
 
             wasFirstStep = (Me.CurrentWizardStepBaseOne = 1)
