@@ -111,7 +111,7 @@ Public Class ReadDipsFromInstrumentForm
     Private Sub AddCurve(ByVal dataString As String)
         Dim curve As XYCurve
         Dim curveName As String
-        Dim curveId As Integer
+        Dim curveNumber As Integer
         Dim normString As String
         Dim temp As String()
         Dim spotData, normData As String()
@@ -122,19 +122,19 @@ Public Class ReadDipsFromInstrumentForm
         temp = dataString.Split(New Char() {"="c})
         spotData = temp(0).Split(New Char() {","c})
         normData = temp(1).Split(New Char() {";"c})
-        ' This number is the count at the time of adding, not the chart's CurveId. It only feeds
-        ' the name and the colour, while the hashtable and the combobox use CurveId.
-        curveId = _curveHashtable.Count() + 1
+        ' The curve number is the count at the time of adding. It only feeds the name and the
+        ' colour, while the hashtable and the combobox use the chart's CurveId.
+        curveNumber = _curveHashtable.Count() + 1
         If _dipSettings.ReadFormat = ReadFormat.Normalized Then
             normString = " Normalized"
         Else
             normString = " Raw"
         End If
         ' CurvesName as a string: 2 Row=1 Row Normalized execept inc row.
-        curveName = curveId & " Row=" & _dipSettings.GetLogicalRow(CInt(spotData(0))).ToString & normString
-        ' Colours cycle by curveId Mod the palette length. With 8 colours, curve 8 gets Colors(0)
-        ' and curve 9 gets Colors(1).
-        curve = New XYCurve(_dipChart.lChart, curveName, BChartLineStyles.InsideFrame, 0, [Global].Colors(curveId Mod ([Global].Colors.GetLength(0))))
+        curveName = curveNumber & " Row=" & _dipSettings.GetLogicalRow(CInt(spotData(0))).ToString & normString
+        ' Colours cycle by curveNumber Mod the palette length. With 8 colours, curve 8 gets
+        ' Colors(0) and curve 9 gets Colors(1).
+        curve = New XYCurve(_dipChart.lChart, curveName, BChartLineStyles.InsideFrame, 0, [Global].Colors(curveNumber Mod ([Global].Colors.GetLength(0))))
 
         _curveHashtable.Add(curve.CurveId, curve)
 
