@@ -220,10 +220,10 @@ Public Class ReadDipsFromInstrumentForm
     End Sub ' SetEnableStateOnGUI implementation
 
     Private Sub ReadFile(ByVal configReader As IniConfiguration)
-        Dim dipNumber As Integer
-        dipNumber = CInt(configReader.GetSetting("Index/Count"))
+        Dim dipCount As Integer
+        dipCount = CInt(configReader.GetSetting("Index/Count"))
 
-        For i As Integer = 1 To dipNumber
+        For i As Integer = 1 To dipCount
             Dim time As Date
             Dim setting As String
             Dim temp As String()
