@@ -199,8 +199,8 @@ Public Class DetectorViewUserControl
     ''' </summary>
     Public Sub ResizeToGetSameSpotSizes(ByVal maxWidth As Integer, ByVal maxHeight As Integer)
         UpdateSpotSize(maxWidth, maxHeight)
-        Me.Width = CType(_spotWidth * _noPixels, Short) + rightBar.Width
-        Me.Height = CType(_spotHeight * _noRows, Short) + bottomBar.Height
+        Me.Width = _spotWidth * _noPixels + rightBar.Width
+        Me.Height = _spotHeight * _noRows + bottomBar.Height
     End Sub
 
     ''' <summary>
@@ -404,14 +404,14 @@ Public Class DetectorViewUserControl
 
             If (_currentPixel >= 0) Then
                 G = bottomBar.CreateGraphics()
-                Dim BarCoordinate As Short = CType(_currentPixel * _spotWidth, Short)
+                Dim BarCoordinate As Short = _currentPixel * _spotWidth
                 G.FillPolygon(Brushes.Black, CreateBottomBarGraphMarkPolygon(BarCoordinate))
                 G.Dispose()
             End If
 
             If (_currentRow >= 0) Then
                 G = rightBar.CreateGraphics()
-                Dim BarCoordinate As Short = CType(_currentRow * _spotHeight, Short)
+                Dim BarCoordinate As Short = _currentRow * _spotHeight
                 G.FillPolygon(Brushes.Black, CreateRightBarGraphMarkPolygon(BarCoordinate))
                 G.Dispose()
             End If
@@ -419,7 +419,7 @@ Public Class DetectorViewUserControl
             If (_showProgressMark) Then
                 G = rightBar.CreateGraphics()
                 ' The mark is placed at the row most recently passed to SetRowData.
-                Dim LastRead As Integer = CType(_lastReadRow * _spotHeight, Integer)
+                Dim LastRead As Integer = _lastReadRow * _spotHeight
                 G.FillRectangle(Brushes.Blue, CreateProgressMark(LastRead))
                 G.Dispose()
             End If
