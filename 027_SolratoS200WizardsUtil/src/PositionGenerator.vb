@@ -301,7 +301,7 @@ Public Class PositionGenerator
         Dim subMethodName As String
         Dim region As String = Nothing
         Dim subMethod As MDLSubMethod
-        Dim userDefinedColName As String
+        Dim userDefinedColValue As String
         Dim partnerRBPosition As String = ""
 
         Dim allowSampleToCarryOver As Boolean
@@ -465,9 +465,9 @@ Public Class PositionGenerator
 
                     sampleInPostionField3Or4 = False
                     If Not posItem.UserDefinedColums.Item(ix).Value Is Nothing Then
-                        userDefinedColName = posItem.UserDefinedColums.Item(ix).Value.ToString
+                        userDefinedColValue = posItem.UserDefinedColums.Item(ix).Value.ToString
                     Else
-                        userDefinedColName = Nothing
+                        userDefinedColValue = Nothing
                     End If
 
                     ' The command decides whether this column belongs in the position
@@ -481,8 +481,8 @@ Public Class PositionGenerator
                             ' culture is stored as a Double together with its original text.
                             ' Otherwise only the text is stored. In a culture that uses a
                             ' decimal comma, "1,5" parses as 1.5.
-                            If Double.TryParse(userDefinedColName, Globalization.NumberStyles.Float, Globalization.NumberFormatInfo.CurrentInfo, returnValueDouble) Then
-                                newPositionVariable.Properties.Add(keyString, CDbl(userDefinedColName), userDefinedColName)
+                            If Double.TryParse(userDefinedColValue, Globalization.NumberStyles.Float, Globalization.NumberFormatInfo.CurrentInfo, returnValueDouble) Then
+                                newPositionVariable.Properties.Add(keyString, CDbl(userDefinedColValue), userDefinedColValue)
                                 ' Only the first numeric "#" column whose key contains "Conc"
                                 ' on this position sets the sort key, because the flag is
                                 ' checked and then set here.
@@ -497,10 +497,10 @@ Public Class PositionGenerator
                                     useForSortingPositioning = keyString
                                 End If
                             Else
-                                newPositionVariable.Properties.Add(keyString, userDefinedColName)
+                                newPositionVariable.Properties.Add(keyString, userDefinedColValue)
                             End If
                         Else
-                            newPositionVariable.Properties.Add(keyString, userDefinedColName)
+                            newPositionVariable.Properties.Add(keyString, userDefinedColValue)
                         End If
 
                     End If
