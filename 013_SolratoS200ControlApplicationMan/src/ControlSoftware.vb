@@ -453,7 +453,7 @@ Public Class ControlSoftware
 
   ''' <summary>
   ''' By default the printer dialog is shown and the report is not associated with the result
-  ''' file. The overload at 603 supplies section data through a delegate instead of a
+  ''' file. The overload below supplies section data through a delegate instead of a
   ''' WizardService.
   ''' </summary>
   Public Shared Overloads Sub PrintReport(ByVal report As Windows.Forms.ReportControl.ReportConfiguration _
