@@ -470,7 +470,7 @@ Partial Public Class Sample
                        DynamicDataVaries.CanVary, DynamicDataScope.internal, _
                        DynamicDataType.Solution, True, Nothing, 1, "", True, Nothing, SolutionType.Sample)
 
-        Dim valueFile As ValueBase
+        Dim fieldValue As ValueBase
         Dim dataClass As String
 
         'Solution
@@ -479,10 +479,10 @@ Partial Public Class Sample
 
         ' The solution field uses the sample-name descriptor and takes its starting value from the
         ' solution setting.
-        valueFile = New StringValue()
-            CType(valueFile, StringValue).Value = CType(settings.ItemValue(_SETTINGS_SOLUTION), String)
+        fieldValue = New StringValue()
+            CType(fieldValue, StringValue).Value = CType(settings.ItemValue(_SETTINGS_SOLUTION), String)
             solutionField = CreateFieldData( _
-                    dynamicDataDescriptor, valueFile, Name, True, _TEXT_SOLUTION, FieldDataVisibility.MethodDefinition)
+                    dynamicDataDescriptor, fieldValue, Name, True, _TEXT_SOLUTION, FieldDataVisibility.MethodDefinition)
             ' The solution field's Id is the data class for position, volume and overfill, which
             ' ties those values to the sample solution. Contact time, dissociation time and flow
             ' pass Nothing here instead.
@@ -495,9 +495,9 @@ Partial Public Class Sample
                DynamicDataType.Position, True, Nothing, 1, "", True, dataClass, SolutionType.Sample)
 
         ' Position is system data of the sample solution and starts with a default PositionValue.
-        valueFile = New PositionValue()
+        fieldValue = New PositionValue()
 
-        CreateSystemData(dynamicDataDescriptor, valueFile, True)
+        CreateSystemData(dynamicDataDescriptor, fieldValue, True)
 
         'Volume
         dynamicDataDescriptor = New DynamicDataDescriptor( _
@@ -506,12 +506,12 @@ Partial Public Class Sample
                            DynamicDataType.Generic, False, Nothing, 1, "", True, dataClass, SolutionType.Sample)
         ' Volume gets a default plus min and max limits, and all three are read from the
         ' constraints list.
-        valueFile = New IntegerRangeValue( _
+        fieldValue = New IntegerRangeValue( _
                 CType(constraints.ItemValue(_SETTINGS_VOLUME), Integer), _
                 CType(constraints.ItemValue(_CONSTRAINT_MIN_VOLUME), Integer), _
                 CType(constraints.ItemValue(_CONSTRAINT_MAX_VOLUME), Integer))
 
-        CreateSystemData(dynamicDataDescriptor, valueFile, True)
+        CreateSystemData(dynamicDataDescriptor, fieldValue, True)
 
         'Overfill 
         dynamicDataDescriptor = New DynamicDataDescriptor( _
@@ -520,9 +520,9 @@ Partial Public Class Sample
                           DynamicDataType.Volume, False, Nothing, 1, "", True, dataClass, SolutionType.Sample)
         ' Overfill gets only the fixed default _DEFAULT_OVER_FILL and no limits from the
         ' constraints.
-        valueFile = New IntegerRangeValue(_DEFAULT_OVER_FILL)
+        fieldValue = New IntegerRangeValue(_DEFAULT_OVER_FILL)
 
-        CreateSystemData(dynamicDataDescriptor, valueFile, True)
+        CreateSystemData(dynamicDataDescriptor, fieldValue, True)
 
         'Contact Time
         dynamicDataDescriptor = New DynamicDataDescriptor( _
@@ -531,25 +531,25 @@ Partial Public Class Sample
                     DynamicDataType.Generic, False, Nothing, 1, "", True, Nothing, SolutionType.Sample)
         ' Contact time varies for each bind cycle, not for each sample solution, and is bounded by
         ' the contact time constraints.
-        valueFile = New IntegerRangeValue( _
+        fieldValue = New IntegerRangeValue( _
           CType(settings.ItemValue(_SETTINGS_CONTACT_TIME), Integer), _
           CType(constraints.ItemValue(_CONSTRAINT_MIN_CONTACT_TIME), Integer), _
           CType(constraints.ItemValue(_CONSTRAINT_MAX_CONTACT_TIME), Integer))
         CreateFieldData( _
-                    dynamicDataDescriptor, valueFile, Name, False, _TEXT_CONTACT_TIME, FieldDataVisibility.MethodDefinition)
+                    dynamicDataDescriptor, fieldValue, Name, False, _TEXT_CONTACT_TIME, FieldDataVisibility.MethodDefinition)
 
         'Dissociation Time
         dynamicDataDescriptor = New DynamicDataDescriptor( _
                     Id, DynamicDataOwnerType.Command, _DYN_DATA_DISSOCIATION_TIME, _
                     DynamicDataVaries.CanVary, DynamicDataScope.internal, _
                     DynamicDataType.Generic, False, Nothing, 1, "", True, Nothing, SolutionType.Sample)
-        valueFile = New IntegerRangeValue( _
+        fieldValue = New IntegerRangeValue( _
           CType(settings.ItemValue(_SETTINGS_DISSOCIATION_TIME), Integer), _
           CType(constraints.ItemValue(_CONSTRAINT_MIN_DISSOCIATION_TIME), Integer), _
           CType(constraints.ItemValue(_CONSTRAINT_MAX_DISSOCIATION_TIME), Integer))
 
         CreateFieldData( _
-            dynamicDataDescriptor, valueFile, Name, False, _TEXT_DISSOCIATION_TIME, FieldDataVisibility.MethodDefinition)
+            dynamicDataDescriptor, fieldValue, Name, False, _TEXT_DISSOCIATION_TIME, FieldDataVisibility.MethodDefinition)
         ' Creating the dissociation time field always switches dissociation time on.
         _useDissociationTime = True
 
@@ -560,9 +560,9 @@ Partial Public Class Sample
                     DynamicDataType.Generic, False, Nothing, 1, "", True, Nothing, SolutionType.Sample)
         ' Dissociation end time starts with an empty range value and is system data, so it is not
         ' shown as a field.
-        valueFile = New IntegerRangeValue()
+        fieldValue = New IntegerRangeValue()
 
-        CreateSystemData(dynamicDataDescriptor, valueFile, True)
+        CreateSystemData(dynamicDataDescriptor, fieldValue, True)
 
         'Flow
         dynamicDataDescriptor = New DynamicDataDescriptor(Id, DynamicDataOwnerType.Command, _DYN_DATA_FLOW, _
@@ -570,22 +570,22 @@ Partial Public Class Sample
                     DynamicDataType.Generic, False, Nothing, 1, "", True, Nothing, CType(Nothing, SolutionType))
 
         'Flow field
-        valueFile = New IntegerRangeValue( _
+        fieldValue = New IntegerRangeValue( _
           CType(settings.ItemValue(_SETTINGS_FLOW), Integer), _
           CType(constraints.ItemValue(_CONSTRAINT_MIN_FLOW), Integer), _
           CType(constraints.ItemValue(_CONSTRAINT_MAX_FLOW), Integer))
         ' The flow and flow path descriptors pass CType(Nothing, SolutionType), which is the
         ' enum's default value, not SolutionType.Sample.
-        CreateFieldData(dynamicDataDescriptor, valueFile, Name, False, _TEXT_FLOW_RATE, FieldDataVisibility.MethodDefinition)
+        CreateFieldData(dynamicDataDescriptor, fieldValue, Name, False, _TEXT_FLOW_RATE, FieldDataVisibility.MethodDefinition)
 
         'Flow Path field
         dynamicDataDescriptor = New DynamicDataDescriptor(Id, DynamicDataOwnerType.Command, _DYN_DATA_FLOW_PATH, _
                         DynamicDataVaries.CanVary, DynamicDataScope.internal, _
                         DynamicDataType.Generic, False, Nothing, 1, "", True, Nothing, CType(Nothing, SolutionType))
 
-        valueFile = New StringValue()
+        fieldValue = New StringValue()
 
-        CreateFieldData(dynamicDataDescriptor, valueFile, Name, False, _TEXT_FLOW_PATH, FieldDataVisibility.MethodDefinition)
+        CreateFieldData(dynamicDataDescriptor, fieldValue, Name, False, _TEXT_FLOW_PATH, FieldDataVisibility.MethodDefinition)
 
         ' The comparison is case-insensitive because both sides are upper-cased with the invariant
         ' culture. The Update call gets the same value as the flag in both branches, so the fields
