@@ -309,7 +309,7 @@ Public Class PositionGenerator
         Dim isCycle0 As Boolean
         Dim use96SamplePosition As Boolean
         Dim addRBPosition As Boolean
-        Dim sampleInPostionField3Or4 As Boolean
+        Dim concSortKeyFound As Boolean
         Dim newPositionVariable As MDLMethodPositionVariable
         Dim rack As RackPosition
         Dim sampleData As Dictionary(Of String, String)
@@ -463,7 +463,7 @@ Public Class PositionGenerator
             If Not posItem.UserDefinedColums Is Nothing Then
                 For ix = 0 To posItem.UserDefinedColums.Count - 1
 
-                    sampleInPostionField3Or4 = False
+                    concSortKeyFound = False
                     If Not posItem.UserDefinedColums.Item(ix).Value Is Nothing Then
                         userDefinedColValue = posItem.UserDefinedColums.Item(ix).Value.ToString
                     Else
@@ -486,8 +486,8 @@ Public Class PositionGenerator
                                 ' Only the first numeric "#" column whose key contains "Conc"
                                 ' on this position sets the sort key, because the flag is
                                 ' checked and then set here.
-                                If posItem.UserDefinedColums.Item(ix).Key.ToString.IndexOf("Conc") <> -1 AndAlso Not sampleInPostionField3Or4 Then
-                                    sampleInPostionField3Or4 = True
+                                If posItem.UserDefinedColums.Item(ix).Key.ToString.IndexOf("Conc") <> -1 AndAlso Not concSortKeyFound Then
+                                    concSortKeyFound = True
                                     ' useForSortingPositioning is declared outside the
                                     ' position loop and is passed to AddPositionVariable
                                     ' before the columns are read. A position therefore
@@ -505,7 +505,7 @@ Public Class PositionGenerator
 
                     End If
                 Next
-                If sampleInPostionField3Or4 Then
+                If concSortKeyFound Then
                     Dim regionSortData As New MDLMethodPositionRegion.PositioningSortData(useForSortingPositioning, SortOrder.Ascending)
                     ' The region is looked up by the name CreateRegion returned for this
                     ' position, so that name must stay the key under which the region was
