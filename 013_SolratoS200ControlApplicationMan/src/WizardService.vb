@@ -888,7 +888,7 @@ Public Class WizardService
             ByVal wizardDialog As IWizardDialog _
             ) As WizardReturnValue
         Try
-            Dim bBuilt As Boolean = False
+            Dim mustShowDialog As Boolean = False
             Dim reason As String = Nothing
 
             ' In Run mode the dialog is always shown. In other modes the step is built silently
@@ -898,21 +898,21 @@ Public Class WizardService
             ' already assigned here is returned.
             EditOrBuild = WizardReturnValue.Next
             If wizardMode = Solrato.S200.Control.ApplicationManagement.WizardMode.Run Then
-                bBuilt = True
+                mustShowDialog = True
             End If
-            If bBuilt = False Then
+            If mustShowDialog = False Then
 
                 wizardDialog.InitializeControls()
                 If wizardDialog.BagIO(BagIODirection.FromBag) Then
                     If Not wizardDialog.VerifyAndBuild(reason) Then
                         ControlSoftware.MessageBox(reason, MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
-                        bBuilt = True
+                        mustShowDialog = True
                     End If
                 Else
-                    bBuilt = True
+                    mustShowDialog = True
                 End If
             End If
-            If bBuilt Then
+            If mustShowDialog Then
                 EditOrBuild = wizardDialog.DoModal()
                 wizardMode = Solrato.S200.Control.ApplicationManagement.WizardMode.Edit
             End If
