@@ -959,7 +959,7 @@ Public Class Cycle
     ''' 	<param name="reportPointId">Id of the reportPoint to remove from list</param>
     ''' 	<returns>True if the reportPoint is removed</returns>
     Friend Function RemoveReportPoint(ByVal reportPointId As String) As Boolean
-        Dim tempCycleItem As ReportPoint = _reportPointList.GetReportPoint(reportPointId)
+        Dim reportPointToRemove As ReportPoint = _reportPointList.GetReportPoint(reportPointId)
         Dim reportPointItem As ReportPoint
 
         ' Check if the reportPoint to remove is related to a reportPoint
@@ -969,7 +969,7 @@ Public Class Cycle
             ' itself.
             If (String.Compare(reportPointId, reportPointItem.id) <> 0) Then
                 ' A check of other reportpoints is necessary
-                If ReportPoints.RelatesToGivenReportPoint(reportPointItem, tempCycleItem) Then
+                If ReportPoints.RelatesToGivenReportPoint(reportPointItem, reportPointToRemove) Then
                     _log.Info("RemoveReportPoint: The report point can't be removed because another reportPoint relates to this report point")
                     Return False
                 End If
