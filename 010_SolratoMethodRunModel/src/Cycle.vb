@@ -1685,7 +1685,7 @@ Public Class Cycle
     End Function
 
     Private Shared Function GetInvalidChars(ByVal value As String) As String
-        Dim order As StringBuilder = New StringBuilder
+        Dim invalidChars As StringBuilder = New StringBuilder
         Dim loopCounter As Integer
 
         For loopCounter = 0 To value.Length - 1
@@ -1694,13 +1694,13 @@ Public Class Cycle
             ' collected, each once, in order of first appearance. For "A!b!" the result is
             ' "!".
             If Not Regex.IsMatch(value(loopCounter), "^[0-9a-zA-ZåäöÅÄÖ#°µßÜüÉé%/()=\+\-_\.,\*@ ]{1,20}$") Then
-                If order.ToString.IndexOf((value(loopCounter))) = -1 Then
-                    order.Append((value(loopCounter)))
+                If invalidChars.ToString.IndexOf((value(loopCounter))) = -1 Then
+                    invalidChars.Append((value(loopCounter)))
                 End If
             End If
         Next
 
-        Return order.ToString
+        Return invalidChars.ToString
     End Function
 
     Private Function VerifyCommandsInCycle(ByVal fieldsList As ArrayList, ByVal methodValues As KeyValueList,
