@@ -150,7 +150,7 @@ Public Class ModelConfigurationHandler
         ' which can differ from the folder of this assembly. Both folders are looked up on
         ' every call, even when the path holds no placeholder.
         Dim appDir As String = Application.StartupPath
-        Dim startupPath As String = System.IO.Path.GetDirectoryName(Assembly.GetCallingAssembly().Location)
+        Dim assemblyDir As String = System.IO.Path.GetDirectoryName(Assembly.GetCallingAssembly().Location)
 
         ' A Nothing path is returned unchanged. Placeholders are matched case-sensitively, so
         ' "${application_directory}" is left as literal text.
@@ -162,7 +162,7 @@ Public Class ModelConfigurationHandler
                 ' starts at index + 21. Only the first occurrence is replaced. Example:
                 ' "${ASSEMBLY_DIRECTORY}\Rules" becomes the assembly folder followed by
                 ' "\Rules".
-                tmp = tmp.Substring(0, index) & startupPath & tmp.Substring(index + 21)
+                tmp = tmp.Substring(0, index) & assemblyDir & tmp.Substring(index + 21)
             End If
 
             ' Do we have the text "${APPLICATION_DIRECTORY}"? 
