@@ -835,7 +835,7 @@ Friend Class ReportPoints
 		' reportPoints element.
 		Dim cycleRootNode As Xml.XmlElement = method.CreateElement(_REPORT_POINTS_SECTION_NAME)
 		node.AppendChild(cycleRootNode)
-		Dim rootNode As Xml.XmlNode = CType(cycleRootNode, Xml.XmlNode)
+		Dim rootNode As Xml.XmlNode = cycleRootNode
 
 		' save command Id
 		_idGenerator.Save(method, rootNode)
