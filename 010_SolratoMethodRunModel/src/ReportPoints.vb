@@ -446,7 +446,6 @@ Friend Class ReportPoints
 		Dim commandLine As String
 		Dim beforeAfterPart As String
 		Dim rpPart As String
-		Dim strRpoint As String = ""
 
 		Debug.Assert(Not reportPointItem Is Nothing)
 
@@ -479,9 +478,7 @@ Friend Class ReportPoints
 		' window 3 gives "RPOFS 10", a newline, then -5 RPOINT "A" -b -w3. Without baseline
 		' there are two spaces before -w. With an undefined beforeAfter, only " -w3" is
 		' returned and the RPOFS line is dropped.
-		strRpoint = (beforeAfterPart & " -w" & CStr(reportPointItem.windowSet))
-
-		Return strRpoint
+		Return beforeAfterPart & " -w" & CStr(reportPointItem.windowSet)
 
 	End Function
 
