@@ -398,7 +398,7 @@ Partial Public Class Other
                 baseLine = CType(-1, CycleAdapter.TypeBaseLine)
             End If
 
-            Dim notValidNameFound As Boolean = False
+            Dim freeNameFound As Boolean = False
             Dim counter As Integer = 1
 
             'find out whether there are reportpoints which start with name, first take "name" then continue with "name_1", "name_2", . . .
@@ -414,7 +414,7 @@ Partial Public Class Other
             'method template there is already a reportpoint with name "name"
             'to solve this problem the added report point needs to have a different name. 
             'the solution is to give the added report point the name "name_1"
-            Do Until notValidNameFound
+            Do Until freeNameFound
 
                 ' The first suffix tried is "_2", not "_1", because the counter is already 2
                 ' when the suffixed name is first built. For example, with "Peak" and "Peak_2"
@@ -423,7 +423,7 @@ Partial Public Class Other
                 If counter = 1 Then
                     'find out, if a report point exists with name "name"
                     If Not currentCycleAdapter.ReportPointNameExist(reportPointName) Then
-                        notValidNameFound = True
+                        freeNameFound = True
                         reportPointNameRoot = reportPointName
                     Else
                         counter += 1
@@ -431,7 +431,7 @@ Partial Public Class Other
                 Else
                     'find out whether a report point with for example "name_1" exists
                     If Not currentCycleAdapter.ReportPointNameExist(reportPointName & "_" & CStr(counter)) Then
-                        notValidNameFound = True
+                        freeNameFound = True
                         reportPointNameRoot = reportPointName & "_" & CStr(counter)
                     Else
                         counter += 1
