@@ -330,7 +330,7 @@ Partial Public Class Other
 
         Dim node As XmlNode
         Dim reportPointName As String
-        Dim reportPointNameRoot As String = ""
+        Dim uniqueReportPointName As String = ""
 
         Dim time As Integer
         Dim beforeAfter As CycleAdapter.TypeBeforeAfter
@@ -424,7 +424,7 @@ Partial Public Class Other
                     'find out, if a report point exists with name "name"
                     If Not currentCycleAdapter.ReportPointNameExist(reportPointName) Then
                         freeNameFound = True
-                        reportPointNameRoot = reportPointName
+                        uniqueReportPointName = reportPointName
                     Else
                         counter += 1
                     End If
@@ -432,16 +432,15 @@ Partial Public Class Other
                     'find out whether a report point with for example "name_1" exists
                     If Not currentCycleAdapter.ReportPointNameExist(reportPointName & "_" & CStr(counter)) Then
                         freeNameFound = True
-                        reportPointNameRoot = reportPointName & "_" & CStr(counter)
+                        uniqueReportPointName = reportPointName & "_" & CStr(counter)
                     Else
                         counter += 1
                     End If
                 End If
             Loop
 
-            ' Me.Id and GuiName tie the new point to this command. reportPointNameRoot holds
-            ' the free name found by the loop.
-            currentCycleAdapter.AddReportPoint(reportPointNameRoot, time, _
+            ' Me.Id and GuiName tie the new point to this command.
+            currentCycleAdapter.AddReportPoint(uniqueReportPointName, time, _
                                         beforeAfter, startEnd, _
                                         Me.Id, GuiName, cmdPart, window, baseLine, _
                                         Nothing)
