@@ -504,7 +504,7 @@ Partial Public Class MainForm
 
     End Sub
 
-    Private Sub _newMethodToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles _newMDLMethodToolStripMenuItem.Click
+    Private Sub _newMDLMethodToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles _newMDLMethodToolStripMenuItem.Click
 
         Try
 
