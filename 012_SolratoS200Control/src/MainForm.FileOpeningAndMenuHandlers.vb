@@ -561,10 +561,10 @@ Partial Public Class MainForm
         Try
             ' Menu items 1 to 8 map to list indices 0 to 7. The entry is refreshed in the list
             ' only after a successful open.
-            Dim info As String = _recentFileList.FileName(0)
+            Dim fileName As String = _recentFileList.FileName(0)
 
-            If AnalyzeAndOpenAppropriateFileType(info) Then
-                _recentFileList.AddFileInEval(info)
+            If AnalyzeAndOpenAppropriateFileType(fileName) Then
+                _recentFileList.AddFileInEval(fileName)
             End If
 
         Catch exp As Exception
@@ -574,10 +574,10 @@ Partial Public Class MainForm
 
     Private Sub _recentFile2ToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles _recentFile2ToolStripMenuItem.Click
         Try
-            Dim info As String = _recentFileList.FileName(1)
+            Dim fileName As String = _recentFileList.FileName(1)
 
-            If AnalyzeAndOpenAppropriateFileType(info) Then
-                _recentFileList.AddFileInEval(info)
+            If AnalyzeAndOpenAppropriateFileType(fileName) Then
+                _recentFileList.AddFileInEval(fileName)
             End If
         Catch exp As Exception
             ExceptionDialogBox.ShowDialog(Me, exp)
@@ -586,10 +586,10 @@ Partial Public Class MainForm
 
     Private Sub _recentFile3ToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles _recentFile3ToolStripMenuItem.Click
         Try
-            Dim info As String = _recentFileList.FileName(2)
+            Dim fileName As String = _recentFileList.FileName(2)
 
-            If AnalyzeAndOpenAppropriateFileType(info) Then
-                _recentFileList.AddFileInEval(info)
+            If AnalyzeAndOpenAppropriateFileType(fileName) Then
+                _recentFileList.AddFileInEval(fileName)
             End If
         Catch exp As Exception
             ExceptionDialogBox.ShowDialog(Me, exp)
@@ -598,10 +598,10 @@ Partial Public Class MainForm
 
     Private Sub _recentFile4ToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles _recentFile4ToolStripMenuItem.Click
         Try
-            Dim info As String = _recentFileList.FileName(3)
+            Dim fileName As String = _recentFileList.FileName(3)
 
-            If AnalyzeAndOpenAppropriateFileType(info) Then
-                _recentFileList.AddFileInEval(info)
+            If AnalyzeAndOpenAppropriateFileType(fileName) Then
+                _recentFileList.AddFileInEval(fileName)
             End If
         Catch exp As Exception
             ExceptionDialogBox.ShowDialog(Me, exp)
@@ -610,10 +610,10 @@ Partial Public Class MainForm
 
     Private Sub _recentFile5ToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles _recentFile5ToolStripMenuItem.Click
         Try
-            Dim info As String = _recentFileList.FileName(4)
+            Dim fileName As String = _recentFileList.FileName(4)
 
-            If AnalyzeAndOpenAppropriateFileType(info) Then
-                _recentFileList.AddFileInEval(info)
+            If AnalyzeAndOpenAppropriateFileType(fileName) Then
+                _recentFileList.AddFileInEval(fileName)
             End If
         Catch exp As Exception
             ExceptionDialogBox.ShowDialog(Me, exp)
@@ -622,10 +622,10 @@ Partial Public Class MainForm
 
     Private Sub _recentFile6ToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles _recentFile6ToolStripMenuItem.Click
         Try
-            Dim info As String = _recentFileList.FileName(5)
+            Dim fileName As String = _recentFileList.FileName(5)
 
-            If AnalyzeAndOpenAppropriateFileType(info) Then
-                _recentFileList.AddFileInEval(info)
+            If AnalyzeAndOpenAppropriateFileType(fileName) Then
+                _recentFileList.AddFileInEval(fileName)
             End If
         Catch exp As Exception
             ExceptionDialogBox.ShowDialog(Me, exp)
@@ -634,10 +634,10 @@ Partial Public Class MainForm
 
     Private Sub _recentFile7ToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles _recentFile7ToolStripMenuItem.Click
         Try
-            Dim info As String = _recentFileList.FileName(6)
+            Dim fileName As String = _recentFileList.FileName(6)
 
-            If AnalyzeAndOpenAppropriateFileType(info) Then
-                _recentFileList.AddFileInEval(info)
+            If AnalyzeAndOpenAppropriateFileType(fileName) Then
+                _recentFileList.AddFileInEval(fileName)
             End If
         Catch exp As Exception
             ExceptionDialogBox.ShowDialog(Me, exp)
@@ -646,10 +646,10 @@ Partial Public Class MainForm
 
     Private Sub _recentFile8ToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles _recentFile8ToolStripMenuItem.Click
         Try
-            Dim info As String = _recentFileList.FileName(7)
+            Dim fileName As String = _recentFileList.FileName(7)
 
-            If AnalyzeAndOpenAppropriateFileType(info) Then
-                _recentFileList.AddFileInEval(info)
+            If AnalyzeAndOpenAppropriateFileType(fileName) Then
+                _recentFileList.AddFileInEval(fileName)
             End If
 
         Catch exp As Exception
