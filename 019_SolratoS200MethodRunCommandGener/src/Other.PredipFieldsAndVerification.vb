@@ -102,7 +102,7 @@ Partial Public Class Other
     ByVal messageKey As String, ByVal fieldList As KeyValueList, ByVal methodValues As KeyValueList, _
     ByVal userDefinedVariables As StringCollection, ByRef message As StringBuilder) As Integer
         Dim extText As New StringBuilder
-        Dim result As String = ""
+        Dim flowPathValue As String = ""
         Dim verified As Boolean = True
 
         extText.Length = 0
@@ -112,18 +112,18 @@ Partial Public Class Other
         If Not Me.IsFieldUserDefined(userDefinedVariables, _DYN_DATA_FLOW_PATH) Or unconditionalVerification Then
             If verified Then
                 ' Flowpathform
-                result = CType(CType(Me.GetDataClassifierObject(_DYN_DATA_FLOW_PATH), FieldData).Value, StringValue).Value
+                flowPathValue = CType(CType(Me.GetDataClassifierObject(_DYN_DATA_FLOW_PATH), FieldData).Value, StringValue).Value
 
                 ' The stored flow path must be one of the values offered by
                 ' GetCurrentFlowPathValues. Any other value, including an empty one, adds one
                 ' message line and counts as one error.
-                If Not Me.GetCurrentFlowPathValues().Contains(result) Then
+                If Not Me.GetCurrentFlowPathValues().Contains(flowPathValue) Then
                     verified = False
                     Dim text As String
                     text = Solrato.MessageManagement.MessageManager.Instance.GetMessageText( _
                         messageSection, _
                         messageKey, _
-                        New String() {Me.GuiName, result})
+                        New String() {Me.GuiName, flowPathValue})
                     ' extText is cleared and never filled here, so the line holds only the
                     ' message text followed by a space.
                     message.Append(text & " " & extText.ToString & Environment.NewLine)
