@@ -94,7 +94,7 @@ Public Class MethodRunEngine
     Private _currentCycle As Integer
     Private _runningCustomCommands As KeyValueList
     Private _customCommandId As Integer
-    Private _runMethodFinishedCode As Boolean
+    Private _methodFinishedCodeReturned As Boolean
     Private WithEvents _reportPointTimer As System.Windows.Forms.Timer
     Public Enum SubSeqError
         subSeqOk = 0
@@ -143,7 +143,7 @@ Public Class MethodRunEngine
     End Sub
 
     Public Sub ResetCurrentCycleInMethod()
-        _runMethodFinishedCode = False
+        _methodFinishedCodeReturned = False
         ' -1 makes the first AppendLine call advance to cycle 0.
         _currentCycle = -1
     End Sub
@@ -208,8 +208,8 @@ Public Class MethodRunEngine
 
         If _currentCycle > _methodList.cycleInstanceList.Count - 1 Then
             'return a finished method code APPEND LINES
-            If Not _runMethodFinishedCode Then
-                _runMethodFinishedCode = True
+            If Not _methodFinishedCodeReturned Then
+                _methodFinishedCodeReturned = True
                 Return MethodManager.Instance.InstrumentSpecificMdlDll.GenerateMethodFinishedCode(MethodManager.Instance.MethodSettingsItem).ToString
             Else
                 Return ""
@@ -245,7 +245,7 @@ Public Class MethodRunEngine
 
     Public Sub Initialize()
         ResetCurrentCycleInMethod()
-        _runMethodFinishedCode = False
+        _methodFinishedCodeReturned = False
         _runningCustomCommands = New KeyValueList()
         _log = Solrato.LogManagement.LogManager.GetLogger(Reflection.MethodBase.GetCurrentMethod().DeclaringType)
     End Sub
