@@ -535,7 +535,6 @@ Public Class MethodRunEngine
         Dim index As Integer
         Dim word As String
         Dim newString As New StringBuilder()
-        Dim alignedLine As String
 
         ' A double quote toggles quoted mode, so spaces inside quotes do not split words. An
         ' unbalanced quote keeps the rest of the line as one word. Only spaces split, so line
@@ -579,8 +578,7 @@ Public Class MethodRunEngine
                 stringLength = 4 + str.Length
             End If
         Next
-        alignedLine = newString.ToString()
-        Return alignedLine
+        Return newString.ToString()
     End Function
 
 End Class
