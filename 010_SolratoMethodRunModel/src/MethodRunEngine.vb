@@ -528,7 +528,7 @@ Public Class MethodRunEngine
     ''' <param name="line"> line to split </param>
     ''' <returns> concatenated line after being processed </returns>
     Private Shared Function SplitLine(ByVal line As String) As String
-        Dim subString As StringCollection = New StringCollection()
+        Dim words As StringCollection = New StringCollection()
         Dim stringLength As Integer = line.Length
         Dim ignoreSpace As Boolean = False
         Dim startIndex As Integer = 0
@@ -547,7 +547,7 @@ Public Class MethodRunEngine
             ElseIf (line.Chars(index).Equals(" "c)) And Not ignoreSpace Then
                 word = (line.Substring(startIndex, index - startIndex)).Trim()
                 If word.Length > 0 Then	'Extrac words and add them to the collection
-                    subString.Add(word)
+                    words.Add(word)
                 End If
                 ' The start index points at the space itself, and Trim removes it from the
                 ' next word.
@@ -557,10 +557,10 @@ Public Class MethodRunEngine
         'From startIndex to stringLength comes the last word.
         word = (line.Substring(startIndex, stringLength - startIndex)).Trim()
         If word.Length > 0 Then	'Extrac words and add them to the collection
-            subString.Add(word)
+            words.Add(word)
         End If
 
-        For Each str As String In subString
+        For Each str As String In words
             If newString.Length = 0 Then
                 ' The counter starts at the first word's length.
                 stringLength = str.Length
