@@ -25,7 +25,7 @@ Partial Public Class Other
         Dim flowID, ctID, ct2ID, dtID, endDistimeID, extraWashOverfillID As String
         Dim extraWashWithVolumeID, mixSolution As String
         Dim mfID, mvID, predipVolumeID As String
-        Dim mvoID, totMvID, totMvOID, commandNameID, commandName As String
+        Dim mvoID, totMvID, totMvOID, commandNameID, predipSolutionName As String
         Dim solutionSelectionID As String
         Dim overFill, mixOverFill, commandVol As Integer
 
@@ -153,13 +153,13 @@ Partial Public Class Other
                     mixSolution = CType(GetDataClassifierObject(_DYN_DATA_MIX_WITH_SOLUTION), FieldData).Id
                     ' Unlike the non-mix predip names, this name gets no user-defined column
                     ' content appended.
-                    commandName = CStr(commandValues.ItemValue(mixSolution)) & " (predip)"
+                    predipSolutionName = CStr(commandValues.ItemValue(mixSolution)) & " (predip)"
                 Else
-                    commandName = MixWithSolution & " (predip)"
+                    predipSolutionName = MixWithSolution & " (predip)"
                 End If
 
                 solutionSelectionID = CType(GetDataClassifierObject(_DYN_DATA_MIX_WITH_PREDIP_SOLUTION), SystemData).Id
-                calculationResults.Add(solutionSelectionID, commandName)
+                calculationResults.Add(solutionSelectionID, predipSolutionName)
 
                 ' set volume predip
                 predipVolumeID = CType(GetDataClassifierObject(_DYN_DATA_MIX_WITH_PREDIP_VOLUME), SystemData).Id
@@ -206,14 +206,14 @@ Partial Public Class Other
                     solutionSelectionID = CType(GetDataClassifierObject(_DYN_DATA_SOLUTION_NAME), FieldData).Id
                     ' The predip name is built from the solution, then the " (predip)" marker,
                     ' then the user-defined column content, in that order.
-                    commandName = CStr(commandValues.ItemValue(solutionSelectionID)) & " (predip)" & GetUserDefinedColumnsContent(commandValues)
+                    predipSolutionName = CStr(commandValues.ItemValue(solutionSelectionID)) & " (predip)" & GetUserDefinedColumnsContent(commandValues)
                 Else
-                    commandName = SolutionName & " (predip)" & GetUserDefinedColumnsContent(commandValues)
+                    predipSolutionName = SolutionName & " (predip)" & GetUserDefinedColumnsContent(commandValues)
                 End If
 
                 'set solution
                 solutionSelectionID = CType(GetDataClassifierObject(_DYN_DATA_PREDIP_SOLUTION), SystemData).Id
-                calculationResults.Add(solutionSelectionID, commandName)
+                calculationResults.Add(solutionSelectionID, predipSolutionName)
 
                 ' set volume predip
                 predipVolumeID = CType(GetDataClassifierObject(_DYN_DATA_PREDIP_VOLUME), SystemData).Id
@@ -263,13 +263,13 @@ Partial Public Class Other
                     'handle solution2 name if predip is used
                     If CType(GetDataClassifierObject(_DYN_DATA_SOLUTION_NAME2), FieldData).IsVariable = True Then
                         ctID = CType(GetDataClassifierObject(_DYN_DATA_SOLUTION_NAME2), FieldData).Id
-                        commandName = CStr(commandValues.ItemValue(ctID)) & " (predip)" & GetUserDefinedColumnsContent(commandValues)
+                        predipSolutionName = CStr(commandValues.ItemValue(ctID)) & " (predip)" & GetUserDefinedColumnsContent(commandValues)
                     Else
-                        commandName = SolutionName2 & " (predip)" & GetUserDefinedColumnsContent(commandValues)
+                        predipSolutionName = SolutionName2 & " (predip)" & GetUserDefinedColumnsContent(commandValues)
                     End If
 
                     mvID = CType(GetDataClassifierObject(_DYN_DATA_PREDIP_SOLUTION_2), SystemData).Id
-                    calculationResults.Add(mvID, commandName)
+                    calculationResults.Add(mvID, predipSolutionName)
 
                     ' set volume predip
                     predipVolumeID = CType(GetDataClassifierObject(_DYN_DATA_PREDIP_VOLUME_2), SystemData).Id
