@@ -437,7 +437,7 @@ Public Class ReportPointDialogBox
             Return False
         End If
         If window <> 0 Then
-            Dim leftWindow As Double
+            Dim minWindow As Double
             ' The window is centred on the time, so it must fit on the shorter side. Example:
             ' range 0 to 100 and time 30 give 2 * min(70, 30) = 60.
             Dim maxWindow As Double = 2 * System.Math.Min((curveEndTime - time), (time - curveStartTime))
@@ -460,14 +460,14 @@ Public Class ReportPointDialogBox
                 MessageDialogBox.MessageBox(Me, "Cannot set report point, not enough data points in " + curve.Name + " after t=" + time.ToString(), MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
                 Return False
             End Try
-            leftWindow = 2 * System.Math.Max((curveEndTime - time), (time - curveStartTime))
+            minWindow = 2 * System.Math.Max((curveEndTime - time), (time - curveStartTime))
             ' Both limits allow a tolerance of 0.001.
-            If (window - leftWindow < -0.001) Or (window - maxWindow > 0.001) Then
+            If (window - minWindow < -0.001) Or (window - maxWindow > 0.001) Then
                 Me._windowTextBox.Focus()
-                If leftWindow > maxWindow Then
+                If minWindow > maxWindow Then
                     MessageDialogBox.MessageBox(Me, "Cannot set report point, no valid window at requested time", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
                 Else
-                    MessageDialogBox.MessageBox(Me, "Not enough data points for requested window in " + curve.Name + ", allowed range " + leftWindow.ToString() + " - " + maxWindow.ToString, MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+                    MessageDialogBox.MessageBox(Me, "Not enough data points for requested window in " + curve.Name + ", allowed range " + minWindow.ToString() + " - " + maxWindow.ToString, MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
                 End If
                 Return False
             End If
