@@ -112,7 +112,7 @@ Public Class CycleRunList
             cycleToInsert = CType(cycleRunListToInsert.Clone(), CycleRunList)
             For addindex = 0 To cycleToInsert.cycleInstanceList.Count - 1 Step 1
                 _cycleInstanceList.Insert(CType(blockIndexes(0), Integer) + addindex, _
-                            CType(cycleToInsert.cycleInstanceList(addindex), Object))
+                            cycleToInsert.cycleInstanceList(addindex))
             Next addindex
             i = i + 1
         End If
@@ -129,7 +129,7 @@ Public Class CycleRunList
                 For addindex = 0 To cycleToInsert.cycleInstanceList.Count - 1 Step 1
                     _cycleInstanceList.Insert(CType(blockIndexes(loopIndex * interval), Integer) + _
                             i * cycleToInsert.cycleInstanceList.Count + addindex, _
-                            CType(cycleToInsert.cycleInstanceList(addindex), Object))
+                            cycleToInsert.cycleInstanceList(addindex))
                 Next addindex
                 i = i + 1
             Next loopIndex
@@ -138,7 +138,7 @@ Public Class CycleRunList
         If last Then
             cycleToInsert = CType(cycleRunListToInsert.Clone(), CycleRunList)
             For addindex = 0 To cycleToInsert.cycleInstanceList.Count - 1 Step 1
-                _cycleInstanceList.Add(CType(cycleToInsert.cycleInstanceList(addindex), Object))
+                _cycleInstanceList.Add(cycleToInsert.cycleInstanceList(addindex))
             Next addindex
             i = i + 1
         End If
@@ -184,7 +184,7 @@ Public Class CycleRunList
             cycleToInsert = CType(cycleRunListToInsert.Clone(), CycleRunList)
             For addindex = 0 To cycleToInsert.cycleInstanceList.Count - 1 Step 1
                 _cycleInstanceList.Insert(CType(blockIndexes(0), Integer) + addindex, _
-                            CType(cycleToInsert.cycleInstanceList(addindex), Object))
+                            cycleToInsert.cycleInstanceList(addindex))
             Next addindex
             i = i + 1
         End If
@@ -210,7 +210,7 @@ Public Class CycleRunList
                     For addindex = 0 To cycleToInsert.cycleInstanceList.Count - 1 Step 1
                         _cycleInstanceList.Insert(CType(blockIndexes(loopIndex * interval), Integer) + _
                                 i * cycleToInsert.cycleInstanceList.Count + addindex, _
-                                CType(cycleToInsert.cycleInstanceList(addindex), Object))
+                                cycleToInsert.cycleInstanceList(addindex))
                     Next addindex
                     i = i + 1
                 Next loopIndex
@@ -315,7 +315,7 @@ Public Class CycleRunList
         If last Then
             cycleToInsert = CType(cycleRunListToInsert.Clone(), CycleRunList)
             For addindex = 0 To cycleToInsert.cycleInstanceList.Count - 1 Step 1
-                _cycleInstanceList.Add(CType(cycleToInsert.cycleInstanceList(addindex), Object))
+                _cycleInstanceList.Add(cycleToInsert.cycleInstanceList(addindex))
             Next addindex
             i = i + 1
         End If
