@@ -316,7 +316,7 @@ Partial Public Class [MainForm]
     ''' <remarks></remarks>
     Private Sub _stopRunToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles _stopRunToolStripMenuItem.Click
         Try
-            ' The command acts only when MethodState orders after Stopping. In any earlier state
+            ' The command acts only when MethodState orders after IDLE (RUN or RUN_APROG). In IDLE or UNDEF
             ' it does nothing.
             If InstrumentManager.Instance.InstrumentState.MethodState > MethodState.IDLE Then
 
