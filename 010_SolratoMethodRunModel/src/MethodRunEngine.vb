@@ -391,7 +391,7 @@ Public Class MethodRunEngine
     ''' Marks the first command whose sub-sequence file name matches as ended. The command is
     ''' killed with exitCmd only when the sub-sequence reports no error.
     ''' </summary>
-    Public Sub OnSubSeqReady(ByVal codeSectionId As String, ByVal errorMessage As SubSeqError)
+    Public Sub OnSubSeqReady(ByVal codeSectionId As String, ByVal errorCode As SubSeqError)
         Dim runCustComm As RunningCustomCommand
         Dim i As Integer
         Dim custCommandId As Integer
@@ -408,7 +408,7 @@ Public Class MethodRunEngine
             End If
         Next
 
-        If found AndAlso errorMessage = SubSeqError.subSeqOk Then
+        If found AndAlso errorCode = SubSeqError.subSeqOk Then
             MethodManager.Instance.ControlSoftwareAdapterReference.CustomCommandKill(custCommandId, 0, IControlSoftwareAdapter.ExitCode.exitCmd)
         End If
     End Sub
