@@ -1468,15 +1468,15 @@ stepPrepareRun:
         Return (existed)
     End Function
 
-    Public Function ChipBagIO(ByVal direction As BagIODirection, ByVal comboBoxItem As System.Windows.Forms.ComboBox) As Boolean
+    Public Function ChipBagIO(ByVal direction As BagIODirection, ByVal comboBox As System.Windows.Forms.ComboBox) As Boolean
         Dim existed As Boolean = Me._propertyBags.ContainsBag(CHIP_BAG)
         Dim chipBag As XmlBag = Me._propertyBags.GetOrCreateXmlBag(CHIP_BAG)
         If direction = BagIODirection.FromBag Then
-            comboBoxItem.Items.Clear()
-            comboBoxItem.DisplayMember = "DisplayName"
+            comboBox.Items.Clear()
+            comboBox.DisplayMember = "DisplayName"
             For Each possibleChip As Chip In ApplicationManager.PossibleChips
                 If Not (Me.Wizard.DisallowedChips.Contains(possibleChip.Name)) Then
-                    comboBoxItem.Items.Add(possibleChip)
+                    comboBox.Items.Add(possibleChip)
                 End If
             Next
 
@@ -1485,16 +1485,16 @@ stepPrepareRun:
 
             If Not String.IsNullOrEmpty(defaultChipName) Then
                 If ApplicationManager.PossibleChips.ContainsChip(defaultChipName) And Not (Me.Wizard.DisallowedChips.Contains(defaultChipName)) Then
-                    comboBoxItem.SelectedItem = ApplicationManager.PossibleChips(defaultChipName)
+                    comboBox.SelectedItem = ApplicationManager.PossibleChips(defaultChipName)
                 Else
-                    comboBoxItem.SelectedItem = Nothing
+                    comboBox.SelectedItem = Nothing
                 End If
             Else
-                comboBoxItem.SelectedItem = Nothing
+                comboBox.SelectedItem = Nothing
             End If
 
         Else
-            Dim selectedChip As Chip = TryCast(comboBoxItem.SelectedItem, Chip)
+            Dim selectedChip As Chip = TryCast(comboBox.SelectedItem, Chip)
             ' Nothing is written when no chip is selected, so the earlier bag value stays.
             If selectedChip IsNot Nothing Then chipBag.SetString(CHIP_KEY, selectedChip.Name)
         End If
