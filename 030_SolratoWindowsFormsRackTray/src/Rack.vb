@@ -980,16 +980,15 @@ Public Class Rack
         ' Reversing makes the outer arc end at its start angle, on the right of the gap. The
         ' figure then runs on into the inner arc, which starts at 0 degrees on the right.
         rackPath.Reverse()
-        Dim radius As Integer = pixelRectangle.Width
-        ' `radius` holds the pixel width, i.e. the diameter. wallThickness becomes the pixel
-        ' radius of the inner circle, scaled by CenterRadius/Radius. Example: width 580 with
-        ' 600 and 5800 gives 290*600/5800 = 30. Inflating by 30-290 = -260 then leaves a
-        ' 60-pixel inner circle.
-        Dim wallThickness As Integer = CInt(radius / 2 * myCenterRadiusCentiMillimeter / myRadiusCentiMillimeter)
+        Dim diameter As Integer = pixelRectangle.Width
+        ' innerRadius is the pixel radius of the inner circle: half the pixel width, scaled by
+        ' CenterRadius/Radius. Example: width 580 with 600 and 5800 gives 290*600/5800 = 30.
+        ' Inflating by 30-290 = -260 then leaves a 60-pixel inner circle.
+        Dim innerRadius As Integer = CInt(diameter / 2 * myCenterRadiusCentiMillimeter / myRadiusCentiMillimeter)
         ' Rectangle is a structure, so innerRect is a copy, and inflating it leaves
         ' pixelRectangle alone.
         Dim innerRect As Rectangle = pixelRectangle
-        innerRect.Inflate(wallThickness - radius \ 2, wallThickness - radius \ 2)
+        innerRect.Inflate(innerRadius - diameter \ 2, innerRadius - diameter \ 2)
         rackPath.AddArc(innerRect, 0.0F, 180.0F)
         rackPath.CloseFigure()
 
@@ -1019,11 +1018,11 @@ Public Class Rack
         ' rack path, this arc is not reversed.
         rackPath.AddArc(pixelRectangle, 270.0F - myArcAngle / 2.0F, myArcAngle)
 
-        Dim radius As Integer = pixelRectangle.Width
-        Dim wallThickness As Integer = CInt(radius / 2 * myCenterRadiusCentiMillimeter / myRadiusCentiMillimeter)
+        Dim diameter As Integer = pixelRectangle.Width
+        Dim innerRadius As Integer = CInt(diameter / 2 * myCenterRadiusCentiMillimeter / myRadiusCentiMillimeter)
         Dim innerRect As Rectangle = pixelRectangle
         ' This inner circle is 2 pixels smaller than the computed one.
-        innerRect.Inflate(wallThickness - radius \ 2 - 2, wallThickness - radius \ 2 - 2)
+        innerRect.Inflate(innerRadius - diameter \ 2 - 2, innerRadius - diameter \ 2 - 2)
         rackPath.AddArc(innerRect, 0.0F, 180.0F)
         rackPath.CloseFigure()
 
