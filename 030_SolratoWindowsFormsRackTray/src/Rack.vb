@@ -1478,11 +1478,11 @@ Public Class Rack
 
             'setup location
             Dim upperLeftLocation As Point
-            Dim row0, column0 As Integer
+            Dim anchorX, anchorY As Integer
 
             'the location
-            row0 = ((Asc(toLetter) - Asc(fromLetter)) \ 2) * deltaX + startDeltaX
-            column0 = ((toNumber - fromNumber) \ 2) * deltaY + startDeltaY
+            anchorX = ((Asc(toLetter) - Asc(fromLetter)) \ 2) * deltaX + startDeltaX
+            anchorY = ((toNumber - fromNumber) \ 2) * deltaY + startDeltaY
 
             'vialPositionAnchor
             Dim vialPositionAnchor As PositionAnchor
@@ -1493,7 +1493,7 @@ Public Class Rack
                 ' instead of being centered.
                 vialPositionAnchor = New CircularPositionAnchor(startDeltaX / ANGLE_FACTOR, deltaX / ANGLE_FACTOR, startDeltaY, deltaY, Me)
             Else
-                vialPositionAnchor = New PositionAnchor(row0, column0, deltaX, deltaY, Me)
+                vialPositionAnchor = New PositionAnchor(anchorX, anchorY, deltaX, deltaY, Me)
             End If
 
             'multiple vials
@@ -1679,7 +1679,7 @@ Public Class Rack
             Dim fromText, toText, fromLetter, toLetter As String
             Dim fromNumber As Integer = -1
             Dim toNumber As Integer = -1
-            Dim startDeltaX, startDeltaY, row0, column0, deltaX, deltaY As Integer
+            Dim startDeltaX, startDeltaY, anchorX, anchorY, deltaX, deltaY As Integer
 
             fromText = parameters(0)
             toText = parameters(1)
@@ -1728,12 +1728,12 @@ Public Class Rack
             'setup location
             Dim positionAnchor As PositionAnchor
             'create new uninitalized circular or rectangular positionAnchor object
-            row0 = ((Asc(toLetter) - Asc(fromLetter)) \ 2) * deltaX + startDeltaX
-            column0 = ((toNumber - fromNumber) \ 2) * deltaY + startDeltaY
+            anchorX = ((Asc(toLetter) - Asc(fromLetter)) \ 2) * deltaX + startDeltaX
+            anchorY = ((toNumber - fromNumber) \ 2) * deltaY + startDeltaY
             If myCircularRack Then
                 positionAnchor = New CircularPositionAnchor(startDeltaX / ANGLE_FACTOR, deltaX / ANGLE_FACTOR, startDeltaY, deltaY, Me)
             Else
-                positionAnchor = New PositionAnchor(row0, column0, deltaX, deltaY, Me)
+                positionAnchor = New PositionAnchor(anchorX, anchorY, deltaX, deltaY, Me)
             End If
 
             'setup locations
