@@ -2005,7 +2005,7 @@ nextLine:
         Dim parameterDescriptor As String
         Dim parameterName As String
         Dim parameterValue As String
-        Dim volumeText As String
+        Dim vialIdString As String
         Dim p As Integer
 
         line = rackFileStream.ReadLine()
@@ -2026,14 +2026,14 @@ nextLine:
                         'helpString, ex: "HELPC1 = This is a wash vial"
                         Dim vialType As VialType
                         ' Example: "HELPC1 = text" sets the help of type "C1".
-                        volumeText = parameterName.Substring(4)
-                        vialType = GetVialType(volumeText)
+                        vialIdString = parameterName.Substring(4)
+                        vialType = GetVialType(vialIdString)
                         vialType.helpString = parameterValue
                     Case parameterName.StartsWith("WELLNAME")
                         'wellname, ex: "WELLNAMEwash = Wash Vial"
-                        volumeText = parameterName.Substring(8)
+                        vialIdString = parameterName.Substring(8)
                         Dim vialType As VialType
-                        vialType = GetVialType(volumeText)
+                        vialType = GetVialType(vialIdString)
                         vialType.wellName = parameterValue
                     Case parameterName.StartsWith("C") Or parameterName.StartsWith("R")
                         'volumevalue, e.g. "C2=10 24"
