@@ -1065,7 +1065,7 @@ Public Class Rack
         Dim rectanglePixel As Rectangle
         Dim rectangleCentiMillimeter As Rectangle = myCentiMillimeterRectangle
         Dim vial As Vial
-        Dim graphic, obj As GraphicBase
+        Dim graphic As GraphicBase
         Dim pen As Pen
         Dim brush As Brush = Nothing
 
@@ -1118,10 +1118,9 @@ Public Class Rack
             End If
 
             'draw graphics on top of vials
-            For Each obj In myGraphicsArray
+            For Each graphic In myGraphicsArray
 
-                If obj.DrawOnTopOfVials Then
-                    graphic = obj
+                If graphic.DrawOnTopOfVials Then
                     graphic.Draw(rackVirtualSizeScale)
                 End If
             Next
