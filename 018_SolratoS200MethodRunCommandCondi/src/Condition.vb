@@ -610,7 +610,6 @@ Public Class Condition
     ''' valid. Constant operands are never looked up.
     ''' </summary>
     Public Overrides Function EvaluateCondition(ByVal currentCycle As Integer) As ConditionCommand.evaluationStatus
-        Dim status As ConditionCommand.evaluationStatus
         Dim rrpFirst As ResultReportPoint = Nothing
         Dim rrpSecond As ResultReportPoint = Nothing
         Dim rrpThird As ResultReportPoint = Nothing
@@ -714,8 +713,6 @@ Public Class Condition
                 logMessage += " Relative response: " + CStr(rrpFourth.relativeResponse)
                 logMessage += " Slope: " + CStr(rrpFourth.slope) + "Quality: " + CStr(rrpFourth.quality)
                 Me.AddToLog(logMessage, BaseCommand.logType.commandInfo)
-            Else
-                Dim additionalConstValue As Integer = Me.AdditionalConstantValue 'for using constant value in the expression evaluator
             End If
         End If
 
@@ -1298,11 +1295,9 @@ Public Class Condition
     Private Function GetFlowPathToEvaluate(ByVal givenFlowPath As String) As String
         ' evaluating flow paths
         Dim flowPathToEvaluate As String = ""
-        Dim oldFlowPath As String
         Dim detectionSetting As DataClassifierBase
         Dim detectionSetting1 As DataClassifierBase
 
-        Dim listFlowPathValues As New ArrayList  'for storing the flow path values.
         detectionSetting = _detectionAdapter.GetDetectionValue("Detection")
 
         If (detectionSetting.Value.ToString().Equals("Single")) Then
