@@ -451,9 +451,9 @@ Namespace RunData
                     param = ""
                 End If
 
-                ' Flowpath events (27) from the instrument are ignored until
+                ' Flowpath events from the instrument are ignored until
                 ' AreInitialCycleEventsPresent is set.
-                If id = 27 Then
+                If id = BiaEvent.EV_FLOWPATH Then
                     If Not _areInitialCycleEventsPresent Then
                         Return Nothing
                     End If
