@@ -848,7 +848,7 @@ Namespace RunData
             Dim flowcellString As String = Nothing
             Dim referenceSubtraction As ReferenceSubtractionRunItem = Nothing
             Dim spotsString As String = Nothing
-            Dim srcSpot As String = Nothing
+            Dim methodInfo As String = Nothing
             Dim inxItem As Integer
 
             Try
@@ -877,21 +877,21 @@ Namespace RunData
                             If InstrumentManager.Instance.MethodControlItem.methodClient.SensorgramIdType = BMETHLNKLib.MethodSensIdTypes.mSensId_DiodeRow2FcSpot Then
                                 If Not referenceSubtraction.rcRefCrv.Curve.FlowCell = referenceSubtraction.rcSrcCrv.Curve.FlowCell Then
                                     flowcellString = referenceSubtraction.rcSrcCrv.Curve.FlowCell & "-" & referenceSubtraction.rcRefCrv.Curve.FlowCell
-                                    srcSpot = "Subtracted Fc=" & referenceSubtraction.rcSrcCrv.Curve.FlowCell & _
+                                    methodInfo = "Subtracted Fc=" & referenceSubtraction.rcSrcCrv.Curve.FlowCell & _
                                         " Spot=" & referenceSubtraction.rcSrcCrv.Curve.Spot & " - Fc=" & referenceSubtraction.rcRefCrv.Curve.FlowCell & _
                                         " Spot=" & referenceSubtraction.rcRefCrv.Curve.Spot
                                     spotsString = ""
                                 Else
 
                                     flowcellString = referenceSubtraction.rcSrcCrv.Curve.FlowCell.ToString
-                                    srcSpot = "Subtracted Fc=" & referenceSubtraction.rcSrcCrv.Curve.FlowCell & _
+                                    methodInfo = "Subtracted Fc=" & referenceSubtraction.rcSrcCrv.Curve.FlowCell & _
                                             " Spot=" & referenceSubtraction.rcSrcCrv.Curve.Spot & "-" & referenceSubtraction.rcRefCrv.Curve.Spot
                                     spotsString = referenceSubtraction.rcSrcCrv.Curve.Spot & "-" & referenceSubtraction.rcRefCrv.Curve.Spot
                                 End If
 
                             Else
                                 flowcellString = referenceSubtraction.rcSrcCrv.Curve.FlowCell & "-" & referenceSubtraction.rcRefCrv.Curve.FlowCell
-                                srcSpot = "Subtracted Fc=" & flowcellString
+                                methodInfo = "Subtracted Fc=" & flowcellString
                                 spotsString = ""
                             End If
 
@@ -905,7 +905,7 @@ Namespace RunData
                             beginComm &= ";d" & spotsString
                         End If
                         beginComm &= ";pt" & CStr(23) & _
-                                        ",n-1,w1,r0,x1,y10,m" & srcSpot
+                                        ",n-1,w1,r0,x1,y10,m" & methodInfo
                         beginComm &= ",l" & InstrumentManager.Instance.MethodControlItem.GetCurveDefaultLength(referenceSubtraction.rcSrcCrv.DeltaX)
                         destinationCrv = Me.CreateNewCurve(beginComm)
                         referenceSubtraction.rcDestCrv = destinationCrv
