@@ -318,7 +318,7 @@ Public Class WizMain
         End If
 
         Try
-            Dim szStartTime As String
+            Dim szExpName As String
             Dim sTagValue As String
 
             ' The prefix tests are case-insensitive, but the command and the TIMESTAMP name are
@@ -331,7 +331,7 @@ Public Class WizMain
                 ' command counts as handled.
                 e.Handled = True
                 ' Every underscore becomes a space, including those in the argument. For example
-                ' "CMD=Start_12:00" gives "Start 12:00", which splits into "Start" and "12:00".
+                ' "CMD=Start_Run_1" gives "Start Run 1", which splits into "Start" and "Run 1".
                 sTagValue = e.Tag.Replace("_"c, " "c) ' Convert underscores to spaces
                 sTagValue = sTagValue.Substring(4)    ' Strip off the command moniker
                 'Split at the first space into the command and all of its arguments
@@ -342,7 +342,7 @@ Public Class WizMain
                 Select Case sResult(0)
 
                     Case "Start"
-                        szStartTime = sResult(1)
+                        szExpName = sResult(1)
 
                         Dim dlgCurrent As DlgCls = MyTool_gb.GetDlg
                         ' Unlike the custom-command Start, a missing dialog here is ignored
@@ -360,16 +360,16 @@ Public Class WizMain
                         End If
 
                         If ControlSoftware.PerformToolTiming Then
-                            MyTool_gb.SetStartTime(szStartTime)
+                            MyTool_gb.SetStartTime(szExpName)
                         End If
 
                     Case "Stop"
-                        szStartTime = sResult(1)
+                        szExpName = sResult(1)
                         ' The experiment is marked finished even when tool timing is off. Only the
                         ' end-time record depends on PerformToolTiming.
-                        MyTool_gb.SetExpFinished(szStartTime, True)
+                        MyTool_gb.SetExpFinished(szExpName, True)
                         If ControlSoftware.PerformToolTiming Then
-                            MyTool_gb.SetEndTime(szStartTime)
+                            MyTool_gb.SetEndTime(szExpName)
                         End If
                     Case Else
                         Throw New ToolDriverException(ToolDriverExceptionType.InvalidFileTagCommand)
@@ -455,7 +455,7 @@ Public Class WizMain
 
                 Case "Start"
 
-                    Dim szStartTime As String = customCommand.Arguments.Item(0)
+                    Dim szExpName As String = customCommand.Arguments.Item(0)
 
                     Dim dlgCurrent As DlgCls = MyTool_gb.GetDlg
                     If (dlgCurrent Is Nothing) Then
@@ -472,17 +472,17 @@ Public Class WizMain
                     End If
 
                     If ControlSoftware.PerformToolTiming Then
-                        MyTool_gb.SetStartTime(szStartTime)
+                        MyTool_gb.SetStartTime(szExpName)
                     End If
 
 
                 Case "Stop"
 
-                    Dim szStartTime As String = customCommand.Arguments.Item(0)
+                    Dim szExpName As String = customCommand.Arguments.Item(0)
 
-                    MyTool_gb.SetExpFinished(szStartTime, True)
+                    MyTool_gb.SetExpFinished(szExpName, True)
                     If ControlSoftware.PerformToolTiming Then
-                        MyTool_gb.SetEndTime(szStartTime)
+                        MyTool_gb.SetEndTime(szExpName)
                     End If
 
                     'Tool added new commands to be used inside an MDL method
