@@ -490,8 +490,8 @@ Public Class WizMain
                     
                 Case "EjectChip"
 
-                    Dim tmp As DlgCls = MyTool_gb.GetDlg()
-                    If Not ControlSoftware.EjectChip(MyTool_gb.GetDlg().GetFrm, tmp.bEmptyFlowCellBeforeUndock) Then
+                    Dim dlgCurrent As DlgCls = MyTool_gb.GetDlg()
+                    If Not ControlSoftware.EjectChip(MyTool_gb.GetDlg().GetFrm, dlgCurrent.bEmptyFlowCellBeforeUndock) Then
                         ' After Terminate the method exits at once, so the Terminate call at the
                         ' end is not reached a second time. _exitMethod makes OnRunReady show the
                         ' ExitMethod message instead of the run error.
@@ -823,15 +823,15 @@ EndOfWizard:
         If (_log Is Nothing = False) AndAlso _log.IsDebugEnabled Then _log.Debug("Tooldriver.WizMain.ShowResults") ' - Debug entry and exit points
 
         Try
-            Dim tmp As DlgCls = MyTool_gb.GetDlg()
-            If tmp Is Nothing = True Then
+            Dim dlgCurrent As DlgCls = MyTool_gb.GetDlg()
+            If dlgCurrent Is Nothing = True Then
                 Throw New ToolDriverException(ToolDriverExceptionType.ResultDialogNotFound)
             End If
 
-            If tmp.eType = DlgCls.eDlgType.eResult Then
+            If dlgCurrent.eType = DlgCls.eDlgType.eResult Then
 
-                Dim resultReport As RTFReport = SaveResultToFile(tmp)
-                Dim frmResult As ResultDlg = DirectCast(tmp.GetFrm, ResultDlg)
+                Dim resultReport As RTFReport = SaveResultToFile(dlgCurrent)
+                Dim frmResult As ResultDlg = DirectCast(dlgCurrent.GetFrm, ResultDlg)
 
                 Dim col As New Microsoft.VisualBasic.Collection
                 col.Add(resultReport.RtfText)
