@@ -84,12 +84,12 @@ Public Class WizMain
 
         Try
 
-            Dim bIsPublishedTemplateInEditing As Boolean
+            Dim bIsPublishedTemplate As Boolean
 
             If wizardMode = WizardMode.RunPublished Then
-                bIsPublishedTemplateInEditing = True
+                bIsPublishedTemplate = True
             Else
-                bIsPublishedTemplateInEditing = False
+                bIsPublishedTemplate = False
             End If
 
             ' Only a template that already existed is offered a version upgrade. A new template is
@@ -103,7 +103,7 @@ Public Class WizMain
                 If wizardService.WizardVersion < definition.CurrentVersion Then
                     ' UpdateWizardTemplateVersion always returns True, so this exit is never
                     ' taken.
-                    If UpdateWizardTemplateVersion(wizardService, bIsPublishedTemplateInEditing) = False Then
+                    If UpdateWizardTemplateVersion(wizardService, bIsPublishedTemplate) = False Then
                         Exit Sub
                     End If
                 End If
