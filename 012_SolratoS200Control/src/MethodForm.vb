@@ -205,7 +205,7 @@ Public Class MethodForm
                                   ByVal methodText As String, _
                                   ByVal dirty As Boolean)
         Try
-            Dim activeMethodForm As Form = Nothing
+            Dim activeMdiChild As Form = Nothing
             _fileName = fileName
             _methodTextBox.Text = methodText
             _methodTextBox.SelectionStart = 0
@@ -214,13 +214,12 @@ Public Class MethodForm
             ' overwrite the restored flag.
             _dirty = dirty
             _methodTitle = methodTitle
-            ' Holds any active MDI child, not only a method window.
             If [Global].mainForm_gb.ActiveMdiChild IsNot Nothing Then
-                activeMethodForm = [Global].mainForm_gb.ActiveMdiChild
+                activeMdiChild = [Global].mainForm_gb.ActiveMdiChild
             End If
             Me.Text = _methodTitle
             Me.MdiParent = mdiParent
-            If activeMethodForm Is Nothing Then
+            If activeMdiChild Is Nothing Then
                 MyBase.Show()
                 ArrangeWindows()
             Else
