@@ -490,7 +490,7 @@ Public Class MethodForm
                                 Return True
                             End If
                         Else
-                            MyMessageBox.Show(OneParameterMessageResourceId.FilePathToLong, 240, MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+                            MyMessageBox.Show(OneParameterMessageResourceId.FilePathToLong, S200.SharedModules.SaveFileDialogAPI.ALLOWED_FILE_PATH_LENGHT, MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
                         End If
                     End If
                     ' Reopens the dialog with the same settings after a name conflict, a too
