@@ -268,7 +268,7 @@ Namespace Mdl
         Public Function GetPositionVariable(ByVal name As String) As MDLMethodPositionVariable
             Dim pos As MDLMethodPositionVariable
             If _positions.ContainsVariable(name) Then
-                pos = CType(_positions.Item(name), MDLMethodPositionVariable)
+                pos = _positions.Item(name)
             Else
                 pos = Nothing
             End If
