@@ -764,7 +764,7 @@ Namespace Mdl
 
         Private Function GenerateMethod(ByVal runSettings As RunSettings, ByVal ignorePositions As Boolean) As String
             Dim sb As New StringBuilder
-            Dim name As String
+            Dim subMethodLines As String
 
             ' Generation requires one of three things: vial mapping has finished, positions are
             ' ignored, or neither the method nor any sub-method declares positions. Otherwise it
@@ -782,9 +782,9 @@ Namespace Mdl
                 ' between MAIN and END. Both follow the insertion order of _mdlSubMethods, so the
                 ' order of CreateSubMethod calls is the order in the output.
                 For Each subMeth As MDLSubMethod In _mdlSubMethods.Values
-                    name = subMeth.ProcedureLines
+                    subMethodLines = subMeth.ProcedureLines
 
-                    sb.Append(name)
+                    sb.Append(subMethodLines)
                     sb.Append(Chr(10))
                 Next
 
@@ -802,10 +802,10 @@ Namespace Mdl
                 End If
 
                 For Each subMeth As MDLSubMethod In _mdlSubMethods.Values
-                    name = Chr(10) & subMeth.MainLines
+                    subMethodLines = Chr(10) & subMeth.MainLines
 
 
-                    sb.Append(name)
+                    sb.Append(subMethodLines)
                     sb.Append(Chr(10))
                 Next
 
