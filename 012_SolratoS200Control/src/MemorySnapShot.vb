@@ -75,9 +75,9 @@ Public Class MemorySnapshot
     ''' have no instance. This order is the column order of Dump and the group order of ToString.
     ''' </summary>
     Public Sub New(ByVal instanceList As String())
-        For Each appDomainName As String In instanceList
-            SetupCountersForInstance(_NET_CLR_Memory_CathegoryName, _NET_CLR_Memory_CounterNames, appDomainName)
-            SetupCountersForInstance(_Process_CathegoryName, _Process_CounterNames, appDomainName)
+        For Each instanceName As String In instanceList
+            SetupCountersForInstance(_NET_CLR_Memory_CathegoryName, _NET_CLR_Memory_CounterNames, instanceName)
+            SetupCountersForInstance(_Process_CathegoryName, _Process_CounterNames, instanceName)
         Next
 
         SetupCountersForInstance(_NET_CLR_Memory_CathegoryName, _NET_CLR_Memory_CounterNames, _NET_CLR_Memory_GlobalName)
