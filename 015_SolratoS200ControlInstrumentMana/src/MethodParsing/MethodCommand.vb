@@ -340,11 +340,6 @@ Namespace MethodParsing
                 ' Example: this at 120 and the other at 100 gives 20, so this one sorts after the
                 ' other.
                 comparison = _executeTime - cmp2.ExecuteTime
-                If comparison = 0 Then
-                    comparison = 0
-                Else
-                    comparison = comparison
-                End If
             End If
 
             Return comparison
