@@ -197,9 +197,9 @@ Namespace Mdl
 			Dim vial As Vial
 			Dim firstVial As Vial
 			Dim startVial As Vial = Nothing
-			Dim smallestVialUsableVolume As Integer = 0
-			Dim numberOfSmallestVials As Integer = 0
-			Dim vialStartIndex As Integer = 0
+			Dim targetUsableVolume As Integer = 0
+			Dim startIndex As Integer = 0
+			Dim vialIndex As Integer = 0
 			Dim i As Integer
 			Dim positionVariable As MDLMethodPositionVariable
 			Dim vialPosition As MDLMethodPosition
@@ -261,39 +261,39 @@ Namespace Mdl
 					' Small sorts by ascending usable volume, the other sizes by descending, so
 					' vials(0) has the target size for Small and Large.
 					vials.Sort(VialSortByOptions.ByUsableVolume, IIf(region.UseVialSize = UseVialSize.Small, SortOrder.Ascending, SortOrder.Descending))
-					smallestVialUsableVolume = vials(0).UsableVolume
+					targetUsableVolume = vials(0).UsableVolume
 
-					' For Medium the target is the first size below the largest, and the count
-					' gives the index where it starts. Usable volumes 2000, 2000, 1500, 1000 give
-					' target 1500 and index 2.
+					' For Medium the target is the first size below the largest, and startIndex
+					' counts up to the index where it starts. Usable volumes 2000, 2000, 1500, 1000
+					' give target 1500 and index 2.
 					If region.UseVialSize = UseVialSize.Medium Then
 						For Each vial In vials
-							If vial.UsableVolume <> smallestVialUsableVolume Then
-								smallestVialUsableVolume = vial.UsableVolume
+							If vial.UsableVolume <> targetUsableVolume Then
+								targetUsableVolume = vial.UsableVolume
 								Exit For
 							End If
 
-							numberOfSmallestVials += 1
+							startIndex += 1
 						Next
 					End If
 
 					' A start vial of the wrong size is dropped, so the search starts at the first
 					' vial of the target size.
 					If Not startVial Is Nothing Then
-						If startVial.UsableVolume <> smallestVialUsableVolume Then
+						If startVial.UsableVolume <> targetUsableVolume Then
 							startVial = Nothing
 						End If
 					End If
 				End If
 
-				' numberOfSmallestVials is reused from here on as the search start index. It holds
-				' the start vial's index in the current sort order.
+				' With a start vial, the search starts at that vial's index in the current sort
+				' order.
 				If Not startVial Is Nothing Then
 					For i = 0 To vials.Count - 1
-						vialStartIndex = (i + numberOfSmallestVials) Mod vials.Count
-						vial = vials(vialStartIndex)
+						vialIndex = (i + startIndex) Mod vials.Count
+						vial = vials(vialIndex)
 						If vial Is startVial Then
-							numberOfSmallestVials = vialStartIndex
+							startIndex = vialIndex
 							Exit For
 						End If
 					Next
@@ -305,7 +305,7 @@ Namespace Mdl
 			' The pool-always pass runs first so its vials carry tags, and the per-variable search
 			' below skips them.
 			If region.Pooling = PositionPooling.Always Then
-				PositionPoolAlwaysRegionFromVialsInCollection(region, sortedPositions, vials, numberOfSmallestVials, mappedPositions, positionAllocator, vialMappingIssues)
+				PositionPoolAlwaysRegionFromVialsInCollection(region, sortedPositions, vials, startIndex, mappedPositions, positionAllocator, vialMappingIssues)
 			End If
 
 			' Run through each position and find vial
@@ -335,8 +335,8 @@ Namespace Mdl
 
 					' Find the first unused vial that we can use starting first by the start vial
 					For i = 0 To vials.Count - 1
-						vialStartIndex = (i + numberOfSmallestVials) Mod vials.Count
-						vial = vials(vialStartIndex)
+						vialIndex = (i + startIndex) Mod vials.Count
+						vial = vials(vialIndex)
 
 						If vial.Tag Is Nothing Then
 
