@@ -549,7 +549,7 @@ Namespace Mdl
 									'If fixed position of the variable used in method component is multiple params 
 									'then vial may not have proper mix volume (size) for all the params.
 									'We give the error here. This case also possible in normal method where one variable used more than once
-									'with different params like case 17029
+									'with different params
 
 									positionQualified = True
 									' A tag equal to this key means a pooled share. Any other tag
