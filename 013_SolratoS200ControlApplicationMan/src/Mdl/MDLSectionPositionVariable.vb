@@ -285,14 +285,12 @@ Namespace Mdl
                     End If
                 Next
                 If (_definedParameterNames IsNot Nothing) Then
-                    Dim nameDefinition As DictionaryEntry
                     Dim tokenValue As Token = Nothing
                     ' Each Define entry maps a parameter name (key) to the variable it takes its
                     ' value from (value). The mapping applies only when the source variable was
                     ' given and the parameter itself was not, so an explicit entry in variableList
                     ' wins.
-                    For Each keyName As DictionaryEntry In _definedParameterNames
-                        nameDefinition = keyName
+                    For Each nameDefinition As DictionaryEntry In _definedParameterNames
                         If (
                             evaluator.Variables.ContainsVariable(nameDefinition.Value) _
                             AndAlso _
