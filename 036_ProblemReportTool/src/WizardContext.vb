@@ -37,7 +37,7 @@ Partial Public Class WizardContext
 
     Private Sub AddNewWizStepInfo(ByVal newInfoTypeTemplate As ProblemReportDs.InformationTypeRow)
 
-        Dim infotemplate As ProblemReportDs.InformationTypeRow
+        Dim infoType As ProblemReportDs.InformationTypeRow
 
         Dim infoItem As ProblemReportDs.InformationItemRow
 
@@ -51,9 +51,9 @@ Partial Public Class WizardContext
             Next
 
             ' Remove old info of the new class if it exists
-            infotemplate = Me._myInfo.InformationType.FindByStepOrderNo(newInfoTypeTemplate.StepOrderNo)
-            If infotemplate IsNot Nothing Then
-                infotemplate.Delete()
+            infoType = Me._myInfo.InformationType.FindByStepOrderNo(newInfoTypeTemplate.StepOrderNo)
+            If infoType IsNot Nothing Then
+                infoType.Delete()
                 ' AcceptChanges commits the deletion, and every other pending change in the
                 ' data set, so the old row is gone before its replacement is added.
                 Me._myInfo.AcceptChanges()
@@ -62,7 +62,7 @@ Partial Public Class WizardContext
             With newInfoTypeTemplate
                 ' A new row is built from the template's values, because the template row
                 ' belongs to another table.
-                infotemplate = Me._myInfo.InformationType.AddInformationTypeRow(.InformationClass, .StepOrderNo)
+                infoType = Me._myInfo.InformationType.AddInformationTypeRow(.InformationClass, .StepOrderNo)
             End With
 
             For Each newInfoItem As ProblemReportDs.InformationItemRow In newInfoTypeTemplate.GetInformationItemRows
@@ -70,7 +70,7 @@ Partial Public Class WizardContext
                     ' If one item fails, it is skipped along with its sub-items, and copying
                     ' goes on with the next item.
                     Try
-                        infoItem = Me._myInfo.InformationItem.AddInformationItemRow(.Name, .Value, infotemplate)
+                        infoItem = Me._myInfo.InformationItem.AddInformationItemRow(.Name, .Value, infoType)
                         For Each newInfoSubItem As ProblemReportDs.SubItemRow In newInfoItem.GetSubItemRows
                             With newInfoSubItem
                                 Me._myInfo.SubItem.AddSubItemRow(.Name, .Value, infoItem)
