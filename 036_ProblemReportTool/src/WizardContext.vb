@@ -239,7 +239,7 @@ Partial Public Class WizardContext
 
     End Sub
 
-    Private Sub _btnNextFinish_Click(ByVal sender As System.Object, ByVal e As EventArgs) Handles _nextFinishButton.Click
+    Private Sub _nextFinishButton_Click(ByVal sender As System.Object, ByVal e As EventArgs) Handles _nextFinishButton.Click
         Try
             ' On the last step the button means Finish. On any other step the visible step
             ' changes when the navigator raises WizardStepChanged.
@@ -368,7 +368,7 @@ Partial Public Class WizardContext
         End Try
     End Sub
 
-    Private Sub _wizNav_WizardCantProceedBehaviourChanged(ByVal sender As Object, ByVal e As WizardNavigator.WizNavCantProceedBehaviourChangedEventArgs) Handles _wizardNavigator.WizardCantProceedBehaviourChanged
+    Private Sub _wizardNavigator_WizardCantProceedBehaviourChanged(ByVal sender As Object, ByVal e As WizardNavigator.WizNavCantProceedBehaviourChangedEventArgs) Handles _wizardNavigator.WizardCantProceedBehaviourChanged
         Try
             Me.SetNavigationButtonState()
         Catch ex As ApplicationException
@@ -397,7 +397,7 @@ Partial Public Class WizardContext
 
     End Sub
 
-    Private Sub _wizNav_WizardMarkerColorChanged(ByVal sender As Object, ByVal e As WizardNavigator.WizStepColorEventArgs) Handles _wizardNavigator.WizardMarkerColorChanged
+    Private Sub _wizardNavigator_WizardMarkerColorChanged(ByVal sender As Object, ByVal e As WizardNavigator.WizStepColorEventArgs) Handles _wizardNavigator.WizardMarkerColorChanged
         Try
             Me.SetNavigationButtonState()
         Catch ex As ApplicationException
@@ -406,7 +406,7 @@ Partial Public Class WizardContext
 
     End Sub
 
-    Private Sub _btnBack_Click(ByVal sender As System.Object, ByVal e As EventArgs) Handles _backButton.Click
+    Private Sub _backButton_Click(ByVal sender As System.Object, ByVal e As EventArgs) Handles _backButton.Click
         Try
             Me._wizardNavigator.SetWizardStep(False)
         Catch ex As ApplicationException
@@ -415,7 +415,7 @@ Partial Public Class WizardContext
 
     End Sub
 
-    Private Sub _btnCancel_Click(ByVal sender As System.Object, ByVal e As EventArgs) Handles _cancelButton.Click
+    Private Sub _cancelButton_Click(ByVal sender As System.Object, ByVal e As EventArgs) Handles _cancelButton.Click
         Try
             RaiseEvent WizardCloseEvent(Me, New WizCloseEventArgs(WizCloseEventType.WIZARD_CANCELLED))
         Catch ex As ApplicationException
@@ -424,7 +424,7 @@ Partial Public Class WizardContext
 
     End Sub
 
-    Private Sub _wizNav_WizardStepChanged(ByVal sender As Object, ByVal e As WizardNavigator.WizStepChangedEventArgs) Handles _wizardNavigator.WizardStepChanged
+    Private Sub _wizardNavigator_WizardStepChanged(ByVal sender As Object, ByVal e As WizardNavigator.WizStepChangedEventArgs) Handles _wizardNavigator.WizardStepChanged
         Try
             Me.SetWizardStep(e.StepNumber)
         Catch ex As ApplicationException
