@@ -37,24 +37,24 @@ Public Class InjectionSequenceGraphics
 
 #Region "Fields"
     Private _gridWrapper As GridWrapper
-    'Numer of execution
-    Private _numberOfGSTInjetct As Integer = -1
     ''' <summary>
-    ''' Each count field holds the number of injects minus one. -1 means the step is absent, so its
-    ''' For loop in UpdateInjectionGraphics runs zero times.
+    ''' Each _last...InjectIndex field holds the index of the step's last inject, the number of
+    ''' injects minus one. -1 means the step is absent, so its For loop in UpdateInjectionGraphics
+    ''' runs zero times.
     ''' </summary>
+    Private _lastGSTInjectIndex As Integer = -1
     Private _gstInjectsPositions() As InjectPosition
-    Private _numberOfOligoInjects As Integer = -1
+    Private _lastOligoInjectIndex As Integer = -1
     Private _oligoInjectsPositions() As InjectPosition
-    Private _numberOfNickelInjects As Integer = -1
+    Private _lastNickelInjectIndex As Integer = -1
     Private _nickelInjectsPositions() As InjectPosition
-    Private _numberOfCaptureInjects As Integer = -1
+    Private _lastCaptureInjectIndex As Integer = -1
     Private _captureInjectsPositions() As InjectPosition
-    Private _numberOfSampleInjects As Integer = -1
+    Private _lastSampleInjectIndex As Integer = -1
     Private _sampleInjectsPositions() As InjectPosition
-    Private _numberOfEnhancementInjects As Integer = -1
+    Private _lastEnhancementInjectIndex As Integer = -1
     Private _enhancementInjectsPositions() As InjectPosition
-    Private _numberOfRegenerationInjects As Integer = -1
+    Private _lastRegenerationInjectIndex As Integer = -1
     Private _regenerationInjectsPositions() As InjectPosition
 
     ''' <summary>
@@ -125,7 +125,7 @@ Public Class InjectionSequenceGraphics
             .Item(0, FC3_COLUMN).Text = "Flow Cell 3"
             .Item(0, FC4_COLUMN).Text = "Flow Cell 4"
             'GST
-            For i As Integer = 0 To Me._numberOfGSTInjetct
+            For i As Integer = 0 To Me._lastGSTInjectIndex
                 ' No arrow goes above the very first box. previousPosition carries over between
                 ' categories, so an arrow also links the last box of one step to the first box of
                 ' the next.
@@ -136,9 +136,9 @@ Public Class InjectionSequenceGraphics
                 ' therefore run for the box row before DrawTextBox writes that row.
                 injectColumn = GetInjectColumn(Me._gstInjectsPositions(i), currentRowIndex)
                 injectName = "GST"
-                ' The number suffix is added only when the step has more than one inject (count
-                ' field > 0).
-                If Me._numberOfGSTInjetct > 0 Then
+                ' The number suffix is added only when the step has more than one inject (last
+                ' index > 0).
+                If Me._lastGSTInjectIndex > 0 Then
                     injectName = injectName & " " & (i + 1)
                 End If
                 DrawTextBox(injectName, currentRowIndex, injectColumn)
@@ -146,13 +146,13 @@ Public Class InjectionSequenceGraphics
                 previousPosition = Me._gstInjectsPositions(i)
             Next
             'Nickel
-            For i As Integer = 0 To Me._numberOfNickelInjects
+            For i As Integer = 0 To Me._lastNickelInjectIndex
                 If currentRowIndex > 2 Then
                     DrawArrow(currentRowIndex, previousPosition, Me._nickelInjectsPositions(i))
                 End If
                 injectColumn = GetInjectColumn(Me._nickelInjectsPositions(i), currentRowIndex)
                 injectName = "Nickel"
-                If Me._numberOfNickelInjects > 0 Then
+                If Me._lastNickelInjectIndex > 0 Then
                     injectName = injectName & " " & (i + 1)
                 End If
                 DrawTextBox(injectName, currentRowIndex, injectColumn)
@@ -160,13 +160,13 @@ Public Class InjectionSequenceGraphics
                 previousPosition = Me._nickelInjectsPositions(i)
             Next
             'Oligo
-            For i As Integer = 0 To Me._numberOfOligoInjects
+            For i As Integer = 0 To Me._lastOligoInjectIndex
                 If currentRowIndex > 2 Then
                     DrawArrow(currentRowIndex, previousPosition, Me._oligoInjectsPositions(i))
                 End If
                 injectColumn = GetInjectColumn(Me._oligoInjectsPositions(i), currentRowIndex)
                 injectName = "Capture reagent"
-                If Me._numberOfOligoInjects > 0 Then
+                If Me._lastOligoInjectIndex > 0 Then
                     injectName = injectName & " " & (i + 1)
                 End If
                 DrawTextBox(injectName, currentRowIndex, injectColumn)
@@ -174,13 +174,13 @@ Public Class InjectionSequenceGraphics
                 previousPosition = Me._oligoInjectsPositions(i)
             Next
             'Ligand capture
-            For i As Integer = 0 To Me._numberOfCaptureInjects
+            For i As Integer = 0 To Me._lastCaptureInjectIndex
                 If currentRowIndex > 2 Then
                     DrawArrow(currentRowIndex, previousPosition, Me._captureInjectsPositions(i))
                 End If
                 injectColumn = GetInjectColumn(Me._captureInjectsPositions(i), currentRowIndex)
                 injectName = "Ligand capture"
-                If Me._numberOfCaptureInjects > 0 Then
+                If Me._lastCaptureInjectIndex > 0 Then
                     injectName = injectName & " " & (i + 1)
                 End If
                 DrawTextBox(injectName, currentRowIndex, injectColumn)
@@ -188,13 +188,13 @@ Public Class InjectionSequenceGraphics
                 previousPosition = Me._captureInjectsPositions(i)
             Next
             'Sample
-            For i As Integer = 0 To Me._numberOfSampleInjects
+            For i As Integer = 0 To Me._lastSampleInjectIndex
                 If currentRowIndex > 2 Then
                     DrawArrow(currentRowIndex, previousPosition, Me._sampleInjectsPositions(i))
                 End If
                 injectColumn = GetInjectColumn(Me._sampleInjectsPositions(i), currentRowIndex)
                 injectName = "Sample"
-                If Me._numberOfSampleInjects > 0 Then
+                If Me._lastSampleInjectIndex > 0 Then
                     injectName = injectName & " " & (i + 1)
                 End If
                 DrawTextBox(injectName, currentRowIndex, injectColumn)
@@ -202,7 +202,7 @@ Public Class InjectionSequenceGraphics
                 previousPosition = Me._sampleInjectsPositions(i)
             Next
             'Enhancement
-            For i As Integer = 0 To Me._numberOfEnhancementInjects
+            For i As Integer = 0 To Me._lastEnhancementInjectIndex
                 If currentRowIndex > 2 Then
                     DrawArrow(currentRowIndex, previousPosition, Me._enhancementInjectsPositions(i))
                 End If
@@ -213,7 +213,7 @@ Public Class InjectionSequenceGraphics
                         injectName = "Enhancement"
                 End Select
 
-                If Me._numberOfEnhancementInjects > 0 Then
+                If Me._lastEnhancementInjectIndex > 0 Then
                     injectName = injectName & " " & (i + 1)
                 End If
                 DrawTextBox(injectName, currentRowIndex, injectColumn)
@@ -221,7 +221,7 @@ Public Class InjectionSequenceGraphics
                 previousPosition = Me._enhancementInjectsPositions(i)
             Next
             'Regeneration
-            For i As Integer = 0 To Me._numberOfRegenerationInjects
+            For i As Integer = 0 To Me._lastRegenerationInjectIndex
                 If currentRowIndex > 2 Then
                     DrawArrow(currentRowIndex, previousPosition, Me._regenerationInjectsPositions(i))
                 End If
@@ -231,7 +231,7 @@ Public Class InjectionSequenceGraphics
                     Case InjectPosition.None
                         injectName = "Regeneration"
                 End Select
-                If Me._numberOfRegenerationInjects > 0 Then
+                If Me._lastRegenerationInjectIndex > 0 Then
                     injectName = injectName & " " & (i + 1)
                 End If
                 DrawTextBox(injectName, currentRowIndex, injectColumn)
@@ -294,7 +294,7 @@ Public Class InjectionSequenceGraphics
         ' CheckArrayLength either returns True or throws, so a mismatched array leaves the stored
         ' step unchanged and raises ArgumentException. A Nothing array fails on .Length.
         If CheckArrayLength(numberOfInjects, positions) Then
-            Me._numberOfGSTInjetct = numberOfInjects - 1
+            Me._lastGSTInjectIndex = numberOfInjects - 1
             Me._gstInjectsPositions = positions
         End If
     End Sub
@@ -309,7 +309,7 @@ Public Class InjectionSequenceGraphics
     End Sub
     Public Sub SetNickelInjects(ByVal numberOfInjects As Integer, ByVal positions() As InjectPosition)
         If CheckArrayLength(numberOfInjects, positions) Then
-            Me._numberOfNickelInjects = numberOfInjects - 1
+            Me._lastNickelInjectIndex = numberOfInjects - 1
             Me._nickelInjectsPositions = positions
         End If
     End Sub
@@ -324,7 +324,7 @@ Public Class InjectionSequenceGraphics
     End Sub
     Public Sub SetOligoInjects(ByVal numberOfInjects As Integer, ByVal positions() As InjectPosition)
         If CheckArrayLength(numberOfInjects, positions) Then
-            Me._numberOfOligoInjects = numberOfInjects - 1
+            Me._lastOligoInjectIndex = numberOfInjects - 1
             Me._oligoInjectsPositions = positions
         End If
     End Sub
@@ -339,7 +339,7 @@ Public Class InjectionSequenceGraphics
     End Sub
     Public Sub SetCaptureInjects(ByVal numberOfInjects As Integer, ByVal positions() As InjectPosition)
         If CheckArrayLength(numberOfInjects, positions) Then
-            Me._numberOfCaptureInjects = numberOfInjects - 1
+            Me._lastCaptureInjectIndex = numberOfInjects - 1
             Me._captureInjectsPositions = positions
         End If
     End Sub
@@ -354,7 +354,7 @@ Public Class InjectionSequenceGraphics
     End Sub
     Public Sub SetSampleInjects(ByVal numberOfInjects As Integer, ByVal positions() As InjectPosition)
         If CheckArrayLength(numberOfInjects, positions) Then
-            Me._numberOfSampleInjects = numberOfInjects - 1
+            Me._lastSampleInjectIndex = numberOfInjects - 1
             Me._sampleInjectsPositions = positions
         End If
     End Sub
@@ -369,7 +369,7 @@ Public Class InjectionSequenceGraphics
     End Sub
     Public Sub SetEnhancementInjects(ByVal numberOfInjects As Integer, ByVal positions() As InjectPosition)
         If CheckArrayLength(numberOfInjects, positions) Then
-            Me._numberOfEnhancementInjects = numberOfInjects - 1
+            Me._lastEnhancementInjectIndex = numberOfInjects - 1
             Me._enhancementInjectsPositions = positions
         End If
     End Sub
@@ -384,7 +384,7 @@ Public Class InjectionSequenceGraphics
     End Sub
     Public Sub SetRegenerationInjects(ByVal numberOfInjects As Integer, ByVal positions() As InjectPosition)
         If CheckArrayLength(numberOfInjects, positions) Then
-            Me._numberOfRegenerationInjects = numberOfInjects - 1
+            Me._lastRegenerationInjectIndex = numberOfInjects - 1
             Me._regenerationInjectsPositions = positions
         End If
     End Sub
@@ -439,11 +439,11 @@ Public Class InjectionSequenceGraphics
     End Function
 
     ''' <summary>
-    ''' Adds 7 back, one for each -1 offset in the count fields. Example: 2 GST (1), 1 Sample (0)
-    ''' and five absent steps (-1 each) give 1 + 0 - 5 + 7 = 3.
+    ''' Adds 7 back, as each last index is one less than its step's inject count. Example: 2 GST
+    ''' (1), 1 Sample (0) and five absent steps (-1 each) give 1 + 0 - 5 + 7 = 3.
     ''' </summary>
     Private Function TotalNumberOfInjects() As Integer
-        Return (Me._numberOfGSTInjetct + Me._numberOfNickelInjects + Me._numberOfOligoInjects + Me._numberOfCaptureInjects + Me._numberOfSampleInjects + Me._numberOfEnhancementInjects + Me._numberOfRegenerationInjects) + 7
+        Return (Me._lastGSTInjectIndex + Me._lastNickelInjectIndex + Me._lastOligoInjectIndex + Me._lastCaptureInjectIndex + Me._lastSampleInjectIndex + Me._lastEnhancementInjectIndex + Me._lastRegenerationInjectIndex) + 7
 
     End Function
 
