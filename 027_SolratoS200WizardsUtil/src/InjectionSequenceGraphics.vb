@@ -536,14 +536,8 @@ Public Class InjectionSequenceGraphics
     Private Sub DrawArrow(ByVal currentrow As Integer, ByVal previousPosition As InjectPosition, ByVal nextPosition As InjectPosition)
         currentrow = currentrow - 1
         Dim imagePosition As Integer
-        Dim rowPosition As InjectPosition
-        If previousPosition = nextPosition Then
-            rowPosition = nextPosition
-        Else
-            rowPosition = nextPosition
-        End If
 
-        Select Case rowPosition
+        Select Case nextPosition
             ' With no flow cell, columns 3 and 4 are merged and the arrow is placed in the middle.
             Case InjectPosition.None
                 _gridWrapper.SetCoveredCell(currentrow, 3, currentrow, 4, "")
