@@ -279,12 +279,12 @@ Public Class InjectionSequenceGraphics
     ''' and the step is not drawn.
     ''' </summary>
     Public Sub SetGSTInjects(ByVal numberOfInjects As Integer, ByVal position As InjectPosition)
-        Dim tMinimalEntries(numberOfInjects - 1) As InjectPosition
+        Dim positions(numberOfInjects - 1) As InjectPosition
 
-        For i As Integer = 0 To tMinimalEntries.Length - 1
-            tMinimalEntries(i) = position
+        For i As Integer = 0 To positions.Length - 1
+            positions(i) = position
         Next
-        SetGSTInjects(numberOfInjects, tMinimalEntries)
+        SetGSTInjects(numberOfInjects, positions)
     End Sub
     ''' <summary>
     ''' Stores a reference to the caller's array rather than a copy. Later changes to that array
@@ -300,12 +300,12 @@ Public Class InjectionSequenceGraphics
     End Sub
 
     Public Sub SetNickelInjects(ByVal numberOfInjects As Integer, ByVal position As InjectPosition)
-        Dim tMinimalEntries(numberOfInjects - 1) As InjectPosition
+        Dim positions(numberOfInjects - 1) As InjectPosition
 
-        For i As Integer = 0 To tMinimalEntries.Length - 1
-            tMinimalEntries(i) = position
+        For i As Integer = 0 To positions.Length - 1
+            positions(i) = position
         Next
-        SetNickelInjects(numberOfInjects, tMinimalEntries)
+        SetNickelInjects(numberOfInjects, positions)
     End Sub
     Public Sub SetNickelInjects(ByVal numberOfInjects As Integer, ByVal positions() As InjectPosition)
         If CheckArrayLength(numberOfInjects, positions) Then
@@ -315,12 +315,12 @@ Public Class InjectionSequenceGraphics
     End Sub
 
     Public Sub SetOligoInjects(ByVal numberOfInjects As Integer, ByVal position As InjectPosition)
-        Dim tMinimalEntries(numberOfInjects - 1) As InjectPosition
+        Dim positions(numberOfInjects - 1) As InjectPosition
 
-        For i As Integer = 0 To tMinimalEntries.Length - 1
-            tMinimalEntries(i) = position
+        For i As Integer = 0 To positions.Length - 1
+            positions(i) = position
         Next
-        SetOligoInjects(numberOfInjects, tMinimalEntries)
+        SetOligoInjects(numberOfInjects, positions)
     End Sub
     Public Sub SetOligoInjects(ByVal numberOfInjects As Integer, ByVal positions() As InjectPosition)
         If CheckArrayLength(numberOfInjects, positions) Then
@@ -330,12 +330,12 @@ Public Class InjectionSequenceGraphics
     End Sub
 
     Public Sub SetCaptureInjects(ByVal numberOfInjects As Integer, ByVal position As InjectPosition)
-        Dim tMinimalEntries(numberOfInjects - 1) As InjectPosition
+        Dim positions(numberOfInjects - 1) As InjectPosition
 
-        For i As Integer = 0 To tMinimalEntries.Length - 1
-            tMinimalEntries(i) = position
+        For i As Integer = 0 To positions.Length - 1
+            positions(i) = position
         Next
-        SetCaptureInjects(numberOfInjects, tMinimalEntries)
+        SetCaptureInjects(numberOfInjects, positions)
     End Sub
     Public Sub SetCaptureInjects(ByVal numberOfInjects As Integer, ByVal positions() As InjectPosition)
         If CheckArrayLength(numberOfInjects, positions) Then
@@ -345,12 +345,12 @@ Public Class InjectionSequenceGraphics
     End Sub
 
     Public Sub SetSampleInjects(ByVal numberOfInjects As Integer, ByVal position As InjectPosition)
-        Dim tMinimalEntries(numberOfInjects - 1) As InjectPosition
+        Dim positions(numberOfInjects - 1) As InjectPosition
 
-        For i As Integer = 0 To tMinimalEntries.Length - 1
-            tMinimalEntries(i) = position
+        For i As Integer = 0 To positions.Length - 1
+            positions(i) = position
         Next
-        SetSampleInjects(numberOfInjects, tMinimalEntries)
+        SetSampleInjects(numberOfInjects, positions)
     End Sub
     Public Sub SetSampleInjects(ByVal numberOfInjects As Integer, ByVal positions() As InjectPosition)
         If CheckArrayLength(numberOfInjects, positions) Then
@@ -360,12 +360,12 @@ Public Class InjectionSequenceGraphics
     End Sub
 
     Public Sub SetEnhancementInjects(ByVal numberOfInjects As Integer, ByVal position As InjectPosition)
-        Dim tMinimalEntries(numberOfInjects - 1) As InjectPosition
+        Dim positions(numberOfInjects - 1) As InjectPosition
 
-        For i As Integer = 0 To tMinimalEntries.Length - 1
-            tMinimalEntries(i) = position
+        For i As Integer = 0 To positions.Length - 1
+            positions(i) = position
         Next
-        SetEnhancementInjects(numberOfInjects, tMinimalEntries)
+        SetEnhancementInjects(numberOfInjects, positions)
     End Sub
     Public Sub SetEnhancementInjects(ByVal numberOfInjects As Integer, ByVal positions() As InjectPosition)
         If CheckArrayLength(numberOfInjects, positions) Then
@@ -375,12 +375,12 @@ Public Class InjectionSequenceGraphics
     End Sub
 
     Public Sub SetRegenerationInjects(ByVal numberOfInjects As Integer, ByVal position As InjectPosition)
-        Dim tMinimalEntries(numberOfInjects - 1) As InjectPosition
+        Dim positions(numberOfInjects - 1) As InjectPosition
 
-        For i As Integer = 0 To tMinimalEntries.Length - 1
-            tMinimalEntries(i) = position
+        For i As Integer = 0 To positions.Length - 1
+            positions(i) = position
         Next
-        SetRegenerationInjects(numberOfInjects, tMinimalEntries)
+        SetRegenerationInjects(numberOfInjects, positions)
     End Sub
     Public Sub SetRegenerationInjects(ByVal numberOfInjects As Integer, ByVal positions() As InjectPosition)
         If CheckArrayLength(numberOfInjects, positions) Then
