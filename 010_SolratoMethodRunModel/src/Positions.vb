@@ -268,7 +268,7 @@ Public Class Positions
         ' solution. Values marked as variable are read from variableList by field id, and the
         ' others are read from the field itself.
         Dim tmpFieldList As Util.KeyValueList = Nothing
-        Dim SignsLessOrGreaterThanOrEqualTo As String
+        Dim rangeMarker As String
         Dim commandName As String
 
         ' A new list is made for each position, so one position's columns never appear on
@@ -353,11 +353,11 @@ Public Class Positions
                 ' A "#" at the start of the heading marks a range value, for example "#Step
                 ' Couple Conc (mM)" against "Step Couple Conc (mM)".
                 If TypeOf CType(tmpFieldList.Item(i).Value, DataClassifierBase).Value Is FloatRangeValue Then
-                    SignsLessOrGreaterThanOrEqualTo = "#"
+                    rangeMarker = "#"
                 ElseIf TypeOf CType(tmpFieldList.Item(i).Value, DataClassifierBase).Value Is IntegerRangeValue Then
-                    SignsLessOrGreaterThanOrEqualTo = "#"
+                    rangeMarker = "#"
                 Else
-                    SignsLessOrGreaterThanOrEqualTo = ""
+                    rangeMarker = ""
                 End If
                 If CType(tmpFieldList.Item(i).Value, DataClassifierBase).IsVariable = True Then
                     concentration = CStr(variableList.ItemValue(CType(tmpFieldList.Item(i).Value, DataClassifierBase).Id)) & " " & MethodManager.Instance.MethodSettingsItem.ConcentrationUnit
@@ -365,74 +365,74 @@ Public Class Positions
                     ' not a FieldData throws here. The command name is looked up in the cycle
                     ' adapter of cycleCodeItem by the field's owner id.
                     commandName = MethodManager.Instance.FetchCycleAdapter(cycleCodeItem.cycleId).GetCommand((CType(tmpFieldList.Item(i).Value, FieldData).DynamicDataDescriptor.OwnerId)).NameIdentifier.ToString()
-                    userDefinedColumns.Add(SignsLessOrGreaterThanOrEqualTo & CType(tmpFieldList.Item(i).Value, FieldData).OwnerUiText & " " & commandName & " " & CType(tmpFieldList.Item(i).Value, FieldData).UiText & " (" & MethodManager.Instance.MethodSettingsItem.ConcentrationUnit & ")", CStr(variableList.ItemValue(CType(tmpFieldList.Item(i).Value, DataClassifierBase).Id)))
+                    userDefinedColumns.Add(rangeMarker & CType(tmpFieldList.Item(i).Value, FieldData).OwnerUiText & " " & commandName & " " & CType(tmpFieldList.Item(i).Value, FieldData).UiText & " (" & MethodManager.Instance.MethodSettingsItem.ConcentrationUnit & ")", CStr(variableList.ItemValue(CType(tmpFieldList.Item(i).Value, DataClassifierBase).Id)))
                 Else
                     concentration = CType(tmpFieldList.Item(i).Value, DataClassifierBase).Value.ToString() & " " & MethodManager.Instance.MethodSettingsItem.ConcentrationUnit
                     commandName = MethodManager.Instance.FetchCycleAdapter(cycleCodeItem.cycleId).GetCommand((CType(tmpFieldList.Item(i).Value, FieldData).DynamicDataDescriptor.OwnerId)).NameIdentifier.ToString()
-                    userDefinedColumns.Add(SignsLessOrGreaterThanOrEqualTo & CType(tmpFieldList.Item(i).Value, FieldData).OwnerUiText & " " & commandName & " " & CType(tmpFieldList.Item(i).Value, FieldData).UiText & " (" & MethodManager.Instance.MethodSettingsItem.ConcentrationUnit & ")", CType(tmpFieldList.Item(i).Value, DataClassifierBase).Value.ToString())
+                    userDefinedColumns.Add(rangeMarker & CType(tmpFieldList.Item(i).Value, FieldData).OwnerUiText & " " & commandName & " " & CType(tmpFieldList.Item(i).Value, FieldData).UiText & " (" & MethodManager.Instance.MethodSettingsItem.ConcentrationUnit & ")", CType(tmpFieldList.Item(i).Value, DataClassifierBase).Value.ToString())
                 End If
             ElseIf CType(tmpFieldList.Item(i).Value, DataClassifierBase).DynamicDataDescriptor.TypeOfData = DynamicDataType.Dilution Then
                 If TypeOf CType(tmpFieldList.Item(i).Value, DataClassifierBase).Value Is FloatRangeValue Then
-                    SignsLessOrGreaterThanOrEqualTo = "#"
+                    rangeMarker = "#"
                 ElseIf TypeOf CType(tmpFieldList.Item(i).Value, DataClassifierBase).Value Is IntegerRangeValue Then
-                    SignsLessOrGreaterThanOrEqualTo = "#"
+                    rangeMarker = "#"
                 Else
-                    SignsLessOrGreaterThanOrEqualTo = ""
+                    rangeMarker = ""
                 End If
                 If CType(tmpFieldList.Item(i).Value, DataClassifierBase).IsVariable = True Then
                     dilution = CStr(variableList.ItemValue(CType(tmpFieldList.Item(i).Value, DataClassifierBase).Id))
                     commandName = MethodManager.Instance.FetchCycleAdapter(cycleCodeItem.cycleId).GetCommand((CType(tmpFieldList.Item(i).Value, FieldData).DynamicDataDescriptor.OwnerId)).NameIdentifier.ToString()
                     ' Dilution headings carry no unit in parentheses.
-                    userDefinedColumns.Add(SignsLessOrGreaterThanOrEqualTo & CType(tmpFieldList.Item(i).Value, FieldData).OwnerUiText & " " & commandName & " " & CType(tmpFieldList.Item(i).Value, FieldData).UiText, CStr(variableList.ItemValue(CType(tmpFieldList.Item(i).Value, DataClassifierBase).Id)))
+                    userDefinedColumns.Add(rangeMarker & CType(tmpFieldList.Item(i).Value, FieldData).OwnerUiText & " " & commandName & " " & CType(tmpFieldList.Item(i).Value, FieldData).UiText, CStr(variableList.ItemValue(CType(tmpFieldList.Item(i).Value, DataClassifierBase).Id)))
                 Else
                     dilution = CType(tmpFieldList.Item(i).Value, DataClassifierBase).Value.ToString()
                     commandName = MethodManager.Instance.FetchCycleAdapter(cycleCodeItem.cycleId).GetCommand((CType(tmpFieldList.Item(i).Value, FieldData).DynamicDataDescriptor.OwnerId)).NameIdentifier.ToString()
-                    userDefinedColumns.Add(SignsLessOrGreaterThanOrEqualTo & CType(tmpFieldList.Item(i).Value, FieldData).OwnerUiText & " " & commandName & " " & CType(tmpFieldList.Item(i).Value, FieldData).UiText, CType(tmpFieldList.Item(i).Value, DataClassifierBase).Value.ToString())
+                    userDefinedColumns.Add(rangeMarker & CType(tmpFieldList.Item(i).Value, FieldData).OwnerUiText & " " & commandName & " " & CType(tmpFieldList.Item(i).Value, FieldData).UiText, CType(tmpFieldList.Item(i).Value, DataClassifierBase).Value.ToString())
                 End If
             ElseIf CType(tmpFieldList.Item(i).Value, DataClassifierBase).DynamicDataDescriptor.TypeOfData = DynamicDataType.MoleculeWeight Then
                 If TypeOf CType(tmpFieldList.Item(i).Value, DataClassifierBase).Value Is FloatRangeValue Then
-                    SignsLessOrGreaterThanOrEqualTo = "#"
+                    rangeMarker = "#"
                 ElseIf TypeOf CType(tmpFieldList.Item(i).Value, DataClassifierBase).Value Is IntegerRangeValue Then
-                    SignsLessOrGreaterThanOrEqualTo = "#"
+                    rangeMarker = "#"
                 Else
-                    SignsLessOrGreaterThanOrEqualTo = ""
+                    rangeMarker = ""
                 End If
                 If CType(tmpFieldList.Item(i).Value, DataClassifierBase).IsVariable = True Then
                     moleculeWeight = CStr(variableList.ItemValue(CType(tmpFieldList.Item(i).Value, DataClassifierBase).Id)) & " " & MethodManager.Instance.MethodSettingsItem.MoleculeWeightUnit
                     commandName = MethodManager.Instance.FetchCycleAdapter(cycleCodeItem.cycleId).GetCommand((CType(tmpFieldList.Item(i).Value, FieldData).DynamicDataDescriptor.OwnerId)).NameIdentifier.ToString()
-                    userDefinedColumns.Add(SignsLessOrGreaterThanOrEqualTo & CType(tmpFieldList.Item(i).Value, FieldData).OwnerUiText & " " & commandName & " " & CType(tmpFieldList.Item(i).Value, FieldData).UiText & " (" & MethodManager.Instance.MethodSettingsItem.MoleculeWeightUnit & ")", CStr(variableList.ItemValue(CType(tmpFieldList.Item(i).Value, DataClassifierBase).Id)))
+                    userDefinedColumns.Add(rangeMarker & CType(tmpFieldList.Item(i).Value, FieldData).OwnerUiText & " " & commandName & " " & CType(tmpFieldList.Item(i).Value, FieldData).UiText & " (" & MethodManager.Instance.MethodSettingsItem.MoleculeWeightUnit & ")", CStr(variableList.ItemValue(CType(tmpFieldList.Item(i).Value, DataClassifierBase).Id)))
                 Else
                     moleculeWeight = CType(tmpFieldList.Item(i).Value, DataClassifierBase).Value.ToString() & " " & MethodManager.Instance.MethodSettingsItem.MoleculeWeightUnit
                     commandName = MethodManager.Instance.FetchCycleAdapter(cycleCodeItem.cycleId).GetCommand((CType(tmpFieldList.Item(i).Value, FieldData).DynamicDataDescriptor.OwnerId)).NameIdentifier.ToString()
-                    userDefinedColumns.Add(SignsLessOrGreaterThanOrEqualTo & CType(tmpFieldList.Item(i).Value, FieldData).OwnerUiText & " " & commandName & " " & CType(tmpFieldList.Item(i).Value, FieldData).UiText & " (" & MethodManager.Instance.MethodSettingsItem.MoleculeWeightUnit & ")", CType(tmpFieldList.Item(i).Value, DataClassifierBase).Value.ToString())
+                    userDefinedColumns.Add(rangeMarker & CType(tmpFieldList.Item(i).Value, FieldData).OwnerUiText & " " & commandName & " " & CType(tmpFieldList.Item(i).Value, FieldData).UiText & " (" & MethodManager.Instance.MethodSettingsItem.MoleculeWeightUnit & ")", CType(tmpFieldList.Item(i).Value, DataClassifierBase).Value.ToString())
                 End If
             ElseIf CType(tmpFieldList.Item(i).Value, DataClassifierBase).DynamicDataDescriptor.TypeOfData = DynamicDataType.GenericConcentration Then
                 If TypeOf CType(tmpFieldList.Item(i).Value, DataClassifierBase).Value Is FloatRangeValue Then
-                    SignsLessOrGreaterThanOrEqualTo = "#"
+                    rangeMarker = "#"
                 ElseIf TypeOf CType(tmpFieldList.Item(i).Value, DataClassifierBase).Value Is IntegerRangeValue Then
-                    SignsLessOrGreaterThanOrEqualTo = "#"
+                    rangeMarker = "#"
                 Else
-                    SignsLessOrGreaterThanOrEqualTo = ""
+                    rangeMarker = ""
                 End If
 
                 ' Generic concentration fields only add a column and never set the
                 ' concentration property. Their value is always read from variableList,
                 ' whether or not the field is marked as variable.
                 commandName = MethodManager.Instance.FetchCycleAdapter(cycleCodeItem.cycleId).GetCommand((CType(tmpFieldList.Item(i).Value, FieldData).DynamicDataDescriptor.OwnerId)).NameIdentifier.ToString()
-                userDefinedColumns.Add(SignsLessOrGreaterThanOrEqualTo & CType(tmpFieldList.Item(i).Value, FieldData).OwnerUiText & " " & commandName & " " & CType(tmpFieldList.Item(i).Value, FieldData).UiText & " (" & MethodManager.Instance.MethodSettingsItem.ConcentrationUnit & ")", CStr(variableList.ItemValue(CType(tmpFieldList.Item(i).Value, DataClassifierBase).Id)))
+                userDefinedColumns.Add(rangeMarker & CType(tmpFieldList.Item(i).Value, FieldData).OwnerUiText & " " & commandName & " " & CType(tmpFieldList.Item(i).Value, FieldData).UiText & " (" & MethodManager.Instance.MethodSettingsItem.ConcentrationUnit & ")", CStr(variableList.ItemValue(CType(tmpFieldList.Item(i).Value, DataClassifierBase).Id)))
             ElseIf CType(tmpFieldList.Item(i).Value, DataClassifierBase).DynamicDataDescriptor.TypeOfData = DynamicDataType.UserDefinedColumn Then
                 If TypeOf CType(tmpFieldList.Item(i).Value, DataClassifierBase).Value Is FloatRangeValue Then
-                    SignsLessOrGreaterThanOrEqualTo = "#"
+                    rangeMarker = "#"
                 ElseIf TypeOf CType(tmpFieldList.Item(i).Value, DataClassifierBase).Value Is IntegerRangeValue Then
-                    SignsLessOrGreaterThanOrEqualTo = "#"
+                    rangeMarker = "#"
                 Else
-                    SignsLessOrGreaterThanOrEqualTo = ""
+                    rangeMarker = ""
                 End If
 
                 commandName = MethodManager.Instance.FetchCycleAdapter(cycleCodeItem.cycleId).GetCommand((CType(tmpFieldList.Item(i).Value, FieldData).DynamicDataDescriptor.OwnerId)).NameIdentifier.ToString()
                 ' User-defined columns also read their value from variableList in every case
                 ' and add no unit to the heading.
-                userDefinedColumns.Add(SignsLessOrGreaterThanOrEqualTo & CType(tmpFieldList.Item(i).Value, FieldData).OwnerUiText & " " & commandName & " " & CType(tmpFieldList.Item(i).Value, FieldData).UiText, CStr(variableList.ItemValue(CType(tmpFieldList.Item(i).Value, DataClassifierBase).Id)))
+                userDefinedColumns.Add(rangeMarker & CType(tmpFieldList.Item(i).Value, FieldData).OwnerUiText & " " & commandName & " " & CType(tmpFieldList.Item(i).Value, FieldData).UiText, CStr(variableList.ItemValue(CType(tmpFieldList.Item(i).Value, DataClassifierBase).Id)))
 
             End If
         Next
