@@ -45,7 +45,7 @@ Partial Public Class Sample
 
         ' The "sample_" prefix must match the one in GetUserDefinedColumnFieldByColumnName, or the
         ' field can no longer be found by column name.
-        Dim solution As String = "sample_" + columnName
+        Dim variableName As String = "sample_" + columnName
 
         ' The full identifier, underscore and column name must fit in 31 characters. The message
         ' reports 31 minus the length of "sample", which is 25 characters.
@@ -56,7 +56,7 @@ Partial Public Class Sample
 
         ' Tests the prefixed name, so a new column cannot take the variable name of a field the
         ' command already has.
-        If IsIncludedInOriginalVariables(solution) Then
+        If IsIncludedInOriginalVariables(variableName) Then
             errorMessage = "The name '" & columnName & "' may not be used."
             Return False
         End If
@@ -64,11 +64,11 @@ Partial Public Class Sample
         ' Type specific information, the model data.
         'UserDefinedValues contains the variable name and whether the dataTypeValue is text or Numeric
         'Only Static Text or Static Numeric can be selected for sample
-        Dim fieldUnitValue As String = GetDataClassifierObject(_DYN_DATA_SAMPLE_NAME).Id
+        Dim sampleNameFieldId As String = GetDataClassifierObject(_DYN_DATA_SAMPLE_NAME).Id
         ' Only numeric columns get a FloatRangeValue. Any other dataTypeValue takes the text
         ' branch.
         If dataValueType = UserDefinedColumnsControl.dataTypeValue.dataValueNumeric Then
-            Dim newDyndController As New DynamicDataDescriptor(Me.Id, DynamicDataOwnerType.Command, solution, DynamicDataVaries.CanVary, DynamicDataScope.internal, DynamicDataType.UserDefinedColumn, True, columnName, 5, _COMMAND_USER_DEFINED_COLUMN, False, fieldUnitValue, SolutionType.NotASolution)
+            Dim newDyndController As New DynamicDataDescriptor(Me.Id, DynamicDataOwnerType.Command, variableName, DynamicDataVaries.CanVary, DynamicDataScope.internal, DynamicDataType.UserDefinedColumn, True, columnName, 5, _COMMAND_USER_DEFINED_COLUMN, False, sampleNameFieldId, SolutionType.NotASolution)
 
             Dim newFloatRangeValue As New FloatRangeValue()
             ' The range is unbounded, so any Double value is accepted for a numeric column.
@@ -77,20 +77,20 @@ Partial Public Class Sample
             CreateFieldData(newDyndController, newFloatRangeValue, Me.Name, True, columnName, FieldDataVisibility.MethodDefinition)
 
             Dim valueColumn As New UserDefinedValues
-            valueColumn.VariableName = solution
+            valueColumn.VariableName = variableName
             valueColumn.DataTypeValue = UserDefinedValues.userDefinedDataTypes.dataTypeNumeric
             valueColumn.PredefinedColumn = False
             MyBase.AddUserDefinedColumn(columnName, valueColumn)
         Else
             ' Same descriptor as the numeric branch. Only the value object and DataTypeValue
             ' differ.
-            Dim newDyndController As New DynamicDataDescriptor(Me.Id, DynamicDataOwnerType.Command, solution, DynamicDataVaries.CanVary, DynamicDataScope.internal, DynamicDataType.UserDefinedColumn, True, columnName, 5, _COMMAND_USER_DEFINED_COLUMN, False, fieldUnitValue, SolutionType.NotASolution)
+            Dim newDyndController As New DynamicDataDescriptor(Me.Id, DynamicDataOwnerType.Command, variableName, DynamicDataVaries.CanVary, DynamicDataScope.internal, DynamicDataType.UserDefinedColumn, True, columnName, 5, _COMMAND_USER_DEFINED_COLUMN, False, sampleNameFieldId, SolutionType.NotASolution)
 
             Dim newStringValue As New Solrato.MethodRun.Model.StringValue()
             CreateFieldData(newDyndController, newStringValue, Me.Name, True, columnName, FieldDataVisibility.MethodDefinition)
 
             Dim valueColumn As New UserDefinedValues
-            valueColumn.VariableName = solution
+            valueColumn.VariableName = variableName
             valueColumn.DataTypeValue = UserDefinedValues.userDefinedDataTypes.dataTypeText
             valueColumn.PredefinedColumn = False
             MyBase.AddUserDefinedColumn(columnName, valueColumn)
