@@ -266,7 +266,7 @@ Partial Public Class Sample
     End Function
 
     Public Overloads Overrides Function AddUserDefinedColumnToPositionVariableProperties(ByVal posItem As PositionItem, ByVal userdefinedColumn As System.Collections.DictionaryEntry) As Boolean
-        Dim colHasFlagValueSuffix As Boolean
+        Dim addColumn As Boolean
 
         Dim flagValueOrVariableName As String = CType(SampleConfiguration.Instance.PredefinedColumns.ItemValue("concentration"), String)
         Dim userDefinedColumnName As String = userdefinedColumn.Key.ToString()
@@ -282,32 +282,32 @@ Partial Public Class Sample
                 Dim flaggedIndexConcentration As Integer = CInt(userDefinedColumnName.Substring(userDefinedColumnName.IndexOf(")", StringComparison.InvariantCulture) - 1, 1))
                 ' An indexed concentration column applies only to the position with the same
                 ' index. All other columns apply to every position.
-                colHasFlagValueSuffix = positionIndex = flaggedIndexConcentration
+                addColumn = positionIndex = flaggedIndexConcentration
             Else
-                colHasFlagValueSuffix = True
+                addColumn = True
             End If
         ElseIf posItem.positionField.Contains("conc1_#") Then
             Dim sampleFlagValue As Integer = CInt(posItem.positionField.Substring(posItem.positionField.Length - 1))
             If userDefinedColumnName.Contains(flagValueOrVariableName) Then
                 Dim flagValueConcentration As Integer = CInt(userDefinedColumnName.Substring(userDefinedColumnName.IndexOf(")", StringComparison.InvariantCulture) - 1, 1))
-                colHasFlagValueSuffix = sampleFlagValue = flagValueConcentration
+                addColumn = sampleFlagValue = flagValueConcentration
             Else
-                colHasFlagValueSuffix = True
+                addColumn = True
             End If
         ElseIf posItem.positionField.Contains("sample_predip_pos_#") Then
             Dim positionIndex As Integer = CInt(posItem.positionField.Substring(posItem.positionField.Length - 1))
             If userDefinedColumnName.Contains(flagValueOrVariableName) Then
                 Dim preDipPositionIndex As Integer = CInt(userDefinedColumnName.Substring(userDefinedColumnName.IndexOf(")", StringComparison.InvariantCulture) - 1, 1))
-                colHasFlagValueSuffix = positionIndex = preDipPositionIndex
+                addColumn = positionIndex = preDipPositionIndex
             Else
-                colHasFlagValueSuffix = True
+                addColumn = True
             End If
         Else
             ' Position fields of any other kind accept every column.
-            colHasFlagValueSuffix = True
+            addColumn = True
         End If
 
-        Return colHasFlagValueSuffix
+        Return addColumn
     End Function
 
     ''' <summary>
