@@ -650,12 +650,12 @@ Public Class Enhancement
 
                 valueData = New StringValue()
                 CType(valueData, StringValue).Value = CStr(settings.ItemValue(_SETTINGS_EXTRA_WASH_SOLUTION))
-                extraWashWithSolutionDataClassifierId = CType(CreateFieldData(dynamicDataDescriptor, _
+                extraWashWithSolutionDataClassifierId = CreateFieldData(dynamicDataDescriptor, _
                                                                               valueData, _
                                                                               MyBase.Name, _
                                                                               False, _
                                                                               _TEXT_EXTRA_WASH_SOLUTION, _
-                                                                              FieldDataVisibility.RunSetup), DataClassifierBase).Id
+                                                                              FieldDataVisibility.RunSetup).Id
 
 
                 dynamicDataDescriptor = New DynamicDataDescriptor(Id, _
@@ -719,7 +719,7 @@ Public Class Enhancement
                                                               False, _
                                                               Nothing, 2, "", True, Nothing, SolutionType.Regeneration)
             valueData = New StringValue()
-            Dim predipID As String = CType(CreateSystemData(dynamicDataDescriptor, valueData, True), DataClassifierBase).Id
+            Dim predipID As String = CreateSystemData(dynamicDataDescriptor, valueData, True).Id
 
             dynamicDataDescriptor = New DynamicDataDescriptor(Id, _
                                                               DynamicDataOwnerType.Command, _
