@@ -317,55 +317,55 @@ Public Class Enhancement
         Get
             ' Returns False when the entry is absent, as before Initialize or, for optional
             ' entries, while their option is off.
-            Dim id As DataClassifierBase = MyBase.GetDataClassifierObject(_DYN_DATA_SOLUTION_NAME)
-            If id Is Nothing Then
+            Dim data As DataClassifierBase = MyBase.GetDataClassifierObject(_DYN_DATA_SOLUTION_NAME)
+            If data Is Nothing Then
                 Return False
             Else
-                Return CType(id, FieldData).IsVariable
+                Return CType(data, FieldData).IsVariable
             End If
         End Get
     End Property
 
     Public ReadOnly Property IsContactTimeVariable() As Boolean
         Get
-            Dim id As DataClassifierBase = MyBase.GetDataClassifierObject(_DYN_DATA_CONTACT_TIME)
-            If id Is Nothing Then
+            Dim data As DataClassifierBase = MyBase.GetDataClassifierObject(_DYN_DATA_CONTACT_TIME)
+            If data Is Nothing Then
                 Return False
             Else
-                Return CType(id, FieldData).IsVariable
+                Return CType(data, FieldData).IsVariable
             End If
         End Get
     End Property
 
     Public ReadOnly Property IsStabilizationPeriodVariable() As Boolean
         Get
-            Dim id As DataClassifierBase = MyBase.GetDataClassifierObject(_DYN_DATA_STABILIZATION_PERIOD)
-            If id Is Nothing Then
+            Dim data As DataClassifierBase = MyBase.GetDataClassifierObject(_DYN_DATA_STABILIZATION_PERIOD)
+            If data Is Nothing Then
                 Return False
             Else
-                Return CType(id, FieldData).IsVariable
+                Return CType(data, FieldData).IsVariable
             End If
         End Get
     End Property
 
     Public ReadOnly Property IsFlowRateVariable() As Boolean
         Get
-            Dim id As DataClassifierBase = MyBase.GetDataClassifierObject(_DYN_DATA_FLOW_RATE)
-            If id Is Nothing Then
+            Dim data As DataClassifierBase = MyBase.GetDataClassifierObject(_DYN_DATA_FLOW_RATE)
+            If data Is Nothing Then
                 Return False
             Else
-                Return CType(id, FieldData).IsVariable
+                Return CType(data, FieldData).IsVariable
             End If
         End Get
     End Property
 
     Friend ReadOnly Property IsExtraWashVariable() As Boolean
         Get
-            Dim id As DataClassifierBase = MyBase.GetDataClassifierObject(_DYN_DATA_EXTRA_WASH_W_SOLUTION)
-            If id Is Nothing Then
+            Dim data As DataClassifierBase = MyBase.GetDataClassifierObject(_DYN_DATA_EXTRA_WASH_W_SOLUTION)
+            If data Is Nothing Then
                 Return False
             Else
-                Return CType(id, FieldData).IsVariable
+                Return CType(data, FieldData).IsVariable
             End If
         End Get
     End Property
@@ -1574,20 +1574,20 @@ Public Class Enhancement
     End Function
 
     Public Overrides Function GetCommandSummary() As String
-        Dim id As DataClassifierBase
+        Dim data As DataClassifierBase
         Dim summary As String
 
-        id = MyBase.GetDataClassifierObject(_DYN_DATA_SOLUTION_NAME)
+        data = MyBase.GetDataClassifierObject(_DYN_DATA_SOLUTION_NAME)
         ' Produces, for example, "Buffer A, 120s", or "varies by cycle" in place of any value that
         ' varies.
-        If CType(id, FieldData).IsVariable Then
+        If CType(data, FieldData).IsVariable Then
             summary = _TEXT_VARIES_BY_CYCLE & _TEXT_SUMMARY_SEPARATOR
         Else
             summary = Me.EnhancementSolution & _TEXT_SUMMARY_SEPARATOR
         End If
 
-        id = MyBase.GetDataClassifierObject(_DYN_DATA_CONTACT_TIME)
-        If CType(id, FieldData).IsVariable Then
+        data = MyBase.GetDataClassifierObject(_DYN_DATA_CONTACT_TIME)
+        If CType(data, FieldData).IsVariable Then
             summary = summary & _TEXT_VARIES_BY_CYCLE
         Else
             summary = summary & Me.contactTime & "s"
