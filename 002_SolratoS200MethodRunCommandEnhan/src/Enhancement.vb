@@ -1167,7 +1167,7 @@ Public Class Enhancement
         Dim minVol As Integer
         Dim maxVol As Integer
         Dim usedMinFlow As Integer
-        Dim usedMaxFlow As Integer
+        Dim usedMaxContactTime As Integer
 
         Dim constraints As KeyValueList = EnhancementConfiguration.Instance.Constraints
 
@@ -1203,15 +1203,15 @@ Public Class Enhancement
         End If
 
         usedMinFlow = CInt(constraints.ItemValue(_CONSTRAINT_MIN_FLOW))
-        ' usedMaxFlow holds a time, not a flow. It is the longest contact time whose volume still
+        ' usedMaxContactTime is the longest contact time whose volume still
         ' fits the maximum volume at the slowest flow. With a 200 µl maximum volume and a 10
         ' µl/min minimum flow it is Floor(200 * 60 / 10) = 1200 s, and the configured maximum
         ' contact time is cut down to that. The minimum flow must be above zero here, because a
         ' zero divisor gives an infinite Double that cannot be stored in an Integer.
-        usedMaxFlow = Math.Floor((CInt(constraints.ItemValue(_CONSTRAINT_MAX_VOLUME)) * 60) / usedMinFlow)
+        usedMaxContactTime = Math.Floor((CInt(constraints.ItemValue(_CONSTRAINT_MAX_VOLUME)) * 60) / usedMinFlow)
 
-        If CInt(constraints.ItemValue(_CONSTRAINT_MAX_CONTACT_TIME)) > usedMaxFlow Then
-            constraints.ItemValue(_CONSTRAINT_MAX_CONTACT_TIME) = usedMaxFlow
+        If CInt(constraints.ItemValue(_CONSTRAINT_MAX_CONTACT_TIME)) > usedMaxContactTime Then
+            constraints.ItemValue(_CONSTRAINT_MAX_CONTACT_TIME) = usedMaxContactTime
         End If
 
         ' minVol and maxVol are reused here to receive the Wait time range. From this line on they
