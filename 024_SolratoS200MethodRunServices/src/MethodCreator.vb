@@ -753,7 +753,7 @@ Public Class MethodCreator
     Private Function OrderCommands(ByVal cycleItem As CycleAdapter, ByVal orderedCommandsList As ArrayList, ByVal commandIdToMove As String) As Boolean
         ' The new command is placed against one neighbour only, taken from wizard-file order.
         ' Example: wizard order c1, c2, c3. Adding c2 while c1 and c3 exist relates it to c3 with
-        ' moveAfter True. Adding c3 relates it to c2 with moveAfter False, because the last
+        ' moveBefore True. Adding c3 relates it to c2 with moveBefore False, because the last
         ' command has no next neighbour. A cycle with fewer than two commands needs no move.
         If cycleItem.GetListOfCommandInformation.Count < 2 Then
             Return True
@@ -775,18 +775,18 @@ Public Class MethodCreator
             Throw New Exception("The cycle " & cycleSection & " contains commands that are not defined in the wizard-file")
         End If
         Dim commandIdToRelateTo As String
-        Dim moveAfter As Boolean
+        Dim moveBefore As Boolean
         ' The command being moved is always in this list. The caller mapped it before calling, and
         ' the count check above guarantees it matched.
         Dim indexToMove As Integer = orderedCommandIds.IndexOf(commandIdToMove)
         If indexToMove = orderedCommandIds.Count - 1 Then
             commandIdToRelateTo = CStr(orderedCommandIds.Item(indexToMove - 1))
-            moveAfter = False
+            moveBefore = False
         Else
             commandIdToRelateTo = CStr(orderedCommandIds.Item(indexToMove + 1))
-            moveAfter = True
+            moveBefore = True
         End If
-        cycleItem.MoveCommand(commandIdToMove, commandIdToRelateTo, "", moveAfter)
+        cycleItem.MoveCommand(commandIdToMove, commandIdToRelateTo, "", moveBefore)
         Return False
     End Function
 
