@@ -990,18 +990,18 @@ Public Class MethodCreator
     Function OrderBlocks(ByVal blockOrder As ArrayList, Optional ByVal realBlockNames As Boolean = False) As Boolean
         Dim newBlockIndex As Integer
         Dim item As BlockAdapter
-        Dim blockName As String
+        Dim blockId As String
         Dim realBlockOrder As New ArrayList
         'Order list and verify that all blocks exists.
         For orderIndex As Integer = 0 To blockOrder.Count - 1
             If realBlockNames = True Then
-                blockName = CStr(blockOrder(orderIndex))
+                blockId = CStr(blockOrder(orderIndex))
             Else
-                blockName = CStr(_blocksList.ItemValue(CStr(blockOrder(orderIndex))))
+                blockId = CStr(_blocksList.ItemValue(CStr(blockOrder(orderIndex))))
             End If
-            item = MethodManager.Instance.FetchBlockAdapter(blockName)
+            item = MethodManager.Instance.FetchBlockAdapter(blockId)
             If item IsNot Nothing Then
-                realBlockOrder.Add(blockName)
+                realBlockOrder.Add(blockId)
             End If
         Next
         ' A single block needs no ordering. An empty list falls through the loop below without
@@ -1017,9 +1017,9 @@ Public Class MethodCreator
         ' top, giving Z, X, Y. X and Y then already sit at indices 1 and 2, so they do not move.
         For index = 0 To realBlockOrder.Count - 1
             Dim blocks As KeyValueList = MethodManager.Instance.FetchAllBlocks
-            blockName = CStr(realBlockOrder(index))
-            item = MethodManager.Instance.FetchBlockAdapter(blockName)
-            Dim blockIndex As Integer = blocks.IndexOf(blockName)
+            blockId = CStr(realBlockOrder(index))
+            item = MethodManager.Instance.FetchBlockAdapter(blockId)
+            Dim blockIndex As Integer = blocks.IndexOf(blockId)
             If blockIndex <> index Then
                 'Move block
                 If index = 0 Then
@@ -1027,35 +1027,35 @@ Public Class MethodCreator
                     ' further, so it ends at the very top of the editor's list.
                     Dim moveBlockssucceded As Boolean = True
                     While moveBlockssucceded
-                        moveBlockssucceded = MethodManager.Instance.MoveBlock(blockName, MoveDirection.RunBeforePreviousBlock)
+                        moveBlockssucceded = MethodManager.Instance.MoveBlock(blockId, MoveDirection.RunBeforePreviousBlock)
                     End While
                 ElseIf index = realBlockOrder.Count - 1 Then
                     ' The last wanted block is pushed down until MoveBlock fails, so it ends at
                     ' the very bottom of the editor's list.
                     Dim moveBlockssucceded As Boolean = True
                     While moveBlockssucceded
-                        moveBlockssucceded = MethodManager.Instance.MoveBlock(blockName, MoveDirection.RunAfterNextBlock)
+                        moveBlockssucceded = MethodManager.Instance.MoveBlock(blockId, MoveDirection.RunAfterNextBlock)
                     End While
-                ElseIf index > blockIndex Then 'Move blockName down.
+                ElseIf index > blockIndex Then 'Move block down.
                     ' Middle blocks move one step at a time. Each step stops when the block
                     ' reaches the wanted index or when a move fails.
-                    If MethodManager.Instance.MoveBlock(blockName, MoveDirection.RunAfterNextBlock) Then
-                        newBlockIndex = MethodManager.Instance.FetchAllBlocks.IndexOf(blockName)
+                    If MethodManager.Instance.MoveBlock(blockId, MoveDirection.RunAfterNextBlock) Then
+                        newBlockIndex = MethodManager.Instance.FetchAllBlocks.IndexOf(blockId)
                     End If
                     While Not newBlockIndex = index
-                        If MethodManager.Instance.MoveBlock(blockName, MoveDirection.RunAfterNextBlock) Then
-                            newBlockIndex = MethodManager.Instance.FetchAllBlocks.IndexOf(blockName)
+                        If MethodManager.Instance.MoveBlock(blockId, MoveDirection.RunAfterNextBlock) Then
+                            newBlockIndex = MethodManager.Instance.FetchAllBlocks.IndexOf(blockId)
                         Else
                             Exit While
                         End If
                     End While
                 Else 'Move block up.
-                    If MethodManager.Instance.MoveBlock(blockName, MoveDirection.RunBeforePreviousBlock) Then
-                        newBlockIndex = MethodManager.Instance.FetchAllBlocks.IndexOf(blockName)
+                    If MethodManager.Instance.MoveBlock(blockId, MoveDirection.RunBeforePreviousBlock) Then
+                        newBlockIndex = MethodManager.Instance.FetchAllBlocks.IndexOf(blockId)
                     End If
                     While Not newBlockIndex = index
-                        If MethodManager.Instance.MoveBlock(blockName, MoveDirection.RunBeforePreviousBlock) Then
-                            newBlockIndex = MethodManager.Instance.FetchAllBlocks.IndexOf(blockName)
+                        If MethodManager.Instance.MoveBlock(blockId, MoveDirection.RunBeforePreviousBlock) Then
+                            newBlockIndex = MethodManager.Instance.FetchAllBlocks.IndexOf(blockId)
                         Else
                             Exit While
                         End If
