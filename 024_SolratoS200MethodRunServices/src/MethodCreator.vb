@@ -939,24 +939,24 @@ Public Class MethodCreator
 
     Function GetAllBlocks() As ArrayList
         Dim result As New ArrayList
-        Dim section As String
-        Dim found As String = ""
+        Dim blockId As String
+        Dim blockSection As String = ""
         Dim methodEditorBlocks As KeyValueList = MethodManager.Instance.FetchAllBlocks
 
         Dim index As Integer
         For index = 0 To methodEditorBlocks.Count - 1
             ' Results follow the editor's block order. A block missing from _blocksList gives a
             ' Nothing entry.
-            section = CStr(methodEditorBlocks.Item(index).Key)
+            blockId = CStr(methodEditorBlocks.Item(index).Key)
             Dim i2 As Integer
             For i2 = 0 To _blocksList.Count - 1
-                found = Nothing
-                If CStr(_blocksList.Item(i2).Value).Equals(section) Then
-                    found = CStr(_blocksList.Item(i2).Key)
+                blockSection = Nothing
+                If CStr(_blocksList.Item(i2).Value).Equals(blockId) Then
+                    blockSection = CStr(_blocksList.Item(i2).Key)
                     Exit For
                 End If
             Next
-            result.Add(found)
+            result.Add(blockSection)
         Next
         Return result
     End Function
