@@ -1087,7 +1087,7 @@ Public Class MethodCreator
             ' Get the data from xml
             node = rootNode.SelectSingleNode("TemperatureBeforeRun")
             If node IsNot Nothing Then
-                stringValue = node.Attributes(ATTRIBUTE_VALUE).Value.ToString
+                stringValue = node.Attributes(ATTRIBUTE_VALUE).Value
                 'Values been checked when set in method settings.
                 MethodManager.Instance.MethodSettingTemperatureBeforeRunValue = CInt(stringValue)
             End If
@@ -1099,7 +1099,7 @@ Public Class MethodCreator
             ' Get the data from xml
             node = rootNode.SelectSingleNode("TemeratureAfterRunUsed")
             If node IsNot Nothing Then
-                stringValue = node.Attributes(ATTRIBUTE_VALUE).Value.ToString
+                stringValue = node.Attributes(ATTRIBUTE_VALUE).Value
                 If stringValue.ToUpper.Equals("YES") Then
                     MethodManager.Instance.MethodSettingsTemperatureAfterRunUsed = True
                 Else
@@ -1112,7 +1112,7 @@ Public Class MethodCreator
             ' Get the data from xml
             node = rootNode.SelectSingleNode("TemperatureAfterRun")
             If node IsNot Nothing Then
-                stringValue = node.Attributes(ATTRIBUTE_VALUE).Value.ToString
+                stringValue = node.Attributes(ATTRIBUTE_VALUE).Value
                 MethodManager.Instance.MethodSettingTemperatureAfterRunValue = CInt(stringValue)
             End If
         End If
@@ -1121,7 +1121,7 @@ Public Class MethodCreator
             ' Get the data from xml
             node = rootNode.SelectSingleNode("BaselineFlow")
             If node IsNot Nothing Then
-                stringValue = node.Attributes(ATTRIBUTE_VALUE).Value.ToString
+                stringValue = node.Attributes(ATTRIBUTE_VALUE).Value
                 'Values been checked when set in method settings.
                 MethodManager.Instance.MethodSettingBaselineFlowValue = CInt(stringValue)
             End If
@@ -1131,7 +1131,7 @@ Public Class MethodCreator
             ' Get the data from xml
             node = rootNode.SelectSingleNode("ConcentrationUnit")
             If node IsNot Nothing Then
-                stringValue = node.Attributes(ATTRIBUTE_VALUE).Value.ToString
+                stringValue = node.Attributes(ATTRIBUTE_VALUE).Value
                 'Values been checked when set in method settings.
                 MethodManager.Instance.MethodSettingConcentrationUnitValue = stringValue
             End If
@@ -1141,7 +1141,7 @@ Public Class MethodCreator
             ' Get the data from xml
             node = rootNode.SelectSingleNode("MolecularWeightUnit")
             If node IsNot Nothing Then
-                stringValue = node.Attributes(ATTRIBUTE_VALUE).Value.ToString
+                stringValue = node.Attributes(ATTRIBUTE_VALUE).Value
                 'Values been checked when set in method settings.
                 MethodManager.Instance.MethodSettingMoleculeWeightUnitValue = stringValue
             End If
@@ -1152,7 +1152,7 @@ Public Class MethodCreator
             node = rootNode.SelectSingleNode("DataCollectionRate")
             If node IsNot Nothing Then
                 ' Only the exact texts 1 and 10 are accepted, as strings.
-                stringValue = node.Attributes(ATTRIBUTE_VALUE).Value.ToString
+                stringValue = node.Attributes(ATTRIBUTE_VALUE).Value
                 'Values been checked when set in method settings.
                 If stringValue.Equals("1") Or stringValue.Equals("10") Then
                     MethodManager.Instance.MethodSettingDataCollectionRate = stringValue
@@ -1165,7 +1165,7 @@ Public Class MethodCreator
         ' prepareRunInformation is applied whenever present, with no use flag to check.
         node = rootNode.SelectSingleNode("prepareRunInformation")
         If node IsNot Nothing Then
-            stringValue = node.Attributes(ATTRIBUTE_VALUE).Value.ToString
+            stringValue = node.Attributes(ATTRIBUTE_VALUE).Value
             'Values been checked when set in method settings.
             MethodManager.Instance.PrepareRunInformation = stringValue
         End If
