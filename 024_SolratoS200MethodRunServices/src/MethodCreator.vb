@@ -1338,8 +1338,8 @@ Public Class MethodCreator
         For Each entry In fields
             If TypeOf entry.Value Is FieldData Then
                 field = CType(entry.Value, FieldData)
-                If CType(field, DataClassifierBase).IsVariable Then
-                    table.SetFieldAsDeveloperDefined(CType(field, DataClassifierBase).Id)
+                If field.IsVariable Then
+                    table.SetFieldAsDeveloperDefined(field.Id)
                 End If
             End If
         Next
