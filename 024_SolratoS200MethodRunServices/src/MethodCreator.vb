@@ -1571,22 +1571,22 @@ Public Class MethodCreator
 
         Dim index1 As Integer
         Dim index2 As Integer
-        Dim tmp As KeyValueList
+        Dim commands As KeyValueList
         ' Commands are flattened to one element per command, each carrying its cycleSection. A
         ' cycle whose command map is empty writes nothing, so its entry does not come back on
         ' load.
         For index1 = 0 To _commandsList.Count - 1
-            tmp = CType(_commandsList.Item(index1).Value, KeyValueList)
-            For index2 = 0 To tmp.Count - 1
+            commands = CType(_commandsList.Item(index1).Value, KeyValueList)
+            For index2 = 0 To commands.Count - 1
                 xmlelem = result.CreateElement("command")
                 attribute = result.CreateAttribute("cycleSection")
                 attribute.Value = CStr(_commandsList.Item(index1).Key)
                 xmlelem.Attributes.Append(attribute)
                 attribute = result.CreateAttribute("key")
-                attribute.Value = CStr(tmp.Item(index2).Key)
+                attribute.Value = CStr(commands.Item(index2).Key)
                 xmlelem.Attributes.Append(attribute)
                 attribute = result.CreateAttribute(ATTRIBUTE_VALUE)
-                attribute.Value = CStr(tmp.Item(index2).Value)
+                attribute.Value = CStr(commands.Item(index2).Value)
                 xmlelem.Attributes.Append(attribute)
                 xmlnode.AppendChild(xmlelem)
             Next
