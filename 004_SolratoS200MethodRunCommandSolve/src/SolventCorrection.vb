@@ -445,7 +445,7 @@ Public Class SolventCorrection
            ' one in VerifyVolume, so the volume that is verified is the volume that gets written.
            realVolume = CInt((flow * ContactTime) / 60.0)
            volIdentifier = CType(GetDataClassifierObject(_DYN_DATA_VOLUME), SystemData).Id
-           result.Add(volIdentifier, CType(realVolume, Object))
+           result.Add(volIdentifier, realVolume)
 
            'get the overfill to add
            overfillSCInject1 = MethodManager.Instance.CmdIfcReader.GetOverfill(_MDL_COMMAND, 1)
@@ -454,7 +454,7 @@ Public Class SolventCorrection
            ' The overfill written for the command is the sum of the overfills read for SCInject
            ' parts 1 and 2.
            Dim tempOverfill As Integer = overfillSCInject2 + overfillSCInject1
-           result.Add(overfillIdentifier, CType(tempOverfill, Object))
+           result.Add(overfillIdentifier, tempOverfill)
            Return result
        End Function
 	''' <summary>
