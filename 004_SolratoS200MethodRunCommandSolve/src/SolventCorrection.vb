@@ -453,8 +453,7 @@ Public Class SolventCorrection
            overfillSCInject2 = MethodManager.Instance.CmdIfcReader.GetOverfill(_MDL_COMMAND, 2)
            ' The overfill written for the command is the sum of the overfills read for SCInject
            ' parts 1 and 2.
-           Dim tempOverfill As Integer = overfillSCInject2 + overfillSCInject1
-           result.Add(overfillIdentifier, tempOverfill)
+           result.Add(overfillIdentifier, overfillSCInject2 + overfillSCInject1)
            Return result
        End Function
 	''' <summary>
