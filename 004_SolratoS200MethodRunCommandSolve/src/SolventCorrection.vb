@@ -744,10 +744,10 @@ Public Class SolventCorrection
                dependDynamicDataId, _
                SolutionType.NotASolution)
 
-           Dim tempOverfill As SystemData = New SystemData(d, Nothing)
-           tempOverfill.IsVariable = True
-           tempOverfill.Value = New IntegerRangeValue()
-           AddDataClassifierObject(tempOverfill.DynamicDataDescriptor.Name, tempOverfill)
+           Dim overfill As SystemData = New SystemData(d, Nothing)
+           overfill.IsVariable = True
+           overfill.Value = New IntegerRangeValue()
+           AddDataClassifierObject(overfill.DynamicDataDescriptor.Name, overfill)
        End Sub
 
 
