@@ -1113,7 +1113,7 @@ Public Class SolventCorrection
        Private Sub AddReportPoints()
            ' Assigned in the naming loop below before every use, so nothing carries over between
            ' report points.
-           Dim tempResult As String = ""
+           Dim numberedReportPointName As String = ""
            Dim configReportPoint As XmlNode
            Dim reportPointName As String
            Dim reportPointTime As Integer
@@ -1171,13 +1171,13 @@ Public Class SolventCorrection
                While (Not eValidFound)
                    If (Not adapter.ReportPointNameExist(reportPointName & "_" & CType(eCounter, String))) Then
                        eValidFound = True
-                       tempResult = reportPointName & "_" & CType(eCounter, String)
+                       numberedReportPointName = reportPointName & "_" & CType(eCounter, String)
                    Else
                        eCounter += 1
                    End If
                End While
                ' The report point is owned by this command's Id and shown under its GuiName.
-               adapter.AddReportPoint(tempResult, reportPointTime, beforeAfterType, startEndType, Id, GuiName, commandPart, window, typeBaseline, Nothing)
+               adapter.AddReportPoint(numberedReportPointName, reportPointTime, beforeAfterType, startEndType, Id, GuiName, commandPart, window, typeBaseline, Nothing)
            Next
        End Sub
 
