@@ -89,21 +89,21 @@ Partial Class DetectorViewForm
     ''' ends without END_OF_DATA is not added.
     ''' </summary>
     Private Sub ParseAndAddResultToDetectorChart(ByVal result As String)
-        Dim tmp As String
+        Dim spotResult As String
         Dim s() As String
-        tmp = ""
+        spotResult = ""
         s = result.Split(vbLf.ToCharArray)
         For Each res As String In s
             If (res.IndexOf("END_OF_DATA") <> -1) Then
-                If tmp.Length > 0 Then
-                    Me.AddToDetector(tmp)
-                    tmp = ""
+                If spotResult.Length > 0 Then
+                    Me.AddToDetector(spotResult)
+                    spotResult = ""
                 End If
             ElseIf (res.IndexOf("=") <> -1) Then
-                If tmp.Length > 0 Then Me.AddToDetector(tmp)
-                tmp = res
+                If spotResult.Length > 0 Then Me.AddToDetector(spotResult)
+                spotResult = res
             Else
-                tmp = tmp & ";" & res
+                spotResult = spotResult & ";" & res
             End If
         Next
     End Sub
