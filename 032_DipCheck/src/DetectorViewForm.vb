@@ -581,11 +581,11 @@ Partial Class DetectorViewForm
     ''' Nothing.
     ''' </summary>
     Private Function GetPixelData(ByVal pixelNumber As Integer) As String()
-        Dim row As Short
+        Dim pixel As Short
         If pixelNumber < 1 Or pixelNumber > Me.detectorViewControl.NumberOfPixels Then Return Nothing
 
-        row = CShort(pixelNumber - 1)
-        Return Me.detectorViewControl.GetPixelData(row).Split(";".ToCharArray)
+        pixel = CShort(pixelNumber - 1)
+        Return Me.detectorViewControl.GetPixelData(pixel).Split(";".ToCharArray)
     End Function
 
     ''' <summary>
