@@ -320,7 +320,7 @@ Namespace MethodParsing
 
             Dim currentMethodCommand As MethodCommand = Nothing
 
-            Dim timeConsumption As Integer
+            Dim bufferVolume As Integer
             Dim sensorgramRunTime As Integer
             Dim s3Volume As Integer
             Dim water As Integer
@@ -531,14 +531,14 @@ Namespace MethodParsing
                             ' throws.
                             MDLConstants._globalUsedBuffer = currentMethodCommand.GetParameterName(0)
                         End If
-                        currentMethodCommand.CalculateTimeBuffer(timeConsumption, sensorgramRunTime, s3Volume, water, _mainEvaluator)
+                        currentMethodCommand.CalculateTimeBuffer(bufferVolume, sensorgramRunTime, s3Volume, water, _mainEvaluator)
 
                         ' The compare ignores case. Only the first Wait4Temp is counted as zero,
                         ' because useSensorgramRunTime is then set; later ones count normally.
                         If String.Compare(currentMethodCommand.CommandName, "CUSTCMD_Wait4Temp", True) = 0 AndAlso useSensorgramRunTime = False Then
                             ' Custom command monitoring temperature. This command has no way of knowing how long time
                             ' it might take to reach target temperature so we dont count it.
-                            timeConsumption = 0
+                            bufferVolume = 0
                             sensorgramRunTime = 0
                             s3Volume = 0
                             water = 0
@@ -549,7 +549,7 @@ Namespace MethodParsing
                         ' starting with "standby" adds no buffer use. Its run time is still added
                         ' below.
                         If String.Compare(currentMethodCommand.CommandName, 0, "standby", 0, 7, True) = 0 Then
-                            timeConsumption = 0
+                            bufferVolume = 0
                         End If
 
                         ' The mode stays in effect across lines until it is switched back; each
@@ -564,14 +564,14 @@ Namespace MethodParsing
                             ' In immobilization mode the command's consumption goes to the
                             ' immobilization total, which is reported as 4 times this value,
                             ' instead of to buffers A to D.
-                            _immobilizationBufferConsumption += timeConsumption
+                            _immobilizationBufferConsumption += bufferVolume
                         Else
                             If MDLConstants._globalUsedBuffer Is Nothing Then
                                 ' Buffer A is used until a BUFFER command has selected another
                                 ' buffer.
-                                _bufferConsumption("A") += timeConsumption
+                                _bufferConsumption("A") += bufferVolume
                             Else
-                                _bufferConsumption(MDLConstants._globalUsedBuffer) += timeConsumption
+                                _bufferConsumption(MDLConstants._globalUsedBuffer) += bufferVolume
                             End If
                         End If
 
