@@ -176,7 +176,7 @@ Public NotInheritable Class RunInformation
             For Each cmd As CommandInformation In cycleType.GetListOfCommandInformation
                 ' Each command is looked up in this cycle by the id taken from its information
                 ' entry.
-                If Not GetMethodInfo(cycleType.GetCommand(cmd.CommandId), info) Then
+                If Not GetCommandInfo(cycleType.GetCommand(cmd.CommandId), info) Then
                     validates = False
                 End If
                 .Append(info)
@@ -328,7 +328,7 @@ Public NotInheritable Class RunInformation
         Return sb.ToString
     End Function
 
-    Private Shared Function GetMethodInfo(ByVal commandItem As BaseCommand, ByRef methodInfo As String) As Boolean
+    Private Shared Function GetCommandInfo(ByVal commandItem As BaseCommand, ByRef commandInfo As String) As Boolean
         ' ----------------------------------------------------------------------------------
         ' Provide detail information for the different command types in a cycleType
         ' ----------------------------------------------------------------------------------
@@ -711,7 +711,7 @@ Public NotInheritable Class RunInformation
         ' A command that matches none of the TryCast checks, including Nothing, leaves the
         ' text empty. verify then keeps its Boolean default of False, so GetCycleTypeInfo
         ' marks the whole cycle as not validating.
-        methodInfo = sb.ToString
+        commandInfo = sb.ToString
         Return verify
     End Function
 
