@@ -271,7 +271,7 @@ Public Class SystemInitation
         Dim item As String = Nothing
         Dim val As Double
         Dim f As Integer
-        Dim log As String
+        Dim key As String
         Dim manager As InstrumentManager
         ' Case-insensitive, so "r1=" and "R1=" count as the same handled key. Each key is added
         ' exactly once because Hashtable.Add throws on a duplicate.
@@ -458,11 +458,11 @@ Public Class SystemInitation
                 item = stdoutRows(i)
                 f = item.IndexOf("=")
                 If f > 0 Then
-                    log = item.Substring(0, f)
+                    key = item.Substring(0, f)
                     item = item.Substring(f + 1)
-                    If Not loadedKey.ContainsKey(log) Then
+                    If Not loadedKey.ContainsKey(key) Then
                         'The setting has not been handled by any of the code above
-                        manager.myInstrumentConfiguration.AddConfigurationItem(log, item)
+                        manager.myInstrumentConfiguration.AddConfigurationItem(key, item)
                     End If
                 End If
                 i = i + 1
