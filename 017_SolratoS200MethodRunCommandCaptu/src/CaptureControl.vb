@@ -416,7 +416,7 @@ Public Class CaptureControl
         End Try
     End Sub
 
-    Private Sub _predipInCaputreSolutionCheckBox_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles _predipCheckBox.CheckedChanged
+    Private Sub _predipCheckBox_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles _predipCheckBox.CheckedChanged
         Try
             ' Avoid changing the value with the setting initiated from updating the UI
             If Not Me._uiUpdateInProgress Then
