@@ -200,32 +200,32 @@ Public Class SpotInformationItem
         Dim ligandMolecularWeight As Integer
         Dim oaTime As Double
         Dim iniKeyFlowCellAndSpot As String = String.Format("{0},{1}", _flowCellNumber.ToString, _spotNumber.ToString)
-        Dim iniKey As String
+        Dim iniValue As String
 
         _ligandName = iniFile.GetString(section, "Ligand" + iniKeyFlowCellAndSpot, "")
         ' -1 marks a weight that is not stored, so the comment can supply one below.
         _ligandMolecularWeight = iniFile.GetInteger(section, "LigandMW" + iniKeyFlowCellAndSpot, -1)
         _immobilizationResultFile = ReadIniFileMultiRowValue(iniFile, section, "ImmobFile" + iniKeyFlowCellAndSpot, "")
-        iniKey = iniFile.GetString(section, "ImmobDate" + iniKeyFlowCellAndSpot, "")
+        iniValue = iniFile.GetString(section, "ImmobDate" + iniKeyFlowCellAndSpot, "")
         ' A missing or unparsable date gives the default DateTime rather than an error.
-        If iniKey.Length > 0 AndAlso Double.TryParse(iniKey, NumberStyles.Float, NumberFormatInfo.InvariantInfo, oaTime) Then
+        If iniValue.Length > 0 AndAlso Double.TryParse(iniValue, NumberStyles.Float, NumberFormatInfo.InvariantInfo, oaTime) Then
             _immobilizationDate = DateTime.FromOADate(oaTime)
         Else
             _immobilizationDate = New DateTime
         End If
-        iniKey = iniFile.GetString(section, "Level" + iniKeyFlowCellAndSpot, "")
+        iniValue = iniFile.GetString(section, "Level" + iniKeyFlowCellAndSpot, "")
         ' A missing or unparsable level becomes NaN. TryParse writes the field directly, so
         ' the field is set on every path.
-        If iniKey.Length = 0 OrElse Not Double.TryParse(iniKey, NumberStyles.Float, NumberFormatInfo.InvariantInfo, _ligandLevel) Then
+        If iniValue.Length = 0 OrElse Not Double.TryParse(iniValue, NumberStyles.Float, NumberFormatInfo.InvariantInfo, _ligandLevel) Then
             _ligandLevel = System.Double.NaN
         End If
-        iniKey = iniFile.GetString(section, "Comment" + iniKeyFlowCellAndSpot, "")
+        iniValue = iniFile.GetString(section, "Comment" + iniKeyFlowCellAndSpot, "")
         ' A weight taken from the comment is used only when the weight key was absent or
         ' negative, so an explicit key wins.
-        If ExtractLigandMolecularWeight(iniKey, ligandMolecularWeight) AndAlso _ligandMolecularWeight < 0 Then
+        If ExtractLigandMolecularWeight(iniValue, ligandMolecularWeight) AndAlso _ligandMolecularWeight < 0 Then
             _ligandMolecularWeight = ligandMolecularWeight
         End If
-        _immobilizationComment = iniKey
+        _immobilizationComment = iniValue
     End Sub
 
 
