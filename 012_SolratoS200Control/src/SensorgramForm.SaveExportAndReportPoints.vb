@@ -526,7 +526,7 @@ Partial Public Class SensorgramForm
 #End Region
 
 #Region "Eventlog eventhandlers"
-    Private Sub _eventLogToolBar_ButtonClick(ByVal sender As Object, ByVal e As EventArgs) Handles _eventLogToolStripButton.Click
+    Private Sub _eventLogToolStripButton_Click(ByVal sender As Object, ByVal e As EventArgs) Handles _eventLogToolStripButton.Click
         Try
             _eventLogMenuItem_Click(sender, e)
 
