@@ -200,10 +200,10 @@ Partial Public Class SensorgramForm
             ' AddHandler runs on every activation. The removal on deactivate has to balance it, or
             ' each handler fires once per activation. Attaching before SelectedItem is set makes
             ' the assignment below raise the handler.
-            AddHandler _cycleToolStripComboBox.SelectedIndexChanged, AddressOf Me._cycleComboBox_SelectedIndexChanged
+            AddHandler _cycleToolStripComboBox.SelectedIndexChanged, AddressOf Me._cycleToolStripComboBox_SelectedIndexChanged
             _cycleToolStripComboBox.SelectedItem = Me._activeCycleWindow
 
-            AddHandler _toolStripCurveComboBox.SelectedIndexChanged, AddressOf Me._curveComboBox_SelectedIndexChanged
+            AddHandler _toolStripCurveComboBox.SelectedIndexChanged, AddressOf Me._toolStripCurveComboBox_SelectedIndexChanged
             Me._toolStripCurveComboBox.SelectedItem = _activeCurve
 
             AddHandler mainForm_gb.ReferenceLineToolbarButton_Click, AddressOf _referenceLineMenuItem_Click

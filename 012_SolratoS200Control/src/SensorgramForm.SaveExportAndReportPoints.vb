@@ -474,8 +474,8 @@ Partial Public Class SensorgramForm
         EventLogForm.ClosePopup()
         ' These handlers must match the ones added when the form becomes active. A leftover
         ' handler would still reach this form from the main form's toolbar.
-        RemoveHandler _cycleToolStripComboBox.SelectedIndexChanged, AddressOf Me._cycleComboBox_SelectedIndexChanged
-        RemoveHandler _toolStripCurveComboBox.SelectedIndexChanged, AddressOf Me._curveComboBox_SelectedIndexChanged
+        RemoveHandler _cycleToolStripComboBox.SelectedIndexChanged, AddressOf Me._cycleToolStripComboBox_SelectedIndexChanged
+        RemoveHandler _toolStripCurveComboBox.SelectedIndexChanged, AddressOf Me._toolStripCurveComboBox_SelectedIndexChanged
         RemoveHandler [Global].mainForm_gb.ReferenceLineToolbarButton_Click, AddressOf Me._referenceLineMenuItem_Click
         RemoveHandler [Global].mainForm_gb.AddReportPointToolbarButton_Click, AddressOf Me._addReportPointMenuItem_Click
         [Global].mainForm_gb.ReferenceLineToolbarButton.Enabled = False
@@ -485,7 +485,7 @@ Partial Public Class SensorgramForm
 #End Region
 
 #Region "Toolstrip eventhandlers"
-    Private Sub _cycleComboBox_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub _cycleToolStripComboBox_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs)
         ' The identity check skips reloading when the selection already matches the active window.
         If _activeCycleWindow IsNot _cycleToolStripComboBox.SelectedItem Then
             ' update and redraw curves from selected cyclewindow
@@ -493,7 +493,7 @@ Partial Public Class SensorgramForm
         End If
     End Sub
 
-    Private Sub _curveComboBox_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub _toolStripCurveComboBox_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs)
         If _activeCurve IsNot _toolStripCurveComboBox.SelectedItem Then
             ' Only a change coming from the combo box or the chart is recorded as the user's curve
             ' choice.
