@@ -153,8 +153,8 @@ Public Class CurveDataPackage
         Dim yList As New List(Of Single)
         Dim qualityList As New List(Of Integer)
         Dim currentSingleItem As Integer
-        Dim yBlock As Integer
-        Dim xBlock As Integer
+        Dim integerPart As Integer
+        Dim fraction As Integer
         Dim foundSignBit As Boolean = False
         Dim quality As Integer
         Dim positiveSign As Boolean
@@ -169,7 +169,7 @@ Public Class CurveDataPackage
 
             ' Only the integer part runs across items and calls; each item's fraction is taken
             ' whole.
-            yBlock = lastDecompressedValue
+            integerPart = lastDecompressedValue
 
             For Each c As Char In data
 
@@ -189,37 +189,37 @@ Public Class CurveDataPackage
                         End If
 
                         'next lower block
-                        xBlock = currentSingleItem Mod compressFactor
+                        fraction = currentSingleItem Mod compressFactor
                         ' Integer division drops the fraction digits and leaves the delta.
                         currentSingleItem \= compressFactor
 
                         'full block
                         If positiveSign Then
-                            yBlock += currentSingleItem
+                            integerPart += currentSingleItem
                         Else
-                            yBlock -= currentSingleItem
+                            integerPart -= currentSingleItem
                         End If
 
                         'combine Value
                         Dim yValue As Single
-                        ' The fraction adds to the magnitude: yBlock -5, fraction 250, factor 1000
+                        ' The fraction adds to the magnitude: integerPart -5, fraction 250, factor 1000
                         ' gives -5.25, not -4.75. Negative values are always rounded to 2
                         ' decimals.
-                        If yBlock < 0 Then
-                            yValue = CSng(System.Math.Round(-1 * ((CDbl(System.Math.Abs(yBlock * compressFactor) + xBlock)) / compressFactor), 2, MidpointRounding.AwayFromZero))
+                        If integerPart < 0 Then
+                            yValue = CSng(System.Math.Round(-1 * ((CDbl(System.Math.Abs(integerPart * compressFactor) + fraction)) / compressFactor), 2, MidpointRounding.AwayFromZero))
                         Else
                             Dim precision As Integer = numberOfDecimals
                             ' Single keeps only about 7 significant digits. Values of 100000 and
                             ' above are rounded to 2 decimals, e.g. 111234.122 becomes 111234.12.
-                            If yBlock >= 100000 Then
+                            If integerPart >= 100000 Then
                                 precision = 2
                             End If
-                            yValue = CSng(System.Math.Round((CDbl((yBlock * compressFactor) + xBlock) / compressFactor), precision, MidpointRounding.AwayFromZero))
+                            yValue = CSng(System.Math.Round((CDbl((integerPart * compressFactor) + fraction) / compressFactor), precision, MidpointRounding.AwayFromZero))
                         End If
                         yList.Add(yValue)
 
                         'reset
-                        xBlock = 0
+                        fraction = 0
                         ' Clearing here keeps the closed item's digits out of the next one.
                         currentSingleItem = 0
 
@@ -263,31 +263,31 @@ Public Class CurveDataPackage
                 End If
 
                 'next lower block
-                xBlock = currentSingleItem Mod compressFactor
+                fraction = currentSingleItem Mod compressFactor
                 currentSingleItem \= compressFactor
 
                 'full block
                 If positiveSign Then
-                    yBlock += currentSingleItem
+                    integerPart += currentSingleItem
                 Else
-                    yBlock -= currentSingleItem
+                    integerPart -= currentSingleItem
                 End If
 
                 'combine Value
                 Dim yValue As Single
-                If yBlock < 0 Then
-                    yValue = CSng(System.Math.Round(-1 * ((CDbl(System.Math.Abs(yBlock * compressFactor) + xBlock)) / compressFactor), 2, MidpointRounding.AwayFromZero))
+                If integerPart < 0 Then
+                    yValue = CSng(System.Math.Round(-1 * ((CDbl(System.Math.Abs(integerPart * compressFactor) + fraction)) / compressFactor), 2, MidpointRounding.AwayFromZero))
                 Else
                     Dim precision As Integer = numberOfDecimals
-                    If yBlock >= 100000 Then
+                    If integerPart >= 100000 Then
                         precision = 2
                     End If
-                    yValue = CSng(System.Math.Round((CDbl((yBlock * compressFactor) + xBlock) / compressFactor), precision, MidpointRounding.AwayFromZero))
+                    yValue = CSng(System.Math.Round((CDbl((integerPart * compressFactor) + fraction) / compressFactor), precision, MidpointRounding.AwayFromZero))
                 End If
                 yList.Add(yValue)
 
                 'reset
-                xBlock = 0
+                fraction = 0
                 currentSingleItem = 0
 
             End If
@@ -302,7 +302,7 @@ Public Class CurveDataPackage
             ' The caller passes this back as lastDecompressedValue for the next block, so the
             ' blocks of a curve must be decoded in order. Empty data returns the start value
             ' unchanged.
-            LastDecompressValue = yBlock
+            LastDecompressValue = integerPart
 
             ' Data is replaced by the decoded values as invariant "y,q y,q" or "y y" text, so the
             ' compressed text is no longer held after this call.
