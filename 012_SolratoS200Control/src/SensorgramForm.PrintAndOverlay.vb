@@ -137,12 +137,12 @@ Partial Public Class SensorgramForm
                     PointItem = New bcPointItemClass()
                     PointItem.x = CSng(rpPoint.x)
                     PointItem.y = CSng(rpPoint.y)
-                    PointItem.LabelOrientation = CType(270, piLabelOrientation)
-                    PointItem.LabelPlacement = CType(1, piLabelPlacement)
+                    PointItem.LabelOrientation = piLabelOrientation.TEXT_VERTICAL_CENTER
+                    PointItem.LabelPlacement = piLabelPlacement.LABEL_IN_CENTER_OF_CURVE_BASE
                     PointItem.LabelVisible = -1
                     Dim Style As bcPointStyle
                     Style = New bcPointStyleClass()
-                    Style.MarkerStyle = CType(0, psMarkerStyle)
+                    Style.MarkerStyle = psMarkerStyle.MARKERSTYLE_NONE
                     PointItem.Data.Style = Style
                     PointItem.Data.Label = ReportPoint.Name
                     BChart5.cPointAdd(bcharChartForReportPoint.lChart, PointItem)
@@ -318,7 +318,7 @@ Partial Public Class SensorgramForm
         If S200Settings.ShowEventLabels Then
             Dim EventStyle As bcPointStyle
             EventStyle = New bcPointStyleClass()
-            EventStyle.MarkerStyle = CType(0, psMarkerStyle)
+            EventStyle.MarkerStyle = psMarkerStyle.MARKERSTYLE_NONE
 
             For Each CycleEvent As CycleEventItem In cycleEvents
                 If CycleEventFormatter.IsEventVisible(CycleEvent.EventId) AndAlso CycleEvent.Time > 0 Then
@@ -326,8 +326,8 @@ Partial Public Class SensorgramForm
                     PointItem = New bcPointItemClass()
                     PointItem.x = CSng(CycleEvent.Time)
                     PointItem.y = 0
-                    PointItem.LabelOrientation = CType(270, piLabelOrientation)
-                    PointItem.LabelPlacement = CType(1, piLabelPlacement)
+                    PointItem.LabelOrientation = piLabelOrientation.TEXT_VERTICAL_CENTER
+                    PointItem.LabelPlacement = piLabelPlacement.LABEL_IN_CENTER_OF_CURVE_BASE
                     PointItem.LabelVisible = -1
 
                     PointItem.Data.Style = EventStyle
