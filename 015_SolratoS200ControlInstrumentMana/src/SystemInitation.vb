@@ -433,7 +433,7 @@ Public Class SystemInitation
             ' The tray state changes only when both rack ids were reported. Both equal to 31 means
             ' not loaded, and any other pair means loaded.
             If manager.InstrumentState.Rack1Id <> -1 AndAlso manager.InstrumentState.Rack2Id <> -1 Then
-                If manager.InstrumentState.Rack1Id = 31 AndAlso manager.InstrumentState.Rack2Id = 31 Then
+                If manager.InstrumentState.Rack1Id = RackIdConstants.MISSING AndAlso manager.InstrumentState.Rack2Id = RackIdConstants.MISSING Then
                     manager.InstrumentState.SetRackTrayLoaded(False)
                 Else
                     manager.InstrumentState.SetRackTrayLoaded(True)
