@@ -121,7 +121,7 @@ Public Class ScaleAxisSettingsUserControl
 		_axisId = axisId
 		_bChart.AxisId = CShort(_axisId)
 
-		If (_useTimeScale) AndAlso (_axisId = 0) Then
+		If (_useTimeScale) AndAlso (_axisId = AxisIds.XBottom) Then
 			' CInt rounds the chart's Single limits to whole seconds for display.
 			_minTextBox.Text = SecondsToTimeString(CInt(_bChart.AxisMin))
 			_maxTextBox.Text = SecondsToTimeString(CInt(_bChart.AxisMax))
@@ -169,11 +169,11 @@ Public Class ScaleAxisSettingsUserControl
 		Dim axisName As String
 
 		Select Case _axisId
-			Case 0
+			Case AxisIds.XBottom
 				axisName = StringTable.GetString(StringTable.StringResourceId.XAxisName)
-			Case 2
+			Case AxisIds.YLeft
 				axisName = StringTable.GetString(StringTable.StringResourceId.YAxisName)
-			Case 3
+			Case AxisIds.YRight
 				axisName = StringTable.GetString(StringTable.StringResourceId.OverlayAxisName)
 			Case Else
 				Debug.Assert(False, "Unsupported axis id: " & _axisId.ToString())
@@ -184,7 +184,7 @@ Public Class ScaleAxisSettingsUserControl
 		Dim scaleMax As Double
 
 		If (TryParseScaleValue(_minTextBox.Text, scaleMin) = False) Then
-			If (_axisId = 0) AndAlso (_useTimeScale) Then
+			If (_axisId = AxisIds.XBottom) AndAlso (_useTimeScale) Then
 				MyMessageBox.Show(OneParameterMessageResourceId.ScaleMinValueIsNotATime, axisName, MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
 			Else
 				MyMessageBox.Show(OneParameterMessageResourceId.ScaleMinValueIsNotANumber, axisName, MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
@@ -193,7 +193,7 @@ Public Class ScaleAxisSettingsUserControl
 			Return False
 
 		ElseIf (TryParseScaleValue(_maxTextBox.Text, scaleMax) = False) Then
-			If (_axisId = 0) AndAlso (_useTimeScale) Then
+			If (_axisId = AxisIds.XBottom) AndAlso (_useTimeScale) Then
 				MyMessageBox.Show(OneParameterMessageResourceId.ScaleMaxValueIsNotATime, axisName, MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
 			Else
 				MyMessageBox.Show(OneParameterMessageResourceId.ScaleMaxValueIsNotANumber, axisName, MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
@@ -218,7 +218,7 @@ Public Class ScaleAxisSettingsUserControl
 			_minTextBox.Select()
 			Return False
 
-		ElseIf (_useTimeScale) AndAlso (_axisId = 0) Then
+		ElseIf (_useTimeScale) AndAlso (_axisId = AxisIds.XBottom) Then
 			' Time axes need at least 10 seconds between min and max. Numeric axes need only
 			' 1e-12.
 			If (scaleMax - scaleMin < _SCALE_MINTIMEEXTENT) Then
@@ -438,7 +438,7 @@ Public Class ScaleAxisSettingsUserControl
 	Private Function TryParseScaleValue(ByVal value As String, ByRef scaleValue As Double) As Boolean
 		' The time-scaled X axis accepts only times. Other X axes try a number first and then
 		' fall back to a time. All other axes accept numbers only.
-		If (_useTimeScale) AndAlso (_axisId = 0) Then
+		If (_useTimeScale) AndAlso (_axisId = AxisIds.XBottom) Then
 			Dim val As Integer
 
 			If (TryParseTime(value, val)) Then
@@ -449,7 +449,7 @@ Public Class ScaleAxisSettingsUserControl
 		ElseIf (Double.TryParse(value, NumberStyles.Float, NumberFormatInfo.CurrentInfo, scaleValue)) Then
 			Return True
 
-		ElseIf (_axisId = 0) Then
+		ElseIf (_axisId = AxisIds.XBottom) Then
 			Dim val As Integer
 
 			If (TryParseTime(value, val)) Then
