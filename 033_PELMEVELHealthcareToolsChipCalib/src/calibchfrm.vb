@@ -657,8 +657,8 @@ Friend Class CalibChFrm
         ' The target must stay within lInterval of lDeliverPosition. With DeliverPosition 5000 and
         ' Interval 300 only 4700 to 5300 can be reached; anything outside just beeps and nothing
         ' is sent.
-        Dim lSteps As Integer = CInt(lCurrentPosition - Val(microStepsCmb.Text))
-        If Math.Abs(lSteps - lDeliverPosition) <= lInterval Then
+        Dim lNewPosition As Integer = CInt(lCurrentPosition - Val(microStepsCmb.Text))
+        If Math.Abs(lNewPosition - lDeliverPosition) <= lInterval Then
             OpenBtn.Enabled = False
             DockBtn.Enabled = False
 
@@ -669,7 +669,7 @@ Friend Class CalibChFrm
             ' then 190, and the tracked position drops by 10.
             BComLnk1.QueueSpawn = "wr chipa 0x0003 0 " & Str(lPlayCorrection) & " 65000"
             BComLnk1.QueueSpawn = "wr chipa  0x0003 1 " & Str(lPlayCorrection - Val(microStepsCmb.Text)) & " 65000"
-            lCurrentPosition = lSteps
+            lCurrentPosition = lNewPosition
             Call chShowText()
 
 
@@ -698,11 +698,11 @@ Friend Class CalibChFrm
 
     Private Sub OutPosBtn_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles OutPosBtn.Click
 
-        Dim lSteps As Integer = CInt(lCurrentPosition + Val(microStepsCmb.Text))
+        Dim lNewPosition As Integer = CInt(lCurrentPosition + Val(microStepsCmb.Text))
 
         ' This is the same window as InPosBtn; for whole numbers "< lInterval + 1" equals "<=
         ' lInterval".
-        If Math.Abs(lSteps - lDeliverPosition) < lInterval + 1 Then
+        If Math.Abs(lNewPosition - lDeliverPosition) < lInterval + 1 Then
             OpenBtn.Enabled = False
             DockBtn.Enabled = False
 
@@ -711,7 +711,7 @@ Friend Class CalibChFrm
             BComLnk1.QueueSpawn = "wr chipa 0x0003 0 " & Str(lPlayCorrection) & " 65000"
             ' CDbl makes + add the combo text as a number; two strings would be joined instead.
             BComLnk1.QueueSpawn = "wr chipa  0x0003 1 " & Str(CDbl(lPlayCorrection) + microStepsCmb.Text) & " 65000"
-            lCurrentPosition = lSteps
+            lCurrentPosition = lNewPosition
             Call chShowText()
         Else
             Beep()
