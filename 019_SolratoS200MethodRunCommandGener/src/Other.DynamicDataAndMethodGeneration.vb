@@ -628,10 +628,10 @@ Partial Public Class [Other]
         injectID &= Environment.NewLine & "INJECTID " + """" + Me.GetCommandIdentifierForMethod + ":Dual_2" + """"
 
         solutionData = DirectCast(Me.GetDataClassifierObject(_DYN_DATA_CONTACT_TIME), FieldData)
-        Dim isContacttime1Active As Boolean = solutionData.IsVariable
+        Dim contactTimeIsVariable As Boolean = solutionData.IsVariable
 
         solutionData = DirectCast(Me.GetDataClassifierObject(_DYN_DATA_CONTACT_TIME2), FieldData)
-        Dim isContacttime2Active As Boolean = solutionData.IsVariable
+        Dim contactTime2IsVariable As Boolean = solutionData.IsVariable
 
         solutionData = DirectCast(Me.GetDataClassifierObject(_DYN_DATA_FLOW), FieldData)
         If solutionData.IsVariable Then
@@ -677,7 +677,7 @@ Partial Public Class [Other]
         mDLCodeLine = "* Coinject" & " " & predipPositionMDLCode & " " & variableName & " " & volume & " " & predipPositionMDLCode2 & " " & variableName2 & " " & volume2 & " " & flowRateValue & " " & dissociationTime
 
 
-        If isContacttime1Active Then
+        If contactTimeIsVariable Then
             contactTimeValue = DirectCast(Me.GetDataClassifierObject(_DYN_DATA_CONTACT_TIME), FieldData).ParameterIdentifier
         Else
             contactTimeValue = CStr(Me.ContactTime)
@@ -685,7 +685,7 @@ Partial Public Class [Other]
 
         ' Each contact time is checked on its own, so one can be a parameter identifier and
         ' the other a literal.
-        If isContacttime2Active Then
+        If contactTime2IsVariable Then
             contactTime2Value = DirectCast(Me.GetDataClassifierObject(_DYN_DATA_CONTACT_TIME2), FieldData).ParameterIdentifier
         Else
             contactTime2Value = CStr(Me.ContactTime2)
