@@ -299,7 +299,7 @@ Partial Public Class [Other]
         Dim contactTimeValue As String
         Dim extraWashVolumeValue As String
         Dim dynData As SystemData
-        Dim solutionData As FieldData
+        Dim field As FieldData
         Dim dissociationEndTimeVariable As String
         Dim dissociationEndReportPoint As String
         Dim stabilizationPeriod As String
@@ -309,16 +309,16 @@ Partial Public Class [Other]
         ' The identifier is wrapped in double quotes, e.g. INJECTID "Inject_2".
         injectID = "INJECTID " + """" + Me.GetCommandIdentifierForMethod + """"
 
-        solutionData = DirectCast(Me.GetDataClassifierObject(_DYN_DATA_CONTACT_TIME), FieldData)
+        field = DirectCast(Me.GetDataClassifierObject(_DYN_DATA_CONTACT_TIME), FieldData)
         ' Whether contact time is variable decides further down if the contact time is written
         ' as a parameter identifier or as the literal ContactTime value.
-        contactTimeIsVariable = solutionData.IsVariable
+        contactTimeIsVariable = field.IsVariable
 
-        solutionData = DirectCast(Me.GetDataClassifierObject(_DYN_DATA_FLOW), FieldData)
+        field = DirectCast(Me.GetDataClassifierObject(_DYN_DATA_FLOW), FieldData)
         ' A variable field is written into the script by its parameter identifier. Otherwise
         ' the current property value is written as literal text.
-        If solutionData.IsVariable Then
-            flowRateValue = solutionData.ParameterIdentifier
+        If field.IsVariable Then
+            flowRateValue = field.ParameterIdentifier
         Else
             flowRateValue = CStr(Me.FlowRate)
         End If
@@ -327,9 +327,9 @@ Partial Public Class [Other]
         ' SystemData is created with isVariable = True.
         volume = DirectCast(Me.GetDataClassifierObject(_DYN_DATA_VOL), SystemData).ParameterIdentifier
 
-        solutionData = DirectCast(Me.GetDataClassifierObject(_DYN_DATA_DISSOCIATION_TIME), FieldData)
-        If solutionData.IsVariable Then
-            dissociationTime = solutionData.ParameterIdentifier
+        field = DirectCast(Me.GetDataClassifierObject(_DYN_DATA_DISSOCIATION_TIME), FieldData)
+        If field.IsVariable Then
+            dissociationTime = field.ParameterIdentifier
         Else
             dissociationTime = CStr(Me.DissociationTime)
         End If
@@ -402,9 +402,9 @@ Partial Public Class [Other]
 
         If Me.UseStabilizationPeriod Then
             'when using stabilization period add stabilization time to the method code
-            solutionData = DirectCast(Me.GetDataClassifierObject(_DYN_DATA_STABILIZATION_PERIOD), FieldData)
-            If solutionData.IsVariable Then
-                stabilizationPeriod = solutionData.ParameterIdentifier
+            field = DirectCast(Me.GetDataClassifierObject(_DYN_DATA_STABILIZATION_PERIOD), FieldData)
+            If field.IsVariable Then
+                stabilizationPeriod = field.ParameterIdentifier
             Else
                 stabilizationPeriod = CStr(Me.StabilizationPeriod)
             End If
@@ -433,7 +433,7 @@ Partial Public Class [Other]
         Dim solutionPosition As String
         Dim mixSolutionPosition As String
         Dim dynData As SystemData
-        Dim solutionData As FieldData
+        Dim field As FieldData
         Dim dissociationEndTimeVariable As String
         Dim dissociationEndReportPoint As String
         Dim stabilizationPeriod As String
@@ -464,21 +464,21 @@ Partial Public Class [Other]
         injectID = "INJECTID " + """" + Me.GetCommandIdentifierForMethod + """"
 
         'contact time
-        solutionData = DirectCast(Me.GetDataClassifierObject(_DYN_DATA_CONTACT_TIME), FieldData)
-        Dim contactTimeIsVariable As Boolean = solutionData.IsVariable
+        field = DirectCast(Me.GetDataClassifierObject(_DYN_DATA_CONTACT_TIME), FieldData)
+        Dim contactTimeIsVariable As Boolean = field.IsVariable
 
         'flow rate
-        solutionData = DirectCast(Me.GetDataClassifierObject(_DYN_DATA_FLOW), FieldData)
-        If solutionData.IsVariable Then
-            flowRateValue = solutionData.ParameterIdentifier
+        field = DirectCast(Me.GetDataClassifierObject(_DYN_DATA_FLOW), FieldData)
+        If field.IsVariable Then
+            flowRateValue = field.ParameterIdentifier
         Else
             flowRateValue = CStr(Me.FlowRate)
         End If
 
         'mix fraction
-        solutionData = DirectCast(Me.GetDataClassifierObject(_DYN_DATA_MIX_WITH_FRACTION), FieldData)
-        If solutionData.IsVariable Then
-            fractionVariable = solutionData.ParameterIdentifier
+        field = DirectCast(Me.GetDataClassifierObject(_DYN_DATA_MIX_WITH_FRACTION), FieldData)
+        If field.IsVariable Then
+            fractionVariable = field.ParameterIdentifier
         Else
             fractionVariable = CStr(Me.MixWithFraction)
         End If
@@ -487,9 +487,9 @@ Partial Public Class [Other]
         ' The mix stabilization period is read only when it is used. Otherwise the text stays
         ' empty and no -w flag is written.
         If Me.UseMixStabilizationPeriod Then
-            solutionData = DirectCast(Me.GetDataClassifierObject(_DYN_DATA_MIX_STABILIZATION_PERIOD), FieldData)
-            If solutionData.IsVariable Then
-                mixStabilizationPeriodText = solutionData.ParameterIdentifier
+            field = DirectCast(Me.GetDataClassifierObject(_DYN_DATA_MIX_STABILIZATION_PERIOD), FieldData)
+            If field.IsVariable Then
+                mixStabilizationPeriodText = field.ParameterIdentifier
             Else
                 mixStabilizationPeriodText = CStr(Me.MixStabilizationPeriod)
             End If
@@ -518,9 +518,9 @@ Partial Public Class [Other]
 
 
         'dissociation time 
-        solutionData = DirectCast(Me.GetDataClassifierObject(_DYN_DATA_DISSOCIATION_TIME), FieldData)
-        If solutionData.IsVariable Then
-            dissociationTime = solutionData.ParameterIdentifier
+        field = DirectCast(Me.GetDataClassifierObject(_DYN_DATA_DISSOCIATION_TIME), FieldData)
+        If field.IsVariable Then
+            dissociationTime = field.ParameterIdentifier
         Else
             dissociationTime = CStr(Me.DissociationTime)
         End If
@@ -579,9 +579,9 @@ Partial Public Class [Other]
 
         If Me.UseStabilizationPeriod Then
             'when using stabilization period add stabilization time to the method code
-            solutionData = DirectCast(Me.GetDataClassifierObject(_DYN_DATA_STABILIZATION_PERIOD), FieldData)
-            If solutionData.IsVariable Then
-                stabilizationPeriod = solutionData.ParameterIdentifier
+            field = DirectCast(Me.GetDataClassifierObject(_DYN_DATA_STABILIZATION_PERIOD), FieldData)
+            If field.IsVariable Then
+                stabilizationPeriod = field.ParameterIdentifier
             Else
                 stabilizationPeriod = CStr(Me.StabilizationPeriod)
             End If
@@ -607,7 +607,7 @@ Partial Public Class [Other]
         Dim contactTimeValue As String
         Dim contactTime2Value As String
         Dim dynData As SystemData
-        Dim solutionData As FieldData
+        Dim field As FieldData
         Dim dissociationEndTimeVariable As String
         Dim dissociationEndReportPoint As String
         Dim stabilizationPeriod As String
@@ -627,15 +627,15 @@ Partial Public Class [Other]
         injectID = "INJECTID " + """" + Me.GetCommandIdentifierForMethod + ":Dual_1" + """"
         injectID &= Environment.NewLine & "INJECTID " + """" + Me.GetCommandIdentifierForMethod + ":Dual_2" + """"
 
-        solutionData = DirectCast(Me.GetDataClassifierObject(_DYN_DATA_CONTACT_TIME), FieldData)
-        Dim contactTimeIsVariable As Boolean = solutionData.IsVariable
+        field = DirectCast(Me.GetDataClassifierObject(_DYN_DATA_CONTACT_TIME), FieldData)
+        Dim contactTimeIsVariable As Boolean = field.IsVariable
 
-        solutionData = DirectCast(Me.GetDataClassifierObject(_DYN_DATA_CONTACT_TIME2), FieldData)
-        Dim contactTime2IsVariable As Boolean = solutionData.IsVariable
+        field = DirectCast(Me.GetDataClassifierObject(_DYN_DATA_CONTACT_TIME2), FieldData)
+        Dim contactTime2IsVariable As Boolean = field.IsVariable
 
-        solutionData = DirectCast(Me.GetDataClassifierObject(_DYN_DATA_FLOW), FieldData)
-        If solutionData.IsVariable Then
-            flowRateValue = solutionData.ParameterIdentifier
+        field = DirectCast(Me.GetDataClassifierObject(_DYN_DATA_FLOW), FieldData)
+        If field.IsVariable Then
+            flowRateValue = field.ParameterIdentifier
         Else
             flowRateValue = CStr(Me.FlowRate)
         End If
@@ -643,9 +643,9 @@ Partial Public Class [Other]
         volume = DirectCast(Me.GetDataClassifierObject(_DYN_DATA_VOL), SystemData).ParameterIdentifier
         volume2 = DirectCast(Me.GetDataClassifierObject(_DYN_DATA_VOL2), SystemData).ParameterIdentifier
 
-        solutionData = DirectCast(Me.GetDataClassifierObject(_DYN_DATA_DISSOCIATION_TIME), FieldData)
-        If solutionData.IsVariable Then
-            dissociationTime = solutionData.ParameterIdentifier
+        field = DirectCast(Me.GetDataClassifierObject(_DYN_DATA_DISSOCIATION_TIME), FieldData)
+        If field.IsVariable Then
+            dissociationTime = field.ParameterIdentifier
         Else
             dissociationTime = CStr(Me.DissociationTime)
         End If
@@ -725,9 +725,9 @@ Partial Public Class [Other]
 
         If Me.UseStabilizationPeriod Then
             'when using stabilization period add stabilization time to the method code
-            solutionData = DirectCast(Me.GetDataClassifierObject(_DYN_DATA_STABILIZATION_PERIOD), FieldData)
-            If solutionData.IsVariable Then
-                stabilizationPeriod = solutionData.ParameterIdentifier
+            field = DirectCast(Me.GetDataClassifierObject(_DYN_DATA_STABILIZATION_PERIOD), FieldData)
+            If field.IsVariable Then
+                stabilizationPeriod = field.ParameterIdentifier
             Else
                 stabilizationPeriod = CStr(Me.StabilizationPeriod)
             End If
