@@ -775,13 +775,13 @@ Public Class InstrumentState
     ''' good, is decided in vacuumUnitRestart_StdoutEvent when the reply arrives.
     ''' </summary>
     Private Sub RestartVacuumUnit()
-        Dim restartCommand As String = _
+        Dim statusCommand As String = _
             InstrumentManager.Instance.CommandConfiguration. _
             GetDefaultSetting("Vacuum Unit Config", "GetStatusCommand", "devstate v", False)
 
         _vacuumUnitRestartComLink = New BCommunicationLink
         _vacuumUnitRestartComLink.ComPort = stateComLink.ComPort
-        _vacuumUnitRestartComLink.QueueSpawn = restartCommand
+        _vacuumUnitRestartComLink.QueueSpawn = statusCommand
 
     End Sub
 
