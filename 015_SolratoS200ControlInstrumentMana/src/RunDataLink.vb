@@ -509,10 +509,10 @@ Friend Class RunDataLink
 
     Try
 
-      Dim cycleRunItem As CurveRunItem
+      Dim curveRunItem As CurveRunItem
       If CurveBeginPackage.IsBeginPackage(Line) Then
-        cycleRunItem = Me._currentCycle.CreateNewCurve(Line)
-        RaiseEvent NewCurveEvent(Me, New CurveEventArgs(cycleRunItem.Curve))
+        curveRunItem = Me._currentCycle.CreateNewCurve(Line)
+        RaiseEvent NewCurveEvent(Me, New CurveEventArgs(curveRunItem.Curve))
       Else
         ' The first data line after the state left RUN logs the initial events and sets up
         ' reference subtraction before its data is added.
@@ -522,7 +522,7 @@ Friend Class RunDataLink
           LogInitialCycleEvents()
           _currentCycle.InitializeReferenceSubtraction()
         End If
-        cycleRunItem = Me._currentCycle.AddData2Curve(Line)
+        curveRunItem = Me._currentCycle.AddData2Curve(Line)
       End If
 
     Catch ex As Exception
