@@ -545,7 +545,7 @@ Friend Class RunDataLink
     Try
       ' Matches a line whose second field is 22, e.g. "F-1;22;e123,...". The code after ";e" is
       ' raised, and the line is still stored as an event.
-      Dim timingError As System.Text.RegularExpressions.Match = System.Text.RegularExpressions.Regex.Match(Line, "F-?\d+;" & 22.ToString() & ";")
+      Dim timingError As System.Text.RegularExpressions.Match = System.Text.RegularExpressions.Regex.Match(Line, "F-?\d+;" & BiaEvent.EV_EXITCODE.ToString() & ";")
       Dim errorCode As System.Text.RegularExpressions.Match
       If timingError.Success Then
         errorCode = System.Text.RegularExpressions.Regex.Match(Line, "(?<=;e)\d+", System.Text.RegularExpressions.RegexOptions.IgnoreCase)
