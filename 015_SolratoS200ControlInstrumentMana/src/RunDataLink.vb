@@ -545,9 +545,9 @@ Friend Class RunDataLink
     Try
       ' Matches a line whose second field is 22, e.g. "F-1;22;e123,...". The code after ";e" is
       ' raised, and the line is still stored as an event.
-      Dim timingError As System.Text.RegularExpressions.Match = System.Text.RegularExpressions.Regex.Match(Line, "F-?\d+;" & BiaEvent.EV_EXITCODE.ToString() & ";")
+      Dim exitCodeEvent As System.Text.RegularExpressions.Match = System.Text.RegularExpressions.Regex.Match(Line, "F-?\d+;" & BiaEvent.EV_EXITCODE.ToString() & ";")
       Dim errorCode As System.Text.RegularExpressions.Match
-      If timingError.Success Then
+      If exitCodeEvent.Success Then
         errorCode = System.Text.RegularExpressions.Regex.Match(Line, "(?<=;e)\d+", System.Text.RegularExpressions.RegexOptions.IgnoreCase)
         InstrumentManager.Instance.RaiseUnhandledExceptionsEvent(New InstrumentException(CInt(errorCode.Value)))
       End If
