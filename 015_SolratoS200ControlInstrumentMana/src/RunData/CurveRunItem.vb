@@ -461,7 +461,7 @@ Namespace RunData
         ''' Same readiness rules as the report points, but area points receive no baseline.
         ''' </summary>
         Private Sub HandlePendingAreaPoints(ByVal handledPoints As ArrayList)
-            Dim unhandledPoints As ArrayList = New ArrayList
+            Dim newlyHandledPoints As ArrayList = New ArrayList
 
 
             If (_pendingAreaPoints.Count = 0) Then
@@ -512,13 +512,13 @@ Namespace RunData
                     End If
 
                     runAreaPoint.Handled = True
-                    unhandledPoints.Add(runAreaPoint)
+                    newlyHandledPoints.Add(runAreaPoint)
                     handledPoints.Add(runAreaPoint)
 
                 Next runAreaPoint
 
                 ' Only the points collected in this call are removed.
-                For Each runAreaPoint As AreaPointRunItem In unhandledPoints
+                For Each runAreaPoint As AreaPointRunItem In newlyHandledPoints
                     _pendingAreaPoints.Remove(runAreaPoint.Id.ToString)
                 Next runAreaPoint
 
