@@ -419,14 +419,14 @@ Public Class SystemPreparation
             ' is inserted into the main section.
             primeLines = Replace(primeLines, "$(" & _PRIME_BUFFER_POS & ")", _initialBufferPosition.ToString, , , CompareMethod.Text)
 
-            Dim messageId As String
+            Dim statusMessage As String
             If _initialBufferPosition = BufferPosition.A Then
-                messageId = "Priming system#"
+                statusMessage = "Priming system#"
             Else
-                messageId = "Priming system with new buffer#"
+                statusMessage = "Priming system with new buffer#"
             End If
             ' The trailing "#" is part of the message text the instrument receives.
-            primeLines = Replace(primeLines, "$(" & _PRIME_STATUS_MSG & ")", messageId, , , CompareMethod.Text)
+            primeLines = Replace(primeLines, "$(" & _PRIME_STATUS_MSG & ")", statusMessage, , , CompareMethod.Text)
 
             For Each mdlPositionVariable As MDLSectionPositionVariable In section.Positions
                 ' Priming positions take their values from the priming sub-method, not from
