@@ -319,11 +319,11 @@ Public Class DataReader
             ' each key is kept.
             Dim keywordTable As New OrderedCollection
             Dim keywords As ArrayList = GetKeywords(selection)
-            Dim dictionaryEntry As KeywordItem
+            Dim keyword As KeywordItem
 
-            For Each dictionaryEntry In keywords
-                If Not keywordTable.ContainsKey(dictionaryEntry.Key.ToUpper) Then
-                    keywordTable.Add(dictionaryEntry.Key.ToUpper, dictionaryEntry.Key)
+            For Each keyword In keywords
+                If Not keywordTable.ContainsKey(keyword.Key.ToUpper) Then
+                    keywordTable.Add(keyword.Key.ToUpper, keyword.Key)
                 End If
             Next
 
