@@ -26,8 +26,7 @@ Public Class DataReader
     ''' collection on each call. The collection properties return what DataManager returns.
     ''' </summary>
     Friend Sub New(ByVal data As DataManager)
-        ' Visual Basic names are case-insensitive, so Data here is the data parameter.
-        _data = Data
+        _data = data
     End Sub
 
 #Region " AppDataStream properties "
