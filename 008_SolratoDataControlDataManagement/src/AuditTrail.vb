@@ -183,10 +183,10 @@ Public Class AuditTrail
         Dim currentSection As New XmlSection("<UnsavedChanges></UnsavedChanges>")
 
         For Each change As AuditTrailChangeItem In _unsavedAuditTrail.AuditTrailEntrys
-            Dim entryList As New XmlSection("<Change></Change>")
-            entryList.AddAttribute("Text", change.ChangeDescription)
-            entryList.AddChildNode(COMMENT_XML_NODE, change.Comment, XmlSectionValueNodeType.String)
-            currentSection.AddChildSection(entryList)
+            Dim entry As New XmlSection("<Change></Change>")
+            entry.AddAttribute("Text", change.ChangeDescription)
+            entry.AddChildNode(COMMENT_XML_NODE, change.Comment, XmlSectionValueNodeType.String)
+            currentSection.AddChildSection(entry)
         Next
         exportSection.AddChildSection(currentSection)
 
@@ -195,21 +195,21 @@ Public Class AuditTrail
         Dim listOfFiles As New XmlSection("<FileVersions></FileVersions>")
         For Each file As AuditTrailFileVersionItem In _fileVersions
 
-            Dim change As New XmlSection("<File></File>")
-            change.AddAttribute(VERSION_XML_NODE, file.Version.ToString())
+            Dim fileSection As New XmlSection("<File></File>")
+            fileSection.AddAttribute(VERSION_XML_NODE, file.Version.ToString())
             ' The date is written in the current culture here, while SaveSettings writes it in
             ' invariant format.
-            change.AddAttribute(DATE_XML_NODE, file.ChangeDate.ToString())
-            change.AddAttribute(USER_XML_NODE, file.User)
+            fileSection.AddAttribute(DATE_XML_NODE, file.ChangeDate.ToString())
+            fileSection.AddAttribute(USER_XML_NODE, file.User)
 
             For Each fileChange As AuditTrailChangeItem In file.AuditTrailEntrys
                 Dim entry As New XmlSection("<Change></Change>")
                 entry.AddAttribute("Text", fileChange.ChangeDescription)
                 entry.AddChildNode(COMMENT_XML_NODE, fileChange.Comment, XmlSectionValueNodeType.String)
-                change.AddChildSection(entry)
+                fileSection.AddChildSection(entry)
             Next
 
-            listOfFiles.AddChildSection(change)
+            listOfFiles.AddChildSection(fileSection)
         Next
 
         historyChanges.AddChildSection(listOfFiles)
@@ -240,7 +240,7 @@ Public Class AuditTrail
                 Dim changeItem As AuditTrailChangeItem
                 Dim nodeListOfChanges As New ArrayList
                 Dim nodeNewFileVersion As XmlSection
-                Dim nodeFileVersion As XmlSection
+                Dim nodeEntry As XmlSection
                 Dim nodeChanges As XmlSection
                 Dim nodeValue As XmlSection
 
@@ -257,9 +257,9 @@ Public Class AuditTrail
                 nodeChanges = New XmlSection(nodeNewFileVersion.GetNode(CHANGES_XML_SECTION))
                 For Each change As Xml.XmlNode In nodeChanges.GetChildNodes(ENTRY_XML_SECTION)
 
-                    nodeFileVersion = New XmlSection(change)
-                    nodeChange = nodeFileVersion.GetString(CHANGE_XML_NODE)
-                    nodeComment = nodeFileVersion.GetString(COMMENT_XML_NODE)
+                    nodeEntry = New XmlSection(change)
+                    nodeChange = nodeEntry.GetString(CHANGE_XML_NODE)
+                    nodeComment = nodeEntry.GetString(COMMENT_XML_NODE)
 
                     changeItem = New AuditTrailChangeItem(nodeChange, nodeComment)
                     nodeListOfChanges.Add(changeItem)
