@@ -258,7 +258,7 @@ Public Class ControlSoftwareServices
 	Public Function GetCurrentState(ByVal stateToFetch As StateToFetch) As State _
 			Implements IControlSoftware.GetCurrentState
 
-		If stateToFetch = 0 Then
+		If stateToFetch = StateToFetch.InstrumentState Then
 			Beep()
 		End If
 
