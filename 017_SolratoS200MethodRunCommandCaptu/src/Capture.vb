@@ -1696,10 +1696,10 @@ Public Class Capture
 		Dim overfillId As String
 		Dim fieldId As String
 		Dim contactTimeId As String
-		Dim flowId As String
+		Dim predipSolutionId As String
 		Dim predipOverfill As Integer = 0
 		Dim predipSolution As String
-		Dim predipSolutionId As String
+		Dim captureSolutionId As String
 		Dim predipVolume As Integer
 		Dim predipVolumeId As String
 		Dim disstime As Integer
@@ -1752,15 +1752,15 @@ Public Class Capture
 		' calculate predip volume
 		If Predip Then
 			If CType(GetDataClassifierObject(_DYN_DATA_SOLUTION_NAME), FieldData).IsVariable Then
-				predipSolutionId = CType(GetDataClassifierObject(_DYN_DATA_SOLUTION_NAME), FieldData).Id
+				captureSolutionId = CType(GetDataClassifierObject(_DYN_DATA_SOLUTION_NAME), FieldData).Id
 				' The predip solution is shown as the capture solution name with " (predip)"
 				' appended. For example, "Antibody" becomes "Antibody (predip)".
-				predipSolution = CStr(commandValues.ItemValue(predipSolutionId)) & " (predip)"
+				predipSolution = CStr(commandValues.ItemValue(captureSolutionId)) & " (predip)"
 			Else
 				predipSolution = CaptureSolution & " (predip)"
 			End If
-			flowId = CType(GetDataClassifierObject(_DYN_DATA_PREDIP_SOLUTION), SystemData).Id
-			result.Add(flowId, predipSolution)
+			predipSolutionId = CType(GetDataClassifierObject(_DYN_DATA_PREDIP_SOLUTION), SystemData).Id
+			result.Add(predipSolutionId, predipSolution)
 
 			predipVolumeId = CType(GetDataClassifierObject(_DYN_DATA_PREDIP_VOLUME), SystemData).Id
 			' The predip volume is the Inject overfill, not a user value. This matches the
