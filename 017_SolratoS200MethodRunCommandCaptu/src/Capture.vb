@@ -445,7 +445,7 @@ Public Class Capture
            CType(val, StringValue).Value = CType(settings.ItemValue(_SETTINGS_SOLUTION), String)
            ' The solution's Id becomes the parent of the position, volume and overfill objects
            ' created below.
-           captureSolutionId = CType(CreateFieldData(ddo, val, Name, False, _TEXT_SOLUTION, FieldDataVisibility.MethodDefinition), DataClassifierBase).Id
+           captureSolutionId = CreateFieldData(ddo, val, Name, False, _TEXT_SOLUTION, FieldDataVisibility.MethodDefinition).Id
 
            ' create system data for position
            ddo = New DynamicDataDescriptor( _
@@ -757,7 +757,7 @@ Public Class Capture
 				)
 				val = New StringValue()
 				CType(val, StringValue).Value = CType(settings.ItemValue(_SETTINGS_EXTRA_WASH_SOLUTION), String)
-				extraWashSolutionId = CType(CreateFieldData(ddo, val, Name, False, _TEXT_EXTRA_WASH_SOLUTION, FieldDataVisibility.MethodDefinition), DataClassifierBase).Id
+				extraWashSolutionId = CreateFieldData(ddo, val, Name, False, _TEXT_EXTRA_WASH_SOLUTION, FieldDataVisibility.MethodDefinition).Id
 
 				' create system data for position
 				ddo = New DynamicDataDescriptor( _
@@ -853,7 +853,7 @@ Public Class Capture
 				SolutionType.Predip _
 			)
 			val = New StringValue()
-			predipSolutionId = CType(CreateSystemData(ddo, val, True), DataClassifierBase).Id
+			predipSolutionId = CreateSystemData(ddo, val, True).Id
 
 			' create system data for position
 			ddo = New DynamicDataDescriptor( _
