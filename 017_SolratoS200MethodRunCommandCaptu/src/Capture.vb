@@ -1327,10 +1327,10 @@ Public Class Capture
 		Dim errorMessage As New StringBuilder()
 		Dim curMessageString As String
 		Dim args() As String = {GuiName, _
-		                        CType(field.Value, ValueBase).ToString(), _
+		                        field.Value.ToString(), _
 		                        optionalMessageArgument}
 
-		If CType(field.Value, ValueBase).Verify(errorMessage) = False Then
+		If field.Value.Verify(errorMessage) = False Then
 			VerifyValue = False
 			curMessageString = MessageManagement.MessageManager.Instance.GetMessageText( _
 			                                                                            messageSection, _
