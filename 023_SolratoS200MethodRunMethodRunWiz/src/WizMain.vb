@@ -551,7 +551,7 @@ Public Class WizMain
             view = MainForm.SelectedView.Overview
         End If
 
-        Dim showMethodRunWizard As Boolean
+        Dim positionsGenerated As Boolean
 WizardStartPoint:
         Using methodForm As New MainForm(view, _wizardService, AddressOf SaveBag)
             ' A result other than OK, Cancel or Abort keeps the previous view and carries on
@@ -618,14 +618,14 @@ CycleRangeTime:
         _dummyExperiment = _wizardService.CreateMDLMethod()
         ' The result is checked only after the run list returns OK, so the user always sees
         ' the run list even when position generation failed.
-        showMethodRunWizard = MethodManager.Instance.GeneratePositions(True)
+        positionsGenerated = MethodManager.Instance.GeneratePositions(True)
 
         Using runList As New CycleRunList(_wizardService, AddressOf SaveBag)
             _wizardService.SetWizardPosition(runList)
             Select Case runList.ShowDialog(ControlSoftware.MainForm)
                 Case DialogResult.OK
-                    If Not showMethodRunWizard Then
-                        ' if we popup, and not show method run wizard = too many solution for rackEditor, try again
+                    If Not positionsGenerated Then
+                        ' position generation failed: too many solutions for the rack editor, try again
                         MessageManager.Instance.ShowDialog(ControlSoftware.MainForm, "There is too many solution for the rackEditor", _wizardService.WizardDefinition.Name, MessageBoxButtons.OK, MessageBoxIcon.Information, MessageBoxDefaultButton.Button1, "")
                         ' This loops until position generation succeeds or the user cancels
                         ' the run list. Each pass regenerates the method, the MDL method and
@@ -731,7 +731,7 @@ RunMethod:
     Private Sub WizardSequencePublishedMode()
         Dim methodRunModuleString As Text.StringBuilder
 
-        Dim showMethodRunWizard As Boolean
+        Dim positionsGenerated As Boolean
 WizardStartPoint:
         ' Run Setup, by ShowLine or by RunMethod we do not always show the Run Setup now. 
         Using runsetup As New RunSetUp(_wizardService, AddressOf SaveBag, True)
@@ -765,14 +765,14 @@ CycleRangeTime:
         MethodManager.Instance.GenerateMethod()
         ' Generate the real experiment that we will send to the MDL generating
         _dummyExperiment = _wizardService.CreateMDLMethod()
-        showMethodRunWizard = MethodManager.Instance.GeneratePositions(True)
+        positionsGenerated = MethodManager.Instance.GeneratePositions(True)
 
         Using runList As New CycleRunList(_wizardService, AddressOf SaveBag)
             _wizardService.SetWizardPosition(runList)
             Select Case runList.ShowDialog(ControlSoftware.MainForm)
                 Case DialogResult.OK
-                    If Not showMethodRunWizard Then
-                        ' if we popup, and not show method run wizard = too many solution for rackEditor, try again
+                    If Not positionsGenerated Then
+                        ' position generation failed: too many solutions for the rack editor, try again
                         MessageManager.Instance.ShowDialog(ControlSoftware.MainForm, "There is too many solution for the rackEditor", _wizardService.WizardDefinition.Name, MessageBoxButtons.OK, MessageBoxIcon.Information, MessageBoxDefaultButton.Button1, "")
                         GoTo CycleRangeTime
                     End If
