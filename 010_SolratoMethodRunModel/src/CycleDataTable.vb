@@ -207,23 +207,23 @@ Friend Class CycleDataTable
     End Function
 
     Friend Function GetVariableValuesByRow(ByVal row As Integer) As KeyValueList
-        Dim keyingValue As KeyValueList
+        Dim rowValues As KeyValueList
         Dim key, value As String
-        Dim ndex As Integer
+        Dim column As Integer
         Dim map As ArrayList
 
-        keyingValue = New KeyValueList
+        rowValues = New KeyValueList
         map = _fieldData.GetIndexColumnNameMap
 
-        For ndex = 0 To _fieldData.Columns.Count - 1
+        For column = 0 To _fieldData.Columns.Count - 1
             ' The keys are the column field ids, in column order.
-            key = CStr(map.Item(ndex))
-            value = CStr(_fieldData.Rows.Row(row).Item(ndex))
+            key = CStr(map.Item(column))
+            value = CStr(_fieldData.Rows.Row(row).Item(column))
 
-            keyingValue.Add(key, value)
+            rowValues.Add(key, value)
         Next
 
-        Return keyingValue
+        Return rowValues
     End Function
 
     Friend Function GetVariableColumnHeaders() As ArrayList
