@@ -547,13 +547,13 @@ Friend Class CycleDataTable
     End Sub
 
     Private Sub ConvertAndStoreVariableValue(ByVal value As String, _
-                                             ByVal valueType As DataClassifierBase, _
+                                             ByVal field As DataClassifierBase, _
                                              ByVal rowIndex As Integer, _
                                              ByVal colIndex As Integer)
 
         ' Numeric cells may also hold the raw text when parsing fails, so readers of the table
         ' must accept a String in any numeric column.
-        If TypeOf valueType.Value Is IntegerRangeValue Then
+        If TypeOf field.Value Is IntegerRangeValue Then
             ' An empty string stores Nothing, which saves back as an empty value element.
             If String.IsNullOrEmpty(value) Then
                 _fieldData(rowIndex, colIndex) = Nothing
@@ -565,7 +565,7 @@ Friend Class CycleDataTable
                     _fieldData(rowIndex, colIndex) = value
                 End Try
             End If
-        ElseIf TypeOf valueType.Value Is FloatRangeValue Then
+        ElseIf TypeOf field.Value Is FloatRangeValue Then
             If String.IsNullOrEmpty(value) Then
                 _fieldData(rowIndex, colIndex) = Nothing
             Else
@@ -578,16 +578,16 @@ Friend Class CycleDataTable
                     _fieldData(rowIndex, colIndex) = value
                 End Try
             End If
-        ElseIf TypeOf valueType.Value Is PositionValue Then
+        ElseIf TypeOf field.Value Is PositionValue Then
             _fieldData(rowIndex, colIndex) = value
 
-        ElseIf TypeOf valueType.Value Is StringValue Then
+        ElseIf TypeOf field.Value Is StringValue Then
             _fieldData(rowIndex, colIndex) = value
 
-        ElseIf TypeOf valueType.value Is StaticSetValue Then
+        ElseIf TypeOf field.value Is StaticSetValue Then
             _fieldData(rowIndex, colIndex) = value
 
-        ElseIf TypeOf valueType.Value Is BooleanValue Then
+        ElseIf TypeOf field.Value Is BooleanValue Then
             ' Only the exact, case-sensitive texts "True" and "False" are accepted. An empty
             ' string for a boolean throws.
             If value.Equals("True") Then
