@@ -866,7 +866,7 @@ Friend Class CycleDataTable
     End Sub
 
     Private Sub AddNewColumns(ByVal updatedNameList As ArrayList, ByVal existingNameList As ArrayList)
-        Dim userDefFieldId As String
+        Dim fieldId As String
         Dim developerDefinedFields As Boolean
 
         ' This picks the mode for newly added FieldData columns. An empty table, or one holding
@@ -889,18 +889,18 @@ Friend Class CycleDataTable
         End If
 
         For idx As Integer = 0 To updatedNameList.Count - 1
-            userDefFieldId = CStr(updatedNameList.Item(idx))
-            If existingNameList.IndexOf(userDefFieldId) = -1 Then
-                _fieldData.AddColumn(userDefFieldId)
+            fieldId = CStr(updatedNameList.Item(idx))
+            If existingNameList.IndexOf(fieldId) = -1 Then
+                _fieldData.AddColumn(fieldId)
 
                 ' SystemData columns are never entered in the user-defined list. Only FieldData
                 ' columns are marked.
-                If TypeOf _fields.GetField(userDefFieldId) Is FieldData Then
+                If TypeOf _fields.GetField(fieldId) Is FieldData Then
                     'If it is a user field, mark the column as user defined
                     If developerDefinedFields Then
-                        SetFieldAsDeveloperDefined(userDefFieldId)
+                        SetFieldAsDeveloperDefined(fieldId)
                     Else
-                        SetFieldAsUserDefined(userDefFieldId)
+                        SetFieldAsUserDefined(fieldId)
                     End If
                 End If
             End If
