@@ -255,14 +255,14 @@ Friend Class AimForTargetLevel
         _useFakeData = False
         ' Fake data may be used for testing purposes
         If ControlSoftware.ServiceModeLevel >= 4 Then
-            Dim logFileName As String = System.IO.Path.GetDirectoryName([Global].WizardDefinition_gb.FileName) & "\AimForFakeData.ini"
-            If System.IO.File.Exists(logFileName) Then
+            Dim fakeDataFileName As String = System.IO.Path.GetDirectoryName([Global].WizardDefinition_gb.FileName) & "\AimForFakeData.ini"
+            If System.IO.File.Exists(fakeDataFileName) Then
                 If ControlSoftware.MessageBox(parentForm, "Do you want to use fake data to test the aim for immobilization level algorithm?", _
                                               System.Windows.Forms.MessageBoxButtons.YesNo, _
                                               System.Windows.Forms.MessageBoxIcon.Question) <> System.Windows.Forms.DialogResult.No Then
                     ' This must run before the constructor and before any report point is
                     ' fetched, because both read the Shared flag.
-                    _fakeDataFile = New IniFile(logFileName, True)
+                    _fakeDataFile = New IniFile(fakeDataFileName, True)
                     _useFakeData = True
                 End If
             End If
