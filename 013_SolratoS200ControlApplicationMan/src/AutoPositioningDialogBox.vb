@@ -167,30 +167,30 @@ Friend Class AutoPositioningDialogBox
 
 
             ' set first col static
-            .ColStyles(1).CellType = "Static"
+            .ColStyles(_REGION_GRID_NAME_COLUMN).CellType = "Static"
 
             'column with color: Set celltype = ColorDropDown and DropDownStyle = Exclusive (the user can only pick from the list)
-            With .ColStyles(2)
+            With .ColStyles(_REGION_GRID_COLOR_COLUMN)
                 .CellType = "ColorDropDown"
                 .DropDownStyle = Syncfusion.Windows.Forms.Grid.GridDropDownStyle.Exclusive
             End With
 
             ' set fillorder to comboBox
-            With .ColStyles(3)
+            With .ColStyles(_REGION_GRID_FILLORDER_COLUMN)
                 .CellType = "ComboBox"
                 .ChoiceList = _fillOrderMap.ResourceStringList
                 .DropDownStyle = Syncfusion.Windows.Forms.Grid.GridDropDownStyle.Exclusive
             End With
 
             'RegionRackSize
-            With .ColStyles(5)
+            With .ColStyles(_REGION_GRID_RACK_COLUMN)
                 .CellType = "ComboBox"
                 .ChoiceList = _regionRackTypeMap.ResourceStringList
                 .DropDownStyle = Syncfusion.Windows.Forms.Grid.GridDropDownStyle.Exclusive
             End With
 
             'Vial Size
-            With .ColStyles(6)
+            With .ColStyles(_REGION_GRID_VIAL_COLUMN)
                 .CellType = "ComboBox"
                 .ChoiceList = _useVialSizeMap.ResourceStringList
                 .DropDownStyle = Syncfusion.Windows.Forms.Grid.GridDropDownStyle.Exclusive
@@ -198,14 +198,14 @@ Friend Class AutoPositioningDialogBox
 
 
             ' set the pooling
-            With .ColStyles(7)
+            With .ColStyles(_REGION_GRID_POOLING_COLUMN)
                 .CellType = "ComboBox"
                 .ChoiceList = _positionPoolingMap.ResourceStringList
                 .DropDownStyle = Syncfusion.Windows.Forms.Grid.GridDropDownStyle.Exclusive
             End With
 
             ' set Anchor to comboBox
-            With .ColStyles(4)
+            With .ColStyles(_REGION_GRID_ANCHOR_COLUMN)
                 .CellType = "ComboBox"
                 .ChoiceList = _anchorPositionMap.ResourceStringList
                 .DropDownStyle = Syncfusion.Windows.Forms.Grid.GridDropDownStyle.Exclusive
