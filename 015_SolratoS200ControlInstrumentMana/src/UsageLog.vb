@@ -370,7 +370,7 @@ Public Class UsageLog
     ''' </summary>
     ''' <remarks>Shall be called when the state of the object is set to "Available"</remarks>
     Public Shared Sub LogConfiguration(ByVal applicationFullName As String, ByVal applicationVersion As String)
-        Dim onlyTheApplicationName As String = Nothing
+        Dim osName As String = Nothing
         Dim returnString As String
         Dim lenReturnString As Int32
 
@@ -449,31 +449,31 @@ Public Class UsageLog
             ' record the raw numbers.
             Select Case Environment.OSVersion.Platform
                 Case PlatformID.Win32S
-                    onlyTheApplicationName = "Win32s"
+                    osName = "Win32s"
                 Case PlatformID.Win32Windows
-                    onlyTheApplicationName = "Unsupported OS (Win 95/98)"
+                    osName = "Unsupported OS (Win 95/98)"
                 Case PlatformID.Win32NT
                     If Environment.OSVersion.Version.Major = 4 Then
-                        onlyTheApplicationName = "Windows NT"
+                        osName = "Windows NT"
                     Else
                         If Environment.OSVersion.Version.Major = 5 Then
                             If Environment.OSVersion.Version.Minor = 0 Then
-                                onlyTheApplicationName = "Windows 2000"
+                                osName = "Windows 2000"
                             Else
                                 If Environment.OSVersion.Version.Minor = 1 Then
-                                    onlyTheApplicationName = "Windows XP"
+                                    osName = "Windows XP"
                                 Else
-                                    onlyTheApplicationName = "Unknown OS ID (" & Environment.OSVersion.ToString & ")"
+                                    osName = "Unknown OS ID (" & Environment.OSVersion.ToString & ")"
                                 End If
                             End If
                         Else
-                            onlyTheApplicationName = "Unknown OS ID (" & Environment.OSVersion.ToString & ")"
+                            osName = "Unknown OS ID (" & Environment.OSVersion.ToString & ")"
                         End If
                     End If
                 Case Else
-                    onlyTheApplicationName = "Unknown OS ID (" & Environment.OSVersion.ToString & ")"
+                    osName = "Unknown OS ID (" & Environment.OSVersion.ToString & ")"
             End Select
-            WritePrivateProfileString(SECT_CONFIG, "OS", onlyTheApplicationName, _logFile)
+            WritePrivateProfileString(SECT_CONFIG, "OS", osName, _logFile)
             WritePrivateProfileString(SECT_CONFIG, "OSVersion", strOsVersion, _logFile)
             WritePrivateProfileString(SECT_CONFIG, "OSBuild", Environment.OSVersion.Version.Build.ToString(), _logFile)
 
