@@ -326,28 +326,28 @@ Public Class UsageLog
     ''' <param name="exitCode">Received exitcode</param>
     ''' <remarks>This method is not really in scope according to the object definition but it is used for statistical purposes only</remarks>
     Public Shared Sub LogOS9Exitcode(ByVal exitCode As Integer)
-        Dim changedname As String
+        Dim exitCodeKey As String
         Dim occ As String
         Dim res As Int32
         Dim existingOccNum As Int32
-        Dim type As Int32
+        Dim exitCodeByte As Int32
 
         Try
             If _logFile = "" Then Exit Sub
 
             'Build up the exitcode field.
-            type = exitCode \ 256
+            exitCodeByte = exitCode \ 256
             ' Key is the high byte and low byte, each as three digits. For example, 1281
             ' becomes "005:001" in section Exitcodes. Unlike DecodeExitCode, this form is
             ' zero-padded.
-            changedname = type.ToString("000") & ":"
+            exitCodeKey = exitCodeByte.ToString("000") & ":"
 
-            type = exitCode Mod 256
-            changedname = changedname & type.ToString("000")
+            exitCodeByte = exitCode Mod 256
+            exitCodeKey = exitCodeKey & exitCodeByte.ToString("000")
 
             'Find out how many registered instances already exists. 
             occ = Space(16)
-            res = GetPrivateProfileString("Exitcodes", changedname, "0", occ, occ.Length, _logFile)
+            res = GetPrivateProfileString("Exitcodes", exitCodeKey, "0", occ, occ.Length, _logFile)
             occ = occ.Substring(0, res).Trim
             Try
                 ' A non-numeric stored count throws here and restarts at 1.
@@ -358,7 +358,7 @@ Public Class UsageLog
 
             'Increment and write info
             existingOccNum = existingOccNum + 1
-            WritePrivateProfileString("Exitcodes", changedname, existingOccNum.ToString("0"), _logFile)
+            WritePrivateProfileString("Exitcodes", exitCodeKey, existingOccNum.ToString("0"), _logFile)
 
         Catch ex As Exception
             ExceptionManager.Instance.LogException(ex)
