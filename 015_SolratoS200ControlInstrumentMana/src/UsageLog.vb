@@ -288,12 +288,12 @@ Public Class UsageLog
     ''' </summary>
     Public Shared Sub IncrementCustomValue(ByVal name As String, ByVal key As String, ByVal value As Double)
         Dim oldValue As Double
-        Dim newValue As String = Space(32)
+        Dim storedValue As String = Space(32)
         Dim res As Int32
-        res = GetPrivateProfileString(name, key, "0", newValue, Len(newValue), _logFile)
-        newValue = newValue.Substring(0, res).Trim
+        res = GetPrivateProfileString(name, key, "0", storedValue, Len(storedValue), _logFile)
+        storedValue = storedValue.Substring(0, res).Trim
 
-        If Not Double.TryParse(newValue, Globalization.NumberStyles.Float, Globalization.NumberFormatInfo.InvariantInfo, oldValue) Then
+        If Not Double.TryParse(storedValue, Globalization.NumberStyles.Float, Globalization.NumberFormatInfo.InvariantInfo, oldValue) Then
             oldValue = 0.0
         End If
 
@@ -307,12 +307,12 @@ Public Class UsageLog
     ''' </summary>
     Public Shared Sub IncrementCustomValue(ByVal name As String, ByVal key As String, ByVal value As Integer)
         Dim oldValue As Double
-        Dim newValue As String = Space(32)
+        Dim storedValue As String = Space(32)
         Dim res As Int32
-        res = GetPrivateProfileString(name, key, "0", newValue, Len(newValue), _logFile)
-        newValue = newValue.Substring(0, res).Trim
+        res = GetPrivateProfileString(name, key, "0", storedValue, Len(storedValue), _logFile)
+        storedValue = storedValue.Substring(0, res).Trim
 
-        If Not Double.TryParse(newValue, Globalization.NumberStyles.Float, Globalization.NumberFormatInfo.InvariantInfo, oldValue) Then
+        If Not Double.TryParse(storedValue, Globalization.NumberStyles.Float, Globalization.NumberFormatInfo.InvariantInfo, oldValue) Then
             oldValue = 0.0
         End If
 
