@@ -245,14 +245,14 @@ Friend Class PowerDlg
                         ' This is the remaining time as a fraction of a day. Once the deadline
                         ' passes the value turns negative and the timeout text is shown, but the
                         ' loop keeps waiting until the link is offline or the dialog is aborted.
-                        Dim rNow As Double = rShutdownTimeout - Now.ToOADate
-                        If rNow < 0 Then
+                        Dim rTimeLeft As Double = rShutdownTimeout - Now.ToOADate
+                        If rTimeLeft < 0 Then
                             StatusLbl.Text = Resources.GetString(StringResourceId.ShuttingDownCountdownTimeout)
                         Else
                             ' Converting the fraction back to a Date gives a time of day on the OA
                             ' base date, so Minute and Second read out the remaining time. For
                             ' example, 15/86400 shows "0:15".
-                            Dim TimeShowValue As Date = Date.FromOADate(rNow)
+                            Dim TimeShowValue As Date = Date.FromOADate(rTimeLeft)
                             StatusLbl.Text = Resources.GetString(OneParameterStringResourceId.ShuttingDownCountdownTime, Minute(TimeShowValue).ToString("0") & ":" & Second(TimeShowValue).ToString("00"))
                         End If
                         StatusLbl.Refresh()
