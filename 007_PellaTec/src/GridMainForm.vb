@@ -495,7 +495,7 @@ Public Class GridMainForm
         End Try
     End Sub
 
-    Private Sub _rackCombo_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles _sampleRackCombo.SelectedIndexChanged
+    Private Sub _sampleRackCombo_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles _sampleRackCombo.SelectedIndexChanged
         ' Keeps the program setting in step with the combo for every selection change, including
         ' the defaults set at startup.
         ProgramSettings.SampleRackType = CType(_sampleRackCombo.SelectedItem, RackType)
