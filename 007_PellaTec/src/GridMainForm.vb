@@ -122,8 +122,8 @@ Public Class GridMainForm
             End If
 
             ' We will need this locations later.
-            Dim firstVisibleRowIndex As Integer = _dataGridView.CurrentCell.RowIndex
-            Dim firsVisibleColumnIndex As Integer = _dataGridView.CurrentCell.ColumnIndex
+            Dim currentRowIndex As Integer = _dataGridView.CurrentCell.RowIndex
+            Dim currentColumnIndex As Integer = _dataGridView.CurrentCell.ColumnIndex
 
             ' Here is the trick:
             ' 1) We will try not to update the databinding every time.
@@ -244,7 +244,7 @@ Public Class GridMainForm
                 _dataGridView.FirstDisplayedCell = _dataGridView.Item(firstDisplayedColIndex, firstDisplayedRowIndex)
             End If
             ' Set the current cell back!
-            _dataGridView.CurrentCell = _dataGridView.Item(firsVisibleColumnIndex, firstVisibleRowIndex)
+            _dataGridView.CurrentCell = _dataGridView.Item(currentColumnIndex, currentRowIndex)
             SampleDataHandler.UpdateColumnState(_dataGridView)
 
         Catch ex As System.FormatException
