@@ -77,7 +77,7 @@ Partial Public Class Sample
 
                 ' mix field
                 Dim mixWithSolutionIdentifier As String
-                Dim mixWithPoatisionIdentifier As String
+                Dim mixSolutionIdentifier As String
 
                 ' This solution field must be created first: the Id it returns is passed as
                 ' the last argument of the position, volume and overfill descriptors that
@@ -158,7 +158,7 @@ Partial Public Class Sample
                 Me.CreateSystemData(fld, over, True)
 
                 ' This is a fixed system field whose value is always "Mix". Its Id, held in
-                ' mixWithPoatisionIdentifier, links the mix position, volume, total volume and
+                ' mixSolutionIdentifier, links the mix position, volume, total volume and
                 ' both overfill fields below, so it must be created before them.
                 fld = New DynamicDataDescriptor(Me.Id, _
                     DynamicDataOwnerType.Command, _
@@ -175,7 +175,7 @@ Partial Public Class Sample
                     SolutionType.Mix)
                 Dim mixSolutionDef As ValueBase = New StringValue()
                 DirectCast(mixSolutionDef, StringValue).Value = "Mix"
-                mixWithPoatisionIdentifier = CType(Me.CreateSystemData(fld, mixSolutionDef, True), DataClassifierBase).Id
+                mixSolutionIdentifier = CType(Me.CreateSystemData(fld, mixSolutionDef, True), DataClassifierBase).Id
 
                 fld = New DynamicDataDescriptor(Me.Id, _
                     DynamicDataOwnerType.Command, _
@@ -188,7 +188,7 @@ Partial Public Class Sample
                     3, _
                     "", _
                     True, _
-                    mixWithPoatisionIdentifier)
+                    mixSolutionIdentifier)
                 Dim posdef As ValueBase = New PositionValue()
                 Me.CreateSystemData(fld, posdef, True)
 
@@ -203,7 +203,7 @@ Partial Public Class Sample
                     3, _
                     "", _
                     True, _
-                    mixWithPoatisionIdentifier)
+                    mixSolutionIdentifier)
                 ' Unlike the mix-with volume, this range comes from minVolume and maxVolume.
                 Dim voldef As ValueBase = New IntegerRangeValue()
                 With DirectCast(voldef, IntegerRangeValue)
@@ -223,7 +223,7 @@ Partial Public Class Sample
                     3, _
                     "", _
                     True, _
-                    mixWithPoatisionIdentifier)
+                    mixSolutionIdentifier)
                 ' The total mix volume shares its range with the mix-with volume field above.
                 Dim totalVol As ValueBase = New IntegerRangeValue()
                 With DirectCast(totalVol, IntegerRangeValue)
@@ -242,7 +242,7 @@ Partial Public Class Sample
                     3, _
                     "", _
                     True, _
-                    mixWithPoatisionIdentifier)
+                    mixSolutionIdentifier)
                 Dim defver As ValueBase = New IntegerRangeValue(MethodManager.Instance.CmdIfcReader.GetOverfill("TTMIX", 5))
                 Me.CreateSystemData(fld, defver, True)
 
@@ -257,7 +257,7 @@ Partial Public Class Sample
                     3, _
                     "", _
                     True, _
-                    mixWithPoatisionIdentifier)
+                    mixSolutionIdentifier)
                 Dim defver1 As ValueBase = New IntegerRangeValue(MethodManager.Instance.CmdIfcReader.GetOverfill("TTMIX", 5))
                 Me.CreateSystemData(fld, defver1, True)
 
