@@ -435,8 +435,8 @@ Partial Public Class Sample
 
     ' The solution field is created first because its Id links the position, volume and overfill
     ' entries created below.
-    Dim solutionId As String = DirectCast(CreateFieldData(dynamicDataDescriptor, fieldValue, _
-      Name, False, _TEXT_EXTRA_WASH_SOLUTION, FieldDataVisibility.MethodDefinition), DataClassifierBase).Id
+    Dim solutionId As String = CreateFieldData(dynamicDataDescriptor, fieldValue, _
+      Name, False, _TEXT_EXTRA_WASH_SOLUTION, FieldDataVisibility.MethodDefinition).Id
     dynamicDataDescriptor = New DynamicDataDescriptor(Id, DynamicDataOwnerType.Command, _DYN_DATA_EXTRA_WASH_POS, _
       DynamicDataVaries.CanVary, DynamicDataScope.internal, DynamicDataType.Position, False, Nothing, 4, _
       "", True, solutionId, SolutionType.NotASolution)

@@ -98,9 +98,8 @@ Partial Public Class Sample
                 Dim mixWithSolution As ValueBase = New StringValue()
                 DirectCast(mixWithSolution, StringValue).Value = CType(settings.ItemValue(_SETTINGS_MIX_WITH_SOLUTION), String)
                 ' The user-editable solution starts from the settings default. The Id is taken
-                ' from the created field data, so the cast to DataClassifierBase must hold for
-                ' whatever CreateFieldData returns.
-                mixWithSolutionIdentifier = CType(Me.CreateFieldData(fld, mixWithSolution, Me.Name, False, _TEXT_MIX_WITH_SOLUTION, FieldDataVisibility.MethodDefinition), DataClassifierBase).Id
+                ' from the created field data.
+                mixWithSolutionIdentifier = Me.CreateFieldData(fld, mixWithSolution, Me.Name, False, _TEXT_MIX_WITH_SOLUTION, FieldDataVisibility.MethodDefinition).Id
 
                 fld = New DynamicDataDescriptor(Me.Id, _
                     DynamicDataOwnerType.Command, _
@@ -175,7 +174,7 @@ Partial Public Class Sample
                     SolutionType.Mix)
                 Dim mixSolutionDef As ValueBase = New StringValue()
                 DirectCast(mixSolutionDef, StringValue).Value = "Mix"
-                mixSolutionIdentifier = CType(Me.CreateSystemData(fld, mixSolutionDef, True), DataClassifierBase).Id
+                mixSolutionIdentifier = Me.CreateSystemData(fld, mixSolutionDef, True).Id
 
                 fld = New DynamicDataDescriptor(Me.Id, _
                     DynamicDataOwnerType.Command, _
@@ -381,7 +380,7 @@ Partial Public Class Sample
                 Nothing, SolutionType.Wash)
                 Dim solution As ValueBase = New StringValue()
                 DirectCast(solution, StringValue).Value = CType(settings.ItemValue(_SETTINGS_ADAPTIVE_WASH_SOLUTION), String)
-                Dim adaptiveSolutionIdentifier As String = CType(Me.CreateFieldData(fld, solution, Me.Name, False, _TEXT_ADAPTIVE_WASH_SOLUTION, FieldDataVisibility.MethodDefinition), DataClassifierBase).Id
+                Dim adaptiveSolutionIdentifier As String = Me.CreateFieldData(fld, solution, Me.Name, False, _TEXT_ADAPTIVE_WASH_SOLUTION, FieldDataVisibility.MethodDefinition).Id
 
                 fld = New DynamicDataDescriptor(Me.Id, _
                 DynamicDataOwnerType.Command, _
