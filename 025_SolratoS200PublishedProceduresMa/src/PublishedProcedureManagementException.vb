@@ -181,7 +181,7 @@ End Class
 
            Dim versionCounter As Integer
            Dim versionGroup As Integer
-           Dim sGUID As String
+           Dim sGeneralInfo As String
 
            Dim stringHash As New System.Text.StringBuilder
 
@@ -203,10 +203,10 @@ End Class
                stringHash.Append(Chr(10))
                stringHash.Append("GUID=")
                stringHash.Append(_guid)
-               sGUID = HashKeyManager.AddHashToString(stringHash.ToString)
+               sGeneralInfo = HashKeyManager.AddHashToString(stringHash.ToString)
 
                ' save general procedure info
-               bdeResult = dStmSave(fileGroup, "General", sGUID, sGUID.Length)
+               bdeResult = dStmSave(fileGroup, "General", sGeneralInfo, sGeneralInfo.Length)
                If bdeResult <> 0 Then
                    returnValue = bdeResult
                    Exit Try
