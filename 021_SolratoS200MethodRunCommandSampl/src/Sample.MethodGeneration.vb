@@ -36,7 +36,7 @@ Partial Public Class Sample
   Dim reportPoint, reportPointInject, reportPointDot As String
   Dim contactTimeData As FieldData
   Dim flowRateData As FieldData
-  Dim sampleVol As SystemData
+  Dim positionData As SystemData
   Dim dissTime As FieldData
   Dim stabilizationPeriodData As FieldData
   Dim variableFlowRate As String
@@ -114,8 +114,8 @@ Partial Public Class Sample
    Next counter
    builder.Append(String.Concat(Environment.NewLine, "SeqKInjectWash ", variableSampleVolName))
   Else
-   sampleVol = DirectCast(GetDataClassifierObject(_DYN_DATA_POS), SystemData)
-   exSampPos = sampleVol.ParameterIdentifier
+   positionData = DirectCast(GetDataClassifierObject(_DYN_DATA_POS), SystemData)
+   exSampPos = positionData.ParameterIdentifier
    If Predip Then
     predipPos = DirectCast(GetDataClassifierObject(_DYN_DATA_PREDIP_POSITION), SystemData).ParameterIdentifier
    Else
@@ -146,10 +146,10 @@ Partial Public Class Sample
        washValueInt = AdaptiveWashValue
        washValue = washValueInt.ToString
       End If
-      sampleVol = DirectCast(GetDataClassifierObject(_DYN_DATA_ADAPTIVE_WASH_POSITION), SystemData)
+      positionData = DirectCast(GetDataClassifierObject(_DYN_DATA_ADAPTIVE_WASH_POSITION), SystemData)
       ' Building the script also overwrites the AdaptiveWashPosition property with the parameter
       ' identifier.
-      AdaptiveWashPosition = sampleVol.ParameterIdentifier
+      AdaptiveWashPosition = positionData.ParameterIdentifier
       kinject = String.Concat("* AdaptInject ", exSampPos, " ", variableSampleVolName, " ", variableFlowRate, " ", variableDiss, " ", AdaptiveWashPosition, " ", washValue)
       Exit Select
      Else
@@ -157,8 +157,8 @@ Partial Public Class Sample
      End If
 
     Case _PURPOSE_BUFFER_INJECTION
-     sampleVol = DirectCast(GetDataClassifierObject(_DYN_DATA_SAMPLE_A_POS), SystemData)
-     Dim mySampleA As String = sampleVol.ParameterIdentifier
+     positionData = DirectCast(GetDataClassifierObject(_DYN_DATA_SAMPLE_A_POS), SystemData)
+     Dim mySampleA As String = positionData.ParameterIdentifier
      'This field data is read only and the value of this variable is equal to some function that need to be applied
      'to derived parameters... ( sample_flow and SampleA_first_contact_time)
      Dim firstVolume As Integer = CInt(SolutionAFirstContactTime * FlowRate / 60)
@@ -193,10 +193,10 @@ Partial Public Class Sample
   End If
 
   If UseExtraWash Then
-   sampleVol = DirectCast(GetDataClassifierObject(_DYN_DATA_EXTRA_WASH_POS), SystemData)
+   positionData = DirectCast(GetDataClassifierObject(_DYN_DATA_EXTRA_WASH_POS), SystemData)
    ' Building the script also overwrites the ExtraWashPosition property with the parameter
    ' identifier.
-   ExtraWashPosition = sampleVol.ParameterIdentifier
+   ExtraWashPosition = positionData.ParameterIdentifier
    ' The extra wash uses the sample volume identifier as its volume.
    Dim washVol As String = variableSampleVolName
    builder.Append(Environment.NewLine)
@@ -231,7 +231,7 @@ Partial Public Class Sample
   Dim reportPoint, reportPointInject, reportPointDot As String
   Dim contactTimeData As FieldData
   Dim flowRateData As FieldData
-  Dim sampleVol As SystemData
+  Dim positionData As SystemData
   Dim dissTime As FieldData
   Dim stabilizationPeriodData As FieldData
   Dim mixWithFractionData As FieldData
@@ -353,8 +353,8 @@ Partial Public Class Sample
   builder.Append(String.Concat(Environment.NewLine, kinject, Environment.NewLine, reportPointInject, Environment.NewLine, reportPoint))
 
   If UseExtraWash Then
-   sampleVol = DirectCast(GetDataClassifierObject(_DYN_DATA_EXTRA_WASH_POS), SystemData)
-   ExtraWashPosition = sampleVol.ParameterIdentifier
+   positionData = DirectCast(GetDataClassifierObject(_DYN_DATA_EXTRA_WASH_POS), SystemData)
+   ExtraWashPosition = positionData.ParameterIdentifier
    ' The extra wash after a mix uses the mix volume.
    Dim washVol As String = exMixVol
    ' In the mixed path, the wash and wait lines start with a line break, as in the plain path.
