@@ -152,12 +152,12 @@ Partial Public Class SampleControl
   End Sub
 
   '---------------------------------------------------------------------------------------
-  'method:            myUserDefinedColumnsControl_AddColumn
+  'method:            _userDefinedSampleColumnsControl_AddColumn
   'description:           
   'parameters:        
   'return:            
   '---------------------------------------------------------------------------------------
-  Private Sub myUserDefinedColumnsControl_AddColumn(ByVal predefinedColumnName As String) _
+  Private Sub _userDefinedSampleColumnsControl_AddColumn(ByVal predefinedColumnName As String) _
            Handles _userDefinedSampleColumnsControl.AddColumn
     Try
       ' The list view is not refreshed in this handler, unlike after a remove or a new column.
@@ -169,12 +169,12 @@ Partial Public Class SampleControl
   End Sub
 
   '---------------------------------------------------------------------------------------
-  'method:            myUserDefinedColumnsControl_RemoveColumn
+  'method:            _userDefinedSampleColumnsControl_RemoveColumn
   'description:           
   'parameters:        
   'return:            
   '---------------------------------------------------------------------------------------
-  Private Sub myUserDefinedColumnsControl_RemoveColumn(ByVal columnName As String) _
+  Private Sub _userDefinedSampleColumnsControl_RemoveColumn(ByVal columnName As String) _
            Handles _userDefinedSampleColumnsControl.RemoveColumn
 
     Try
@@ -189,12 +189,12 @@ Partial Public Class SampleControl
   End Sub
 
   '---------------------------------------------------------------------------------------
-  'method:            myUserDefinedColumnsControl_NewColumn
+  'method:            _userDefinedSampleColumnsControl_NewColumn
   'description:           
   'parameters:        
   'return:            
   '---------------------------------------------------------------------------------------
-  Private Sub myUserDefinedColumnsControl_NewColumn(ByVal columnName As String, ByVal dataValueType As UserDefinedColumnsControl.dataTypeValue) _
+  Private Sub _userDefinedSampleColumnsControl_NewColumn(ByVal columnName As String, ByVal dataValueType As UserDefinedColumnsControl.dataTypeValue) _
   Handles _userDefinedSampleColumnsControl.NewColumn
 
     Try
