@@ -420,7 +420,7 @@ Partial Public Class SampleControl
 
   End Sub
 
-  Private Sub _secondSolutionAContactTimeTextBox_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles _solutionASecondContactTimeTextBox.TextChanged
+  Private Sub _solutionASecondContactTimeTextBox_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles _solutionASecondContactTimeTextBox.TextChanged
     ' The rules are the same as for flow rate: the text is taken only when it parses as an
     ' Integer, and it is ignored while the control is filled from the sample.
     Try
@@ -441,7 +441,7 @@ Partial Public Class SampleControl
     End Try
   End Sub
 
-  Private Sub _firstSolutionAContactTimeTextBox_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles _solutionAFirstContactTimeTextBox.TextChanged
+  Private Sub _solutionAFirstContactTimeTextBox_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles _solutionAFirstContactTimeTextBox.TextChanged
     ' This mirrors the second contact time handler, but for the first contact time of solution
     ' A.
     Try
