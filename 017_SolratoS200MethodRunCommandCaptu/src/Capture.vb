@@ -1918,8 +1918,7 @@ Public Class Capture
 			' dissociation time vary by flow cell, and the stabilization period and extra wash
 			' solution vary by all, so none of these are returned.
 			If TypeOf curField.Value Is FieldData Then
-				If CType(CType(curField.Value, FieldData).DynamicDataDescriptor.Varies, Integer) = CType(DynamicDataVaries.CanVary, Integer) _
-					Or CType(CType(curField.Value, FieldData).DynamicDataDescriptor.Varies, Integer) = CType(DynamicDataVaries.CanVary, Integer) Then
+				If CType(CType(curField.Value, FieldData).DynamicDataDescriptor.Varies, Integer) = CType(DynamicDataVaries.CanVary, Integer) Then
 					validFieldList.Add(curField.Value)
 				End If
 			End If
@@ -2655,10 +2654,7 @@ Public Class Capture
                    ' Contact time, flow rate, flow path, dissociation time and stabilization
                    ' period are all described with DynamicDataType.Generic here, so this filter
                    ' drops them. The solution fields remain.
-                   If fd.DynamicDataDescriptor.TypeOfData <> DynamicDataType.Generic _
-                   AndAlso fd.DynamicDataDescriptor.TypeOfData <> DynamicDataType.Generic _
-                   AndAlso fd.DynamicDataDescriptor.TypeOfData <> DynamicDataType.Generic _
-                   AndAlso fd.DynamicDataDescriptor.TypeOfData <> DynamicDataType.Generic Then
+                   If fd.DynamicDataDescriptor.TypeOfData <> DynamicDataType.Generic Then
                        formattedFields.Add(fd)
                    End If
                End If
