@@ -2347,8 +2347,6 @@ Public Class Enhancement
                 fieldData = CType(dataClassifier, FieldData)
 
                 If fieldData.DynamicDataDescriptor.TypeOfData <> DynamicDataType.MixVialVolume AndAlso _
-                   fieldData.DynamicDataDescriptor.TypeOfData <> DynamicDataType.MixVialVolume AndAlso _
-                    fieldData.DynamicDataDescriptor.TypeOfData <> DynamicDataType.MixVialVolume AndAlso _
                     fieldData.DynamicDataDescriptor.TypeOfData <> DynamicDataType.MixVialOverfill Then
                     result.Add(fieldData)
                 End If
