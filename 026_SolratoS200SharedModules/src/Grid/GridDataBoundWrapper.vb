@@ -2501,8 +2501,8 @@ PasteFinished:
             ' give xorg 240.
             Dim xorg As Integer = _grid.Model.ColWidths.GetTotal(0, range.Left - 1)
             Dim yorg As Integer = _grid.Model.RowHeights.GetTotal(0, range.Top - 1)
-            Dim headersTotal As Integer = 0
-            Dim tableTotal As Integer = 0
+            Dim tableHeight As Integer = 0
+            Dim tableWidth As Integer = 0
             Dim correctedXOrg As Integer = 0
             Dim correctedYOrgHeaders As Integer
             ' When exporting with the headers it's done according to the "range.left" and "range.top"	
@@ -2525,10 +2525,10 @@ PasteFinished:
                 correctedXOrg = 0
             End If
             ' The total width of the table is needed when we paint the grid so that the grid is not clipped					
-            tableTotal = _grid.Model.ColWidths.GetTotal(range.Left, range.Right) + correctedXOrg
+            tableWidth = _grid.Model.ColWidths.GetTotal(range.Left, range.Right) + correctedXOrg
 
             ' The total height of the table is needed when we paint the grid so that the grid is not clipped					
-            headersTotal = _grid.Model.RowHeights.GetTotal(range.Top, range.Bottom) + correctedYOrgHeaders
+            tableHeight = _grid.Model.RowHeights.GetTotal(range.Top, range.Bottom) + correctedYOrgHeaders
             Dim graph As Graphics = _grid.CreateGraphics()
             ' The screen device context only serves as the reference device for the new metafile
             ' and is released at once. All drawing goes through Graphics.FromImage below.
@@ -2542,9 +2542,9 @@ PasteFinished:
             ' The order matters here. GridBounds, TopRowIndex and LeftColIndex are set to the
             ' range before DrawGrid, and ResetGridBounds has to follow the drawing before the
             ' method returns.
-            Dim sourceRect As New Rectangle(0, 0, tableTotal, headersTotal)
+            Dim sourceRect As New Rectangle(0, 0, tableWidth, tableHeight)
             ' Set the grid bounds to the requested Range. This modifies the location of the grid and the topRowIndex and leftColindex, therefore we need to reset our grid when we are done			
-            _grid.GridBounds = New Rectangle(xorg, yorg, tableTotal, headersTotal)
+            _grid.GridBounds = New Rectangle(xorg, yorg, tableWidth, tableHeight)
             _grid.TopRowIndex = range.Top
             _grid.LeftColIndex = range.Left
             graph = Graphics.FromImage(output)
