@@ -1663,7 +1663,7 @@ Namespace Grid
             Dim uniqueDataforFilterBox As New Hashtable
             Dim i As Integer
             Dim newRow As DataRow
-            Dim iFilterRowOrientation As Integer = 1
+            Dim iNextFilterListRow As Integer = 1
             'if is the filter bar			
             If e.RowIndex = _rowNumberOfFilter Then
                 ' EndEdit commits a pending edit first, so the list includes the value just typed.
@@ -1699,21 +1699,21 @@ Namespace Grid
                                 Continue For
                             End If
                             ' Allow data overwrite		
-                            If iFilterRowOrientation + 1 <= filterDataTable.Rows.Count Then
+                            If iNextFilterListRow + 1 <= filterDataTable.Rows.Count Then
                                 ' Row 0 of the drop-down table is never written. Existing rows
                                 ' from 1 on are overwritten in order, and once they run out new
                                 ' rows are appended.
-                                filterDataTable.Rows(iFilterRowOrientation).Item(0) = round
+                                filterDataTable.Rows(iNextFilterListRow).Item(0) = round
                             Else
                                 newRow = filterDataTable.NewRow
                                 newRow.Item(0) = round
                                 filterDataTable.Rows.Add(newRow)
                             End If
-                            iFilterRowOrientation = iFilterRowOrientation + 1
+                            iNextFilterListRow = iNextFilterListRow + 1
                         End If
                     Next
                     ' Rows left over from an earlier, longer list are removed.
-                    While filterDataTable.Rows.Count > iFilterRowOrientation
+                    While filterDataTable.Rows.Count > iNextFilterListRow
                         filterDataTable.Rows.RemoveAt(filterDataTable.Rows.Count - 1)
                     End While
                 End If
