@@ -148,19 +148,19 @@ Namespace Grid
 
 		Public Property AllowAppendRowsDuringPaste As Boolean
 			Get
-				' Bit 512 set blocks row appending, so appending counts as allowed only when the
+				' Bit 512 (NoAppendRows) set blocks row appending, so appending counts as allowed only when the
 				' bit is clear.
-				Return (_grid.Model.CutPaste.ClipboardFlags And 512) = 0
+				Return (_grid.Model.CutPaste.ClipboardFlags And GridDragDropFlags.NoAppendRows) = 0
 			End Get
 			Set(allow As Boolean)
 				If Not allow Then
 					_grid.Model.CutPaste.ClipboardFlags = _
-					   _grid.Model.CutPaste.ClipboardFlags Or 512
+					   _grid.Model.CutPaste.ClipboardFlags Or GridDragDropFlags.NoAppendRows
 				Else
 					' Subtracting only when the bit is set keeps the subtraction from borrowing
 					' into the other flags.
-					If (_grid.Model.CutPaste.ClipboardFlags And 512) > 0 Then
-						_grid.Model.CutPaste.ClipboardFlags = _grid.Model.CutPaste.ClipboardFlags - 512
+					If (_grid.Model.CutPaste.ClipboardFlags And GridDragDropFlags.NoAppendRows) > 0 Then
+						_grid.Model.CutPaste.ClipboardFlags = _grid.Model.CutPaste.ClipboardFlags - GridDragDropFlags.NoAppendRows
 					End If
 				End If
 			End Set
@@ -168,16 +168,16 @@ Namespace Grid
 
 		Public Property AllowAppendColsDuringPaste As Boolean
 			Get
-				' Same scheme as for rows, with bit 1024.
-				Return (_grid.Model.CutPaste.ClipboardFlags And 1024) = 0
+				' Same scheme as for rows, with bit 1024 (NoAppendCols).
+				Return (_grid.Model.CutPaste.ClipboardFlags And GridDragDropFlags.NoAppendCols) = 0
 			End Get
 			Set(allow As Boolean)
 				If Not allow Then
 					_grid.Model.CutPaste.ClipboardFlags = _
-					   _grid.Model.CutPaste.ClipboardFlags Or 1024
+					   _grid.Model.CutPaste.ClipboardFlags Or GridDragDropFlags.NoAppendCols
 				Else
-					If (_grid.Model.CutPaste.ClipboardFlags And 1024) > 0 Then
-						_grid.Model.CutPaste.ClipboardFlags = _grid.Model.CutPaste.ClipboardFlags - 1024
+					If (_grid.Model.CutPaste.ClipboardFlags And GridDragDropFlags.NoAppendCols) > 0 Then
+						_grid.Model.CutPaste.ClipboardFlags = _grid.Model.CutPaste.ClipboardFlags - GridDragDropFlags.NoAppendCols
 					End If
 				End If
 			End Set
