@@ -338,7 +338,6 @@ Namespace Grid
 				Next
 				sorting.Sort()
 				For i As Integer = 1 To sorting.Count
-					Dim cells As ArrayList = CType(sorting(i - 1), SortRow).Values
 					Dim sortrow As SortRow = CType(sorting(i - 1), SortRow)
 					' The first sorted entry lands on startrow. With HeaderCount 2, entry 1 goes
 					' to row 3.
