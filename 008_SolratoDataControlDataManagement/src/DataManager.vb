@@ -374,7 +374,7 @@ Public Class DataManager
 		Dim CycleItem As CycleItem
 		Dim CycleNumber As Integer
 		Dim CompatibilityClass As String
-		Dim Descriptor As Integer
+		Dim CompatibilityVersion As Integer
 		Dim FileGuids As New Hashtable
 		' Start as read-only with the final save marked done; each flag is raised only by the
 		' branch that gets the matching access.
@@ -463,12 +463,12 @@ Public Class DataManager
 			CompatibilityClass = Space(100)
 			' The buffer is 100 spaces and the return value is the length actually used; a
 			' negative value leaves the padded buffer, which then fails the name check below.
-			Return_Value = Bdata2.dRFFileGetCompability(ResultFile, CompatibilityClass, CompatibilityClass.Length, Descriptor)
+			Return_Value = Bdata2.dRFFileGetCompability(ResultFile, CompatibilityClass, CompatibilityClass.Length, CompatibilityVersion)
 			If Return_Value >= 0 Then CompatibilityClass = CompatibilityClass.Substring(0, Return_Value)
-			' Only "Result File" (any case) with a descriptor no higher than 12 is accepted,
+			' Only "Result File" (any case) with a compatibility version no higher than 12 is accepted,
 			' the same pair InternalSaveResultFile writes, so files from this code always
 			' pass.
-			If Descriptor > COMPATIBILITY_VERSION Or Not CompatibilityClass.ToUpper.Equals("Result File".ToUpper) Then
+			If CompatibilityVersion > COMPATIBILITY_VERSION Or Not CompatibilityClass.ToUpper.Equals("Result File".ToUpper) Then
 				Throw New FileIOException(FileIOExceptionType.BadFileType)
 			End If
 
