@@ -635,21 +635,21 @@ Public Class WizardDefinition
       _groupName = header.GetString(_GROUPNAME_KEY, _GROUPNAME_DEFAULT)
       _groupSortOrder = header.GetInteger(_GROUPSORTORDER_KEY, _SORTORDER_DEFAULT)
 
-      Dim pictureString As String = header.GetString(_PICTURE_KEY, ToolPicture.WIZARD.ToString())
+      Dim headerValue As String = header.GetString(_PICTURE_KEY, ToolPicture.WIZARD.ToString())
       ' Enum.IsDefined is case-sensitive and the enum names used here are upper case, so the
       ' text is upper-cased first. An unknown picture falls back to BOMB, while an unknown
       ' tool type below is an error.
-      pictureString = pictureString.ToUpper() 'Need to do this.
-      If [Enum].IsDefined(GetType(ToolPicture), pictureString) Then
-        _picture = CType([Enum].Parse(GetType(ToolPicture), pictureString), ToolPicture)
+      headerValue = headerValue.ToUpper() 'Need to do this.
+      If [Enum].IsDefined(GetType(ToolPicture), headerValue) Then
+        _picture = CType([Enum].Parse(GetType(ToolPicture), headerValue), ToolPicture)
       Else
         _picture = ToolPicture.BOMB
       End If
 
-      pictureString = header.GetString(_TOOLTYPE_KEY, S200.Control.ApplicationManagement.ToolType.WIZARD.ToString())
-      pictureString = pictureString.ToUpper() 'Need to do this.
-      If [Enum].IsDefined(GetType(ToolType), pictureString) Then
-        _toolType = CType([Enum].Parse(GetType(ToolType), pictureString), ToolType)
+      headerValue = header.GetString(_TOOLTYPE_KEY, S200.Control.ApplicationManagement.ToolType.WIZARD.ToString())
+      headerValue = headerValue.ToUpper() 'Need to do this.
+      If [Enum].IsDefined(GetType(ToolType), headerValue) Then
+        _toolType = CType([Enum].Parse(GetType(ToolType), headerValue), ToolType)
       Else
         Throw New ApplicationManagementException(ApplicationManagementExceptionType.InvalidToolType)
       End If
@@ -687,11 +687,11 @@ Public Class WizardDefinition
         _waitUntilReady = header.GetBoolean(_WAIT_KEY, False)
 
         ' "WindowStyle" overrides the older "Size" key. With neither key, the style is NORMAL.
-        pictureString = header.GetString(_WINDOWSTYLE_S51_KEY, WindowStyle.NORMAL.ToString())
-        pictureString = header.GetString(_WINDOWSTYLE_KEY, pictureString)
-        pictureString = pictureString.ToUpper() 'Need to do this.
-        If [Enum].IsDefined(GetType(WindowStyle), pictureString) Then
-          _windowStyle = CType([Enum].Parse(GetType(WindowStyle), pictureString), WindowStyle)
+        headerValue = header.GetString(_WINDOWSTYLE_S51_KEY, WindowStyle.NORMAL.ToString())
+        headerValue = header.GetString(_WINDOWSTYLE_KEY, headerValue)
+        headerValue = headerValue.ToUpper() 'Need to do this.
+        If [Enum].IsDefined(GetType(WindowStyle), headerValue) Then
+          _windowStyle = CType([Enum].Parse(GetType(WindowStyle), headerValue), WindowStyle)
         Else
           Throw New ApplicationManagementException(ApplicationManagementExceptionType.InvalidWindowStyle)
         End If
@@ -718,18 +718,18 @@ Public Class WizardDefinition
 
        ' Matching ignores case and surrounding spaces, and "template" and "wizardtemplate" are
        ' synonyms. Any other value rejects the definition.
-       pictureString = header.GetString(_TEMPLATEFILETYPE_KEY, "none")
-       pictureString = pictureString.Trim().ToLower()
-       If pictureString.Equals("none") Then
+       headerValue = header.GetString(_TEMPLATEFILETYPE_KEY, "none")
+       headerValue = headerValue.Trim().ToLower()
+       If headerValue.Equals("none") Then
          _templateFileType = TemplateFileTypes.None
-       ElseIf pictureString.Equals("method") Then
+       ElseIf headerValue.Equals("method") Then
          _templateFileType = TemplateFileTypes.Method
-       ElseIf pictureString.Equals("template") OrElse _
-         pictureString.Equals("wizardtemplate") Then
+       ElseIf headerValue.Equals("template") OrElse _
+         headerValue.Equals("wizardtemplate") Then
          _templateFileType = TemplateFileTypes.WizardTemplate
        Else
          ' Invalid string in wizarddefinition file
-         Throw New ApplicationManagementException(ApplicationManagementExceptionType.InvalidWizardFileType, pictureString)
+         Throw New ApplicationManagementException(ApplicationManagementExceptionType.InvalidWizardFileType, headerValue)
        End If
 
      Catch ex As Exception
