@@ -185,15 +185,14 @@ Friend Class PrepareRunWizardStep
             _estimatedRuntimeLabel.Text = _estimatedRunTime & "  (excluding conditional statements, temperature changes and standby flow)"
 
             'Check max cycle time limit
-            Dim timeInMinutes As Double = _wizardService.TimeandBufferParser.MaxEstimatedSensorgramRunTime
+            Dim cycleTimeInSecs As Double = _wizardService.TimeandBufferParser.MaxEstimatedSensorgramRunTime
 
             If _dataCollectionRate > 0 Then
                 'Check max number of datapoints
                 Dim maxOfDataPointsAllowed As Double = Solrato.S200.Control.InstrumentManagement.InstrumentManager.Instance.MethodControlItem.MaxCurvePoints
-                ' The estimated cycle time is used as seconds throughout this block. It is
-                ' multiplied by the rate in Hz to get points and compared with
-                ' maxCycleTimeInSecs.
-                Dim cycleTimeTimeSpan As TimeSpan = TimeSpan.FromSeconds(timeInMinutes)
+                ' The estimated cycle time is multiplied by the rate in Hz to get points and
+                ' compared with maxCycleTimeInSecs.
+                Dim cycleTimeTimeSpan As TimeSpan = TimeSpan.FromSeconds(cycleTimeInSecs)
                 Dim maxCycleTime As TimeSpan = TimeSpan.FromSeconds(Convert.ToDouble(Solrato.S200.Control.InstrumentManagement.InstrumentManager.Instance.MethodControlItem.MaxCurveHours) * Convert.ToDouble(3600))
                 ' Days are folded into hours for the message, so a 26 h cycle shows as 26 h,
                 ' not 2 h.
@@ -208,7 +207,7 @@ Friend Class PrepareRunWizardStep
                 ' Points per cycle are rate times seconds. For example, 10 Hz for 3600 s gives
                 ' 36000 points, which fails if MaxCurvePoints is lower. This check runs first,
                 ' so a cycle that breaks both limits reports only the data capacity message.
-                If (_dataCollectionRate * timeInMinutes) > maxOfDataPointsAllowed Then
+                If (_dataCollectionRate * cycleTimeInSecs) > maxOfDataPointsAllowed Then
                     MsgBox("Too much data will be collected in each cycle." & vbCrLf & _
                                 "Shorten the cycle time or reduce the data collection rate." & vbCrLf & vbCrLf & _
                                 "Current data collection rate: " & _dataCollectionRate & " Hz" & vbCrLf & _
@@ -216,7 +215,7 @@ Friend Class PrepareRunWizardStep
                                  "Max cycle time for " & _dataCollectionRate & " Hz is: " & hours & " h, " & minutes & " m." & vbCrLf, _
                                  MsgBoxStyle.Critical, "Data capacity exceeded")
                     _tooMuchDataInEachCycle = True
-                ElseIf timeInMinutes > maxCycleTimeInSecs Then
+                ElseIf cycleTimeInSecs > maxCycleTimeInSecs Then
                     MsgBox("Estimated cycle time is too long." & vbCrLf & _
                                "Shorten the cycle time." & vbCrLf & vbCrLf & _
                                  "Current calculated cycle time: " & paramHours & " h, " & paramMins & " m. " & vbCrLf & _
