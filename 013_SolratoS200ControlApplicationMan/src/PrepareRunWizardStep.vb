@@ -774,7 +774,7 @@ Friend Class PrepareRunWizardStep
         End Try
     End Sub
 
-    Private Sub _saveWizardTemplateAsMenuItem_Click(ByVal sender As Object, ByVal e As EventArgs) Handles _saveAsMenuItem.Click
+    Private Sub _saveAsMenuItem_Click(ByVal sender As Object, ByVal e As EventArgs) Handles _saveAsMenuItem.Click
         Try
             BagIO(BagIODirection.ToBag)
             _wizardService.SaveTemplateAs(Me)
