@@ -111,12 +111,12 @@ Public Class ConditionCommand
 
         'Save the false part
         If _conditionFalseStatus = commandType.commandStructure Then
-            Dim truePartSection As XmlElement = method.CreateElement(_COMMAND_FALSE_SEQUENCE_SECTION_NAME)
-            node.AppendChild(truePartSection)
-            Dim truePart As XmlNode = truePartSection
+            Dim falsePartSection As XmlElement = method.CreateElement(_COMMAND_FALSE_SEQUENCE_SECTION_NAME)
+            node.AppendChild(falsePartSection)
+            Dim falsePart As XmlNode = falsePartSection
             Dim commandList As ArrayList = _conditionFalse.GetCommands()
             For Each cmd As BaseCommand In commandList
-                cmd.Save(method, truePart)
+                cmd.Save(method, falsePart)
             Next
         End If
     End Sub
