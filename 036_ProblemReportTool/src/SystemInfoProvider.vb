@@ -665,9 +665,9 @@ Public Class SystemInfoProvider
   Private Shared Function GetManagementObjectCollection(ByVal managementClassName As String) As ManagementObjectCollection
 
 
-    Dim printerManagementClass As New ManagementClass(managementClassName)
-    If Not printerManagementClass Is Nothing Then
-      If Not printerManagementClass.GetInstances Is Nothing Then
+    Dim managementClass As New ManagementClass(managementClassName)
+    If Not managementClass Is Nothing Then
+      If Not managementClass.GetInstances Is Nothing Then
         Return New ManagementClass(managementClassName).GetInstances
 
       Else
