@@ -540,7 +540,7 @@ Public Class SystemInfoProvider
     Dim computerSystemInfoObjectCollection As ManagementObjectCollection = GetManagementObjectCollection("Win32_ComputerSystem")
     status.ShowSubProgress(30)
 
-    Dim physicalDriveObjectCollection As ManagementObjectCollection = GetManagementObjectCollection("Win32_LogicalDisk")
+    Dim logicalDiskObjectCollection As ManagementObjectCollection = GetManagementObjectCollection("Win32_LogicalDisk")
     status.ShowSubProgress(40)
     Dim diskDriveObjectCollection As ManagementObjectCollection = GetManagementObjectCollection("Win32_DiskDrive")
     status.ShowSubProgress(50)
@@ -596,19 +596,19 @@ Public Class SystemInfoProvider
     Me._language = System.Globalization.RegionInfo.CurrentRegion.ThreeLetterISORegionName
 
     Dim driveCount As Integer = 0
-    Me._drives = New String(physicalDriveObjectCollection.Count - 1) {}
-    Me._driveInfo = New String(physicalDriveObjectCollection.Count - 1) {}
+    Me._drives = New String(logicalDiskObjectCollection.Count - 1) {}
+    Me._driveInfo = New String(logicalDiskObjectCollection.Count - 1) {}
     Dim driveName, driveInfo, driveType, freeSpaceGB, driveCapacity As String
-    For i As Integer = 0 To physicalDriveObjectCollection.Count - 1
+    For i As Integer = 0 To logicalDiskObjectCollection.Count - 1
       Try
 
         'Find drive
         freeSpaceGB = ""
-        driveName = GetWMIInfo(physicalDriveObjectCollection, "Name", i)
+        driveName = GetWMIInfo(logicalDiskObjectCollection, "Name", i)
         'Physical disk drive (local or remote)
-        driveType = GetDriveTypeDescription(CInt(GetWMIInfo(physicalDriveObjectCollection, "DriveType", i)))
+        driveType = GetDriveTypeDescription(CInt(GetWMIInfo(logicalDiskObjectCollection, "DriveType", i)))
         'Ignore all except local drives
-        Dim mediaType As String = GetWMIInfo(physicalDriveObjectCollection, "MediaType", i)
+        Dim mediaType As String = GetWMIInfo(logicalDiskObjectCollection, "MediaType", i)
         ' Drives that are not fixed disks keep only the drive type text.
         driveInfo = driveType
         Dim freeSpaceBytes As Double = 0
@@ -628,7 +628,7 @@ Public Class SystemInfoProvider
           Try
             ' GetWMIInfo returns text such as "No info: ..." instead of throwing, so a failed read
             ' shows up here as a CDbl conversion error.
-            freeSpaceBytes = CDbl(GetWMIInfo(physicalDriveObjectCollection, "FreeSpace", i))
+            freeSpaceBytes = CDbl(GetWMIInfo(logicalDiskObjectCollection, "FreeSpace", i))
           Catch ex As Exception
             'Do not report error
           End Try
@@ -639,7 +639,7 @@ Public Class SystemInfoProvider
           Try
             ' The logical disk is traced through its partition to the Win32_DiskDrive instance
             ' it lies on.
-            capacityBytes = GetPhysicalDiskSize(physicalDriveObjectCollection, i)
+            capacityBytes = GetPhysicalDiskSize(logicalDiskObjectCollection, i)
           Catch ex As Exception
             'Do not report error
           End Try
