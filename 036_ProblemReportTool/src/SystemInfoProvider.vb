@@ -245,7 +245,7 @@ Public Class SystemInfoProvider
   Private Shared Function GetProductAndVersionFromVersion_Log(ByVal productPath As String) As String
     Dim regKeyStr As String
     'Find product and version from version.log if Solrato registry regKey missing
-    Dim productAndVersion As String = GetLastPartOfPathOrFileName(productPath)
+    Dim productFolderName As String = GetLastPartOfPathOrFileName(productPath)
     regKeyStr = "#Version.log: " & GetLastPartOfPathOrFileName(productPath)
     Dim versionLog As String = Nothing
     Try
@@ -258,16 +258,16 @@ Public Class SystemInfoProvider
 
       If Not versionLog Is Nothing Then
         'productName found in version.log
-        regKeyStr = GetIniFileKey(versionLog, "version", "Application", "#Version.log:Appl:" & productAndVersion)
+        regKeyStr = GetIniFileKey(versionLog, "version", "Application", "#Version.log:Appl:" & productFolderName)
         ' This builds the same "name v:version" form that registry entries use.
         regKeyStr = regKeyStr & " v:" & GetIniFileKey(versionLog, "version", "Version", "#Version.log:Ver")
       Else
         'version.log is missing and the registry reg key is improper
-        regKeyStr = "#Version.log missing: " & productAndVersion
+        regKeyStr = "#Version.log missing: " & productFolderName
       End If
 
     Catch ex As Exception
-      regKeyStr = "#Version.log exception: " & productAndVersion
+      regKeyStr = "#Version.log exception: " & productFolderName
     End Try
     Return regKeyStr
   End Function
