@@ -407,7 +407,7 @@ Public Class SystemInfoProvider
       reportDs.InformationItem.AddInformationItemRow("RAM virtual total", _ramVirtualTotal, infoType)
       reportDs.InformationItem.AddInformationItemRow("RAM virtual free", _ramVirtualFree, infoType)
     Catch ex As Exception
-      reportDs.InformationItem.AddInformationItemRow("Failed to read drive: ", ex.Message.ToString, infoType)
+      reportDs.InformationItem.AddInformationItemRow("Failed to read drive: ", ex.Message, infoType)
     End Try
 
     infoItemRow = reportDs.InformationItem.AddInformationItemRow("Installed printers", "", infoType)
