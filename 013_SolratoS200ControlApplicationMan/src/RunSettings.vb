@@ -610,7 +610,7 @@ Public Class RunSettings
 	End Sub
 
 	''' <summary>
-	''' refers to bullet 10 in BBC-193
+	''' Gets the buffer name to show for a buffer position.
 	''' </summary>
 	''' <param name="bufferPos"></param>
 	''' <returns>bufferName or its placeholder for use in runSettingsTable. It enables to combine running&amp;standby buffers into buffer A</returns>
