@@ -607,7 +607,7 @@ Partial Public Class SampleControl
 #End Region
 
 #Region " Property handlers "
-    Private Sub _solutionNameTextBox_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles _sampleSolutionNameTextBox.TextChanged
+    Private Sub _sampleSolutionNameTextBox_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles _sampleSolutionNameTextBox.TextChanged
         Try
             If Not _uiUpdateInProgress Then
                 _sampleReference.SampleName = _sampleSolutionNameTextBox.Text
