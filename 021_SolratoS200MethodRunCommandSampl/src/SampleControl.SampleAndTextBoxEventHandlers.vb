@@ -362,8 +362,8 @@ Partial Public Class SampleControl
         Try
             If Not _uiUpdateInProgress Then
                 Try
-                    Dim maxcontacttime As Integer = CInt(_contactTimeTextBox.Text)
-                    _sampleReference.ContactTime = maxcontacttime
+                    Dim contactTime As Integer = CInt(_contactTimeTextBox.Text)
+                    _sampleReference.ContactTime = contactTime
                 Catch ex As Exception
                     GetContactTimeValue()
                 End Try
