@@ -396,7 +396,7 @@ Public Class EnhancementControl
         End Try
     End Sub
 
-    Private Sub _predipInEnhancementSolutionCheckBox_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles _predipCheckBox.CheckedChanged
+    Private Sub _predipCheckBox_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles _predipCheckBox.CheckedChanged
         Try
             If _uiUpdateInProgress = False Then
                 _enhancementReference.Predip = _predipCheckBox.Checked
