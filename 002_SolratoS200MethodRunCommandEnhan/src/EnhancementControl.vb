@@ -441,7 +441,7 @@ Public Class EnhancementControl
         End Try
     End Sub
 
-    Private Sub _enhancementReference_PredipInEnhancementSolutionChanged() Handles _enhancementReference.PredipChanged
+    Private Sub _enhancementReference_PredipChanged() Handles _enhancementReference.PredipChanged
         Try
             _uiUpdateInProgress = True
             EnterPredip()
