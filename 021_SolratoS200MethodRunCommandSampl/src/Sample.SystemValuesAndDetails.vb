@@ -210,15 +210,12 @@ Partial Public Class Sample
                     overfill += neededOverfill
                 End If
             ElseIf Purpose.Equals(_PURPOSE_BINDING_LEVEL_SCREEN) = True Then
-                'see feature# 1503
                 neededOverfill = MethodManager.Instance.CmdIfcReader.GetOverfill(_COMMAND_BINDING_SCREEN, 1)
                 overfill += neededOverfill
             ElseIf Purpose.Equals(_PURPOSE_SCREENING) = True Then
-                'see feature# 1423
                 neededOverfill = MethodManager.Instance.CmdIfcReader.GetOverfill(_COMMAND_CLEAN_SCREEN, 1)
                 overfill += neededOverfill
             ElseIf Purpose.Equals(_PURPOSE_BUFFER_INJECTION) = True Then
-                'see feature# 1951
                 neededOverfill = MethodManager.Instance.CmdIfcReader.GetOverfill(_COMMAND_BUFFER_INJECTION, 2)
                 overfill += neededOverfill
             Else
@@ -486,7 +483,6 @@ Partial Public Class Sample
             End If
         End If
 
-        'see feature# 1951
         If Purpose = _PURPOSE_BUFFER_INJECTION Then
             'Sample A
             currentField = CType(GetDataClassifierObject(_DYN_DATA_SAMPLE_A_NAME), FieldData)
