@@ -567,10 +567,10 @@ Partial Public Class Sample
 
         Dim userDefinedParameterUIName As String
         ' User-defined columns always show as varying by cycle, whatever their values are.
-        For udColumnCount As Integer = 0 To Me.UserDefinedColumns.Count - 1
-            userDefinedParameterUIName = CStr(Me.UserDefinedColumns.Item(udColumnCount).Key)
+        For udColumnIndex As Integer = 0 To Me.UserDefinedColumns.Count - 1
+            userDefinedParameterUIName = CStr(Me.UserDefinedColumns.Item(udColumnIndex).Key)
             details.Add(userDefinedParameterUIName & ": varies by cycle")
-        Next udColumnCount
+        Next udColumnIndex
 
         Return details
     End Function
