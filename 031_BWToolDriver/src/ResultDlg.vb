@@ -323,7 +323,7 @@ Friend Class ResultDlg
         If Not wizardService.ResultsPropertyBags.ContainsBag("ResultsSection") Then Return resultsDataTable
         Dim resultsPropertyBag As XmlBag = wizardService.ResultsPropertyBags.GetOrCreateXmlBag("ResultsSection")
         Dim nResultsCount As Integer = resultsPropertyBag.GetInteger("ResultsCount", 0)
-        Dim resultDetail As String
+        Dim suffixedTabLabel As String
 
         ' Result streams are numbered from 1 ("Results1" to "ResultsN"); a missing count of 0
         ' loads nothing.
@@ -336,9 +336,9 @@ Friend Class ResultDlg
                 ' does this key already have an entry...
                 Dim nAppend As Integer = 2
                 Do
-                    resultDetail = tabLabel & " - " & nAppend.ToString
-                    If Not resultsDataTable.ContainsKey(resultDetail) Then
-                        tabLabel = resultDetail
+                    suffixedTabLabel = tabLabel & " - " & nAppend.ToString
+                    If Not resultsDataTable.ContainsKey(suffixedTabLabel) Then
+                        tabLabel = suffixedTabLabel
                         Exit Do
                     End If
                     nAppend += 1
