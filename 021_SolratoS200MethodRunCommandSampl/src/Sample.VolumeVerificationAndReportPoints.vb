@@ -258,12 +258,12 @@ Partial Public Class Sample
         ' matches none of the three modes, the flow path is left as it was.
         If (GetCurrentFlowPathValues().Contains(Me.FlowPath) = False) Then
             ' Ensure flow path exist and matches the detection: single forces "-", dual forces "Both", multi forces "1,2,3,4"
-            Dim dvFlowPath As DataClassifierBase = _detectionAdapter.GetDetectionValue("Detection")
-            If (String.Compare(dvFlowPath.Value.ToString(), _DETECTION_SINGLE, StringComparison.OrdinalIgnoreCase) = 0) Then
+            Dim dvDetection As DataClassifierBase = _detectionAdapter.GetDetectionValue("Detection")
+            If (String.Compare(dvDetection.Value.ToString(), _DETECTION_SINGLE, StringComparison.OrdinalIgnoreCase) = 0) Then
                 Me.FlowPath = "-"
-            ElseIf (String.Compare(dvFlowPath.Value.ToString(), _DETECTION_DUAL, StringComparison.OrdinalIgnoreCase) = 0) Then
+            ElseIf (String.Compare(dvDetection.Value.ToString(), _DETECTION_DUAL, StringComparison.OrdinalIgnoreCase) = 0) Then
                 Me.FlowPath = "Both"
-            ElseIf (String.Compare(dvFlowPath.Value.ToString(), _DETECTION_MULTI, StringComparison.OrdinalIgnoreCase) = 0) Then
+            ElseIf (String.Compare(dvDetection.Value.ToString(), _DETECTION_MULTI, StringComparison.OrdinalIgnoreCase) = 0) Then
                 Me.FlowPath = _FLOWPATH_MERGED_INJECTION
             End If
         End If
