@@ -260,15 +260,15 @@ Friend Class Commands
 #Region "GetFields"
     Friend Function GetFields() As FieldDataContainer
         Dim fieldData As New FieldDataContainer
-        Dim command As FieldDataContainer
+        Dim commandFields As FieldDataContainer
         Dim i As Integer
 
         For i = 0 To _commandList.Count - 1
             ' A condition passes this cast as a BaseCommand. An entry that is not a
             ' BaseCommand raises an InvalidCastException here, not the ModelException thrown
             ' by the other walks.
-            command = (CType(_commandList(i).Value, BaseCommand)).GetFields()
-            fieldData.Concatenate(command)
+            commandFields = (CType(_commandList(i).Value, BaseCommand)).GetFields()
+            fieldData.Concatenate(commandFields)
         Next i
 
         Return fieldData
@@ -278,12 +278,12 @@ Friend Class Commands
 #Region "GetAllFields"
     Friend Function GetAllFields() As FieldDataContainer
         Dim fieldData As New FieldDataContainer
-        Dim command As FieldDataContainer
+        Dim commandFields As FieldDataContainer
         Dim i As Integer
 
         For i = 0 To _commandList.Count - 1
-            command = (CType(_commandList(i).Value, BaseCommand)).GetAllFields()
-            fieldData.Concatenate(command)
+            commandFields = (CType(_commandList(i).Value, BaseCommand)).GetAllFields()
+            fieldData.Concatenate(commandFields)
         Next i
 
         Return fieldData
@@ -293,12 +293,12 @@ Friend Class Commands
 #Region "GetVariables"
     Friend Function GetVariables() As FieldDataContainer
         Dim fieldData As New FieldDataContainer
-        Dim command As FieldDataContainer
+        Dim commandFields As FieldDataContainer
         Dim i As Integer
 
         For i = 0 To _commandList.Count - 1
-            command = (CType(_commandList(i).Value, BaseCommand)).GetVariables()
-            fieldData.Concatenate(command)
+            commandFields = (CType(_commandList(i).Value, BaseCommand)).GetVariables()
+            fieldData.Concatenate(commandFields)
         Next i
 
         Return fieldData
