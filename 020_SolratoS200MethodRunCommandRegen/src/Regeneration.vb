@@ -563,7 +563,7 @@ Public Class Regeneration
         Dim mdl As String = ""
         Dim pos As String
         Dim washPos As String
-        Dim includeFlowCell As String
+        Dim reportPointCode As String
         Dim regenerationVolume As String
         Dim sampleVolume As String
         Dim flowRateCode As String
@@ -613,8 +613,8 @@ Public Class Regeneration
         End If
         ' Contact time is not an argument of the injection line; it goes into the report point
         ' call instead.
-        includeFlowCell = CycleReference.GenerateReportPointMDLCode(Me.Id, CStr(Me.RefereableParts().ItemValue("INJECT")), Nothing, contactTimeCode)
-        mdl &= Environment.NewLine + includeFlowCell
+        reportPointCode = CycleReference.GenerateReportPointMDLCode(Me.Id, CStr(Me.RefereableParts().ItemValue("INJECT")), Nothing, contactTimeCode)
+        mdl &= Environment.NewLine + reportPointCode
         ' Wash pos
         If UseExtraWash Then
             washPos = CType(GetDataClassifierObject(_DYN_DATA_EXTRA_WASH_POS), SystemData).ParameterIdentifier
