@@ -1048,7 +1048,7 @@ Public Class Regeneration
         Dim sampleSpecificInformation As SampleSpecificInformation
         Dim sampleVolume As Integer
         Dim sampleKey As String
-        Dim pos As Integer = 0
+        Dim firstOverfillPart As Integer = 0
 
         ' The user can change the sample volume by selecting a lower contact time. But Not less than
         ' the same values specified in the MDL script. At the moment MDL has 20 and 40 as sample volumes.
@@ -1093,15 +1093,15 @@ Public Class Regeneration
             values.Add(extraWashOverfillKey, MethodManager.Instance.CmdIfcReader.GetOverfill(_MDL_WASHPOS, 1))
         End If
 
-        ' Here pos holds an overfill amount. The first overfill part is added to the main
-        ' overfill only without predip. With predip it becomes the predip volume instead. For
-        ' example, with a first part of 5 and a second part of 10: without predip the overfill
-        ' is 15; with predip the overfill is 10 and the predip volume is 5.
+        ' The first overfill part is added to the main overfill only without predip. With
+        ' predip it becomes the predip volume instead. For example, with a first part of 5 and
+        ' a second part of 10: without predip the overfill is 15; with predip the overfill is
+        ' 10 and the predip volume is 5.
         If Not Predip Then
             If HighViscositySolution Then
-                pos = MethodManager.Instance.CmdIfcReader.GetOverfill(_MDL_V_REGEN, 1)
+                firstOverfillPart = MethodManager.Instance.CmdIfcReader.GetOverfill(_MDL_V_REGEN, 1)
             Else
-                pos = MethodManager.Instance.CmdIfcReader.GetOverfill(_MDL_REGEN, 1)
+                firstOverfillPart = MethodManager.Instance.CmdIfcReader.GetOverfill(_MDL_REGEN, 1)
             End If
         End If
 
@@ -1109,9 +1109,9 @@ Public Class Regeneration
         Dim overfillkey As String = CType(GetDataClassifierObject(_DYN_DATA_OVERFILL), SystemData).Id
         Dim overfill As Integer
         If HighViscositySolution Then
-            overfill = MethodManager.Instance.CmdIfcReader.GetOverfill(_MDL_V_REGEN, 2) + pos
+            overfill = MethodManager.Instance.CmdIfcReader.GetOverfill(_MDL_V_REGEN, 2) + firstOverfillPart
         Else
-            overfill = MethodManager.Instance.CmdIfcReader.GetOverfill(_MDL_REGEN, 2) + pos
+            overfill = MethodManager.Instance.CmdIfcReader.GetOverfill(_MDL_REGEN, 2) + firstOverfillPart
         End If
         values.Add(overfillkey, overfill)
 
