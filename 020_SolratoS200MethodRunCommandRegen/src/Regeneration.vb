@@ -1169,8 +1169,8 @@ Public Class Regeneration
 
         If CType(GetDataClassifierObject(_DYN_DATA_SOLUTION_NAME), FieldData).IsVariable Then
             [key] = CType(GetDataClassifierObject(_DYN_DATA_SOLUTION_NAME), FieldData).Id
-            Dim commandname As String = CStr(commandValues.ItemValue([key]))
-            values.Add(Name & " " & NameIdentifier & " Solution", commandname)
+            Dim commandSolution As String = CStr(commandValues.ItemValue([key]))
+            values.Add(Name & " " & NameIdentifier & " Solution", commandSolution)
         End If
         If CType(GetDataClassifierObject(_DYN_DATA_CONTACT_TIME), FieldData).IsVariable Then
             [key] = CType(GetDataClassifierObject(_DYN_DATA_CONTACT_TIME), FieldData).Id
