@@ -1429,8 +1429,8 @@ Public Class Regeneration
 #Region "Public methods used when classifier kepp is not active."
 
     ''' <summary>
-    ''' Returns the cycle's field data for this command, except data of the po, report point,
-    ''' classifier and destinationSave types.
+    ''' Returns the cycle's field data for this command, except data of the Position and
+    ''' UserDefinedColumn types.
     ''' </summary>
     Public Function GetCommandOriginalVariables() As ArrayList
 
@@ -1442,8 +1442,6 @@ Public Class Regeneration
             Dim fd As Solrato.MethodRun.Model.FieldData = TryCast(CType(rpList.Item(i).Value, DataClassifierBase), FieldData)
             If Not fd Is Nothing Then
                 If fd.DynamicDataDescriptor.TypeOfData <> DynamicDataType.Position _
-                AndAlso fd.DynamicDataDescriptor.TypeOfData <> DynamicDataType.UserDefinedColumn _
-                AndAlso fd.DynamicDataDescriptor.TypeOfData <> DynamicDataType.UserDefinedColumn _
                 AndAlso fd.DynamicDataDescriptor.TypeOfData <> DynamicDataType.UserDefinedColumn Then
 
                     variables.Add(fd)
