@@ -192,13 +192,13 @@ Public NotInheritable Class SampleDataHandler
             Dim assayStep As AssayStep
             Dim command As Command
 
-            Dim fieldValueAttribute As XmlAttribute
-            fieldValueAttribute = DirectCast(doc.SelectSingleNode("/MethodBuilderImport"), XmlElement).Attributes.ItemOf("importFileVersion")
+            Dim importFileVersionAttribute As XmlAttribute
+            importFileVersionAttribute = DirectCast(doc.SelectSingleNode("/MethodBuilderImport"), XmlElement).Attributes.ItemOf("importFileVersion")
 
-            If Not fieldValueAttribute Is Nothing AndAlso Not fieldValueAttribute.Value Is Nothing Then
+            If Not importFileVersionAttribute Is Nothing AndAlso Not importFileVersionAttribute.Value Is Nothing Then
                 ' Any version text other than exactly "1.0" shows a notice, but reading continues.
                 ' A missing attribute shows nothing.
-                If fieldValueAttribute.Value <> "1.0" Then
+                If importFileVersionAttribute.Value <> "1.0" Then
                     MessageBox.Show(My.Resources.NEW_VERSION_AVAILABLE)
                 End If
             End If
