@@ -678,7 +678,7 @@ Public NotInheritable Class SampleDataHandler
         Dim dr As DataRow
         Dim dt As DataTable
         Dim assayStepIndexValue As Int16
-        Dim solutionColumnValue As Int32
+        Dim solutionColumnIndex As Int32
         ' One counter per assay step, indexed by step index minus 1. This relies on steps being
         ' numbered 1 to N, as ReadSampleInformation numbers them.
         Dim rowNumbers As Integer() = New Integer(ProgramSettings.SampleInformation.AssayStep.Rows.Count - 1) {}
@@ -751,11 +751,11 @@ Public NotInheritable Class SampleDataHandler
                     End If
                 Next
 
-                For Each solutionColumnValue In _columnIndexHandler.SolutionFieledColumnIndexes
+                For Each solutionColumnIndex In _columnIndexHandler.SolutionFieledColumnIndexes
                     ' A solution field may be blank only in rows whose assay step does not use
                     ' that column. Whitespace counts as blank.
-                    If String.IsNullOrEmpty(CStr(dr(solutionColumnValue)).Trim()) AndAlso DirectCast(dt.Columns(solutionColumnValue), FieldDataSetColumn).AssayStepIndexes.Contains(assayStepIndexValue) Then
-                        Throw New EmptySolutionException(rowIndex, dt.Columns(solutionColumnValue).ColumnName)
+                    If String.IsNullOrEmpty(CStr(dr(solutionColumnIndex)).Trim()) AndAlso DirectCast(dt.Columns(solutionColumnIndex), FieldDataSetColumn).AssayStepIndexes.Contains(assayStepIndexValue) Then
+                        Throw New EmptySolutionException(rowIndex, dt.Columns(solutionColumnIndex).ColumnName)
                     End If
                 Next
 
