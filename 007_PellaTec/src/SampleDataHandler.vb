@@ -1203,7 +1203,7 @@ Public NotInheritable Class SampleDataHandler
     ''' order.
     ''' </summary>
     Private Shared Sub CreateDynamicDataSetColumns(ByVal table As DataTable)
-        Dim ds As TypedDataSetColumn
+        Dim typedColumn As TypedDataSetColumn
         Dim assayStep As AssayStep
         Dim command As Command
         Dim fieldValue As FieldValue
@@ -1214,32 +1214,32 @@ Public NotInheritable Class SampleDataHandler
         ' method reads them for this table.
         _columnIndexHandler.Clear()
 
-        ds = New TypedDataSetColumn()
-        ds.DataType = System.Type.GetType("System.String")
-        ds.Caption = "Assay Step Index"
-        ds.ColumnName = ProgramSettings.SampleInformation.AssayStep.AssayStepIndexColumn.ColumnName
-        ds.DefaultValue = 1
-        ds.DataColumnType = DataColumnType.AssayStepIndex
-        table.Columns.Add(ds)
+        typedColumn = New TypedDataSetColumn()
+        typedColumn.DataType = System.Type.GetType("System.String")
+        typedColumn.Caption = "Assay Step Index"
+        typedColumn.ColumnName = ProgramSettings.SampleInformation.AssayStep.AssayStepIndexColumn.ColumnName
+        typedColumn.DefaultValue = 1
+        typedColumn.DataColumnType = DataColumnType.AssayStepIndex
+        table.Columns.Add(typedColumn)
         _columnIndexHandler.AssayStepColumnIndex = table.Columns.Count - 1
 
-        If Not ds Is Nothing Then
-            ds.Dispose()
-            ds = Nothing
+        If Not typedColumn Is Nothing Then
+            typedColumn.Dispose()
+            typedColumn = Nothing
         End If
 
-        ds = New TypedDataSetColumn()
-        ds.DataType = System.Type.GetType("System.Int16")
-        ds.Caption = "Row Number"
-        ds.ColumnName = ProgramSettings.SampleInformation.Command.RowNumberColumn.ColumnName
-        ds.DefaultValue = 1
-        ds.DataColumnType = DataColumnType.RowNumber
-        table.Columns.Add(ds)
+        typedColumn = New TypedDataSetColumn()
+        typedColumn.DataType = System.Type.GetType("System.Int16")
+        typedColumn.Caption = "Row Number"
+        typedColumn.ColumnName = ProgramSettings.SampleInformation.Command.RowNumberColumn.ColumnName
+        typedColumn.DefaultValue = 1
+        typedColumn.DataColumnType = DataColumnType.RowNumber
+        table.Columns.Add(typedColumn)
         _columnIndexHandler.RowNumberColumnIndex = table.Columns.Count - 1
 
-        If Not ds Is Nothing Then
-            ds.Dispose()
-            ds = Nothing
+        If Not typedColumn Is Nothing Then
+            typedColumn.Dispose()
+            typedColumn = Nothing
         End If
 
         If Not ProgramSettings.SampleInformation Is Nothing Then
