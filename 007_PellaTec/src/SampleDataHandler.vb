@@ -809,7 +809,7 @@ Public NotInheritable Class SampleDataHandler
             ' A position of only blanks skips verification but is still recorded, so a second
             ' blank-only value with the same text counts as a duplicate.
             If Not String.IsNullOrEmpty(commandItem.Position) Then
-                If Not String.IsNullOrEmpty(commandItem.Position.ToString().Trim()) Then
+                If Not String.IsNullOrEmpty(commandItem.Position.Trim()) Then
                     SampleDataHandler.VerifyPositionPart1(commandItem.Position, _
                         commandItem, SampleDataHandler.GetRowNumberInFlatDataSet(commandItem, flatDs))
                 End If
@@ -1384,7 +1384,7 @@ Public NotInheritable Class SampleDataHandler
         ' Positions are normalised here, for example "a01" becomes "R1 A1" and "R2b3" becomes "R2
         ' B3". The caller passes a CommandRow property ByRef, and VB writes the normalised value
         ' back into the row.
-        position = position.ToString().Trim().ToUpper()
+        position = position.Trim().ToUpper()
 
         ' Only "R1" (sample rack) and "R2" (reagent rack) are accepted prefixes. The space after
         ' the prefix is optional because the rest is trimmed.
