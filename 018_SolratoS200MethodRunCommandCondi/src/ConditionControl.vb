@@ -636,7 +636,7 @@ Public Class ConditionControl
         End Try
     End Sub
 
-    Private Sub SpotComboBox1_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles _flowCellComboBox1.SelectedIndexChanged
+    Private Sub FlowCellComboBox1_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles _flowCellComboBox1.SelectedIndexChanged
         Try
             If _uiUpdateInProgress = False Then
                 ' SelectedItem is the plain string added in FillFlowCells.
@@ -647,7 +647,7 @@ Public Class ConditionControl
         End Try
     End Sub
 
-    Private Sub SpotComboBox2_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles _flowCellComboBox2.SelectedIndexChanged
+    Private Sub FlowCellComboBox2_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles _flowCellComboBox2.SelectedIndexChanged
         Try
             If _uiUpdateInProgress = False Then
                 _conditionReference.flowPath2 = CType(_flowCellComboBox2.SelectedItem, String)
@@ -657,7 +657,7 @@ Public Class ConditionControl
         End Try
     End Sub
 
-    Private Sub SpotComboBox3_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles _flowCellComboBox3.SelectedIndexChanged
+    Private Sub FlowCellComboBox3_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles _flowCellComboBox3.SelectedIndexChanged
         Try
             If _uiUpdateInProgress = False Then
                 _conditionReference.additionalFlowPath1 = CType(_flowCellComboBox3.SelectedItem, String)
@@ -667,7 +667,7 @@ Public Class ConditionControl
         End Try
     End Sub
 
-    Private Sub SpotComboBox4_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles _flowCellComboBox4.SelectedIndexChanged
+    Private Sub FlowCellComboBox4_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles _flowCellComboBox4.SelectedIndexChanged
         Try
             If _uiUpdateInProgress = False Then
                 _conditionReference.additionalFlowPath2 = CType(_flowCellComboBox4.SelectedItem, String)
