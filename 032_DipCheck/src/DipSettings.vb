@@ -49,25 +49,25 @@ Imports AxBCOMLNKLib
     ''' Every value from here to _temporaryLedLastCurrent stays -1 until the matching "config" reply
     ''' is parsed in _spotMapLink_Stdout.
     ''' </summary>
-    Private _adCutLimit As Integer = -1
-    Private _detectorRowMin As Integer = -1
-    Private _detectorRowMax As Integer = -1
-    Private _logicalRowMin As Integer = -1
-    Private _logicalRowMax As Integer = -1
-    Private _detectorPixelMin As Integer = -1
-    Private _detectorPixelMax As Integer = -1
-    Private _adCycle As Integer = -1
-    Private _adRowWidth As Integer = -1
-    Private _adRowWidthToUse As Integer = -1
-    Private _adScans As Integer = -1
-    Private _adExpTime As Integer = -1
-    Private _gainSelect As Integer = -1
-    Private _sampleAndHold As Integer = -1
-    Private _ledLastCurrent As Integer = -1
-    Private _defaultLedLastCurrent As Integer = -1
-    Private _amplification As Integer = -1
-    Private _setFPGA As Integer = -1
-    Private _temporaryLedLastCurrent As Integer = -1
+    Private _adCutLimit As Integer = NonValidValue
+    Private _detectorRowMin As Integer = NonValidValue
+    Private _detectorRowMax As Integer = NonValidValue
+    Private _logicalRowMin As Integer = NonValidValue
+    Private _logicalRowMax As Integer = NonValidValue
+    Private _detectorPixelMin As Integer = NonValidValue
+    Private _detectorPixelMax As Integer = NonValidValue
+    Private _adCycle As Integer = NonValidValue
+    Private _adRowWidth As Integer = NonValidValue
+    Private _adRowWidthToUse As Integer = NonValidValue
+    Private _adScans As Integer = NonValidValue
+    Private _adExpTime As Integer = NonValidValue
+    Private _gainSelect As Integer = NonValidValue
+    Private _sampleAndHold As Integer = NonValidValue
+    Private _ledLastCurrent As Integer = NonValidValue
+    Private _defaultLedLastCurrent As Integer = NonValidValue
+    Private _amplification As Integer = NonValidValue
+    Private _setFPGA As Integer = NonValidValue
+    Private _temporaryLedLastCurrent As Integer = NonValidValue
     Private _subRows As String
     Private _IMSEHelper As IMSEDetector = New IMSEDetector
     Private _pixels As Integer
