@@ -701,10 +701,10 @@ Public Module S200Settings
             ' attached.
             _debugViewWizardMethods = CBool(regkey.GetValue(_DEBUG_VIEWWIZARDMETHODS, System.Diagnostics.Debugger.IsAttached))
             _debugOfflineWizardRun = CBool(regkey.GetValue(_DEBUG_OFFLINEWIZARDRUN, _debugOfflineWizardRun))
-            _internalAutoSaveDumpFiles = CBool(_defaultConfiguration.GetBoolean(ConfigSections.Config, _INTERNALAUTOSAVEDUMPFILES_ENABLED, _internalAutoSaveDumpFiles))
-            _internalAutoSaveDumpFiles = CBool(_softwarePreferences.GetBoolean(ConfigSections.Config, _INTERNALAUTOSAVEDUMPFILES_ENABLED, _internalAutoSaveDumpFiles))
-            _internalAutoSaveReportPointFiles = CBool(_defaultConfiguration.GetBoolean(ConfigSections.Config, _INTERNALAUTOSAVEREPORTPOINTFILES_ENABLED, _internalAutoSaveReportPointFiles))
-            _internalAutoSaveReportPointFiles = CBool(_softwarePreferences.GetBoolean(ConfigSections.Config, _INTERNALAUTOSAVEREPORTPOINTFILES_ENABLED, _internalAutoSaveReportPointFiles))
+            _internalAutoSaveDumpFiles = _defaultConfiguration.GetBoolean(ConfigSections.Config, _INTERNALAUTOSAVEDUMPFILES_ENABLED, _internalAutoSaveDumpFiles)
+            _internalAutoSaveDumpFiles = _softwarePreferences.GetBoolean(ConfigSections.Config, _INTERNALAUTOSAVEDUMPFILES_ENABLED, _internalAutoSaveDumpFiles)
+            _internalAutoSaveReportPointFiles = _defaultConfiguration.GetBoolean(ConfigSections.Config, _INTERNALAUTOSAVEREPORTPOINTFILES_ENABLED, _internalAutoSaveReportPointFiles)
+            _internalAutoSaveReportPointFiles = _softwarePreferences.GetBoolean(ConfigSections.Config, _INTERNALAUTOSAVEREPORTPOINTFILES_ENABLED, _internalAutoSaveReportPointFiles)
 
             _lastDockedChipType = _defaultConfiguration.GetString(ConfigSections.Config, ConfigKeys.LastDockedChipType, "CM5")
             ' The persistent settings override the default configuration here, not the software
