@@ -520,21 +520,21 @@ Public Class CarryOver
         Dim mdlFlowPath As String = ""
         Dim detAdapter As DetectionAdapter = MethodManager.Instance.GetDetectionAdapter
         Dim detVal As DataClassifierBase = detAdapter.GetDetectionValue("Detection")
-        Dim flowCellSingleVal As DataClassifierBase
+        Dim flowCellDetectionVal As DataClassifierBase
         If detVal.Value.ToString.Equals("Single") Then
-            flowCellSingleVal = detAdapter.GetDetectionValue("DetectionSingle")
-            mdlFlowPath = CType(flowCellSingleVal.Value, StaticSetValue).Value
+            flowCellDetectionVal = detAdapter.GetDetectionValue("DetectionSingle")
+            mdlFlowPath = CType(flowCellDetectionVal.Value, StaticSetValue).Value
         ElseIf detVal.Value.ToString.Equals("Dual") Then
-            flowCellSingleVal = detAdapter.GetDetectionValue("DetectionDual")
-            If (CType(flowCellSingleVal.Value, StaticSetValue).Value.Equals("1,2") Or _
-                        CType(flowCellSingleVal.Value, StaticSetValue).Value.Equals("2-1")) Then
+            flowCellDetectionVal = detAdapter.GetDetectionValue("DetectionDual")
+            If (CType(flowCellDetectionVal.Value, StaticSetValue).Value.Equals("1,2") Or _
+                        CType(flowCellDetectionVal.Value, StaticSetValue).Value.Equals("2-1")) Then
                 mdlFlowPath = "1,2"
-            ElseIf (CType(flowCellSingleVal.Value, StaticSetValue).Value.Equals("3,4") Or _
-                        CType(flowCellSingleVal.Value, StaticSetValue).Value.Equals("4-3")) Then
+            ElseIf (CType(flowCellDetectionVal.Value, StaticSetValue).Value.Equals("3,4") Or _
+                        CType(flowCellDetectionVal.Value, StaticSetValue).Value.Equals("4-3")) Then
                 mdlFlowPath = "3,4"
             End If
         ElseIf detVal.Value.ToString.Equals("Multi") Then
-            flowCellSingleVal = detAdapter.GetDetectionValue("DetectionMulti")
+            flowCellDetectionVal = detAdapter.GetDetectionValue("DetectionMulti")
             mdlFlowPath = "1,2,3,4"
         End If
         Return mdlFlowPath
