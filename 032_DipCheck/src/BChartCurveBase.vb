@@ -126,14 +126,14 @@ Public MustInherit Class BChartCurveBase
 	''' The default X Axis ID
 	''' </summary>
 	''' -----------------------------------------------------------------------------
-	Protected _mappedToXAxisId As Integer = 0
+	Protected _mappedToXAxisId As Integer = BChartXAxisId.Bottom
 
 	''' -----------------------------------------------------------------------------
 	''' <summary>
 	''' The default Y Axis ID
 	''' </summary>
 	''' -----------------------------------------------------------------------------
-	Protected _mappedToYAxisId As Integer = 2
+	Protected _mappedToYAxisId As Integer = BChartYAxisId.Left
 
 	''' -----------------------------------------------------------------------------
 	''' <summary>
@@ -590,7 +590,7 @@ Public MustInherit Class BChartCurveBase
         ' First set the non default properties
         If Not Me._visible Then
             ' Only settings that differ from the field defaults are sent: shown, in legend, no
-            ' marker, enabled, X axis 0 and Y axis 2. Line style, width and color were already
+            ' marker, enabled, X axis Bottom and Y axis Left. Line style, width and color were already
             ' passed to the create call.
             e = BChart5.cCrvShow(Me._chartId, Me._curveId, 0)
             If e <> 0 Then
@@ -622,11 +622,11 @@ Public MustInherit Class BChartCurveBase
 
 
         ' The axis mappings go through the property setters, which do throw on a component error.
-        If Me._mappedToXAxisId <> 0 Then
+        If Me._mappedToXAxisId <> BChartXAxisId.Bottom Then
             Me.MappedToVirtualXAxisId = Me._mappedToXAxisId
         End If
 
-        If Me._mappedToYAxisId <> 2 Then
+        If Me._mappedToYAxisId <> BChartYAxisId.Left Then
             Me.MappedToVirtualYAxisId = Me._mappedToYAxisId
         End If
 
