@@ -505,13 +505,13 @@ Friend Class AdministratePublishedProceduresDialogBox
             Dim currentPath As String = GetCurrentDirectory()
             ' The item still holds the old name here, because the edited label is committed
             ' only after this handler returns without cancelling.
-            Dim newFolderName As String = _publishedProceduresListView.Items(e.Item).Text
+            Dim oldFolderName As String = _publishedProceduresListView.Items(e.Item).Text
 
             ' e.Label is Nothing when the user abandons the edit. The comparison ignores case,
             ' so a rename that changes only letter case is cancelled.
-            If e.Label Is Nothing OrElse e.Label.Trim.Length = 0 OrElse String.Compare(e.Label.Trim(), newFolderName.Trim(), True) = 0 Then
+            If e.Label Is Nothing OrElse e.Label.Trim.Length = 0 OrElse String.Compare(e.Label.Trim(), oldFolderName.Trim(), True) = 0 Then
                 e.CancelEdit = True
-                _publishedProceduresListView.Items(e.Item).Text = newFolderName
+                _publishedProceduresListView.Items(e.Item).Text = oldFolderName
             Else
                 Dim invalidChars As String = "\/:*?""<>|"
 
@@ -528,7 +528,7 @@ Friend Class AdministratePublishedProceduresDialogBox
                 Else
                     ' The folder is moved on disk. The list is not reloaded; the ListView
                     ' keeps the new label because the edit was not cancelled.
-                    Directory.Move(Path.Combine(currentPath, newFolderName), Path.Combine(currentPath, e.Label))
+                    Directory.Move(Path.Combine(currentPath, oldFolderName), Path.Combine(currentPath, e.Label))
                 End If
             End If
         Catch ex As PathTooLongException
