@@ -281,25 +281,25 @@ Friend Class AdministratePublishedProceduresDialogBox
                     listItem.Text = publishedProcedureItem.Name
 
                     listItem.Tag = New RunProcedureItem(publishedProcedureItem, publishedProcedureItem.ActiveVersion)
-                    Dim activeVersion As PublishedProcedureVersionItem
+                    Dim shownVersion As PublishedProcedureVersionItem
 
                     ' The columns show the active version if there is one, otherwise the next
                     ' approved version, otherwise the last cancelled one. The Tag still holds
                     ' only ActiveVersion, so Start and Details use the active version whatever
                     ' the row displays.
-                    activeVersion = publishedProcedureItem.ActiveVersion
+                    shownVersion = publishedProcedureItem.ActiveVersion
 
-                    If activeVersion Is Nothing Then
-                        activeVersion = publishedProcedureItem.GetNextApprovedVersion()
+                    If shownVersion Is Nothing Then
+                        shownVersion = publishedProcedureItem.GetNextApprovedVersion()
 
 
-                        If activeVersion Is Nothing Then
-                            activeVersion = publishedProcedureItem.GetLastCancelledVersion()
+                        If shownVersion Is Nothing Then
+                            shownVersion = publishedProcedureItem.GetLastCancelledVersion()
                         End If
                     End If
 
 
-                    InitializeListViewItem(listItem, activeVersion)
+                    InitializeListViewItem(listItem, shownVersion)
 
 
                 Catch ex As PublishedProcedureManagementException
@@ -373,31 +373,31 @@ Friend Class AdministratePublishedProceduresDialogBox
     ''' the designer columns. A cancelled version fills only State, Approved By and Approved
     ''' Date.
     ''' </summary>
-    Private Sub InitializeListViewItem(ByVal listItem As ListViewItem, ByVal activeVersion As PublishedProcedureVersionItem)
-        If activeVersion.Status = PublishedProcedureVersionStatus.Canceled Then
-            listItem.SubItems.Add(activeVersion.Status.ToString())
+    Private Sub InitializeListViewItem(ByVal listItem As ListViewItem, ByVal shownVersion As PublishedProcedureVersionItem)
+        If shownVersion.Status = PublishedProcedureVersionStatus.Canceled Then
+            listItem.SubItems.Add(shownVersion.Status.ToString())
             listItem.SubItems.Add("")
             listItem.SubItems.Add("")
-            listItem.SubItems.Add(activeVersion.PublishedBy)
+            listItem.SubItems.Add(shownVersion.PublishedBy)
             listItem.SubItems.Add("")
             listItem.SubItems.Add("")
-            listItem.SubItems.Add(activeVersion.PublishedDate.ToShortDateString())
+            listItem.SubItems.Add(shownVersion.PublishedDate.ToShortDateString())
         Else
-            listItem.SubItems.Add(activeVersion.Status.ToString())
-            If Not activeVersion.RunTemplate Is Nothing Then
-                listItem.SubItems.Add(activeVersion.RunTemplate.TypeName)
+            listItem.SubItems.Add(shownVersion.Status.ToString())
+            If Not shownVersion.RunTemplate Is Nothing Then
+                listItem.SubItems.Add(shownVersion.RunTemplate.TypeName)
             Else
                 listItem.SubItems.Add("")
             End If
-            If Not activeVersion.EvaluationTemplate Is Nothing Then
-                listItem.SubItems.Add(activeVersion.EvaluationTemplate.TypeName)
+            If Not shownVersion.EvaluationTemplate Is Nothing Then
+                listItem.SubItems.Add(shownVersion.EvaluationTemplate.TypeName)
             Else
                 listItem.SubItems.Add("")
             End If
-            listItem.SubItems.Add(activeVersion.PublishedBy)
-            listItem.SubItems.Add(activeVersion.Version.ToString())
-            listItem.SubItems.Add(activeVersion.EffectiveDate.ToShortDateString())
-            listItem.SubItems.Add(activeVersion.PublishedDate.ToShortDateString())
+            listItem.SubItems.Add(shownVersion.PublishedBy)
+            listItem.SubItems.Add(shownVersion.Version.ToString())
+            listItem.SubItems.Add(shownVersion.EffectiveDate.ToShortDateString())
+            listItem.SubItems.Add(shownVersion.PublishedDate.ToShortDateString())
         End If
     End Sub
 
