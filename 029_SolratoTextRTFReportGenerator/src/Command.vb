@@ -168,14 +168,14 @@ Friend Class CommandBlock
                'Skip empty lines and comments
             ElseIf (line.StartsWith("[") AndAlso line.EndsWith("]")) Then
                ' Strips the brackets, e.g. "[Protocols]" gives "Protocols".
-               Dim tmp As String = line.Substring(1, line.Length - 2)
+               Dim sectionName As String = line.Substring(1, line.Length - 2)
                ' Sections always hang from the root block whatever the current nesting. They are
                ' not added to this block's sequence here.
                Dim rootBlock As CommandBlock = GetRootCommandBlock()
-               If (String.Compare(tmp, ProtocolsSelectionCommand.PROTOCOLS_SECTIONNAME, True) = 0) Then
+               If (String.Compare(sectionName, ProtocolsSelectionCommand.PROTOCOLS_SECTIONNAME, True) = 0) Then
                   protocol = New ProtocolsSelectionCommand(stream, line, lineNumber, rootBlock)
                Else
-                  protocol = New SubProtocolCommand(stream, line, lineNumber, rootBlock, tmp)
+                  protocol = New SubProtocolCommand(stream, line, lineNumber, rootBlock, sectionName)
                End If
                ' A section's constructor reads lines up to the next header and builds that
                ' section, which in turn reads the rest of the file. One header therefore consumes
