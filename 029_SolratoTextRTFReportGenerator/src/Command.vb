@@ -532,8 +532,8 @@ Friend Class ElseIfCommand
          Throw New SyntaxException("Missing ENDIF command")
       Else
          ' When the ELSE part is skipped, only the ENDIF runs, so its line still shows in the log.
-         Dim ifCommand As EndIfCommand = CType(Me._commandSequence.Item(Me._commandSequence.Count - 1), EndIfCommand)
-         ifCommand.Run(batchEvaluator)
+         Dim closingEndIf As EndIfCommand = CType(Me._commandSequence.Item(Me._commandSequence.Count - 1), EndIfCommand)
+         closingEndIf.Run(batchEvaluator)
       End If
    End Sub
 End Class
