@@ -448,10 +448,10 @@ Friend Class IfThenCommand
    Public Sub New(ByVal stream As TextReader, ByVal commandDefinitionLine As String, ByRef lineNumber As Integer, _
                  ByVal arguments As String, ByVal parentBlock As CommandBlock)
       MyBase.New(commandDefinitionLine, lineNumber, parentBlock)
-      Dim argument As String = ""
+      Dim thenKeyword As String = ""
       If (arguments.Length >= 6) Then
          _condition = arguments.Substring(0, arguments.Length - 5).Trim
-         argument = arguments.Substring(arguments.Length - 5).Trim
+         thenKeyword = arguments.Substring(arguments.Length - 5).Trim
       Else
          _condition = ""
       End If
@@ -459,7 +459,7 @@ Friend Class IfThenCommand
          _errorDescription = "Missing IF-THEN condition"
          ' Returns before reading the body, so those lines are parsed by the enclosing block.
          Return
-      ElseIf (String.Compare(argument, "THEN", True) <> 0) Then
+      ElseIf (String.Compare(thenKeyword, "THEN", True) <> 0) Then
          _errorDescription = "IF without THEN"
          Return
       End If
