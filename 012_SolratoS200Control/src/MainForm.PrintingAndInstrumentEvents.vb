@@ -506,7 +506,7 @@ Partial Public Class MainForm
     Private Sub _instrumentManager_InstrumentRunState(ByVal sender As Object, ByVal e As InstrumentRunStateEventArgs) Handles _instrumentManager.InstrumentRunState
         Static displayErrorMessages As Boolean = True
         Try
-            ' Any state other than Running clears the busy flag.
+            ' Any state other than Busy clears the busy flag.
             If e.State = InstrumentRunState.Busy Then
                 StateManager.Instance.InstrumentBusy = True
             Else
