@@ -132,11 +132,11 @@ Partial Public Class SensorgramForm
       End If
 
       ' Check if the method has been opened from this result file
-      Dim mainForms_gb As ArrayList = mainForm_gb.GetMethodForms
+      Dim methodForms As ArrayList = mainForm_gb.GetMethodForms
       ' A method form already opened from this result file is reused. If it has unsaved edits,
       ' Yes discards them and a fresh copy is opened below; No just brings the edited form
       ' forward.
-      For Each existingForm As MethodForm In mainForms_gb
+      For Each existingForm As MethodForm In methodForms
         If existingForm.IsMemberOfResultFile(_data.ResultFileInformation.ResultFileFullName) Then
           If existingForm.Dirty Then
             Select Case MyMessageBox.Show(OneParameterMessageResourceId.RevertToMethodInResultFile, _
@@ -173,8 +173,8 @@ Partial Public Class SensorgramForm
       End If
 
       ' Check if the method has been opened from this result file
-      Dim mainForms_gb As ArrayList = mainForm_gb.GetMethodForms
-      For Each existingForm As MethodForm In mainForms_gb
+      Dim methodForms As ArrayList = mainForm_gb.GetMethodForms
+      For Each existingForm As MethodForm In methodForms
         If existingForm.IsMemberOfResultFile(_data.ResultFileInformation.ResultFileFullName) Then
           If existingForm.Dirty Then
             Select Case MyMessageBox.Show(OneParameterMessageResourceId.RevertToMethodInResultFile, _
