@@ -258,7 +258,7 @@ Partial Public Class SensorgramForm
     Try
       With _sensorgramBChart
         ' If user has manually set an axis max value of 0 set it back to automatic with stepsize of 1
-        .AxisId = 0
+        .AxisId = BChart.CONST_AXIS_X
         ' A range under one unit is widened to whole numbers. For example, min 0.2 and max 0.7
         ' become 0 and 1.
         If .AxisMax - .AxisMin < 1 Then
@@ -266,8 +266,8 @@ Partial Public Class SensorgramForm
           .AxisMin = CSng(System.Math.Floor(.AxisMin))
           .AxisMinor = -1
           .AxisMajor = -1
-          ' The range is changed while axis 0 is selected. Only after that is axis 2 selected.
-          .AxisId = 2
+          ' The range is changed while the X axis is selected. Only after that is the left Y axis selected.
+          .AxisId = BChart.CONST_AXIS_YL
         End If
 
         UpdateUserInterface()
@@ -297,7 +297,7 @@ Partial Public Class SensorgramForm
       End If
 
       With _sensorgramBChart
-        For Each axis As Short In New Short() {0, 2, 3}
+        For Each axis As Short In New Short() {BChart.CONST_AXIS_X, BChart.CONST_AXIS_YL, BChart.CONST_AXIS_YR}
           .AxisId = axis
           If _lockScaleCheckBox.Checked Then
             .AxisAutoScale = 0
