@@ -504,7 +504,7 @@ Partial Public Class SensorgramForm
       ExceptionDialogBox.ShowDialog(Me, ex)
     End Try
   End Sub
-  Private Sub _reportPointContextMenu_Popup(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles _reportPointContextMenu.Opened
+  Private Sub _reportPointContextMenu_Opened(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles _reportPointContextMenu.Opened
     Try
       ' The context menu copies the main menu's enabled states each time it opens, so both menus
       ' offer the same actions.
