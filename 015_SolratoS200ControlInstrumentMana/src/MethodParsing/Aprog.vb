@@ -318,7 +318,7 @@ Namespace MethodParsing
             Dim command As MethodCommand = Nothing  ' Temporary store for commands
             Dim i As Integer        ' Loop counter
             Dim line As String      ' Current APROG line
-            Dim row As String = ""  ' Current APROG line
+            Dim word As String = ""  ' Current word of the line
             Dim aProg() As String
 
             ' Clean code so all line breaks are \n
@@ -361,10 +361,10 @@ Namespace MethodParsing
                         ' The second name token becomes a time-0 command, and the following quoted
                         ' or whitespace-separated item becomes the APROG name.
                         parser.WindToNonWhiteSpaceChar()
-                        parser.TryGetName(row)
+                        parser.TryGetName(word)
                         parser.WindToNonWhiteSpaceChar()
-                        parser.TryGetName(row)
-                        command = New MethodCommand(0, row)
+                        parser.TryGetName(word)
+                        command = New MethodCommand(0, word)
                         parser.WindToNonWhiteSpaceChar()
                         parser.TryGetWhiteSpaceQuotedItem(_name)
                     ElseIf Not StringStartsWith(line, _COMMAND_CUSTOMCOMMAND) AndAlso _
@@ -390,11 +390,11 @@ Namespace MethodParsing
                         ElseIf StringStartsWith(line, _IDENTIFIER_PARAMETER) Then
                             Dim parameterLine() As String
                             parameterLine = line.Split(" ".ToCharArray)
-                            For Each row In parameterLine
+                            For Each word In parameterLine
                                 ' A lone "%" is skipped; "%x" registers "x" with a placeholder
                                 ' until values are supplied.
-                                If row.Length > 1 AndAlso row.StartsWith(_IDENTIFIER_PARAMETER_PREFIX) Then
-                                    _parameters.Add(row.Substring(1), "NotDefined")
+                                If word.Length > 1 AndAlso word.StartsWith(_IDENTIFIER_PARAMETER_PREFIX) Then
+                                    _parameters.Add(word.Substring(1), "NotDefined")
                                 End If
                             Next
                         Else
