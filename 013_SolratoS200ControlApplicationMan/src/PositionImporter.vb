@@ -417,8 +417,6 @@ Friend Class PositionImporter
                 End If
 
                 ReDim _rowUsed(rowCount - 1)
-                For Each rowUsed As Boolean In _rowUsed
-                Next
             Catch e As Exception
                 Throw New ApplicationManagementException(ApplicationManagementExceptionType.FailedToLoadImportFile, New String() {fileName}, e)
             Finally
