@@ -505,8 +505,9 @@ Partial Public Class Sample
                 "", _
                 True, _
                 Nothing)
-            ' Both branches use the same value and range. They differ only in
-            ' DynamicDataVaries, VARIES in this one versus CONSTANT in the other.
+            ' Both branches use the same value and range. They were written with
+            ' DynamicDataVaries VARIES in this one and CONSTANT in the other; the model's
+            ' enum has CanVary for both, so the two fields are now built alike.
             flowValue = New IntegerRangeValue( _
                 flow, _
                 CInt(constraints.ItemValue(_CONSTRAINT_MIN_FLOW)), _
