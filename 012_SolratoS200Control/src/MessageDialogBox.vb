@@ -506,7 +506,9 @@ Partial Public Class MessageDialogBox
 
   ''' <summary>
   ''' Standard-layout setup. Afterwards each button's Tag holds its DialogResult instead of an
-  ''' index, so a click reports that DialogResult value.
+  ''' index, so a click reports that DialogResult value. The cancel and abort replies hold
+  ''' DialogResults too, so closing the box without a click reports, for example, Cancel for
+  ''' OKCancel and No for YesNo.
   ''' </summary>
   Private Sub Initialize(ByVal text As String, _
       ByVal buttons As MessageBoxButtons, _
@@ -527,10 +529,10 @@ Partial Public Class MessageDialogBox
 
     If cancelButtonIndex >= 0 Then
       MyBase.CancelButton = _buttonArray(cancelButtonIndex)
-      _cancelButtonIndex = cancelButtonIndex
+      _cancelButtonIndex = replyArray(cancelButtonIndex)
     End If
 
-    _abortButtonIndex = abortButtonIndex
+    _abortButtonIndex = replyArray(abortButtonIndex)
 
     ' Overwrites the index Tags that CreateButtons set.
     For i As Int32 = 0 To replyArray.GetUpperBound(0)

@@ -1,0 +1,17 @@
+Imports Solrato.S200.Control
+
+Public Class MessageDialogBoxTests
+
+    <Fact>
+    Public Sub AStandardBoxClosedWithoutAClickAnswersCancelOrNo()
+        ' The close box closes the dialog as Close does, without a button click.
+        Dim closer As New Timer() With {.Interval = 300}
+        AddHandler closer.Tick, Sub() Application.OpenForms.OfType(Of MessageDialogBox)().ToList().ForEach(Sub(box) box.Close())
+        closer.Start()
+        Dim okCancel As DialogResult = MessageDialogBox.MessageBox(Nothing, "Start standby?", MessageBoxButtons.OKCancel, MessageBoxIcon.Question)
+        Dim yesNo As DialogResult = MessageDialogBox.MessageBox(Nothing, "Save changes?", MessageBoxButtons.YesNo, MessageBoxIcon.Question)
+        closer.Dispose()
+        Assert.Equal({DialogResult.Cancel, DialogResult.No}, {okCancel, yesNo})
+    End Sub
+
+End Class
