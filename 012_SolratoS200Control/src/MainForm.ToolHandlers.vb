@@ -99,8 +99,9 @@ Partial Public Class MainForm
         ' The key is matched as a substring of the loaded menu paths, and Hashtable order is not
         ' defined, so the key should occur in only one path.
         Dim _displayToolKey As DictionaryEntry = GetLoadedToolKey(key)
-        ' The matched hashtable key is passed as sender in place of a menu item.
-        _dynamicallyLoadedToolsToolStripMenuItem_Click(_displayToolKey.Key, New EventArgs)
+        ' The matched hashtable key is passed as sender in place of a menu item. A key that no
+        ' loaded tool has starts nothing.
+        If _displayToolKey.Key IsNot Nothing Then _dynamicallyLoadedToolsToolStripMenuItem_Click(_displayToolKey.Key, New EventArgs)
     End Sub
     ''' <summary>
     ''' Invokes the normalize method
@@ -145,7 +146,7 @@ Partial Public Class MainForm
     ''' </summary>
     Public Sub Tools_Shutdown_Click(ByVal key As String)
         Dim _displayToolKey As DictionaryEntry = GetLoadedToolKey(key)
-        _dynamicallyLoadedToolsToolStripMenuItem_Click(_displayToolKey.Key, New EventArgs)
+        If _displayToolKey.Key IsNot Nothing Then _dynamicallyLoadedToolsToolStripMenuItem_Click(_displayToolKey.Key, New EventArgs)
     End Sub
 
     ''' <summary>
@@ -226,19 +227,19 @@ Partial Public Class MainForm
 
 #Region "Dynamic tool ToolStripMenuItem lookup"
     'searches for specified key in the _loadedMenuTools hashtable
-    ' returns the matching entry if found
+    ' returns the matching entry if found, else an empty entry
     Private Function GetLoadedToolKey(ByVal key As String) As DictionaryEntry
         ' Returns the first entry whose key contains the given text, in hashtable enumeration
-        ' order.
+        ' order, or an entry with no key when none does.
         Dim _menuKey As DictionaryEntry
         Dim iter As IDictionaryEnumerator = _loadedMenuTools.GetEnumerator()
         While iter.MoveNext
             _menuKey = CType(iter.Current, DictionaryEntry)
             If (_menuKey.Key.ToString.Contains(key)) Then
-                Exit While
+                Return _menuKey
             End If
         End While
-        Return _menuKey
+        Return Nothing
 
 
     End Function

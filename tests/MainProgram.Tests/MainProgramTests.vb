@@ -75,6 +75,13 @@ Public Class MainProgramTests
     End Sub
 
     <Fact>
+    Public Sub ToolsTabStartsNoToolForAKeyThatNoLoadedToolHas()
+        Dim asked As Integer = _session.Lines.IndexOf("unknownTool=No such tool")
+        Assert.True(asked > 0)
+        Assert.DoesNotContain(_session.Lines.Skip(asked), Function(line) line.StartsWith("refused=") OrElse line.StartsWith("exception="))
+    End Sub
+
+    <Fact>
     Public Sub ServiceLoginRefusesAWrongPasswordAndKeepsTheLevel()
         Assert.Single(_session.Values("serviceLogin"))
         Assert.Contains("password", _session.Values("serviceMessage").Single(), StringComparison.OrdinalIgnoreCase)

@@ -137,6 +137,9 @@ Public Module ProgramSession
             mainForm.BeginInvoke(New MethodInvoker(Sub()
                                                        tab.Tools_DesorbButton_Click("Desorb")
                                                        tab.Tools_Prime_Click("&Prime...")
+                                                       ' A key that no loaded tool has starts nothing.
+                                                       Console.WriteLine("unknownTool=No such tool")
+                                                       tab.Tools_Shutdown_Click("No such tool")
                                                        _noChip = "done"
                                                        tab.Tools_Insert_Chip_Click()
                                                    End Sub))
