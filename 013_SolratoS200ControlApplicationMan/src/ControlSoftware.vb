@@ -319,7 +319,7 @@ Public Class ControlSoftware
           Return Solrato.S200.Control.ApplicationManagement.State.InitializationFailed
 
         Case InstrumentManagement.ConnectionState.Offline
-          Return Solrato.S200.Control.ApplicationManagement.State.None
+          Return Solrato.S200.Control.ApplicationManagement.State.Offline
 
         Case InstrumentManagement.ConnectionState.READY
           Return Solrato.S200.Control.ApplicationManagement.State.Ready

@@ -3,8 +3,7 @@ Imports Solrato.Windows.Forms.ReportControl
 #Region "State Enumeration"
 
 ''' <summary>
-''' None and Offline share the value 2, so they cannot be separate Case branches. Which name
-''' ToString returns for 2 is not defined.
+''' Each state has a value of its own, so None and Offline can be separate Case branches.
 ''' </summary>
 Public Enum State
 
@@ -17,7 +16,7 @@ Public Enum State
     Undefined = 0
     Idle = 1
     None = 2
-    Offline = 2
+    Offline = 3
 
 #Region "Run Time State"
 

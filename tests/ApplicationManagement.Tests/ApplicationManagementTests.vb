@@ -86,4 +86,9 @@ Public Class ApplicationManagementTests
         Assert.DoesNotContain(lines.GetRange(lines.IndexOf("initialized"), lines.Count - lines.IndexOf("initialized")), Function(line) line.StartsWith("exception="))
     End Sub
 
+    <Fact>
+    Public Sub AnOfflineInstrumentReportsTheOfflineState()
+        Assert.Contains("instrumentState=Offline", Job.Run("offline", Nothing, 60))
+    End Sub
+
 End Class

@@ -18,6 +18,7 @@ Public Module Jobs
             Case "registry" : Registry()
             Case "mdl" : MdlMethod()
             Case "template" : Template()
+            Case "offline" : Offline()
         End Select
         Return 0
     End Function
@@ -37,6 +38,13 @@ Public Module Jobs
             Console.WriteLine("chip=" & chip.Name & ":" & chip.DisplayName)
         Next
         Console.WriteLine("maintenanceChip=" & ApplicationManager.PossibleChips.MaintenanceChip.Name)
+    End Sub
+
+    Private Sub Offline()
+        Dim manager As Solrato.S200.Control.InstrumentManagement.InstrumentManager = ConnectInstrument()
+        manager.DisconnectFromInstrument()
+        WaitUntil(Function() manager.InstrumentState.InstrumentConnectionState = Solrato.S200.Control.InstrumentManagement.ConnectionState.OFFLINE, 30)
+        Console.WriteLine("instrumentState=" & ControlSoftware.GetCurrentState(StateToFetch.InstrumentState).ToString)
     End Sub
 
     Private Sub MdlMethod()
