@@ -1135,7 +1135,7 @@ Public Class ConditionControl
         ' handle updates to display 
         Try
             _uiUpdateInProgress = True
-            Me._trueStabilizationPeriodTextBox.Text = CStr(_conditionReference.trueStabilizationPeriod)
+            Me._falseStabilizationPeriodTextBox.Text = CStr(_conditionReference.falseStabilizationPeriod)
             _uiUpdateInProgress = False
         Catch ex As Exception
             ExceptionManagement.ExceptionManager.Instance.ShowDialog(Me.ParentForm, ex)
@@ -1145,7 +1145,7 @@ Public Class ConditionControl
         ' handle updates to display 
         Try
             _uiUpdateInProgress = True
-            Me._falseStabilizationPeriodTextBox.Text = CStr(_conditionReference.falseStabilizationPeriod)
+            Me._trueStabilizationPeriodTextBox.Text = CStr(_conditionReference.trueStabilizationPeriod)
             _uiUpdateInProgress = False
         Catch ex As Exception
             ExceptionManagement.ExceptionManager.Instance.ShowDialog(Me.ParentForm, ex)

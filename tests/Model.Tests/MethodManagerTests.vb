@@ -137,4 +137,19 @@ Public Class MethodManagerTests
         Assert.False(MethodManager.Instance.VerifyMethod(message, VerificationMode.templateMode))
         Assert.Contains("A report point has a name that is missing or not valid.", message.ToString())
     End Sub
+
+    ''' <summary>The Condition command's panel (late bound) shows a false stabilization period that the model sets.</summary>
+    <Fact>
+    Public Sub ConditionPanelShowsAFalsePeriodSetInTheModel()
+        Dim classes = NewMethod()
+        Dim cycle As CycleAdapter = AddCycleInAssayStep("Conditioned")
+        Dim condition As Object = cycle.GetCommand(cycle.InsertCommand(classes("Condition")))
+        Using parent As New System.Windows.Forms.Panel
+            condition.ShowCommand(parent)
+            condition.falseStabilizationPeriod = 45
+
+            Assert.Equal("45", parent.Controls.Find("_falseStabilizationPeriodTextBox", True)(0).Text)
+            Assert.Equal("30", parent.Controls.Find("_trueStabilizationPeriodTextBox", True)(0).Text)
+        End Using
+    End Sub
 End Class
