@@ -307,6 +307,7 @@ Public Class ReportPointHandler
 
 				Case BiaEvent.EV_START
 					AddAnyReportPointsThatAreReady()
+					Exit Sub
 
 				Case BiaEvent.EV_INJECT_READY, BiaEvent.EV_INJECT_STOP
 					relativeEvent = RelativeEvents.InjectEnd

@@ -63,9 +63,14 @@ Public Module Jobs
             If Not control.AddCommandText(refused, message) Then Console.WriteLine("refused=" & refused & ":" & message)
         Next
 
-        ' The user injects once the first cycle's sensorgram is running.
+        ' The user injects once the first cycle's sensorgram is running; the instrument reports a
+        ' start (at 11 s) while the injection's report points still wait for its start.
         Pump(2)
-        RunCommand(control, "Inject R21 30")
+        control.AddCommandText("Inject R21 30", message)
+        WaitUntil(Function() Last(control).State = CommandStates.Running, 10)
+        _data.GetDataModifier().AddEvent(_data.GetDataReader().Cycles(0), Solrato.S200.SharedModules.BiaEvent.EV_START, 11, "")
+        WaitUntil(Function() Last(control).State = CommandStates.Ready OrElse Last(control).State = CommandStates.Bomb, 60)
+        Console.WriteLine("command=" & Last(control).CommandText & ":" & Last(control).State.ToString())
         Pump(3)
         RunCommand(control, "New Cycle 30 1,2")
         control.Pause()
@@ -87,6 +92,9 @@ Public Module Jobs
         Dim reader As DataReader = result.GetDataReader()
         Console.WriteLine("cycles=" & reader.Cycles.Count)
         PrintReportPoints(reader)
+        Dim injectStart As Double = reader.Cycles(0).CycleEvents.Cast(Of CycleEventItem)().First(Function(ev) ev.EventId = Solrato.S200.SharedModules.BiaEvent.EV_INJECT_START).Time
+        Dim baseline As ReportPointItem = CType(reader.GetCurves(New DataSelection("1"))(0), CurveItem).ReportPoints.Cast(Of ReportPointItem)().First(Function(point) point.Name = "Baseline_1")
+        Console.WriteLine("baselineBeforeInject=" & (injectStart - baseline.Time).ToString(Globalization.CultureInfo.InvariantCulture))
         result.CloseFile()
     End Sub
 

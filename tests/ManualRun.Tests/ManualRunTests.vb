@@ -33,6 +33,12 @@ Public Class ManualRunTests
         Assert.Empty(_job.Values("exception"))
     End Sub
 
+    ''' <summary>A start event before the injection starts leaves the report point taken 10 s before the injection where it is.</summary>
+    <Fact>
+    Public Sub AStartEventDoesNotTimeTheInjectionReportPoints()
+        Assert.Equal({"10"}, _job.Values("baselineBeforeInject"))
+    End Sub
+
     <Fact>
     Public Sub NewCycleStartsTheNextCycleThroughAppendLines()
         Assert.Contains("New Cycle 30 1,2:Ready", _job.Values("command"))
