@@ -542,7 +542,9 @@ Public Class SystemInitation
                     busy = True
                 End If
             Next
-        Loop While busy And deadLine < Now
+            Threading.Thread.Sleep(50)
+            Application.DoEvents()
+        Loop While busy And deadLine > Now
     End Sub
 
     ''' <summary>

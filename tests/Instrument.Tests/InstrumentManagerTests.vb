@@ -69,6 +69,13 @@ Public Class InstrumentManagerTests
         Assert.Equal({"IDLE"}, _session.Values("standbyStopped"))
     End Sub
 
+    ''' <summary>Disconnecting waits until the instrument processes it kills have ended and reported it.</summary>
+    <Fact>
+    Public Sub DisconnectReturnsOnceTheKilledProcessesHaveEnded()
+        Assert.NotEqual({"0"}, _session.Values("flowBeforeDisconnect"))
+        Assert.Equal({"0"}, _session.Values("flowAfterDisconnect"))
+    End Sub
+
     <Fact>
     Public Sub InstrumentErrorIsWordedFromTheErrorList()
         Dim message As String = Assert.Single(_session.Values("instrumentError"))

@@ -89,7 +89,10 @@ Public Module InstrumentSession
             manager.StopStandby()
             Console.WriteLine("standbyStopped=" & manager.InstrumentState.StandbyState.ToString())
         Finally
+            ' The state process reports its end (flow unknown, 0) before the disconnect returns.
+            Console.WriteLine("flowBeforeDisconnect=" & manager.InstrumentState.FlowRate)
             manager.DisconnectFromInstrument()
+            Console.WriteLine("flowAfterDisconnect=" & manager.InstrumentState.FlowRate)
             Directory.Delete(folder, True)
         End Try
         Return 0
