@@ -70,7 +70,7 @@ namespace Solrato.SignalProcessing.Filtering
 				if (value < 0) throw new ArgumentOutOfRangeException();
 				lock (Parameters)
 				{
-					Parameters.ShortFilterLenThreshold = value;
+					Parameters.ShortFilterThresholdFac = value;
 				}
 			}
 		}

@@ -31,6 +31,17 @@ Public Class FilteringTests
         Assert.True(Spread(output.Skip(50).Take(300)) < Spread(raw.Skip(50).Take(300)) / 2)
     End Sub
 
+    ''' <summary>
+    ''' The short filter factor for threshold estimation sets the estimation factor and leaves the short filter threshold as it was.
+    ''' </summary>
+    <Fact>
+    Public Sub ShortFilterFactorForThresholdEstimationSetsTheEstimationFactor()
+        Dim filter As New SensorgramFilter()
+        filter.ShortFilterFactorForThresholdEstimation = 3
+        Assert.Equal(3.0F, filter.GetConfigParameters()("ShortFilterThresholdFac"))
+        Assert.Equal(1.0F, filter.GetConfigParameters()("ShortFilterLenThreshold"))
+    End Sub
+
     Private Shared Function Spread(values As IEnumerable(Of Double)) As Double
         Dim mean = values.Average()
         Return System.Math.Sqrt(values.Sum(Function(v) (v - mean) * (v - mean)) / values.Count())
