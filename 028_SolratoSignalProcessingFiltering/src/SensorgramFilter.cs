@@ -25,7 +25,7 @@ namespace Solrato.SignalProcessing.Filtering
 		}
 
 		/// <summary>
-		/// This writes ShortFilterLenFac, the same field as ShortFilterLengthFactor.
+		/// This writes ShortFilterLenThreshold, the threshold GetShortFilterThreshold reads.
 		/// </summary>
 		public float ShortFilterThreshold
 		{
@@ -34,7 +34,7 @@ namespace Solrato.SignalProcessing.Filtering
 				if (value < 0) throw new ArgumentOutOfRangeException();
 				lock (Parameters)
 				{
-					Parameters.ShortFilterLenFac = value;
+					Parameters.ShortFilterLenThreshold = value;
 				}
 			}
 		}

@@ -42,6 +42,18 @@ Public Class FilteringTests
         Assert.Equal(1.0F, filter.GetConfigParameters()("ShortFilterLenThreshold"))
     End Sub
 
+    ''' <summary>
+    ''' The settings the run data's filter provider gives, length factor then threshold, both stay as set.
+    ''' </summary>
+    <Fact>
+    Public Sub ShortFilterThresholdKeepsTheLengthFactor()
+        Dim filter As New SensorgramFilter()
+        filter.ShortFilterLengthFactor = 20
+        filter.ShortFilterThreshold = 0.1F
+        Assert.Equal(20.0F, filter.GetConfigParameters()("ShortFilterLenFac"))
+        Assert.Equal(0.1F, filter.GetConfigParameters()("ShortFilterLenThreshold"))
+    End Sub
+
     Private Shared Function Spread(values As IEnumerable(Of Double)) As Double
         Dim mean = values.Average()
         Return System.Math.Sqrt(values.Sum(Function(v) (v - mean) * (v - mean)) / values.Count())
