@@ -209,10 +209,10 @@ Public Class ApplicationDataItem
                            ' "untitled".
                            currentBag = _data.GetOrCreateResultItem("untitled")
                         End If
-                        ' This counts headers seen so far. The first bag is therefore always
-                        ' read untyped, even when later headers make the rest typed. Example:
-                        ' "x=S5" stores "S5" in the first bag and "5" in any later bag.
-                        If bagsLoaded <= 1 Then
+                        ' This counts headers seen so far. Only entries before any header are
+                        ' read untyped; those under a header are typed. Example: "x=S5" stores
+                        ' "S5" before the first header and "5" under any header.
+                        If bagsLoaded < 1 Then
                            ' version 1.0
                            currentBag.GetOrCreateResultItem(line.Substring(0, pos), New Token(line.Substring(pos + 1)))
                         Else
