@@ -367,7 +367,7 @@ End Class
            Catch
                If Not _transactionWriter Is Nothing Then
                    _transactionWriter.Close()
-                   _transactionReader = Nothing
+                   _transactionWriter = Nothing
                End If
 
                If Not _transactionReader Is Nothing Then

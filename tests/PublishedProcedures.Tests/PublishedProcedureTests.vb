@@ -83,6 +83,16 @@ Partial Public Class PublishedProcedureTests
     End Sub
 
     <Fact>
+    Public Sub FailedOpenWithTheFileCheckedOutGivesUpTheWriter()
+        Dim fileName As String = Path.Combine(_folder, "Notes.bpp")
+        File.WriteAllText(fileName, "not a published procedure")
+        Dim procedure As New PublishedProcedureItem
+        procedure.GetExclusiveWriteAccess(fileName)
+        Assert.Throws(Of PublishedProcedureManagementException)(Sub() procedure.ReloadFile(True))
+        Assert.False(procedure.HasExclusiveAccess)
+    End Sub
+
+    <Fact>
     Public Sub LaterVersionWaitsForItsDateAndCancelEndsTheActiveOne()
         Dim procedure As New PublishedProcedureItem
         procedure.Open(PublishNewProcedure("Kinetics"), False)
