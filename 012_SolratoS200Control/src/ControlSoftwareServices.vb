@@ -905,12 +905,15 @@ Public Class ControlSoftwareServices
 			ByVal primeAfterDock As Boolean) As Boolean Implements IControlSoftware.InsertChip
 
 		Try
+			' The insert dialog opens only when no chip is docked. Otherwise this returns True, as
+			' EjectChip does without a docked chip.
 			If InstrumentManager.Instance.InstrumentState.ChipState = ChipState.UNDOCKED Then
 				If InsertChipDialogBox.DoModal(parentForm, requiredChipid) = DialogResult.OK Then
 					Return True
 				End If
 				Return False
 			End If
+			Return True
 		Catch ex As Exception
 			ExceptionDialogBox.ShowDialog(parentForm, ex)
 			Return False

@@ -60,6 +60,11 @@ Public Class MainProgramTests
     End Sub
 
     <Fact>
+    Public Sub InsertChipWithAChipDockedSucceeds()
+        Assert.Equal({"True"}, _session.Values("insertDocked"))
+    End Sub
+
+    <Fact>
     Public Sub ToolsPreferencesAsksAboutAMissingFolderAndShowsWhatItSaved()
         Assert.Equal({"Yes,No"}, _session.Values("folderQuestion"))
         Assert.Equal({"_foldersTabPage"}, _session.Values("preferencesPage"))

@@ -152,6 +152,8 @@ Public Module ProgramSession
         Console.WriteLine("menus=" & String.Join(",", mainForm.MainMenuStrip.Items.Cast(Of ToolStripItem)().Where(Function(item) item.Visible).Select(Function(item) item.Text.Replace("&", ""))))
         Console.WriteLine("toolbarButtons=" & Find(Of ToolStrip)(mainForm).First(Function(strip) strip.Name = "_mainToolStrip").Items.OfType(Of ToolStripButton)().Count(Function(button) button.Available))
         Console.WriteLine("startPanel=" & Find(Of UserControl)(mainForm).Any(Function(control) control.GetType().Name = "CreateMethodStartOptionsControl" AndAlso control.Visible))
+        ' What a tool's InsertChip command asks with the chip already docked.
+        Console.WriteLine("insertDocked=" & Solrato.S200.Control.ApplicationManagement.ControlSoftware.InsertChip(mainForm))
         For Each label As ToolStripItem In Find(Of StatusStrip)(mainForm).SelectMany(Function(strip) strip.Items.Cast(Of ToolStripItem)())
             If label.Visible AndAlso label.Text <> "" Then Console.WriteLine("status=" & label.Name & ":" & label.Text)
         Next
