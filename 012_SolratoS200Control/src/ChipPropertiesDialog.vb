@@ -139,10 +139,11 @@ Public Class ChipPropertiesDialog
                 ' column, 5 without.
                 .Grid.ColCount = GRIDCOLUMN_IMMOBRESFILE + gridOffset
                 ' One row per flow cell. Row 0 holds the headers, so data runs from row 1 to
-                ' Count.
-                .Grid.RowCount = chip.SpotInformations.Count
+                ' Count. A chip without a spot list gets no data rows.
+                Dim spots As SpotInformationItemCollection = If(chip.SpotInformations, New SpotInformationItemCollection(chip))
+                .Grid.RowCount = spots.Count
                 Dim row As Integer = 1
-                For Each spotInfo As SpotInformationItem In chip.SpotInformations
+                For Each spotInfo As SpotInformationItem In spots
                     .Grid(row, GRIDCOLUMN_NAME).Text = spotInfo.Name
                     .Grid(row, GRIDCOLUMN_IMMOBDATE).Text = spotInfo.ImmobilizationDate()
                     .Grid(row, GRIDCOLUMN_LIGANDLEVEL).Text = spotInfo.LigandLevel()
