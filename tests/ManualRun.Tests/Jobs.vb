@@ -66,11 +66,7 @@ Public Module Jobs
         ' The user injects once the first cycle's sensorgram is running; the instrument reports a
         ' start (at 11 s) while the injection's report points still wait for its start.
         Pump(2)
-        control.AddCommandText("Inject R21 30", message)
-        WaitUntil(Function() Last(control).State = CommandStates.Running, 10)
-        _data.GetDataModifier().AddEvent(_data.GetDataReader().Cycles(0), Solrato.S200.SharedModules.BiaEvent.EV_START, 11, "")
-        WaitUntil(Function() Last(control).State = CommandStates.Ready OrElse Last(control).State = CommandStates.Bomb, 60)
-        Console.WriteLine("command=" & Last(control).CommandText & ":" & Last(control).State.ToString())
+        RunCommand(control, "Inject R21 30", Sub() _data.GetDataModifier().AddEvent(_data.GetDataReader().Cycles(0), Solrato.S200.SharedModules.BiaEvent.EV_START, 11, ""))
         Pump(3)
         RunCommand(control, "New Cycle 30 1,2")
         control.Pause()
@@ -116,13 +112,18 @@ Public Module Jobs
     End Function
 
     ''' <summary>Adds a command line and waits until the command is done or failed.</summary>
-    Private Sub RunCommand(ByVal control As ManualRunControl, ByVal text As String)
+    ''' <param name="whileRunning">What happens once the command runs, or Nothing.</param>
+    Private Sub RunCommand(ByVal control As ManualRunControl, ByVal text As String, Optional ByVal whileRunning As Action = Nothing)
         Dim message As String = Nothing
         If Not control.AddCommandText(text, message) Then
             Console.WriteLine("exception=" & message)
             Return
         End If
         Dim command As CommandBase = Last(control)
+        If whileRunning IsNot Nothing Then
+            WaitUntil(Function() command.State = CommandStates.Running, 10)
+            whileRunning()
+        End If
         WaitUntil(Function() command.State = CommandStates.Ready OrElse command.State = CommandStates.Bomb, 60)
         Console.WriteLine("command=" & command.CommandText & ":" & command.State.ToString())
     End Sub
