@@ -85,7 +85,7 @@ Partial Public Class MessageDialogBox
           ByVal defaultButton As MessageBoxDefaultButton) As DialogResult
 
     Dim aDialogBox As New MessageDialogBox
-    Return aDialogBox.ShowMessageBox(owner, message, buttons, icon)
+    Return aDialogBox.ShowMessageBox(owner, message, buttons, icon, defaultButton)
 
   End Function
 

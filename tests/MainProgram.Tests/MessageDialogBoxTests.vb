@@ -14,4 +14,15 @@ Public Class MessageDialogBoxTests
         Assert.Equal({DialogResult.Cancel, DialogResult.No}, {okCancel, yesNo})
     End Sub
 
+    <Fact>
+    Public Sub AStandardBoxAnsweredWithEnterGivesTheDefaultButtonTheCallerChose()
+        ' Enter clicks the box's accept button.
+        Dim enter As New Timer() With {.Interval = 300}
+        AddHandler enter.Tick, Sub() Application.OpenForms.OfType(Of MessageDialogBox)().ToList().ForEach(Sub(box) box.AcceptButton.PerformClick())
+        enter.Start()
+        Dim reply As DialogResult = MessageDialogBox.MessageBox(Nothing, "Delete the cycle?", MessageBoxButtons.YesNo, MessageBoxIcon.Question, MessageBoxDefaultButton.Button2)
+        enter.Dispose()
+        Assert.Equal(DialogResult.No, reply)
+    End Sub
+
 End Class
