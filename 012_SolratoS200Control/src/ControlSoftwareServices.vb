@@ -787,7 +787,7 @@ Public Class ControlSoftwareServices
 					.UseShellExecute = True
 					.WorkingDirectory = System.IO.Path.GetDirectoryName(System.IO.Path.GetFullPath(S200Settings.ImportProgram))
 					.FileName = S200Settings.ImportProgram
-					.Arguments = file
+					.Arguments = """" & file & """"
 					.WindowStyle = ProcessWindowStyle.Normal
 					importProcess.Start()
 

@@ -123,8 +123,13 @@ Public Class MainProgramTests
     <Fact>
     Public Sub SampleImportStartsTheImportProgramInItsFolderAndWaitsForIt()
         ' The default import program, started in its own folder, ran until closed.
-        Assert.Matches("/Sample And Position Import.Solrato S200 Sample and Position Import\.exe \S+SampleImport\.xml, 1$", _programs.Session.Values("started").Last())
+        Assert.Matches("/Sample And Position Import.Solrato S200 Sample and Position Import\.exe /.+/SampleImport\.xml, 1$", _programs.Session.Values("started").Last())
         Assert.Equal({"True"}, _programs.Session.Values("import"))
+    End Sub
+
+    <Fact>
+    Public Sub SampleImportHandsTheImportProgramAFilePathWithSpacesAsOneArgument()
+        Assert.EndsWith("/Sample Import/SampleImport.xml", _programs.Session.Values("startedLastArgument").Last())
     End Sub
 
 End Class

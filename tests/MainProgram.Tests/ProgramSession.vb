@@ -219,7 +219,8 @@ Public Module ProgramSession
                 If Not CloseStartedProgram("DipCheck.exe", Directory.GetFiles(Path.GetTempPath(), "dip*.tmp").Length = 0) Then Return
                 _step = "import"
                 Solrato.S200.Control.S200Settings.ImportEnabled = True
-                Dim sampleFile As String = Path.Combine(Path.GetTempPath(), "SampleImport.xml")
+                ' A folder name with a space, as user temp folders often have.
+                Dim sampleFile As String = Path.Combine(Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), "Sample Import")).FullName, "SampleImport.xml")
                 File.Copy(Path.Combine(Application.StartupPath, "Samples", "PellaTec", "SampleImport.xml"), sampleFile)
                 mainForm.BeginInvoke(New MethodInvoker(Sub()
                                                            Console.WriteLine("import=" & Solrato.S200.Control.ApplicationManagement.ControlSoftware.ImportSamleInformation(sampleFile, mainForm))
@@ -233,7 +234,7 @@ Public Module ProgramSession
     ''' <summary>
     ''' Closes the program this session started whose command line names it, once it has run for 3
     ''' seconds and the condition holds, and prints "started=command line, 1" when its working folder
-    ''' holds it ("0" otherwise).
+    ''' holds it ("0" otherwise), then "startedLastArgument=" its last argument as the program got it.
     ''' </summary>
     Private Function CloseStartedProgram(ByVal program As String, ByVal condition As Boolean) As Boolean
         For Each folder As String In Directory.GetDirectories("/proc")
@@ -247,6 +248,7 @@ Public Module ProgramSession
             Dim started As Process = Process.GetProcessById(CInt(Path.GetFileName(folder)))
             If (Date.Now - started.StartTime).TotalSeconds < 3 OrElse Not condition Then Return False
             Console.WriteLine("started=" & commandLine & ", " & New DirectoryInfo(Path.Combine(folder, "cwd")).GetFiles(program).Length)
+            Console.WriteLine("startedLastArgument=" & File.ReadAllText(Path.Combine(folder, "cmdline")).TrimEnd(vbNullChar).Split(vbNullChar).Last())
             started.Kill()
             Return True
         Next
