@@ -22,4 +22,16 @@ Public Class MethodEstimateTests
             Assert.True(parser.TimeConsumption >= 170, parser.TimeConsumption.ToString())
         End Using
     End Sub
+
+    <Fact>
+    Public Sub EstimateOfAnAprogJoinsAnIndentedContinuationLine()
+        ' The continuation line is indented under its command; its "..." joins it to the WAIT.
+        Dim method As String = "DEFINE APROG pause" & vbLf & "  WAIT" & vbLf & "      ... 100" & vbLf & "END" & vbLf & vbLf &
+            "MAIN" & vbLf & "  APROG pause" & vbLf & "END" & vbLf
+
+        Using parser As New MethodParser()
+            parser.ParseMethod(method)
+            Assert.True(parser.TimeConsumption >= 100, parser.TimeConsumption.ToString())
+        End Using
+    End Sub
 End Class

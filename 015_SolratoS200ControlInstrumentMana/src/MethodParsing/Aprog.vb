@@ -344,9 +344,9 @@ Namespace MethodParsing
 
                 ' Concatenate lines if extended line syntax used
                 While i + 1 <= aProg.Length - 1 AndAlso aProg(i + 1).TrimStart().StartsWith(_IDENTIFIER_ROW_EXTENSION)
-                    ' The next line is appended without its first three characters, the length of
-                    ' "...". Incrementing i stops it being parsed again as a line of its own.
-                    line += aProg(i + 1).Substring(3)
+                    ' The next line is appended without its leading whitespace and "...". Incrementing
+                    ' i stops it being parsed again as a line of its own.
+                    line += aProg(i + 1).TrimStart().Substring(3)
                     i += 1
                 End While
 
