@@ -34,4 +34,17 @@ Public Class MethodEstimateTests
             Assert.True(parser.TimeConsumption >= 100, parser.TimeConsumption.ToString())
         End Using
     End Sub
+
+    <Fact>
+    Public Sub EstimateOfASensorgramIsNotTakenFromACycleOfAnotherProgramWithTheSameParameters()
+        Dim method As String =
+            "DEFINE APROG short" & vbLf & "  PARAM %t" & vbLf & "  WAIT %t" & vbLf & "END" & vbLf & vbLf &
+            "DEFINE APROG long" & vbLf & "  PARAM %t" & vbLf & "  WAIT %t" & vbLf & "  WAIT 500" & vbLf & "END" & vbLf & vbLf &
+            "MAIN" & vbLf & "  APROG short 10" & vbLf & "  SPROG long 10" & vbLf & "END" & vbLf
+
+        Using parser As New MethodParser()
+            parser.ParseMethod(method)
+            Assert.True(parser.TimeConsumption >= 520, parser.TimeConsumption.ToString())
+        End Using
+    End Sub
 End Class

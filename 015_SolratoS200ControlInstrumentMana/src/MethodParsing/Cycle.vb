@@ -40,6 +40,12 @@ Namespace MethodParsing
             End Get
         End Property
 
+        Public ReadOnly Property AProg() As Aprog
+            Get
+                Return _aProg
+            End Get
+        End Property
+
         Public ReadOnly Property LastFlowRate() As Integer
             Get
                 Return _lastFlowRate

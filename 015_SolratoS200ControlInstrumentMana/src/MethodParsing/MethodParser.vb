@@ -472,9 +472,9 @@ Namespace MethodParsing
                         End If
 
                         ' Check if has already run an identical cycle or sensorgram.
-                        If FindIdenticalCycle(aprogParameters, identicalCycle) Then
-                            ' An SPROG call whose parameters match an earlier cycle is cloned from
-                            ' that cycle instead of being built from its template.
+                        If FindIdenticalCycle(currentAprog, aprogParameters, identicalCycle) Then
+                            ' An SPROG call whose program and parameters match an earlier cycle is
+                            ' cloned from that cycle instead of being built from its template.
                             currentRunItem = identicalCycle.Clone(line, runningIndex, aprogParameters)
                         Else
                             ' Create cycle instance from the template in Aprog and this method.
@@ -637,15 +637,15 @@ Namespace MethodParsing
         End Sub
 
         ''' <summary>
-        ''' Returns the first earlier Cycle in the run list whose parameters CompareStringLists
-        ''' treats as equal.
+        ''' Returns the first earlier Cycle in the run list of the same AProg whose parameters
+        ''' CompareStringLists treats as equal.
         ''' </summary>
-        Private Function FindIdenticalCycle(ByVal AProgParameters As ArrayList, ByRef identicalCycle As Cycle) As Boolean
+        Private Function FindIdenticalCycle(ByVal aprog As Aprog, ByVal AProgParameters As ArrayList, ByRef identicalCycle As Cycle) As Boolean
 
             For Each item As RunItem In _runList
                 If item.GetType().Equals(GetType(Cycle)) Then
                     Dim foundCycle As Cycle = CType(item, Cycle)
-                    If CompareStringLists(AProgParameters, foundCycle.ParameterList) Then
+                    If foundCycle.AProg Is aprog AndAlso CompareStringLists(AProgParameters, foundCycle.ParameterList) Then
                         identicalCycle = foundCycle
                         Return True
                     End If
