@@ -246,6 +246,7 @@ Public Class SystemInitation
         If Me._exceptionCollection.Count > 0 AndAlso DefaultSettings.CheckStartupErrors Then
             RaiseEvent InitiationIssuesEvent(Me, New InitiationIssuesEventArgs(_exceptionCollection))
         End If
+        Me._exceptionCollection.Clear()
         Me._connectionState = InstrumentConnectionState.Ready
         InstrumentManager.Instance.State.InstrumentState = ConnectionState.READY
         InstrumentManager.Instance.State.LEDState = LEDState.LED_OFF

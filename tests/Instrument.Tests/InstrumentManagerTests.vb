@@ -82,4 +82,26 @@ Public Class InstrumentManagerTests
         Assert.Contains("[082:002]", message)
         Assert.Contains("No chip is docked.", message)
     End Sub
+    ''' <summary>
+    ''' With a custom command whose supplier is missing, each connection reports that error once, and a
+    ''' reconnect stays connected (the job runs from a copy of bin/ whose cmd.ini names the supplier).
+    ''' </summary>
+    <Fact>
+    Public Sub ReconnectReportsTheCustomCommandErrorOnceAndStaysConnected()
+        Dim bin As String = IO.Path.GetDirectoryName(GetType(Job).Assembly.Location)
+        Dim folder As String = IO.Path.Combine(IO.Path.GetTempPath(), "Reconnect" & Guid.NewGuid().ToString("N"))
+        For Each name As String In IO.Directory.GetFiles(bin, "*", IO.SearchOption.AllDirectories)
+            IO.Directory.CreateDirectory(IO.Path.GetDirectoryName(folder & name.Substring(bin.Length)))
+            IO.File.Copy(name, folder & name.Substring(bin.Length))
+        Next
+        Dim cmdIni As String = IO.Path.Combine(folder, "System", "cmd.ini")
+        IO.File.WriteAllText(cmdIni, IO.File.ReadAllText(cmdIni).Replace("[Custom Commands]", "[Custom Commands]" & vbCrLf & "MYCMD=Missing;Missing.Supplier"))
+        Try
+            Dim job As New Job("reconnect", "20", 240, Nothing, IO.Path.Combine(folder, IO.Path.GetFileName(GetType(Job).Assembly.Location)))
+            Assert.Equal({"READY", "READY"}, job.Values("connection"))
+            Assert.Equal(2, job.Values("initiationIssue").Count)
+        Finally
+            IO.Directory.Delete(folder, True)
+        End Try
+    End Sub
 End Class

@@ -35,6 +35,7 @@ Public Module InstrumentSession
                                                  Next
                                              End Sub
         AddHandler manager.RunReady, Sub(sender, e) runReady = e
+        If args.Length > 0 AndAlso args(0) = "reconnect" Then Return Reconnect(manager)
 
         ConnectInstrument()
         Console.WriteLine("instrumentType=" & manager.InstrumentConfiguration.InstrumentType)
@@ -95,6 +96,15 @@ Public Module InstrumentSession
             Console.WriteLine("flowAfterDisconnect=" & manager.InstrumentState.FlowRate)
             Directory.Delete(folder, True)
         End Try
+        Return 0
+    End Function
+
+    ''' <summary>Connects, disconnects and connects again, as a user reconnects the instrument.</summary>
+    Private Function Reconnect(ByVal manager As InstrumentManager) As Integer
+        ConnectInstrument()
+        manager.DisconnectFromInstrument()
+        ConnectInstrument()
+        manager.DisconnectFromInstrument()
         Return 0
     End Function
 

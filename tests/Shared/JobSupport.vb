@@ -16,8 +16,9 @@ Public Class Job
     ''' <param name="speed">S200_INSTRUMENT_SPEED for the simulated instrument, or Nothing.</param>
     ''' <param name="tempFolder">The job's temp folder, where the simulated instrument keeps its state per
     ''' port; Nothing gives it a new one, an instrument of its own.</param>
-    Public Sub New(ByVal arguments As String, ByVal speed As String, ByVal seconds As Integer, Optional ByVal tempFolder As String = Nothing)
-        Dim program As String = GetType(Job).Assembly.Location
+    ''' <param name="program">The test assembly to start, or Nothing for this one in bin/.</param>
+    Public Sub New(ByVal arguments As String, ByVal speed As String, ByVal seconds As Integer, Optional ByVal tempFolder As String = Nothing, Optional ByVal program As String = Nothing)
+        program = If(program, GetType(Job).Assembly.Location)
         Dim start As New ProcessStartInfo("mono", """" & program & """ " & arguments) With {
             .UseShellExecute = False, .RedirectStandardOutput = True, .WorkingDirectory = Path.GetDirectoryName(program)}
         start.EnvironmentVariables("MONO_IOMAP") = "all"
