@@ -169,8 +169,8 @@ End Class
        End Function
 
        ''' <summary>
-       ''' BDE failures come back as a nonzero return code. Other exceptions close the file, undo
-       ''' the transaction and are rethrown.
+       ''' BDE failures come back as a nonzero return code, other exceptions are rethrown; either
+       ''' way the file is closed and the transaction undone.
        ''' </summary>
        Private Function DoFileSave() As Integer
 
@@ -258,6 +258,15 @@ End Class
                _transactionWriter.EndTransaction(TransactionEndTypes.AbortTransaction)
 
                Throw
+           Finally
+               ' A nonzero BDE result, returned from inside the version loop too, closes the file
+               ' and undoes the transaction as an exception does.
+               If returnValue <> 0 Then
+                   If fileGroup <> 0 Then
+                       dStgFileClose(fileGroup)
+                   End If
+                   _transactionWriter.EndTransaction(TransactionEndTypes.AbortTransaction)
+               End If
            End Try
            Return returnValue
        End Function
