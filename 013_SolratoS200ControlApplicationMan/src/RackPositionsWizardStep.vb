@@ -2125,6 +2125,7 @@ Friend Class RackPositionsWizardStep
             BagIO(BagIODirection.ToBag)
             _wizardService.SaveTemplate(Me)
         Catch ex As Exception
+            ControlSoftware.ShowExceptionMessage(Me, ex)
         End Try
     End Sub
 
