@@ -461,9 +461,9 @@ Public Class PositionGenerator
             'Add column for GID, Sort by, Max repl dev/CV etc
             keyString = ""
             If Not posItem.UserDefinedColums Is Nothing Then
+                concSortKeyFound = False
                 For ix = 0 To posItem.UserDefinedColums.Count - 1
 
-                    concSortKeyFound = False
                     If Not posItem.UserDefinedColums.Item(ix).Value Is Nothing Then
                         userDefinedColValue = posItem.UserDefinedColums.Item(ix).Value.ToString
                     Else

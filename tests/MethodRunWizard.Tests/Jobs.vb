@@ -26,6 +26,14 @@ Public Module Jobs
         Select Case args(0)
             Case "builder" : Builder()
             Case "positions" : Positions()
+            Case "concsort"
+                RunWizard(New WizardService(ApplicationManager.Wizards.GetWizard("methodRunWizard")), _
+                          New KeyValuePair(Of String, UserStep)("MainForm", AddressOf RunConcentrationMethod), _
+                          New KeyValuePair(Of String, UserStep)("RunSetUp", AddressOf ChooseFlowPath), _
+                          New KeyValuePair(Of String, UserStep)("EnterRunVariablesForm", AddressOf PressNext), _
+                          New KeyValuePair(Of String, UserStep)("CycleRunList", AddressOf PressNext), _
+                          New KeyValuePair(Of String, UserStep)("SystemPreparationWizardStep", AddressOf PressNext), _
+                          New KeyValuePair(Of String, UserStep)("RackPositionsWizardStep", AddressOf ShowRegionSortKeys))
             Case "cycletypes" : RunWizard(New WizardService(ApplicationManager.Wizards.GetWizard("methodRunWizard")), New KeyValuePair(Of String, UserStep)("MainForm", AddressOf NewCycleType))
             Case "variables"
                 RunWizard(New WizardService(ApplicationManager.Wizards.GetWizard("methodRunWizard")), _
@@ -165,6 +173,47 @@ Public Module Jobs
             table.UpdateVariableValue(row, CStr(table.CreateFields().Cast(Of DictionaryEntry)().First(Function(field) table.IsUserDefined(CStr(field.Key))).Key), "Sample " & (row + 1))
         Next
         Click(form, "_runButton")
+        Return True
+    End Function
+
+    ''' <summary>
+    ''' The new method's editor: a sample cycle whose Sample command has the Conc and MW columns, two
+    ''' cycles of the same sample at two concentrations, then Run.
+    ''' </summary>
+    Private Function RunConcentrationMethod(ByVal form As Form) As Boolean
+        Dim manager As MethodManager = MethodManager.Instance
+        Dim cycle As CycleAdapter = manager.FetchCycleAdapter(CStr(manager.FetchAllCycles().Item(0).Key))
+        Dim sample As Object = cycle.GetCommand(cycle.InsertCommand(MethodManager.GetAvailableCommands().Cast(Of AvailableCommandInformation)().First(Function(command) command.CommandName = "Sample").CommandClassName))
+        sample.AddPredefinedColumns("concentration")
+        sample.AddPredefinedColumns("molecularWeight")
+        Dim sampleStep As String = CStr(manager.FetchAllBlocks().Item(0).Key)
+        manager.FetchBlockAdapter(sampleStep).BlockType = "Sample"
+        manager.ConnectBlockToCycle(sampleStep, cycle.CycleId, New System.Text.StringBuilder)
+        Dim table As CycleDataTableAdapter = manager.FetchBlockAdapter(sampleStep).GetCycleDataTableAdapter()
+        EnterVariablesAtRunSetup(table)
+        For row As Integer = 0 To 1
+            table.AddRow()
+            For Each field As DictionaryEntry In table.CreateFields()
+                If table.IsUserDefined(CStr(field.Key)) Then
+                    table.UpdateVariableValue(row, CStr(field.Key), If(CStr(field.Key).Contains("conc"), CStr(5 - 4 * row), If(CStr(field.Key).Contains("mw"), "150", "Analyte")))
+                End If
+            Next
+        Next
+        Click(form, "_runButton")
+        Return True
+    End Function
+
+    ''' <summary>The rack positions step: the second sort key of each region and the positions, then Close.</summary>
+    Private Function ShowRegionSortKeys(ByVal form As Form) As Boolean
+        Dim method As Solrato.S200.Control.ApplicationManagement.Mdl.MDLMethod = CType(form.GetType().GetField("_mdlMethod", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(form), Solrato.S200.Control.ApplicationManagement.Mdl.MDLMethod)
+        For Each region As Solrato.S200.Control.ApplicationManagement.Mdl.MDLMethodPositionRegion In method.Regions
+            Console.WriteLine("sort=" & region.Name & "|" & region(1).PropertyName)
+        Next
+        Dim grid As Syncfusion.Windows.Forms.Grid.GridControl = FindControl(Of Syncfusion.Windows.Forms.Grid.GridControl)(form)
+        For row As Integer = 1 To grid.RowCount
+            Console.WriteLine("position=" & String.Join("|", From col As Integer In Enumerable.Range(1, grid.ColCount) Select grid(row, col).Text))
+        Next
+        Click(form, "_closeButton")
         Return True
     End Function
 

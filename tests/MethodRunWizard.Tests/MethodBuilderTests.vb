@@ -57,6 +57,17 @@ Public Class MethodBuilderTests
     End Sub
 
     <Fact>
+    Public Sub SamplesWithAConcentrationColumnFollowedByAnotherColumnArePlacedByConcentration()
+        Dim lines As List(Of String) = Job.Run("concsort", Nothing, 60)
+        Dim all As String = String.Join(vbLf, lines)
+        ' The concentration is the sample region's second sort key, so the lower concentration of the
+        ' same sample takes the region's first vial (filled from the bottom right).
+        Assert.True(lines.Contains("sort=Sample|Sample 1 Conc (nM)"), all)
+        Assert.True(lines.Contains("position=R1 H12|60|Analyte|Sample|1|150"), all)
+        Assert.True(lines.Contains("position=R1 G12|60|Analyte|Sample|5|150"), all)
+    End Sub
+
+    <Fact>
     Public Sub ANewCycleTypeTakesTheCommandsInsertedIntoIt()
         Dim lines As List(Of String) = Job.Run("cycletypes", Nothing, 60)
         Dim all As String = String.Join(vbLf, lines)
