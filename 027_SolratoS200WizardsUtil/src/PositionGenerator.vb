@@ -434,7 +434,7 @@ Public Class PositionGenerator
                     ' The first line is the vial. Each following line holds a parameter key
                     ' and value separated by "!", and each line needs a "!" or reading index 1
                     ' fails.
-                    positionArrayVial = posItem.solution.Split(Environment.NewLine)
+                    positionArrayVial = posItem.solution.Split(New String() {Environment.NewLine}, StringSplitOptions.None)
                     ' Properties can only be attached once the position variable exists, so
                     ' the variable is added before the parameter lines are read. The volume
                     ' passed is volume plus overfill, e.g. 100 + 20 gives 120.
