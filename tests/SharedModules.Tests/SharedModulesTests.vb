@@ -134,6 +134,7 @@ Public Class SharedModulesTests
             Dim sheet As ExcelWorkSheet = book.CreateWorkSheet("Sensorgram")
             sheet.InsertTextRow("File:", "run1.blr")
             sheet.InsertBDataCurve(curve)
+            sheet.InsertBDataCurve(curve, "2", "Fc 2", New ExcelCell(10, 5))
             sheet.AutoFitColumns()
             book.Save(file)
             Using stream As FileStream = System.IO.File.OpenRead(file)
@@ -145,6 +146,10 @@ Public Class SharedModulesTests
                 Assert.Equal("Response [RU]", s.GetRow(3).GetCell(1).StringCellValue)
                 Assert.Equal(1.5, s.GetRow(6).GetCell(0).NumericCellValue)
                 Assert.Equal(110.5, s.GetRow(5).GetCell(1).NumericCellValue)
+                ' A curve given a destination cell is written there, not at the cursor.
+                Assert.Equal("Cycle number:", s.GetRow(9).GetCell(4).StringCellValue)
+                Assert.Equal("Fc 2", s.GetRow(10).GetCell(5).StringCellValue)
+                Assert.Equal(120.0, s.GetRow(14).GetCell(5).NumericCellValue)
             End Using
         Finally
             book.Close()

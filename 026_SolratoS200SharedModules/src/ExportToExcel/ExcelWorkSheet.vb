@@ -341,9 +341,10 @@ Public Class ExcelWorkSheet
     End Sub
 
     ''' <summary>
-    ''' Writes a two-column block at the cursor: cycle and curve labels, a header row, then times on
-    ''' the left and responses on the right, starting at the fourth row. The row stays the same and
-    ''' the column moves two to the right, so successive curves end up side by side.
+    ''' Writes a two-column block at the destination cell: cycle and curve labels, a header row, then
+    ''' times on the left and responses on the right, starting at the fourth row. The cursor moves to
+    ''' two columns right of the destination unless it is already further ahead, so successive
+    ''' curves written at the cursor end up side by side.
     ''' </summary>
     Public Sub InsertBDataCurve(ByVal bdataCurveHandle As Integer, ByVal cycleName As String, ByVal curveName As String, _
                                 ByVal destinationLocation As ExcelCell)
@@ -351,18 +352,18 @@ Public Class ExcelWorkSheet
         Dim yValues As Double() = Nothing
         Me.GetArrays(bdataCurveHandle, xValues, yValues)
 
-        Me._myWorkSheet.Item(Me._currentRow, Me._currentColumn).Value2 = "Cycle number:"
-        Me._myWorkSheet.Item(Me._currentRow, Me._currentColumn + 1).Value2 = cycleName
-        Me._myWorkSheet.Item(Me._currentRow + 1, Me._currentColumn).Value2 = "Curve name:"
-        Me._myWorkSheet.Item(Me._currentRow + 1, Me._currentColumn + 1).Value2 = curveName
-        Me._myWorkSheet.Item(Me._currentRow + 2, Me._currentColumn).Value2 = "Time [s]"
-        Me._myWorkSheet.Item(Me._currentRow + 2, Me._currentColumn + 1).Value2 = "Response [RU]"
+        Me._myWorkSheet.Item(destinationLocation.RowIndex, destinationLocation.ColumnIndex).Value2 = "Cycle number:"
+        Me._myWorkSheet.Item(destinationLocation.RowIndex, destinationLocation.ColumnIndex + 1).Value2 = cycleName
+        Me._myWorkSheet.Item(destinationLocation.RowIndex + 1, destinationLocation.ColumnIndex).Value2 = "Curve name:"
+        Me._myWorkSheet.Item(destinationLocation.RowIndex + 1, destinationLocation.ColumnIndex + 1).Value2 = curveName
+        Me._myWorkSheet.Item(destinationLocation.RowIndex + 2, destinationLocation.ColumnIndex).Value2 = "Time [s]"
+        Me._myWorkSheet.Item(destinationLocation.RowIndex + 2, destinationLocation.ColumnIndex + 1).Value2 = "Response [RU]"
 
         ' True makes ImportArray write the values down a column.
-        Me._myWorkSheet.ImportArray(xValues, Me._currentRow + 3, Me._currentColumn, True)
-        Me._myWorkSheet.ImportArray(yValues, (Me._currentRow + 3), (Me._currentColumn + 1), True)
+        Me._myWorkSheet.ImportArray(xValues, destinationLocation.RowIndex + 3, destinationLocation.ColumnIndex, True)
+        Me._myWorkSheet.ImportArray(yValues, (destinationLocation.RowIndex + 3), (destinationLocation.ColumnIndex + 1), True)
 
-        _currentColumn += 2
+        SetCurrentCell(destinationLocation.RowIndex, destinationLocation.ColumnIndex + 2)
     End Sub
 
     ''' <summary>
