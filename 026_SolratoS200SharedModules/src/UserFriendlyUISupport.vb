@@ -231,8 +231,9 @@ Public Class SaveFileDialogAPI
                     'remember current directory                                   
                     savedDirectoryPath = Directory.GetCurrentDirectory()
                     'Set the current directory to initial directory, need to do this because of Save_button, otherwise
-                    'the dialogbox will accept anything(it is using 'current directoy')
-                    Directory.SetCurrentDirectory(usePropertiesFrom.InitialDirectory)
+                    'the dialogbox will accept anything(it is using 'current directoy').
+                    'An empty or missing initial directory leaves the current directory as it is.
+                    If Directory.Exists(usePropertiesFrom.InitialDirectory) Then Directory.SetCurrentDirectory(usePropertiesFrom.InitialDirectory)
 
                 End With
 

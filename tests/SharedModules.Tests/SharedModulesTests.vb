@@ -162,6 +162,25 @@ Public Class SharedModulesTests
     End Sub
 
     <Fact>
+    Public Sub SaveFileDialogAPI_ShowsTheDialogWhenTheInitialDirectoryIsEmptyOrMissing()
+        Dim current As String = Directory.GetCurrentDirectory()
+        ' The user cancels the dialog as soon as it shows.
+        Using parent As New Form, closer As New System.Windows.Forms.Timer With {.Interval = 200}
+            AddHandler closer.Tick, Sub()
+                                        Dim shown As Form = Application.OpenForms(Application.OpenForms.Count - 1)
+                                        If shown IsNot parent AndAlso shown.Visible Then shown.DialogResult = DialogResult.Cancel
+                                    End Sub
+            closer.Start()
+            For Each initialDirectory As String In {"", Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N"))}
+                Using dialog As New SaveFileDialog With {.InitialDirectory = initialDirectory}
+                    Assert.Equal(DialogResult.Cancel, New SaveFileDialogAPI().ShowDialog(parent, dialog))
+                End Using
+                Assert.Equal(current, Directory.GetCurrentDirectory())
+            Next
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub LicenseAgreementDialog_ShowsTheAgreementAndAcceptsOnlyAfterTheTermsAreTicked()
         Using dialog As New LicenseAgreementDialog(True, "Solrato S200 Control Software")
             Dim label = dialog.Controls.Find("_licenseAgreementLabel", True)(0)
