@@ -134,7 +134,7 @@ Public Class A100MethodSettingsView
 
         With wrapper
 
-            GridWrapper.CreateBaseStyle("StaticCell")
+            .CreateBaseStyle("StaticCell")
             .SetBaseStyleBackColor("StaticCell", Color.White)
             .SetBaseStyleTextColor("StaticCell", Color.Black)
             .SetBaseStyleAutosize("StaticCell", True)
@@ -144,7 +144,7 @@ Public Class A100MethodSettingsView
 
             .SetBaseStyleCellBorders("StaticCell", Syncfusion.Windows.Forms.Grid.GridBorderStyle.Solid)
 
-            GridWrapper.CreateBaseStyle("EditCell")
+            .CreateBaseStyle("EditCell")
             .SetBaseStyleCellType("EditCell", GridCellType.textBoxCell)
             .SetBaseStyleEnabled("EditCell", True)
             .SetBaseStyleCellBorders("EditCell", CType(6, Syncfusion.Windows.Forms.Grid.GridBorderStyle))

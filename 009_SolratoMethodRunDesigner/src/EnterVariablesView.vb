@@ -693,7 +693,7 @@ Public Class EnterVariablesView
         gridWrapperItem.SetBaseStyleReadOnly("Header", True)
 
         With gridWrapperItem
-            GridWrapper.CreateBaseStyle(STATIC_STYLE)
+            .CreateBaseStyle(STATIC_STYLE)
             .SetBaseStyleBackColor(STATIC_STYLE, Color.White)
             .SetBaseStyleTextColor(STATIC_STYLE, Color.Black)
             .SetBaseStyleAutosize(STATIC_STYLE, True)
@@ -703,7 +703,7 @@ Public Class EnterVariablesView
             .SetBaseStyleCellBorders(STATIC_STYLE, GridBorderStyle.None)
             .SetBaseStyleCellType(STATIC_STYLE, GridCellType.staticCell)
 
-            GridWrapper.CreateBaseStyle(VARIABLE_CHECKBOX_STYLE)
+            .CreateBaseStyle(VARIABLE_CHECKBOX_STYLE)
             .SetBaseStyleCellType(VARIABLE_CHECKBOX_STYLE, GridCellType.checkBoxCell)
             .SetBaseStyleEnabled(VARIABLE_CHECKBOX_STYLE, True)
             .SetBaseStyleReadOnly(VARIABLE_CHECKBOX_STYLE, False)
@@ -712,14 +712,14 @@ Public Class EnterVariablesView
             .SetBaseStyleCheckBoxDefaultValue(VARIABLE_CHECKBOX_STYLE, _FALSE)
             .SetBaseStyleHorizontalAlignment(VARIABLE_CHECKBOX_STYLE, GridHorizontalAlignment.Right)
 
-            GridWrapper.CreateBaseStyle(DISABLED_VARIABLE_CHECKBOX_STYLE)
+            .CreateBaseStyle(DISABLED_VARIABLE_CHECKBOX_STYLE)
             .SetBaseStyleCellType(DISABLED_VARIABLE_CHECKBOX_STYLE, GridCellType.checkBoxCell)
             .SetBaseStyleEnabled(DISABLED_VARIABLE_CHECKBOX_STYLE, False)
             .SetBaseStyleReadOnly(DISABLED_VARIABLE_CHECKBOX_STYLE, True)
             .SetBaseStyleCheckBoxTristate(DISABLED_VARIABLE_CHECKBOX_STYLE, False)
             .SetBaseStyleVerticalAlignment(DISABLED_VARIABLE_CHECKBOX_STYLE, GridVerticalAlignment.Middle)
 
-            GridWrapper.CreateBaseStyle(VARIABLE_TEXTBOX_STYLE)
+            .CreateBaseStyle(VARIABLE_TEXTBOX_STYLE)
             .SetBaseStyleCellType(VARIABLE_TEXTBOX_STYLE, GridCellType.textBoxCell)
             .SetBaseStyleEnabled(VARIABLE_TEXTBOX_STYLE, True)
             .SetBaseStyleBackColor(VARIABLE_TEXTBOX_STYLE, Color.LightYellow)

@@ -348,9 +348,8 @@ Public Class GridWrapper
         End If
     End Sub
 
-    Public Shared Sub CreateBaseStyle(ByVal baseStyleName As String)
-        Using gb As GridBaseStyle = New GridBaseStyle(baseStyleName, False)
-        End Using
+    Public Sub CreateBaseStyle(ByVal baseStyleName As String)
+        _grid.BaseStylesMap.Add(New GridBaseStyle(baseStyleName, False))
     End Sub
 
     ''' <summary>

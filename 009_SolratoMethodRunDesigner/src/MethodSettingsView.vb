@@ -218,7 +218,7 @@ Public Class MethodSettingsView
         Dim g As GridControl = _genericSettingsGridControl
         Dim gw As New GridWrapper(g)
         With gw
-            GridWrapper.CreateBaseStyle("StaticCell")
+            .CreateBaseStyle("StaticCell")
             .SetBaseStyleBackColor("StaticCell", Color.White)
             .SetBaseStyleTextColor("StaticCell", Color.Black)
             .SetBaseStyleAutosize("StaticCell", True)
@@ -227,7 +227,7 @@ Public Class MethodSettingsView
             .SetBaseStyleEnabled("StaticCell", False)
             .SetBaseStyleCellBorders("StaticCell", CType(7, GridBorderStyle))
 
-            GridWrapper.CreateBaseStyle("EditCell")
+            .CreateBaseStyle("EditCell")
             .SetBaseStyleCellType("EditCell", GridCellType.textBoxCell)
             .SetBaseStyleEnabled("EditCell", True)
             .SetBaseStyleCellBorders("EditCell", CType(7, GridBorderStyle))

@@ -460,7 +460,7 @@ Public Class MethodVariablesView
 
         Dim standardStaticFieldWrapper As GridWrapper = gridWrapperItem
 
-        GridWrapper.CreateBaseStyle(STATIC_STYLE)
+        standardStaticFieldWrapper.CreateBaseStyle(STATIC_STYLE)
         standardStaticFieldWrapper.SetBaseStyleBackColor(STATIC_STYLE, Color.White)
         standardStaticFieldWrapper.SetBaseStyleTextColor(STATIC_STYLE, Color.Black)
         standardStaticFieldWrapper.SetBaseStyleAutosize(STATIC_STYLE, True)
@@ -471,7 +471,7 @@ Public Class MethodVariablesView
         standardStaticFieldWrapper.SetBaseStyleCellType(STATIC_STYLE, GridCellType.staticCell)
 
         'Setup a base grid style for a checkbox cell that is enabled and editable
-        GridWrapper.CreateBaseStyle(VARIABLE_CHECKBOX_STYLE)
+        standardStaticFieldWrapper.CreateBaseStyle(VARIABLE_CHECKBOX_STYLE)
         standardStaticFieldWrapper.SetBaseStyleCellType(VARIABLE_CHECKBOX_STYLE, GridCellType.checkBoxCell)
         standardStaticFieldWrapper.SetBaseStyleEnabled(VARIABLE_CHECKBOX_STYLE, True) 'allow editing
         standardStaticFieldWrapper.SetBaseStyleReadOnly(VARIABLE_CHECKBOX_STYLE, False)
@@ -481,14 +481,14 @@ Public Class MethodVariablesView
         standardStaticFieldWrapper.SetBaseStyleHorizontalAlignment(VARIABLE_CHECKBOX_STYLE, GridHorizontalAlignment.Center)
 
         'Setup a base grid style for a checkbox cell that is disabled and not editable
-        GridWrapper.CreateBaseStyle(DISABLED_VARIABLE_CHECKBOX_STYLE)
+        standardStaticFieldWrapper.CreateBaseStyle(DISABLED_VARIABLE_CHECKBOX_STYLE)
         standardStaticFieldWrapper.SetBaseStyleCellType(DISABLED_VARIABLE_CHECKBOX_STYLE, GridCellType.checkBoxCell)
         standardStaticFieldWrapper.SetBaseStyleEnabled(DISABLED_VARIABLE_CHECKBOX_STYLE, False) 'ignore editing state
         standardStaticFieldWrapper.SetBaseStyleReadOnly(DISABLED_VARIABLE_CHECKBOX_STYLE, True)
         standardStaticFieldWrapper.SetBaseStyleCheckBoxTristate(DISABLED_VARIABLE_CHECKBOX_STYLE, False)
         standardStaticFieldWrapper.SetBaseStyleVerticalAlignment(DISABLED_VARIABLE_CHECKBOX_STYLE, GridVerticalAlignment.Middle)
 
-        GridWrapper.CreateBaseStyle(VARIABLE_TEXTBOX_STYLE)
+        standardStaticFieldWrapper.CreateBaseStyle(VARIABLE_TEXTBOX_STYLE)
         standardStaticFieldWrapper.SetBaseStyleCellType(VARIABLE_TEXTBOX_STYLE, GridCellType.textBoxCell)
         standardStaticFieldWrapper.SetBaseStyleEnabled(VARIABLE_TEXTBOX_STYLE, True)
         standardStaticFieldWrapper.SetBaseStyleBackColor(VARIABLE_TEXTBOX_STYLE, Color.LightYellow)

@@ -595,7 +595,7 @@ Public Class VariableTable
 		gridWrapperItem.SetBaseStyleWrapText("Header", False)
 
 		With gridWrapperItem
-			GridWrapper.CreateBaseStyle(STATIC_STYLE)
+			.CreateBaseStyle(STATIC_STYLE)
 			.SetBaseStyleBackColor(STATIC_STYLE, Color.White)
 			.SetBaseStyleTextColor(STATIC_STYLE, Color.Black)
 			.SetBaseStyleAutosize(STATIC_STYLE, True)
@@ -605,7 +605,7 @@ Public Class VariableTable
 			.SetBaseStyleCellBorders(STATIC_STYLE, GridBorderStyle.SolidLightBorder)
 			.SetBaseStyleCellType(STATIC_STYLE, GridCellType.StaticCell)
 
-			GridWrapper.CreateBaseStyle(VARIABLE_CHECKBOX_STYLE)
+			.CreateBaseStyle(VARIABLE_CHECKBOX_STYLE)
 			.SetBaseStyleCellType(VARIABLE_CHECKBOX_STYLE, GridCellType.CheckBoxCell)
 			.SetBaseStyleEnabled(VARIABLE_CHECKBOX_STYLE, True)
 			.SetBaseStyleReadOnly(VARIABLE_CHECKBOX_STYLE, False)
@@ -614,14 +614,14 @@ Public Class VariableTable
 			.SetBaseStyleCheckBoxDefaultValue(VARIABLE_CHECKBOX_STYLE, _FALSE)
 			.SetBaseStyleHorizontalAlignment(VARIABLE_CHECKBOX_STYLE, GridHorizontalAlignment.Center)
 
-			GridWrapper.CreateBaseStyle(DISABLED_VARIABLE_CHECKBOX_STYLE)
+			.CreateBaseStyle(DISABLED_VARIABLE_CHECKBOX_STYLE)
 			.SetBaseStyleCellType(DISABLED_VARIABLE_CHECKBOX_STYLE, GridCellType.CheckBoxCell)
 			.SetBaseStyleEnabled(DISABLED_VARIABLE_CHECKBOX_STYLE, False)
 			.SetBaseStyleReadOnly(DISABLED_VARIABLE_CHECKBOX_STYLE, True)
 			.SetBaseStyleCheckBoxTristate(DISABLED_VARIABLE_CHECKBOX_STYLE, False)
 			.SetBaseStyleVerticalAlignment(DISABLED_VARIABLE_CHECKBOX_STYLE, GridVerticalAlignment.Middle)
 
-			GridWrapper.CreateBaseStyle(VARIABLE_TEXTBOX_STYLE)
+			.CreateBaseStyle(VARIABLE_TEXTBOX_STYLE)
 			.SetBaseStyleCellType(VARIABLE_TEXTBOX_STYLE, GridCellType.TextBoxCell)
 			.SetBaseStyleEnabled(VARIABLE_TEXTBOX_STYLE, True)
 			.SetBaseStyleBackColor(VARIABLE_TEXTBOX_STYLE, Color.LightYellow)

@@ -113,7 +113,7 @@ Public Class VariablesInCycleDef
             .SetBaseStyleTextAlignment("Column Header", GridTextAlign.Left)
             .SetBaseStyleWrapText("Header", False)
 
-            GridWrapper.CreateBaseStyle(STATIC_STYLE)
+            .CreateBaseStyle(STATIC_STYLE)
             .SetBaseStyleBackColor(STATIC_STYLE, Color.White)
             .SetBaseStyleTextColor(STATIC_STYLE, Color.Black)
             .SetBaseStyleAutosize(STATIC_STYLE, True)
@@ -122,7 +122,7 @@ Public Class VariablesInCycleDef
             .SetBaseStyleEnabled(STATIC_STYLE, False)
             .SetBaseStyleCellBorders(STATIC_STYLE, GridBorderStyle.None)
 
-            GridWrapper.CreateBaseStyle(VARIABLE_CHECKBOX_STYLE)
+            .CreateBaseStyle(VARIABLE_CHECKBOX_STYLE)
             .SetBaseStyleCellType(VARIABLE_CHECKBOX_STYLE, GridCellType.checkBoxCell)
             .SetBaseStyleEnabled(VARIABLE_CHECKBOX_STYLE, True)
             .SetBaseStyleReadOnly(VARIABLE_CHECKBOX_STYLE, False)
@@ -131,7 +131,7 @@ Public Class VariablesInCycleDef
             .SetBaseStyleHorizontalAlignment(VARIABLE_CHECKBOX_STYLE, GridHorizontalAlignment.Center)
             .SetBaseStyleCheckBoxDefaultValue(VARIABLE_CHECKBOX_STYLE, "False")
 
-            GridWrapper.CreateBaseStyle(DISABLED_VARIABLE_CHECKBOX_STYLE)
+            .CreateBaseStyle(DISABLED_VARIABLE_CHECKBOX_STYLE)
             .SetBaseStyleCellType(DISABLED_VARIABLE_CHECKBOX_STYLE, GridCellType.checkBoxCell)
             .SetBaseStyleEnabled(DISABLED_VARIABLE_CHECKBOX_STYLE, False)
             .SetBaseStyleReadOnly(DISABLED_VARIABLE_CHECKBOX_STYLE, True)
@@ -139,7 +139,7 @@ Public Class VariablesInCycleDef
             .SetBaseStyleVerticalAlignment(DISABLED_VARIABLE_CHECKBOX_STYLE, GridVerticalAlignment.Middle)
             .SetBaseStyleHorizontalAlignment(DISABLED_VARIABLE_CHECKBOX_STYLE, GridHorizontalAlignment.Center)
 
-            GridWrapper.CreateBaseStyle(VARIABLE_TEXTBOX_STYLE)
+            .CreateBaseStyle(VARIABLE_TEXTBOX_STYLE)
             .SetBaseStyleCellType(VARIABLE_TEXTBOX_STYLE, GridCellType.textBoxCell)
             .SetBaseStyleEnabled(VARIABLE_TEXTBOX_STYLE, True)
             .SetBaseStyleCellBorders(VARIABLE_TEXTBOX_STYLE, GridBorderStyle.DashDotDot)

@@ -16,4 +16,13 @@ Public Class GridWrapperTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub GridWrapper_CreateBaseStyleAddsTheNamedStyleToTheGridsBaseStyles()
+        Using grid As New GridControl With {.RowCount = 3, .ColCount = 2}
+            Dim wrapper As New Grid.GridWrapper(grid)
+            wrapper.CreateBaseStyle("CommandLabel")
+            Assert.True(grid.BaseStylesMap.Contains("CommandLabel"))
+        End Using
+    End Sub
+
 End Class

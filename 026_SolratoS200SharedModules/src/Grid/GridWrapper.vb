@@ -768,8 +768,8 @@ Namespace Grid
 			End If
 		End Sub
 
-		Public Shared Sub CreateBaseStyle(baseStyleName As String)
-			Dim baseStyle As GridBaseStyle = New GridBaseStyle(baseStyleName, False)
+		Public Sub CreateBaseStyle(baseStyleName As String)
+			_grid.BaseStylesMap.Add(New GridBaseStyle(baseStyleName, False))
 		End Sub
 
 		Public Sub SetBaseStyleCheckBoxDefaultValue(baseStyleName As String, defaultValue As String)
