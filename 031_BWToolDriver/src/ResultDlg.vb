@@ -88,8 +88,8 @@ Friend Class ResultDlg
 				AlignButtons()
 				
 				' The accept box appears only when a download was requested, is not automatic, and
-				' variables are already loaded; it is usable only when they are valid.
-				If DlgData.bDownloadVars And Not DlgData.bAutoDownload And DlgData.bVarsLoaded Then
+				' variables are not yet loaded; it is usable only when they are valid.
+				If DlgData.bDownloadVars And Not DlgData.bAutoDownload And Not DlgData.bVarsLoaded Then
 					AcceptChk.Visible = True
 					AcceptChk.Enabled = DlgData.bVarsOk
 				Else

@@ -8,7 +8,8 @@ Imports Solrato.S200.Control.InstrumentManagement
 ''' Runs one tool of the start panel as the main program does: the registry loads its definition,
 ''' StartTool loads the plug-in it names, the method runs on the simulated instrument on COM1 and
 ''' the run's end goes back to the wizard. A timer answers the dialogs: it prints what each shows
-''' ("name=value" lines) and presses Next, or Close where Next is off.
+''' ("name=value" lines) and presses Next, or Close where Next is off (a result dialog: Close, or
+''' Next with its parameters accepted where it offers them).
 ''' </summary>
 Public Module Jobs
 
@@ -76,7 +77,15 @@ Public Module Jobs
                 Case "ResultDlg"
                     Console.WriteLine("result=" & form.Text & ":" & CType(Find(form, "_resultsRichTextBox"), RichTextBox).Text.Replace(vbLf, " "))
                     _answered = form
-                    CType(Find(form, "CloseBtn"), Button).PerformClick()
+                    ' Results offered for download are accepted and the user goes on; others are closed.
+                    Dim accept As CheckBox = CType(Find(form, "AcceptChk"), CheckBox)
+                    If accept.Visible AndAlso accept.Enabled Then
+                        Console.WriteLine("accept=" & accept.Text)
+                        accept.Checked = True
+                        CType(Find(form, "NextBtn"), Button).PerformClick()
+                    Else
+                        CType(Find(form, "CloseBtn"), Button).PerformClick()
+                    End If
             End Select
         Next
     End Sub
@@ -106,7 +115,10 @@ Public Module Jobs
 
     Private Function StartMDLMethod(ByVal text As String, ByVal runSettings As RunSettings, ByVal wizardService As WizardService, ByVal allowStartWithoutChip As Boolean) As Boolean
         Console.WriteLine("mdl=" & text.Replace(vbCr, "").Replace(vbLf, "|"))
-        _resultFile = NewResultFile(Path.Combine(Path.GetTempPath(), "ToolDriverTests_" & Guid.NewGuid().ToString("N") & ".blr"))
+        ' A further run of the tool (a download step) goes on in the result file of the run before.
+        If Not runSettings.AppendRunToExistingResultFile OrElse _resultFile Is Nothing Then
+            _resultFile = NewResultFile(Path.Combine(Path.GetTempPath(), "ToolDriverTests_" & Guid.NewGuid().ToString("N") & ".blr"))
+        End If
         _runSettings = runSettings
         _wizardService = wizardService
         AddHandler InstrumentManager.Instance.RunReady, AddressOf RunReady

@@ -54,6 +54,43 @@ Public Class ToolDriverTests
     End Sub
 
     <Fact>
+    Public Sub AcceptedResultsAreDownloadedByTheDownloadStepThatFollows()
+        Dim folder As String = Path.Combine(Path.GetTempPath(), "ToolDriverTests_" & Guid.NewGuid().ToString("N"))
+        Directory.CreateDirectory(folder)
+        Try
+            Dim definition As String = Path.Combine(folder, "CheckStore.ut")
+            Dim report As String = Path.Combine(Path.GetDirectoryName(GetType(ToolDriverTests).Assembly.Location), "System", "SysChk.brd")
+            File.WriteAllText(definition, String.Join(vbCrLf,
+                "[Header]", "Name=Check and Store", "Id=CheckStore", "ToolType=WIZARD", "ObjectId=BWToolDriver.dll;BWToolDriver.WizMain",
+                "[Config]", "DlgSeqCount=1",
+                "[DlgSeq1]", "1=Start", "2=Run", "3=Result", "4=Store", "5=Done",
+                "[Start]", "Type=TEXT", "TextCount=1", "Text1=Press Start.", "ExpName=SysChk",
+                "[Run]", "Type=RUN", "TextCount=1", "Text1=Checking.", "AllowStartWithoutChip=1",
+                "[Result]", "Type=RESULT", "TabName=Summary", "DefinitionFile=" & report, "Download=1", "DownloadExpName=Store",
+                "[Store]", "Type=DOWNLOAD", "TextCount=1", "Text1=Storing.",
+                "[Done]", "Type=TEXT", "TextCount=1", "Text1=Done.",
+                "[SysChk:Def]", "DEFINE APROG SysChk", "  FLOW 30", "  FLOWPATH 1", "  DETECTION 1", "  * INJECT check 15 30 20",
+                "  -2 RPOINT -b Baseline -w 2", "  25 RPOINT Check -w 2", "END",
+                "[SysChk:Main]", "APROG SysChk", "APROG SysChk", "APROG SysChk",
+                "[Store:Def]", "DEFINE APROG Store", "  FLOW 30", "  ! Mean $(Mean)", "  WAIT 5", "END", "[Store:Main]", "APROG Store", ""))
+            Dim lines As List(Of String) = RunJob(definition)
+
+            ' The check passes, so its result dialog offers the parameters; accepted, the download
+            ' step runs the part that takes the report's results.
+            Assert.Contains("accept=&Accept parameters", lines)
+            Dim mdl As List(Of String) = lines.FindAll(Function(line) line.StartsWith("mdl="))
+            Assert.Equal(2, mdl.Count)
+            Assert.Contains("|FILETAGCMD Start Store|APROG Store|", mdl(1))
+            Assert.Matches("! Mean [\d.]+\|", mdl(1))
+            Assert.Equal(2, lines.FindAll(Function(line) line = "runReady=completed").Count)
+            Assert.Contains("dialog=Check and Store:Done.:-", lines)
+            Assert.Contains("closed=Completed", lines)
+        Finally
+            Directory.Delete(folder, True)
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub PrimeAndShutdownOfTheToolsMenuRunTheirMethodsToTheEnd()
         For Each tool As String In {"Prime", "Shutdown"}
             Dim lines As List(Of String) = RunJob(tool)
