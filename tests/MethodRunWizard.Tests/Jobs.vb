@@ -26,14 +26,7 @@ Public Module Jobs
         Select Case args(0)
             Case "builder" : Builder()
             Case "positions" : Positions()
-            Case "concsort"
-                RunWizard(New WizardService(ApplicationManager.Wizards.GetWizard("methodRunWizard")), _
-                          New KeyValuePair(Of String, UserStep)("MainForm", AddressOf RunConcentrationMethod), _
-                          New KeyValuePair(Of String, UserStep)("RunSetUp", AddressOf ChooseFlowPath), _
-                          New KeyValuePair(Of String, UserStep)("EnterRunVariablesForm", AddressOf PressNext), _
-                          New KeyValuePair(Of String, UserStep)("CycleRunList", AddressOf PressNext), _
-                          New KeyValuePair(Of String, UserStep)("SystemPreparationWizardStep", AddressOf PressNext), _
-                          New KeyValuePair(Of String, UserStep)("RackPositionsWizardStep", AddressOf ShowRegionSortKeys))
+            Case "concsort" : RunWizardToPositions(AddressOf RunConcentrationMethod, AddressOf ShowRegionSortKeys)
             Case "cycletypes" : RunWizard(New WizardService(ApplicationManager.Wizards.GetWizard("methodRunWizard")), New KeyValuePair(Of String, UserStep)("MainForm", AddressOf NewCycleType))
             Case "variables"
                 RunWizard(New WizardService(ApplicationManager.Wizards.GetWizard("methodRunWizard")), _
@@ -111,14 +104,7 @@ Public Module Jobs
         File.WriteAllText(Path.Combine(settings, "user.config"), "<configuration><configSections><sectionGroup name=""userSettings"" type=""" & String.Format(section, "UserSettingsGroup") & """><section name=""PellaTec.My.MySettings"" type=""" & String.Format(section, "ClientSettingsSection") & """ /></sectionGroup></configSections>" & _
                           "<userSettings><PellaTec.My.MySettings><setting name=""FileNames"" serializeAs=""Xml""><value><ArrayOfString><string>" & saved & "</string></ArrayOfString></value></setting></PellaTec.My.MySettings></userSettings></configuration>")
         Try
-            RunWizard(New WizardService(ApplicationManager.Wizards.GetWizard("methodRunWizard")), _
-                      New KeyValuePair(Of String, UserStep)("MainForm", AddressOf RunSampleMethod), _
-                      New KeyValuePair(Of String, UserStep)("RunSetUp", AddressOf ChooseFlowPath), _
-                      New KeyValuePair(Of String, UserStep)("EnterRunVariablesForm", AddressOf PressNext), _
-                      New KeyValuePair(Of String, UserStep)("CycleRunList", AddressOf PressNext), _
-                      New KeyValuePair(Of String, UserStep)("SystemPreparationWizardStep", AddressOf PressNext), _
-                      New KeyValuePair(Of String, UserStep)("RackPositionsWizardStep", AddressOf ImportPositions), _
-                      New KeyValuePair(Of String, UserStep)("WaitingForImportDialogBox", Function(form) True))
+            RunWizardToPositions(AddressOf RunSampleMethod, AddressOf ImportPositions, New KeyValuePair(Of String, UserStep)("WaitingForImportDialogBox", Function(form) True))
         Finally
             Directory.Delete(_folder, True)
         End Try
@@ -158,16 +144,28 @@ Public Module Jobs
         Next
     End Sub
 
-    ''' <summary>The new method's editor: a sample cycle with two samples, then Run.</summary>
-    Private Function RunSampleMethod(ByVal form As Form) As Boolean
+    ''' <summary>
+    ''' The new method's first cycle type gets a Sample command with the given predefined columns, and its
+    ''' first assay step becomes a sample step of that cycle type; the step's table, its variables entered at run setup.
+    ''' </summary>
+    Private Function NewSampleStepTable(ByVal ParamArray columns() As String) As CycleDataTableAdapter
         Dim manager As MethodManager = MethodManager.Instance
         Dim cycle As CycleAdapter = manager.FetchCycleAdapter(CStr(manager.FetchAllCycles().Item(0).Key))
-        cycle.InsertCommand(MethodManager.GetAvailableCommands().Cast(Of AvailableCommandInformation)().First(Function(command) command.CommandName = "Sample").CommandClassName)
+        Dim sample As Object = cycle.GetCommand(cycle.InsertCommand(MethodManager.GetAvailableCommands().Cast(Of AvailableCommandInformation)().First(Function(command) command.CommandName = "Sample").CommandClassName))
+        For Each column As String In columns
+            sample.AddPredefinedColumns(column)
+        Next
         Dim sampleStep As String = CStr(manager.FetchAllBlocks().Item(0).Key)
         manager.FetchBlockAdapter(sampleStep).BlockType = "Sample"
         manager.ConnectBlockToCycle(sampleStep, cycle.CycleId, New System.Text.StringBuilder)
         Dim table As CycleDataTableAdapter = manager.FetchBlockAdapter(sampleStep).GetCycleDataTableAdapter()
         EnterVariablesAtRunSetup(table)
+        Return table
+    End Function
+
+    ''' <summary>The new method's editor: a sample cycle with two samples, then Run.</summary>
+    Private Function RunSampleMethod(ByVal form As Form) As Boolean
+        Dim table As CycleDataTableAdapter = NewSampleStepTable()
         For row As Integer = 0 To 1
             table.AddRow()
             table.UpdateVariableValue(row, CStr(table.CreateFields().Cast(Of DictionaryEntry)().First(Function(field) table.IsUserDefined(CStr(field.Key))).Key), "Sample " & (row + 1))
@@ -181,16 +179,7 @@ Public Module Jobs
     ''' cycles of the same sample at two concentrations, then Run.
     ''' </summary>
     Private Function RunConcentrationMethod(ByVal form As Form) As Boolean
-        Dim manager As MethodManager = MethodManager.Instance
-        Dim cycle As CycleAdapter = manager.FetchCycleAdapter(CStr(manager.FetchAllCycles().Item(0).Key))
-        Dim sample As Object = cycle.GetCommand(cycle.InsertCommand(MethodManager.GetAvailableCommands().Cast(Of AvailableCommandInformation)().First(Function(command) command.CommandName = "Sample").CommandClassName))
-        sample.AddPredefinedColumns("concentration")
-        sample.AddPredefinedColumns("molecularWeight")
-        Dim sampleStep As String = CStr(manager.FetchAllBlocks().Item(0).Key)
-        manager.FetchBlockAdapter(sampleStep).BlockType = "Sample"
-        manager.ConnectBlockToCycle(sampleStep, cycle.CycleId, New System.Text.StringBuilder)
-        Dim table As CycleDataTableAdapter = manager.FetchBlockAdapter(sampleStep).GetCycleDataTableAdapter()
-        EnterVariablesAtRunSetup(table)
+        Dim table As CycleDataTableAdapter = NewSampleStepTable("concentration", "molecularWeight")
         For row As Integer = 0 To 1
             table.AddRow()
             For Each field As DictionaryEntry In table.CreateFields()
@@ -209,10 +198,7 @@ Public Module Jobs
         For Each region As Solrato.S200.Control.ApplicationManagement.Mdl.MDLMethodPositionRegion In method.Regions
             Console.WriteLine("sort=" & region.Name & "|" & region(1).PropertyName)
         Next
-        Dim grid As Syncfusion.Windows.Forms.Grid.GridControl = FindControl(Of Syncfusion.Windows.Forms.Grid.GridControl)(form)
-        For row As Integer = 1 To grid.RowCount
-            Console.WriteLine("position=" & String.Join("|", From col As Integer In Enumerable.Range(1, grid.ColCount) Select grid(row, col).Text))
-        Next
+        PrintRows("position", FindControl(Of Syncfusion.Windows.Forms.Grid.GridControl)(form))
         Click(form, "_closeButton")
         Return True
     End Function
@@ -229,13 +215,17 @@ Public Module Jobs
             table.UpdateVariableValue(row, field, "Imported " & (row + 1))
         Next
         FindControl(Of Solrato.MethodRun.Designer.MethodVariablesView)(form).Initialize(Solrato.MethodRun.Designer.EnterVariablesViewPurpose.RunSetup, True)
-        Dim grid As Syncfusion.Windows.Forms.Grid.GridControl = CType(form.Controls.Find("_variablesGridControl", True)(0), Syncfusion.Windows.Forms.Grid.GridControl)
-        For row As Integer = 1 To grid.RowCount
-            Console.WriteLine("variables=" & String.Join("|", From col As Integer In Enumerable.Range(1, grid.ColCount) Select grid(row, col).Text))
-        Next
+        PrintRows("variables", CType(form.Controls.Find("_variablesGridControl", True)(0), Syncfusion.Windows.Forms.Grid.GridControl))
         Click(form, "_closeButton")
         Return True
     End Function
+
+    ''' <summary>Prints each row of the grid as the given name, "=" and the row's cells separated by "|".</summary>
+    Private Sub PrintRows(ByVal name As String, ByVal grid As Syncfusion.Windows.Forms.Grid.GridControl)
+        For row As Integer = 1 To grid.RowCount
+            Console.WriteLine(name & "=" & String.Join("|", From col As Integer In Enumerable.Range(1, grid.ColCount) Select grid(row, col).Text))
+        Next
+    End Sub
 
     ''' <summary>The rack positions step: its positions, Menu > Custom Position Import, its positions again, then Close.</summary>
     Private Function ImportPositions(ByVal form As Form) As Boolean
@@ -357,6 +347,20 @@ Public Module Jobs
         Click(form, "_nextButton")
         Return True
     End Function
+
+    ''' <summary>
+    ''' The method run wizard: the given step in the new method's editor, run setup, the run variables, the
+    ''' cycle run list and the prepare-run step, then the given step in the rack positions step and any further steps.
+    ''' </summary>
+    Private Sub RunWizardToPositions(ByVal method As UserStep, ByVal positions As UserStep, ByVal ParamArray furtherSteps() As KeyValuePair(Of String, UserStep))
+        RunWizard(New WizardService(ApplicationManager.Wizards.GetWizard("methodRunWizard")), New KeyValuePair(Of String, UserStep)() { _
+                  New KeyValuePair(Of String, UserStep)("MainForm", method), _
+                  New KeyValuePair(Of String, UserStep)("RunSetUp", AddressOf ChooseFlowPath), _
+                  New KeyValuePair(Of String, UserStep)("EnterRunVariablesForm", AddressOf PressNext), _
+                  New KeyValuePair(Of String, UserStep)("CycleRunList", AddressOf PressNext), _
+                  New KeyValuePair(Of String, UserStep)("SystemPreparationWizardStep", AddressOf PressNext), _
+                  New KeyValuePair(Of String, UserStep)("RackPositionsWizardStep", positions)}.Concat(furtherSteps).ToArray())
+    End Sub
 
     ''' <summary>
     ''' Starts the wizard; a timer plays the steps in the dialogs it opens, in order. Any other

@@ -17,6 +17,20 @@ Public Class ToolDriverTests
         Return lines
     End Function
 
+    ''' <summary>The lines of <see cref="RunJob"/> for a tool whose definition, the given lines, is written to
+    ''' a temp folder of its own under the given file name.</summary>
+    Private Shared Function RunDefinition(ByVal fileName As String, ByVal ParamArray definitionLines() As String) As List(Of String)
+        Dim folder As String = Path.Combine(Path.GetTempPath(), "ToolDriverTests_" & Guid.NewGuid().ToString("N"))
+        Directory.CreateDirectory(folder)
+        Try
+            Dim definition As String = Path.Combine(folder, fileName)
+            File.WriteAllText(definition, String.Join(vbCrLf, definitionLines))
+            Return RunJob(definition)
+        Finally
+            Directory.Delete(folder, True)
+        End Try
+    End Function
+
     <Fact>
     Public Sub DesorbRunsItsDialogsAndItsMethodOnTheInstrument()
         Dim lines As List(Of String) = RunJob("Desorb")
@@ -55,39 +69,31 @@ Public Class ToolDriverTests
 
     <Fact>
     Public Sub AcceptedResultsAreDownloadedByTheDownloadStepThatFollows()
-        Dim folder As String = Path.Combine(Path.GetTempPath(), "ToolDriverTests_" & Guid.NewGuid().ToString("N"))
-        Directory.CreateDirectory(folder)
-        Try
-            Dim definition As String = Path.Combine(folder, "CheckStore.ut")
-            Dim report As String = Path.Combine(Path.GetDirectoryName(GetType(ToolDriverTests).Assembly.Location), "System", "SysChk.brd")
-            File.WriteAllText(definition, String.Join(vbCrLf,
-                "[Header]", "Name=Check and Store", "Id=CheckStore", "ToolType=WIZARD", "ObjectId=BWToolDriver.dll;BWToolDriver.WizMain",
-                "[Config]", "DlgSeqCount=1",
-                "[DlgSeq1]", "1=Start", "2=Run", "3=Result", "4=Store", "5=Done",
-                "[Start]", "Type=TEXT", "TextCount=1", "Text1=Press Start.", "ExpName=SysChk",
-                "[Run]", "Type=RUN", "TextCount=1", "Text1=Checking.", "AllowStartWithoutChip=1",
-                "[Result]", "Type=RESULT", "TabName=Summary", "DefinitionFile=" & report, "Download=1", "DownloadExpName=Store",
-                "[Store]", "Type=DOWNLOAD", "TextCount=1", "Text1=Storing.",
-                "[Done]", "Type=TEXT", "TextCount=1", "Text1=Done.",
-                "[SysChk:Def]", "DEFINE APROG SysChk", "  FLOW 30", "  FLOWPATH 1", "  DETECTION 1", "  * INJECT check 15 30 20",
-                "  -2 RPOINT -b Baseline -w 2", "  25 RPOINT Check -w 2", "END",
-                "[SysChk:Main]", "APROG SysChk", "APROG SysChk", "APROG SysChk",
-                "[Store:Def]", "DEFINE APROG Store", "  FLOW 30", "  ! Mean $(Mean)", "  WAIT 5", "END", "[Store:Main]", "APROG Store", ""))
-            Dim lines As List(Of String) = RunJob(definition)
+        Dim report As String = Path.Combine(Path.GetDirectoryName(GetType(ToolDriverTests).Assembly.Location), "System", "SysChk.brd")
+        Dim lines As List(Of String) = RunDefinition("CheckStore.ut",
+            "[Header]", "Name=Check and Store", "Id=CheckStore", "ToolType=WIZARD", "ObjectId=BWToolDriver.dll;BWToolDriver.WizMain",
+            "[Config]", "DlgSeqCount=1",
+            "[DlgSeq1]", "1=Start", "2=Run", "3=Result", "4=Store", "5=Done",
+            "[Start]", "Type=TEXT", "TextCount=1", "Text1=Press Start.", "ExpName=SysChk",
+            "[Run]", "Type=RUN", "TextCount=1", "Text1=Checking.", "AllowStartWithoutChip=1",
+            "[Result]", "Type=RESULT", "TabName=Summary", "DefinitionFile=" & report, "Download=1", "DownloadExpName=Store",
+            "[Store]", "Type=DOWNLOAD", "TextCount=1", "Text1=Storing.",
+            "[Done]", "Type=TEXT", "TextCount=1", "Text1=Done.",
+            "[SysChk:Def]", "DEFINE APROG SysChk", "  FLOW 30", "  FLOWPATH 1", "  DETECTION 1", "  * INJECT check 15 30 20",
+            "  -2 RPOINT -b Baseline -w 2", "  25 RPOINT Check -w 2", "END",
+            "[SysChk:Main]", "APROG SysChk", "APROG SysChk", "APROG SysChk",
+            "[Store:Def]", "DEFINE APROG Store", "  FLOW 30", "  ! Mean $(Mean)", "  WAIT 5", "END", "[Store:Main]", "APROG Store", "")
 
-            ' The check passes, so its result dialog offers the parameters; accepted, the download
-            ' step runs the part that takes the report's results.
-            Assert.Contains("accept=&Accept parameters", lines)
-            Dim mdl As List(Of String) = lines.FindAll(Function(line) line.StartsWith("mdl="))
-            Assert.Equal(2, mdl.Count)
-            Assert.Contains("|FILETAGCMD Start Store|APROG Store|", mdl(1))
-            Assert.Matches("! Mean [\d.]+\|", mdl(1))
-            Assert.Equal(2, lines.FindAll(Function(line) line = "runReady=completed").Count)
-            Assert.Contains("dialog=Check and Store:Done.:-", lines)
-            Assert.Contains("closed=Completed", lines)
-        Finally
-            Directory.Delete(folder, True)
-        End Try
+        ' The check passes, so its result dialog offers the parameters; accepted, the download
+        ' step runs the part that takes the report's results.
+        Assert.Contains("accept=&Accept parameters", lines)
+        Dim mdl As List(Of String) = lines.FindAll(Function(line) line.StartsWith("mdl="))
+        Assert.Equal(2, mdl.Count)
+        Assert.Contains("|FILETAGCMD Start Store|APROG Store|", mdl(1))
+        Assert.Matches("! Mean [\d.]+\|", mdl(1))
+        Assert.Equal(2, lines.FindAll(Function(line) line = "runReady=completed").Count)
+        Assert.Contains("dialog=Check and Store:Done.:-", lines)
+        Assert.Contains("closed=Completed", lines)
     End Sub
 
     <Fact>
@@ -103,41 +109,33 @@ Public Class ToolDriverTests
 
     <Fact>
     Public Sub OptionAndCheckboxListsChooseTheSequenceAndTheMethodParts()
-        Dim folder As String = Path.Combine(Path.GetTempPath(), "ToolDriverTests_" & Guid.NewGuid().ToString("N"))
-        Directory.CreateDirectory(folder)
-        Try
-            Dim definition As String = Path.Combine(folder, "Cleaning.ut")
-            File.WriteAllText(definition, String.Join(vbCrLf,
-                "[Header]", "Name=Cleaning", "Id=Cleaning", "ToolType=WIZARD", "ObjectId=BWToolDriver.dll;BWToolDriver.WizMain",
-                "[Config]", "DlgSeqCount=3",
-                "[DlgSeq1]", "1=Choose",
-                "[Choose]", "Type=OPTIONLIST", "TextCount=1", "Text1=Choose the cleaning.", "OptionCount=2",
-                "[Choose:Option1]", "Title=Quick", "NextSeq=2",
-                "[Choose:Option2]", "Title=Full", "NextSeq=3",
-                "[DlgSeq2]", "1=Done",
-                "[DlgSeq3]", "1=Parts", "2=Run", "3=Done",
-                "[Parts]", "Type=CHECKBOXLIST", "TextCount=1", "Text1=Choose the solutions.", "CheckBoxCount=2", "FirstExpName=Prime",
-                "[Parts:CheckBox1]", "Title=Desorb", "ExpName=Desorb", "Default=1",
-                "[Parts:CheckBox2]", "Title=Sanitize", "ExpName=Sanitize",
-                "[Run]", "Type=RUN", "TextCount=1", "Text1=Cleaning.", "AllowStartWithoutChip=1",
-                "[Done]", "Type=TEXT", "TextCount=1", "Text1=Done.",
-                "[Prime:Def]", "DEFINE APROG Prime", "  FLOW 100", "  WAIT 10", "END", "[Prime:Main]", "APROG Prime",
-                "[Desorb:Def]", "DEFINE APROG Desorb", "  FLOW 100", "  WAIT 20", "END", "[Desorb:Main]", "APROG Desorb", ""))
-            Dim lines As List(Of String) = RunJob(definition)
+        Dim lines As List(Of String) = RunDefinition("Cleaning.ut",
+            "[Header]", "Name=Cleaning", "Id=Cleaning", "ToolType=WIZARD", "ObjectId=BWToolDriver.dll;BWToolDriver.WizMain",
+            "[Config]", "DlgSeqCount=3",
+            "[DlgSeq1]", "1=Choose",
+            "[Choose]", "Type=OPTIONLIST", "TextCount=1", "Text1=Choose the cleaning.", "OptionCount=2",
+            "[Choose:Option1]", "Title=Quick", "NextSeq=2",
+            "[Choose:Option2]", "Title=Full", "NextSeq=3",
+            "[DlgSeq2]", "1=Done",
+            "[DlgSeq3]", "1=Parts", "2=Run", "3=Done",
+            "[Parts]", "Type=CHECKBOXLIST", "TextCount=1", "Text1=Choose the solutions.", "CheckBoxCount=2", "FirstExpName=Prime",
+            "[Parts:CheckBox1]", "Title=Desorb", "ExpName=Desorb", "Default=1",
+            "[Parts:CheckBox2]", "Title=Sanitize", "ExpName=Sanitize",
+            "[Run]", "Type=RUN", "TextCount=1", "Text1=Cleaning.", "AllowStartWithoutChip=1",
+            "[Done]", "Type=TEXT", "TextCount=1", "Text1=Done.",
+            "[Prime:Def]", "DEFINE APROG Prime", "  FLOW 100", "  WAIT 10", "END", "[Prime:Main]", "APROG Prime",
+            "[Desorb:Def]", "DEFINE APROG Desorb", "  FLOW 100", "  WAIT 20", "END", "[Desorb:Main]", "APROG Desorb", "")
 
-            ' The chosen option leads to its sequence: the checkbox list, not the quick sequence's end.
-            Assert.Contains("options=Quick,Full:Full", lines)
-            Assert.Contains("checklist=Desorb+,Sanitize-", lines)
-            ' FirstExpName comes first, then the checked parts; the unchecked part is left out.
-            Dim mdl As String = lines.Find(Function(line) line.StartsWith("mdl="))
-            Assert.Contains("|MAIN||FILETAGCMD Start Prime|APROG Prime|FILETAGCMD Stop Prime|||FILETAGCMD Start Desorb|APROG Desorb|", mdl)
-            Assert.DoesNotContain("Sanitize", mdl)
-            Assert.Contains("runReady=completed", lines)
-            Assert.Contains("dialog=Cleaning:Done.:-", lines)
-            Assert.Contains("closed=Completed", lines)
-        Finally
-            Directory.Delete(folder, True)
-        End Try
+        ' The chosen option leads to its sequence: the checkbox list, not the quick sequence's end.
+        Assert.Contains("options=Quick,Full:Full", lines)
+        Assert.Contains("checklist=Desorb+,Sanitize-", lines)
+        ' FirstExpName comes first, then the checked parts; the unchecked part is left out.
+        Dim mdl As String = lines.Find(Function(line) line.StartsWith("mdl="))
+        Assert.Contains("|MAIN||FILETAGCMD Start Prime|APROG Prime|FILETAGCMD Stop Prime|||FILETAGCMD Start Desorb|APROG Desorb|", mdl)
+        Assert.DoesNotContain("Sanitize", mdl)
+        Assert.Contains("runReady=completed", lines)
+        Assert.Contains("dialog=Cleaning:Done.:-", lines)
+        Assert.Contains("closed=Completed", lines)
     End Sub
 
 End Class
